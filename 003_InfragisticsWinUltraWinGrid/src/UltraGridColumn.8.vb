@@ -1,0 +1,546 @@
+#Region " Imports "
+
+Imports System.ComponentModel
+Imports Infragistics.Shared
+Imports Infragistics.Shared.Serialization
+Imports Infragistics.Win.UltraWinMaskedEdit
+Imports Infragistics.Win
+Imports System.Drawing.Design
+
+Imports System.Runtime.Serialization
+Imports System.Security.Permissions
+
+#End Region
+
+Partial Public Class UltraGridColumn
+	Inherits Infragistics.Shared.KeyedSubObjectBase
+	Implements System.Runtime.Serialization.ISerializable, IValueListsCollectionProvider, Infragistics.Win.Layout.ILayoutItem, Infragistics.Win.Layout.IGridBagConstraint, IEditType, Infragistics.Win.CalcEngine.IFormulaProvider
+
+#Region " Private Variables "
+
+	' The band member variables are public.
+	'
+	Public band As UltraGridBand
+	Friend m_width As Integer
+	Friend m_autoSizeEdit As Infragistics.Win.DefaultableBoolean = Infragistics.Win.DefaultableBoolean.Default
+	Friend m_buttonDisplayStyle As Infragistics.Win.UltraWinGrid.ButtonDisplayStyle = Infragistics.Win.UltraWinGrid.ButtonDisplayStyle.OnMouseEnter
+	Friend m_cellMultiLine As DefaultableBoolean = DefaultableBoolean.Default
+	''' <summary>
+	''' A column with no DataType or DataType2 entry keeps String as its type.
+	''' </summary>
+	Friend dataType As Type = GetType(String)
+	Friend m_maskClipMode As Infragistics.Win.UltraWinMaskedEdit.MaskMode = Infragistics.Win.UltraWinMaskedEdit.MaskMode.Raw
+	Friend m_maskDataMode As Infragistics.Win.UltraWinMaskedEdit.MaskMode = Infragistics.Win.UltraWinMaskedEdit.MaskMode.Raw
+	Friend m_maskDisplayMode As Infragistics.Win.UltraWinMaskedEdit.MaskMode = Infragistics.Win.UltraWinMaskedEdit.MaskMode.Raw
+	Friend m_nullable As Nullable = Infragistics.Win.UltraWinGrid.Nullable.Automatic
+
+	Friend m_hiddenWhenGroupBy As Infragistics.Win.DefaultableBoolean = Infragistics.Win.DefaultableBoolean.Default
+	Friend m_style As Infragistics.Win.UltraWinGrid.ColumnStyle = ColumnStyle.Default
+	Friend m_sortIndicator As SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.None
+
+	' indicates if this column header is in the group by row area
+	'
+	Friend isGroupByColumn As Boolean = False
+
+	' used in establishing groupby, only when they exists temporaily as
+	' columns get grouped and sorted.
+	'
+
+	' Used to dirty cache the GroupByHierarchy collection.
+	' 
+	Friend groupByHierarchyVersion As Int32 = 0
+
+	Friend allowGroupBy As Infragistics.Win.DefaultableBoolean = DefaultableBoolean.Default
+
+	''' <summary>
+	''' The prompt and pad characters are restored through PromptChar and PadChar, and they
+	''' default to an underscore and a space.
+	''' </summary>
+	Friend m_promptChar As Char = "_"c
+	Friend m_padChar As Char = " "c
+
+	Friend m_minWidth As Int32 = 0
+	Friend m_maxWidth As Int32 = 0
+	''' <summary>
+	''' The column spans one unit unless a ColSpan entry says otherwise.
+	''' </summary>
+	Friend m_colSpan As Int16 = 1
+
+	Friend widthDuringDrag As Int32 = 0
+	Friend relativeOrigin As Int32 = 0
+
+	Friend m_autoEdit As Boolean = False
+
+	Friend m_proportionalResize As Boolean = False
+
+	' Lets the column width be locked just like the band width can be locked.
+	' 
+	Friend m_lockedWidth As Boolean = False
+
+	Friend m_vertScrollBar As Boolean = False
+
+	Friend m_hidden As Boolean = False
+	Friend header As ColumnHeader = Nothing
+
+	Friend synchronizedWidth As Int32 = 0
+
+
+
+	''' <summary>
+	''' This stays -1 until the column is given a sort position.
+	''' </summary>
+	Friend sortIndex As Integer = -1
+
+
+	Friend groupId As Integer = 0
+
+
+	''' <summary>
+	''' This stays -1 until the column is placed in a group.
+	''' </summary>
+	Friend indexInGroup As Integer = -1
+
+
+
+
+	' Cached card size
+	'
+	Friend cachedCardLabelSize As System.Drawing.Size = System.Drawing.Size.Empty
+
+	' Default to Default - is treated as false if the g/cb data source does'nt support 
+	' filtering  of allows filtering at grid level is off.
+	'
+
+	Friend m_allowRowSummaries As AllowRowSummaries = Infragistics.Win.UltraWinGrid.AllowRowSummaries.Default
+
+
+
+	' The data column is cached so cells can directly use it rather
+	' than going through the data source, currency and property descriptors
+	' collections.
+	'
+
+	''' <summary>
+	''' No XSD constraint flags are set until an XsdSuppliedConstraints entry is read.
+	''' </summary>
+	Friend m_xsdSuppliedConstraints As XsdConstraintFlags = XsdConstraintFlags.None
+
+
+	' Cached version for the column header height to know when the column header height
+	' needs to be verified.
+	'
+	Friend verifiedColumnHeaderHeightVersionNumber As Int32 = 0 ' value of 0 causes the dirty-checking to work correctly
+
+	''' <summary>
+	''' GroupByMode and SortComparisonType are restored through their setters, with these fields
+	''' passed as the fallbacks.
+	''' </summary>
+	Friend m_groupByMode As GroupByMode = Infragistics.Win.UltraWinGrid.GroupByMode.Default
+	Friend m_sortComparisonType As SortComparisonType = Infragistics.Win.UltraWinGrid.SortComparisonType.Default
+
+	' Cell appearance caching so we don't have to resolve the appearances
+	' of cells every time we need to draw a record.
+	Friend cellAppearanceCacheSequence As Int32 = 0
+	Friend selectedCellAppearanceCacheSequence As Int32 = 0
+
+	Friend cachedColumnCellDisplayStyle As CellDisplayStyle = Infragistics.Win.UltraWinGrid.CellDisplayStyle.Default
+
+#End Region
+
+#Region "Constructor"
+
+	' Serialization constructor required when implementing the ISerializable interface.
+	'
+	Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
+
+		' Reset runs before any entry is read, so whatever it sets stays in place unless an
+		' entry below overwrites it. A stream that lacks a setting leaves that setting as
+		' Reset left it.
+		Me.Reset()
+
+		' The band is not deserialized.
+		'
+		Me.band = Nothing
+
+		' When deserializing, use the property setters where the code within the
+		' set block needs to run; otherwise set the underlying variables directly.
+		' 
+		Dim enumerator As System.Runtime.Serialization.SerializationInfoEnumerator = info.GetEnumerator()
+
+		' Every setter called in this loop runs while band is Nothing.
+		While enumerator.MoveNext()
+
+			Dim entry As SerializationEntry = enumerator.Current
+			' Entries are visited in the order they were stored, and unrecognised names fall
+			' through without effect. Several pairs feed the same setting: FieldLen and
+			' MaxLength, MinDate and MinValue, MaxDate and MaxValue, Case and CharacterCasing,
+			' DataType and DataType2. When both names of a pair are present, the entry read
+			' last wins.
+			Select Case entry.Name
+
+				Case "SortIndicator"
+					' This value is assigned to the field directly, so no setter code runs for
+					' it. The same applies to format, characterCasing, level, tabStop,
+					' allowGroupBy, bound and the filter and merge settings below.
+					m_sortIndicator = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(SortIndicator), m_sortIndicator), SortIndicator)
+					Exit Select
+				Case "CellAppearanceHolder"
+					cellAppearanceHolder = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					Exit Select
+				Case "CellButtonAppearanceHolder"
+					cellButtonAppearanceHolder = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					Exit Select
+				Case "Format" ' nullable<string>
+					format = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), format), String)
+					Exit Select
+				Case "CellActivation"
+					Me.CellActivation = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Activation), Me.CellActivation), Activation)
+					Exit Select
+				Case "AutoEdit"
+					Me.AutoEdit = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), Me.AutoEdit), Boolean)
+					Exit Select
+				Case "AutoSizeEdit"
+					Me.AutoSizeEdit = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me.AutoSizeEdit), Infragistics.Win.DefaultableBoolean)
+					Exit Select
+				Case "ButtonDisplayStyle"
+					Me.ButtonDisplayStyle = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ButtonDisplayStyle), Me.ButtonDisplayStyle), ButtonDisplayStyle)
+					Exit Select
+				Case "Case"
+					' This is the older casing setting. It is read as a Case value and
+					' converted to CharacterCasing, and the current casing is converted to
+					' Case to serve as its fallback. A later CharacterCasing entry overwrites
+					' the result.
+					Dim deserializedCase As [Case] = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType([Case]), GridUtils.CharacterCasingToCase(characterCasing)), [Case])
+					characterCasing = GridUtils.CaseToCharacterCasing(deserializedCase)
+					Exit Select
+				Case "CharacterCasing"
+					characterCasing = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(System.Windows.Forms.CharacterCasing), characterCasing), System.Windows.Forms.CharacterCasing)
+					Exit Select
+				Case "CellMultiLine"
+					Me.CellMultiLine = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me.CellMultiLine), Infragistics.Win.DefaultableBoolean)
+					Exit Select
+				Case "ColSpan"
+					Me.ColSpan = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Short), Me.ColSpan), Short)
+					Exit Select
+				Case "DataType"
+					Dim dataTypeString As String = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), Nothing), String)
+					' IsBound is evaluated at the moment this entry is reached, so it reflects
+					' only entries processed before it. An IsBound entry later in the stream
+					' does not undo a data type already applied here. A missing type name
+					' leaves dataType unchanged.
+					If dataTypeString IsNot Nothing AndAlso IsBound = False Then
+						' Type.GetType with a name that is not assembly-qualified searches
+						' only the calling assembly and mscorlib, and it returns Nothing
+						' rather than throwing. That is why the System.Drawing names below
+						' need an explicit fallback. Any other name that cannot be resolved
+						' leaves dataType as Nothing.
+						dataType = System.Type.GetType(dataTypeString)
+
+						' Data types serialized by an older version may not resolve
+						' as strong named types.
+						'
+						If dataType Is Nothing Then
+							If "System.Drawing.Color" = dataTypeString Then
+								dataType = GetType(System.Drawing.Color)
+							ElseIf "System.Drawing.Image" = dataTypeString Then
+								dataType = GetType(System.Drawing.Image)
+							ElseIf "System.Drawing.Bitmap" = dataTypeString Then
+								dataType = GetType(System.Drawing.Bitmap)
+							End If
+						End If
+					End If
+					Exit Select
+
+				Case "DataType2"
+					' This entry holds a Type object rather than a name, so no string lookup
+					' is needed. A null result, or a column already bound at this point, keeps
+					' the current dataType.
+					Dim dataType2 As System.Type = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(System.Type), dataType), System.Type)
+					If Not dataType2 Is Nothing AndAlso IsBound = False Then
+						dataType = dataType2
+					End If
+					Exit Select
+				Case "FieldLen"
+					' FieldLen is the older name for MaxLength and goes through the same
+					' setter.
+					Me.MaxLength = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(System.Int32), Me.MaxLength), Int32)
+					Exit Select
+				Case "MaxLength"
+					Me.MaxLength = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(System.Int32), Me.MaxLength), Int32)
+					Exit Select
+				Case "Header" ' ColumnHeader
+					header = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ColumnHeader), Nothing), ColumnHeader)
+					Exit Select
+				Case "Hidden"
+					Me.Hidden = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), Me.Hidden), Boolean)
+					Exit Select
+				Case "HiddenWhenGroupBy"
+					Me.HiddenWhenGroupBy = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me.HiddenWhenGroupBy), Infragistics.Win.DefaultableBoolean)
+					Exit Select
+				Case "Key"
+					Me.Key = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), Me.Key), String)
+					Exit Select
+				Case "Level"
+					level = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Int32), level), Int32)
+					Exit Select
+
+				Case "LockedWidth"
+					Me.LockedWidth = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), Me.LockedWidth), Boolean)
+					Exit Select
+				Case "MaskClipMode"
+					Me.MaskClipMode = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Infragistics.Win.UltraWinMaskedEdit.MaskMode), Me.MaskClipMode), Infragistics.Win.UltraWinMaskedEdit.MaskMode)
+					Exit Select
+
+				Case "MaskDataMode"
+					Me.MaskDataMode = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Infragistics.Win.UltraWinMaskedEdit.MaskMode), Me.MaskDataMode), Infragistics.Win.UltraWinMaskedEdit.MaskMode)
+					Exit Select
+
+				Case "MaskDisplayMode"
+					Me.MaskDisplayMode = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Infragistics.Win.UltraWinMaskedEdit.MaskMode), Me.MaskDisplayMode), Infragistics.Win.UltraWinMaskedEdit.MaskMode)
+					Exit Select
+
+				Case "MaskInput" ' nullable<string>
+					Me.MaskInput = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), Me.MaskInput), String)
+					Exit Select
+				Case "MaxDate"
+					' MaxDate is the older name for MaxValue. Its object is passed to the
+					' MaxValue setter unchanged.
+					Me.MaxValue = Infragistics.Shared.Serialization.Utils.DeserializeObjectProperty(entry)
+					Exit Select
+				Case "MinWidth" ' int
+					Me.MinWidth = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Int32), Me.MinWidth), Int32)
+					Exit Select
+				Case "MaxWidth" ' int
+					Me.MaxWidth = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Int32), Me.MaxWidth), Int32)
+					Exit Select
+				Case "MinDate" ' object
+					' MinDate is the older name for MinValue.
+					Me.MinValue = Infragistics.Shared.Serialization.Utils.DeserializeObjectProperty(entry)
+					Exit Select
+				Case "Nullable"
+					Me.Nullable = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Nullable), Me.Nullable), Nullable)
+					Exit Select
+				Case "PromptChar" ' char
+					Me.PromptChar = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Char), Me.PromptChar), Char)
+					Exit Select
+				Case "PadChar"
+					Me.PadChar = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Char), Me.PadChar), Char)
+					Exit Select
+				Case "ProportionalResize"
+					Me.ProportionalResize = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), Me.ProportionalResize), Boolean)
+					Exit Select
+				Case "Style"
+					Me.Style = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ColumnStyle), Me.Style), ColumnStyle)
+					Exit Select
+				Case "TabStop"
+					tabStop = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), Me.tabStop), Boolean)
+					Exit Select
+				Case "Tag" ' object
+					' The Tag entry is handed to the base class to read.
+					MyBase.DeserializeTag(entry)
+					Exit Select
+				Case "ValueList"
+					Me.ValueList = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Infragistics.Win.ValueList), Nothing), Infragistics.Win.ValueList)
+					Exit Select
+				Case "ValueListControl"
+					valueListControlName = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), valueListControlName), String)
+					Exit Select
+				Case "ValueListId"
+					' Only the list id and control name are stored here. Nothing in this
+					' constructor resolves them to a value list or a control.
+					valueListId = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Integer), valueListId), Integer)
+					Exit Select
+				Case "VertScrollBar"
+					Me.VertScrollBar = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), Me.VertScrollBar), Boolean)
+					Exit Select
+				Case "Width"
+					' Width, MinWidth and MaxWidth are each applied through their setters, in
+					' the order the entries were stored.
+					Me.Width = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Int32), Me.Width), Int32)
+					Exit Select
+
+				Case "AllowGroupBy"
+					allowGroupBy = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), allowGroupBy), Infragistics.Win.DefaultableBoolean)
+					Exit Select
+
+				Case "UnboundRelativePosition"
+					unboundRelativePosition = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Int32), unboundRelativePosition), Int32)
+					Exit Select
+
+				Case "IsBound"
+					' This sets the bound flag only for entries that come after it. DataType
+					' and DataType2 entries already read were judged against the earlier
+					' state.
+					bound = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), bound), Boolean)
+					Exit Select
+
+					' MaskLiteralsAppearance.
+					'
+				Case "MaskListeralsAppearanceHolder"
+					' The entry name in the Case above is matched exactly against saved
+					' layouts. Changing its spelling would stop existing layouts from
+					' restoring this appearance.
+					maskLiteralsAppearanceHolder = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					Exit Select
+
+				Case "MinValue"
+					Me.MinValue = Infragistics.Shared.Serialization.Utils.DeserializeObjectProperty(entry)
+					Exit Select
+
+				Case "MaxValue"
+					Me.MaxValue = Infragistics.Shared.Serialization.Utils.DeserializeObjectProperty(entry)
+					Exit Select
+
+
+				Case "AllowRowFiltering"
+					allowRowFiltering = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), allowRowFiltering), Infragistics.Win.DefaultableBoolean)
+					Exit Select
+
+				Case "AllowRowSummaries"
+					m_allowRowSummaries = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AllowRowSummaries), m_allowRowSummaries), Infragistics.Win.UltraWinGrid.AllowRowSummaries)
+					Exit Select
+
+				Case "EditorControlName"
+					editorControlName = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), editorControlName), String)
+					Exit Select
+
+				Case "RowLayoutColumnInfo"
+					rowLayoutColumnInfo = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(RowLayoutColumnInfo), Nothing), Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo)
+					Exit Select
+
+				Case "AutoSizeMode"
+					autoSizeMode = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ColumnAutoSizeMode), autoSizeMode), Infragistics.Win.UltraWinGrid.ColumnAutoSizeMode)
+					Exit Select
+
+				Case "NullText"
+					nullText = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), nullText), String)
+					Exit Select
+
+				Case "CellDisplayStyle"
+					cellDisplayStyle = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(CellDisplayStyle), cellDisplayStyle), Infragistics.Win.UltraWinGrid.CellDisplayStyle)
+					Exit Select
+
+				Case "DefaultCellValue"
+					' The default add-row value is saved under the name DefaultCellValue.
+					defaultAddRowCellValue = Infragistics.Shared.Serialization.Utils.DeserializeObjectProperty(entry)
+					Exit Select
+
+				Case "UseEditorMaskSettings"
+					useEditorMaskSettings = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), useEditorMaskSettings), Boolean)
+					Exit Select
+
+				Case "ShowInkButton"
+					Me.ShowInkButton = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ShowInkButton), showInkButton), Infragistics.Win.UltraWinGrid.ShowInkButton)
+					Exit Select
+
+				Case "ShowCalculatingText"
+					Me.ShowCalculatingText = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), showCalculatingText), DefaultableBoolean)
+					Exit Select
+
+				Case "FormulaErrorAppearance"
+					' The formula error appearance is saved without the Holder suffix that the
+					' other appearance entries carry.
+					formulaErrorAppearanceHolder = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					Exit Select
+				Case "Formula"
+					Me.Formula = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), Me.Formula), String)
+					Exit Select
+				Case "FormulaErrorValue"
+					formulaErrorValue = Infragistics.Shared.Serialization.Utils.DeserializeObjectProperty(entry)
+					Exit Select
+
+				Case "MergedCellContentArea"
+					mergedCellContentArea = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(MergedCellContentArea), mergedCellContentArea), MergedCellContentArea)
+					Exit Select
+
+				Case "MergedCellStyle"
+					mergedCellStyle = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(MergedCellStyle), mergedCellStyle), MergedCellStyle)
+					Exit Select
+
+				Case "MergedCellEvaluationType"
+					mergedCellEvaluationType = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(MergedCellEvaluationType), mergedCellEvaluationType), MergedCellEvaluationType)
+					Exit Select
+
+				Case "MergedCellAppearance"
+					mergedCellAppearanceHolder = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					Exit Select
+
+				Case "SupportDataErrorInfo"
+					supportDataErrorInfo = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), supportDataErrorInfo), DefaultableBoolean)
+					Exit Select
+
+				Case "FilterEvaluationTrigger"
+					filterEvaluationTrigger = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterEvaluationTrigger), filterEvaluationTrigger), FilterEvaluationTrigger)
+					Exit Select
+
+				Case "FilterOperandStyle"
+					filterOperandStyle = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperandStyle), filterOperandStyle), FilterOperandStyle)
+					Exit Select
+
+				Case "FilterOperatorDefaultValue"
+					filterOperatorDefaultValue = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperatorDefaultValue), filterOperatorDefaultValue), FilterOperatorDefaultValue)
+					Exit Select
+
+				Case "FilterOperatorDropDownItems"
+					filterOperatorDropDownItems = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperatorDropDownItems), filterOperatorDropDownItems), FilterOperatorDropDownItems)
+					Exit Select
+
+				Case "FilterOperatorLocation"
+					filterOperatorLocation = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperatorLocation), filterOperatorLocation), FilterOperatorLocation)
+					Exit Select
+
+				Case "FilterCellAppearance"
+					filterCellAppearanceHolder = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					Exit Select
+
+				Case "FilterOperatorAppearance"
+					filterOperatorAppearanceHolder = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					Exit Select
+
+				Case "FilterComparisonType"
+					filterComparisonType = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterComparisonType), filterComparisonType), FilterComparisonType)
+					Exit Select
+
+				Case "FilterClearButtonVisible"
+					filterClearButtonVisible = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me.filterClearButtonVisible), DefaultableBoolean)
+					Exit Select
+
+				Case "MinLength"
+					' This fallback argument is -1, not the current MinLength that most other
+					' entries pass.
+					Me.MinLength = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(System.Int32), -1), System.Int32)
+					Exit Select
+
+				Case "MaxValueExclusive"
+					Me.MaxValueExclusive = Infragistics.Shared.Serialization.Utils.DeserializeObjectProperty(entry)
+					Exit Select
+
+				Case "MinValueExclusive"
+					Me.MinValueExclusive = Infragistics.Shared.Serialization.Utils.DeserializeObjectProperty(entry)
+					Exit Select
+
+				Case "RegexPattern" ' nullable<string>
+					' TryCast yields Nothing when the deserialized value is not a String,
+					' instead of throwing as CType would.
+					Me.RegexPattern = TryCast(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(System.String), Nothing), String)
+					Exit Select
+
+				Case "XsdSuppliedConstraints"
+					Me.XsdSuppliedConstraints = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(XsdConstraintFlags), m_xsdSuppliedConstraints), XsdConstraintFlags)
+					Exit Select
+
+				Case "GroupByMode"
+					Me.GroupByMode = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(GroupByMode), m_groupByMode), GroupByMode)
+					Exit Select
+
+				Case "SortComparisonType"
+					Me.SortComparisonType = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(SortComparisonType), m_sortComparisonType), Infragistics.Win.UltraWinGrid.SortComparisonType)
+
+			End Select
+		End While
+
+	End Sub
+
+#End Region
+
+End Class

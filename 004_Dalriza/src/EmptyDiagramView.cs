@@ -1,0 +1,6 @@
+public class EmptyDiagramView
+{
+	public EmptyDiagramView()
+	{
+	}
+}

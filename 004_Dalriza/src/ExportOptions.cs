@@ -1,0 +1,9 @@
+/// <summary>
+/// Options of a diagram export.
+/// </summary>
+public class ExportOptions
+{
+	public ExportOptions()
+	{
+	}
+}

@@ -1,0 +1,128 @@
+using System.Drawing;
+using System.Windows.Forms;
+using System.Xml.Serialization;
+
+using Infragistics.Win;
+using Infragistics.Win.UltraWinEditors;
+using Infragistics.Win.UltraWinToolbars;
+
+/// <summary>
+/// Diagram item that shows a message.
+/// </summary>
+public class MessageItem:GuidelinedElementUI
+{
+	public static readonly Colour DefaultAppearance;
+
+	#region Private Properties
+
+	private Lifeline2 _lifeline;
+	private Lifeline2 _lifeline2;
+	private ContentRenderer _primitive;
+	private Size _contentSize;
+	protected bool contentComputed;
+	#endregion
+
+	#region Public Methods And Properties
+
+
+	/// <summary>
+	/// Draws the message.
+	/// </summary>
+	/// <param name="gr">Gr.</param>
+	/// <param name="displayArea">Display area.</param>
+	public override void Draw(Graphics gr, Rectangle displayArea)
+	{
+		base.Draw (gr, displayArea);
+		if (base.ElementModel != null && ClipInfo != null)
+		{
+			ElementBase.Appearance2 resolvedAppearance = ResolvedAppearance;
+
+			if( _primitive != null )
+			{
+				_primitive.Paint(gr, resolvedAppearance.StateColors);
+			}
+
+			if( IsSelected && _primitive != null )
+			{
+				_primitive.DrawBorder(gr, DiagramElementUI.DefaultMargin, DiagramElementUI.DropIndicatorColor);
+			}
+		}
+		
+	}
+
+	public override Size MinimumRequiredSize()
+	{
+
+		return Size.Empty;
+	}
+
+	/// <summary>
+	/// Called after all elements have been sized and placed properly...this allows the elements to position themselves at this point
+	/// </summary>
+	public override void PositionElements()
+	{
+		base.PositionElements();
+		if( _primitive != null )
+		{
+			_primitive.SetClippingRectangle(ClipInfo);
+			_primitive.PositionElements();
+		}
+	}
+	/// <summary>
+	/// Called to load the input form based on this item's element
+	/// </summary>
+	/// <param name="uiForm"></param>
+	/// <param name="itemType"></param>
+	public override void LoadInputForm(ControlPage uiForm, long itemType)
+	{
+		MessageEditPage dpointUI = uiForm as MessageEditPage;
+		if( dpointUI != null )
+		{
+			dpointUI.LoadElement(ElementModel);
+		}
+	}
+
+	public override int GetHeightGuidelineToBottom()
+	{
+		return (int)(_contentSize.Height*0.5);
+	}
+
+	public override int GetHeightTopToGuideline()
+	{
+		return (int)(_contentSize.Height * 0.5);
+	}
+
+	public override bool IsCompatibleItemType(long XferItemType)
+	{
+		switch( XferItemType)
+		{
+			case 16:
+			case 20:
+				return true;
+		}
+
+		return base.IsCompatibleItemType (XferItemType);
+	}
+
+	#region Public Access Properties & Methods
+
+	public new MessageDefinition ElementModel
+	{
+		get
+		{
+			return Element as MessageDefinition;
+		}
+	}
+
+	public override long ItemType
+	{
+		get
+		{
+			 return 20;
+		}
+	}
+
+	#endregion
+
+	#endregion
+}
