@@ -1,0 +1,6 @@
+Public Class BandHeader
+	Inherits HeaderBase
+
+
+
+End Class

@@ -1,0 +1,5 @@
+Public Class BlanksClass
+
+	Friend ReadOnly Property Value() As Object
+
+End Class

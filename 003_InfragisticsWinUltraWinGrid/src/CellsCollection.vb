@@ -1,0 +1,6 @@
+Public Class CellsCollection
+	Inherits SubObjectsCollectionBase
+
+
+
+End Class

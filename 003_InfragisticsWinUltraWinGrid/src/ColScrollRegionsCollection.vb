@@ -1,0 +1,44 @@
+Public Class ColScrollRegionsCollection
+	Inherits KeyedSubObjectsCollectionBase
+
+	Friend Sub Clear(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property Count() As Integer
+
+	Friend ReadOnly Property DefaultActiveRegion() As Object
+
+	Friend Sub DirtyMetrics(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property FirstVisibleRegion() As Object
+
+	Friend Function GetEnumerator() As ColScrollRegionsCollection.ColScrollRegionEnumerator
+		Return Nothing
+	End Function
+
+	Friend Function GetRegionFromOrigin(ByVal ParamArray args() As Object) As Integer
+		Return Nothing
+	End Function
+
+	Friend Sub InitFirstRegion(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub InitializeMetrics(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property InitializingMetrics() As Boolean
+
+	Friend Sub InitLayout(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub Reset(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Function ShouldSerialize() As Boolean
+		Return Nothing
+	End Function
+
+	Friend ReadOnly Property SubObjectPropChanged() As Object
+
+End Class

@@ -1,0 +1,5 @@
+Public Class DBNullClass
+
+	Friend ReadOnly Property Value() As Object
+
+End Class

@@ -1,0 +1,5 @@
+Public Class DataErrorInfo
+
+
+
+End Class

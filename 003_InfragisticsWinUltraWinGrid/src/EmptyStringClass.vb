@@ -1,0 +1,5 @@
+Public Class EmptyStringClass
+
+	Friend ReadOnly Property Value() As Object
+
+End Class

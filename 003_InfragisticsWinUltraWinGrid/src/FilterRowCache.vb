@@ -1,0 +1,5 @@
+Public Class FilterRowCache
+
+	Friend ReadOnly Property Length() As Object
+
+End Class

@@ -1,0 +1,31 @@
+Public Class FormulaHolder
+
+	Friend Sub AddReferenceToCalcNetwork(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property CalcManager() As Object
+
+	Friend ReadOnly Property CalcReference() As Object
+
+	Friend Property Formula() As Object
+
+	Friend Property FormulaValueConverter() As Object
+
+	Friend ReadOnly Property HasActiveFormula() As Boolean
+
+	Friend ReadOnly Property HasCalcReference() As Boolean
+
+	Friend ReadOnly Property NormalizedCalcReferenceName() As String
+
+	Friend Sub ReaddFormulaToCalcNetwork(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub ReaddReferenceToCalcNetwork(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property ReferenceName() As String
+
+	Friend Sub RemoveReferenceFromCalcNetwork(ByVal ParamArray args() As Object)
+	End Sub
+
+End Class

@@ -1,0 +1,5 @@
+Public Class GridItemBase
+
+	Friend ReadOnly Property SelectChangeType() As Object
+
+End Class

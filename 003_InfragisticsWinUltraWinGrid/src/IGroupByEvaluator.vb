@@ -1,0 +1,5 @@
+Public Interface IGroupByEvaluator
+
+
+
+End Interface

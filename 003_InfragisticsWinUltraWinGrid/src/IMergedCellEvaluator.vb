@@ -1,0 +1,5 @@
+Public Interface IMergedCellEvaluator
+
+
+
+End Interface

@@ -1,0 +1,5 @@
+Public Class LayoutContainerSummaryArea
+
+
+
+End Class

@@ -1,0 +1,63 @@
+Public Class RowScrollRegion
+	Inherits ScrollRegionBase
+
+	Friend Sub DoDragScroll(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Function DoesDragNeedScroll(ByVal ParamArray args() As Object) As Object
+		Return Nothing
+	End Function
+
+	Friend Property dontUpdateInOnScroll() As Boolean
+
+	Friend Property FirstRow() As UltraGridRow
+
+	Friend Function GetFirstVisibleRow(ByVal ParamArray args() As Object) As UltraGridRow
+		Return Nothing
+	End Function
+
+	Friend Function GetLastVisibleRow(ByVal ParamArray args() As Object) As UltraGridRow
+		Return Nothing
+	End Function
+
+	Friend Function GetNearestSameBandRow(ByVal ParamArray args() As Object) As UltraGridRow
+		Return Nothing
+	End Function
+
+	Friend Function GetPivotItem() As Object
+		Return Nothing
+	End Function
+
+	Friend Function IsFirstScrollableRowVisible() As Boolean
+		Return Nothing
+	End Function
+
+	Friend Function IsLastScrollableRowVisible(ByVal ParamArray args() As Object) As Boolean
+		Return Nothing
+	End Function
+
+	Friend Sub KybdScroll(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property Layout() As UltraGridLayout
+
+	Friend Sub RegenerateVisibleRows(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub Scroll(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property ScrollBarInfo() As Object
+
+	Friend Sub ScrollRowIntoView(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub SetDestroyVisibleRows(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub SetPivotItem(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property VisibleRows() As Object
+
+End Class

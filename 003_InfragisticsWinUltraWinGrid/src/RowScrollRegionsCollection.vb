@@ -1,0 +1,43 @@
+Public Class RowScrollRegionsCollection
+	Inherits KeyedSubObjectsCollectionBase
+
+	Friend Sub Clear(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property Count() As Integer
+
+	Friend ReadOnly Property DefaultActiveRegion() As Object
+
+	Friend Sub DirtyAllVisibleRows(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property FirstVisibleRegion() As Object
+
+	Friend Function GetEnumerator() As RowScrollRegionsCollection.RowScrollRegionEnumerator
+		Return Nothing
+	End Function
+
+	Friend Function GetNextVisibleRegion(ByVal ParamArray args() As Object) As RowScrollRegion
+		Return Nothing
+	End Function
+
+	Friend Function GetPreviousVisibleRegion(ByVal ParamArray args() As Object) As RowScrollRegion
+		Return Nothing
+	End Function
+
+	Friend Sub InitFirstRegion(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub InitLayout(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub Reset(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Function ShouldSerialize() As Boolean
+		Return Nothing
+	End Function
+
+	Friend ReadOnly Property SubObjectPropChanged() As Object
+
+End Class

@@ -1,0 +1,6 @@
+Public Class SortedColumnsCollection
+	Inherits KeyedSubObjectsCollectionBase
+
+	Friend ReadOnly Property SortVersion() As Integer
+
+End Class

@@ -1,0 +1,6 @@
+Public Class UltraGridGroupByRow
+	Inherits UltraGridRow
+
+	Friend Property EditorContext() As Object
+
+End Class

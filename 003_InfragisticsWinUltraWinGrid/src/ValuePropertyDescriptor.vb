@@ -1,0 +1,6 @@
+Public Class ValuePropertyDescriptor
+	Inherits PropertyDescriptor
+
+
+
+End Class

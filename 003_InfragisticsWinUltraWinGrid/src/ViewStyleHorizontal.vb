@@ -1,0 +1,6 @@
+Friend Class ViewStyleHorizontal
+	Inherits ViewStyleBase
+
+
+
+End Class

@@ -1,0 +1,6 @@
+Friend Class ViewStyleOutlookGroupBy
+	Inherits ViewStyleVertical
+
+
+
+End Class

@@ -1,0 +1,6 @@
+Friend Class ViewStyleOutlookGroupBySingle
+	Inherits ViewStyleSingle
+
+
+
+End Class

@@ -1,0 +1,6 @@
+Friend Class ViewStyleSingle
+	Inherits ViewStyleBase
+
+
+
+End Class

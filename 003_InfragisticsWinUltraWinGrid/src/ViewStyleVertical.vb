@@ -1,0 +1,6 @@
+Friend Class ViewStyleVertical
+	Inherits ViewStyleSingle
+
+
+
+End Class

@@ -1,0 +1,5 @@
+Public Class VisibleHeader
+
+
+
+End Class

@@ -1,0 +1,5 @@
+Public Class VisibleRow
+
+	Friend ReadOnly Property Row() As UltraGridRow
+
+End Class
