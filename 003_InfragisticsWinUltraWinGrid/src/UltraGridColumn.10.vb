@@ -16,8 +16,6 @@ Imports System.Collections
 #End Region
 
 Partial Public Class UltraGridColumn
-    Inherits Infragistics.Shared.KeyedSubObjectBase
-    Implements IEditType, Infragistics.Win.CalcEngine.IFormulaProvider
 
 #Region "Private Variables"
 
@@ -28,9 +26,7 @@ Partial Public Class UltraGridColumn
 
     ' Added ShowInkButton property.
     ' 
-    Private _showInkButton As ShowInkButton
 
-    Private _showCalculatingText As DefaultableBoolean
 
     ' Added CalcManager and formula support for UltraGridColumn. Paired with an IFormulaProvider
     ' interface which the UltraGridSummaryValue and other formula-enabled objects implement.
@@ -43,11 +39,8 @@ Partial Public Class UltraGridColumn
     ' Formula Error Related
     '
 
-    Private _mergedCellStyle As MergedCellStyle
 
-    Private _mergedCellEvaluationType As MergedCellEvaluationType
 
-    Private _mergedCellContentArea As MergedCellContentArea
 
     Private _mergedCellEvaluator As IMergedCellEvaluator
 
@@ -56,23 +49,18 @@ Partial Public Class UltraGridColumn
 
     ' Added FilterExtensions property on ColumnFilter.
     '
-    Private _filterEvaluationTrigger As FilterEvaluationTrigger
 
     ' Added FilterExtensions property on ColumnFilter.
     '
-    Private _filterOperandStyle As FilterOperandStyle
 
     ' Added FilterExtensions property on ColumnFilter.
     '
-    Private _filterOperatorDefaultValue As FilterOperatorDefaultValue
 
     ' Added FilterExtensions property on ColumnFilter.
     '
-    Private _filterOperatorDropDownItems As FilterOperatorDropDownItems
 
     ' Added FilterExtensions property on ColumnFilter.
     '
-    Private _filterOperatorLocation As FilterOperatorLocation
 
     ' Added FilterCellAppearance property on the column object and the layout so this
     ' appearance can be applied to the filter cell in the filter row. This appearance

@@ -11,15 +11,12 @@ Imports Infragistics.Win
 Imports Infragistics.Win.CalcEngine
 
 Partial Public Class UltraGridColumn
-    Inherits KeyedSubObjectBase
 
 #Region "Private Members"
 
     Private _filterOperandEditorOwnerInfo As FilterOperandEmbeddableEditorOwnerInfo
     Private _filterOperatorEditorOwnerInfo As FilterOperatorEmbeddableEditorOwnerInfo
 
-    Private _groupByMode As GroupByMode
-    Private _sortComparisonType As SortComparisonType
 #End Region ' Private Members
 
 #Region "Private properties"
@@ -243,7 +240,7 @@ Partial Public Class UltraGridColumn
                     ' converter at the end.
                     If Not constructor Is Nothing Then
                         Return New InstanceDescriptor(constructor, _
-                            New Object() {column.Key, pos, vlValue, column.Group.InternalID, groupColumntIndex, column.Level, sortIndex, column.SortIndicator, column.isGroupByColumn}, False)
+                            New Object() {column.Key, pos, vlValue, column.Group.InternalID, groupColumntIndex, column.Level, sortIndex, column.SortIndicator, column._isGroupByColumn}, False)
                     End If
                 ElseIf groupColumntIndex >= 0 Then
                     constructor = GetType(UltraGridColumn).GetConstructor(New Type() _
@@ -257,7 +254,7 @@ Partial Public Class UltraGridColumn
                                 {GetType(String), GetType(Integer), GetType(Object), GetType(Integer), GetType(SortIndicator), GetType(Boolean)})
                     If Not constructor Is Nothing Then
                         Return New InstanceDescriptor(constructor, _
-                            New Object() {column.Key, pos, vlValue, sortIndex, column.SortIndicator, column.isGroupByColumn}, False)
+                            New Object() {column.Key, pos, vlValue, sortIndex, column.SortIndicator, column._isGroupByColumn}, False)
                     End If
 
                 ElseIf vlValue IsNot Nothing Then

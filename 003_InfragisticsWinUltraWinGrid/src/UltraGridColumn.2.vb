@@ -15,19 +15,11 @@ Imports System.Text.RegularExpressions
 Imports System.Text
 
 Partial Public Class UltraGridColumn
-	Inherits Infragistics.Shared.KeyedSubObjectBase
-	Implements System.Runtime.Serialization.ISerializable,
-			   IValueListsCollectionProvider,
-			   Infragistics.Win.Layout.ILayoutItem,
-			   Infragistics.Win.Layout.IGridBagConstraint,
-			   IEditType,
-			   CalcEngine.IFormulaProvider
 
 #Region "Private Vars"
 
 	Private _propertyDescriptor As PropertyDescriptor
 	Private _index As Integer
-	Friend _width As Integer
 	Private _level As Integer
 	Private _format As String
 	Private _formatInfo As IFormatProvider
@@ -355,7 +347,7 @@ Partial Public Class UltraGridColumn
 		Me.cachedIsChaptered = Not Me._propertyDescriptor Is Nothing AndAlso GetType(System.Collections.IList).IsAssignableFrom(Me._propertyDescriptor.PropertyType) AndAlso _
 			Not GetType(System.Array).IsAssignableFrom(Me._propertyDescriptor.PropertyType)
 
-		Me.shouldCheckForImageCellValue = True
+		Me._shouldCheckForImageCellValue = True
 
 		' Image checking stays on for ValuePropertyDescriptor, Object-typed and Image-typed
 		' properties. For any other declared type it is switched off.
@@ -366,7 +358,7 @@ Partial Public Class UltraGridColumn
 				GetType(System.Drawing.Image) IsNot type AndAlso _
 				Not type.IsSubclassOf(GetType(System.Drawing.Image)) Then
 
-				Me.shouldCheckForImageCellValue = False
+				Me._shouldCheckForImageCellValue = False
 			End If
 		End If
 
@@ -375,7 +367,7 @@ Partial Public Class UltraGridColumn
 		If Me.IsChaptered Then
 			' Use ChapteredColumnType as the data type for chaptered columns.
 			' 
-			Me.dataType = GetType(ChapteredColumnType)
+			Me._dataType = GetType(ChapteredColumnType)
 
 
 			Dim childBand As UltraGridBand = If(Not Me._band Is Nothing AndAlso Not Me.Layout Is Nothing, _
@@ -431,7 +423,7 @@ Partial Public Class UltraGridColumn
 			End If
 
 		Else
-			Me.dataType = Me._propertyDescriptor.PropertyType
+			Me._dataType = Me._propertyDescriptor.PropertyType
 
 			Me.DirtyDefaultEditor()
 

@@ -10,7 +10,6 @@ Imports Infragistics.Win.UltraWinMaskedEdit
 #End Region ' Imports
 
 Partial Public Class UltraGridColumn
-	Inherits Infragistics.Shared.KeyedSubObjectBase
 
 #Region "Private Members"
 
@@ -23,26 +22,16 @@ Partial Public Class UltraGridColumn
 	' down the hierarchy that caches the rows array.
 	Private _groupByEvaluator As IGroupByEvaluator
 
-	Private _autoSizeEdit As Infragistics.Win.DefaultableBoolean
-	Private _buttonDisplayStyle As ButtonDisplayStyle
 
-	Private _characterCasing As System.Windows.Forms.CharacterCasing
 
-	Private _maskClipMode As UltraWinMaskedEdit.MaskMode
 
-	Private _maskDataMode As UltraWinMaskedEdit.MaskMode
 
-	Private _maskDisplayMode As UltraWinMaskedEdit.MaskMode
 
 	Private _parsedMask As UltraWinMaskedEdit.ParsedMask
 
-	Private _nullable As Infragistics.Win.UltraWinGrid.Nullable
 
-	Private _promptChar As Char
 
-	Private _padChar As Char
 
-	Private _colSpan As Short
 
 	' Since proportionalResize is an option not specified on the selectors,
 	' we don't need the defaultable enum values.
@@ -53,7 +42,6 @@ Partial Public Class UltraGridColumn
 
 	Private _nullText As String
 
-	Private _shouldCheckForImageCellValue As Boolean
 
 	Private _useEditorMaskSettings As Boolean
 

@@ -11,7 +11,6 @@ Imports Infragistics.Win.Layout
 
 
 Partial Public Class UltraGridColumn
-    Inherits Infragistics.Shared.KeyedSubObjectBase
 
 #Region "SortIndicator Property"
 
@@ -873,9 +872,9 @@ Partial Public Class UltraGridColumn
 
         ' Make sure not to copy the reference to the ownerInfo
         '
-        col.editorOwnerInfo = Nothing
-        col.filterOperandEditorOwnerInfo = Nothing
-        col.filterOperatorEditorOwnerInfo = Nothing
+        col._editorOwnerInfo = Nothing
+        col._filterOperandEditorOwnerInfo = Nothing
+        col._filterOperatorEditorOwnerInfo = Nothing
 
         col._header = Me.Header.Clone()
 
@@ -1129,7 +1128,7 @@ Partial Public Class UltraGridColumn
                     ' with -30 and a minimum of 80 gives 80.
                     col._width = col.GetActualWidth() + deltaWidth
                     col._width = Math.Max(col._width, col.MinWidthActual)
-                    col.hasWidthSet = True
+                    col._hasWidthSet = True
                     ' synchronizedWidth follows the new width only when it was already
                     ' nonzero. 0 marks a column whose width is not under synchronization.
                     If col.synchronizedWidth <> 0 Then

@@ -12,21 +12,16 @@ Imports Infragistics.Win
 #Region "UltraGridColumn Class"
 
 Partial Public Class UltraGridColumn
-    Inherits KeyedSubObjectBase
 
     Friend _hasWidthSet As Boolean
-    Private _sortIndicator As SortIndicator
     Private _tempIsGroupByColumn As Boolean
-    Private _allowGroupBy As DefaultableBoolean
 
     ' This is for when we're resizing and locking columns in groups together.
 
     ' groupId is only used to restore the group of the column
     ' once the band has been initialized.
 
-    Private _allowRowFiltering As DefaultableBoolean
 
-    Private _allowRowSummaries As AllowRowSummaries
 
 #Region "Methods"
 
@@ -343,8 +338,8 @@ Partial Public Class UltraGridColumn
         ' band's groups exist. A zero groupId leaves the group unchanged. Otherwise the
         ' appearance holder and header are bound to this column and band.
         If calledFromEndInit Then
-            If Not Me._band Is Nothing AndAlso Me.groupId <> 0 Then
-                Me._group = Me._band.Groups.GetGroupFromInternalID(Me.groupId)
+            If Not Me._band Is Nothing AndAlso Me._groupId <> 0 Then
+                Me._group = Me._band.Groups.GetGroupFromInternalID(Me._groupId)
             End If
         Else
             If Not Me._band Is Nothing AndAlso Not Me.cellAppearanceHolder Is Nothing Then
@@ -356,8 +351,8 @@ Partial Public Class UltraGridColumn
             End If
         End If
 
-        If Not Me.rowLayoutColumnInfo Is Nothing Then
-            Me.rowLayoutColumnInfo.InitColumn(Me)
+        If Not Me._rowLayoutColumnInfo Is Nothing Then
+            Me._rowLayoutColumnInfo.InitColumn(Me)
         End If
     End Sub
 
@@ -1171,8 +1166,8 @@ Partial Public Class UltraGridColumn
 
     Protected Function GetMinWidth() As Integer
         ' An explicit positive minimum width wins over the style-based default.
-        If Me.minWidth > 0 Then
-            Return Me.minWidth
+        If Me._minWidth > 0 Then
+            Return Me._minWidth
         End If
 
         Dim defaultMinWidth As Integer = 0
@@ -1198,7 +1193,7 @@ Partial Public Class UltraGridColumn
             defaultMinWidth += 6
         End If
 
-        Return Math.Max(Me.minWidth, defaultMinWidth)
+        Return Math.Max(Me._minWidth, defaultMinWidth)
     End Function
 
     Public Sub PerformAutoResize(ByVal nRows As Integer)

@@ -18,7 +18,6 @@ Imports Infragistics.Win.UltraWinGrid.TableLayout
 
 
 Partial Public Class UltraGridColumn
-    Inherits KeyedSubObjectBase
 
 #Region "Member Variables"
     Private _tempSortIndicator As SortIndicator
@@ -559,14 +558,14 @@ Partial Public Class UltraGridColumn
     Private ReadOnly Property IsDataFormattingStipulated() As Boolean
         Get
             Return (_formatInfo IsNot Nothing) OrElse _
-                    ((format IsNot Nothing) AndAlso (format.Length > 0))
+                    ((_format IsNot Nothing) AndAlso (_format.Length > 0))
         End Get
     End Property
 
 
     Private Function FormatDisplayText(ByVal dataValue As Object) As String
         Try
-            If (format Is Nothing OrElse format.Length < 1) Then
+            If (_format Is Nothing OrElse _format.Length < 1) Then
                 ' With no format string, only DateTime values, and String values when a format
                 ' provider is set, go on to the type checks below. Every other value returns
                 ' its plain ToString here, even when a provider is set.
@@ -588,12 +587,12 @@ Partial Public Class UltraGridColumn
 
                 ' system.int32
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(Int32))) Then
-                Return CInt(dataValue).ToString(Me.format, Me._formatInfo)
+                Return CInt(dataValue).ToString(Me._format, Me._formatInfo)
 
 
                 ' system.datetime
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(DateTime))) Then
-                If (Me.format Is Nothing OrElse Me.format.Length < 1) Then
+                If (Me._format Is Nothing OrElse Me._format.Length < 1) Then
                     ' Use the DateTimeFormat.ShortDatePattern if no format is specified.
                     '
                     Dim info As CultureInfo = TryCast(Me._formatInfo, CultureInfo)
@@ -605,46 +604,46 @@ Partial Public Class UltraGridColumn
                     Return CDate(dataValue).ToString(info.DateTimeFormat.ShortDatePattern, _
                                                           Me._formatInfo)
                 Else
-                    Return CDate(dataValue).ToString(Me.format, Me._formatInfo)
+                    Return CDate(dataValue).ToString(Me._format, Me._formatInfo)
                 End If
 
                 ' Support for the DayOfWeek type.
                 '
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(DayOfWeek))) Then
-                Return CType(dataValue, DayOfWeek).ToString(Me.format, Me._formatInfo)
+                Return CType(dataValue, DayOfWeek).ToString(Me._format, Me._formatInfo)
 
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(UInt32))) Then
-                Return CUInt(dataValue).ToString(Me.format, Me._formatInfo)
+                Return CUInt(dataValue).ToString(Me._format, Me._formatInfo)
 
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(Int64))) Then
-                Return CLng(dataValue).ToString(Me.format, Me._formatInfo)
+                Return CLng(dataValue).ToString(Me._format, Me._formatInfo)
 
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(UInt64))) Then
-                Return CULng(dataValue).ToString(Me.format, Me._formatInfo)
+                Return CULng(dataValue).ToString(Me._format, Me._formatInfo)
 
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(Int16))) Then
-                Return CShort(dataValue).ToString(Me.format, Me._formatInfo)
+                Return CShort(dataValue).ToString(Me._format, Me._formatInfo)
 
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(UInt16))) Then
-                Return CUShort(dataValue).ToString(Me.format, Me._formatInfo)
+                Return CUShort(dataValue).ToString(Me._format, Me._formatInfo)
 
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(Double))) Then
-                Return CDbl(dataValue).ToString(Me.format, Me._formatInfo)
+                Return CDbl(dataValue).ToString(Me._format, Me._formatInfo)
 
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(Single))) Then
-                Return CSng(dataValue).ToString(Me.format, Me._formatInfo)
+                Return CSng(dataValue).ToString(Me._format, Me._formatInfo)
 
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(Decimal))) Then
-                Return CType(dataValue, [Decimal]).ToString(Me.format, Me._formatInfo)
+                Return CType(dataValue, [Decimal]).ToString(Me._format, Me._formatInfo)
 
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(Byte))) Then
-                Return CByte(dataValue).ToString(Me.format, Me._formatInfo)
+                Return CByte(dataValue).ToString(Me._format, Me._formatInfo)
 
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(SByte))) Then
-                Return CSByte(dataValue).ToString(Me.format, Me._formatInfo)
+                Return CSByte(dataValue).ToString(Me._format, Me._formatInfo)
 
             ElseIf (Object.ReferenceEquals(dataValue.GetType(), GetType(Guid))) Then
-                Return CType(dataValue, Guid).ToString(Me.format, Me._formatInfo)
+                Return CType(dataValue, Guid).ToString(Me._format, Me._formatInfo)
 
             ElseIf GetType(Color) Is dataValue.GetType() Then
                 Return CType(dataValue, Color).ToString()
@@ -870,7 +869,7 @@ Partial Public Class UltraGridColumn
             End If
             ' relativeOrigin is measured from the exclusive scroll region. Without one, the
             ' band origin is added to get the overall position.
-            Dim origin As Integer = Me.relativeOrigin
+            Dim origin As Integer = Me._relativeOrigin
             If (Me.Header.ExclusiveColScrollRegion Is Nothing) Then
                 origin = (origin + Me._band.GetOrigin())
             End If

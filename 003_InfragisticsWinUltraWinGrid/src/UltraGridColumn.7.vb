@@ -6,8 +6,6 @@ Imports Infragistics.Shared.Serialization
 Imports Infragistics.Win
 
 Partial Public Class UltraGridColumn
-    Inherits Infragistics.Shared.KeyedSubObjectBase
-    Implements System.Runtime.Serialization.ISerializable, IValueListsCollectionProvider, Infragistics.Win.Layout.ILayoutItem, Infragistics.Win.Layout.IGridBagConstraint, IEditType, Infragistics.Win.CalcEngine.IFormulaProvider
 
 #Region "Member Variables"
 
@@ -23,27 +21,11 @@ Partial Public Class UltraGridColumn
 
     ' NA 2008 Vol 2 - Advanced DataErrorInfo Support
     ' Added new SupportDataErrorInfo property
-    Private _supportDataErrorInfo As DefaultableBoolean
 
     ' NA2009 Vol 2 - Filtering
     ' Added support for various filter properties
-    Private _filterComparisonType As FilterComparisonType
-    Private _filterClearButtonVisible As DefaultableBoolean
 
 #End Region ' Member Variables
-
-    ''' <summary>
-    ''' This is true whenever the band has no group-by columns, even when the value is Default.
-    ''' Once the band has group-by columns, it is true only for a non-Default value. Band must
-    ''' not be Nothing here.
-    ''' </summary>
-    Private Function ShouldSerializeHiddenWhenGroupBy() As Boolean
-        Return Not Me.Band.HasGroupByColumns OrElse (DefaultableBoolean.Default <> Me.HiddenWhenGroupBy)
-    End Function
-
-    Private Sub ResetHiddenWhenGroupBy()
-        Me.HiddenWhenGroupBy = DefaultableBoolean.Default
-    End Sub
 
 #Region "ISerializable implementation"
 

@@ -13,34 +13,19 @@ Imports System.Security.Permissions
 #End Region
 
 Partial Public Class UltraGridColumn
-	Inherits Infragistics.Shared.KeyedSubObjectBase
-	Implements System.Runtime.Serialization.ISerializable, IValueListsCollectionProvider, Infragistics.Win.Layout.ILayoutItem, Infragistics.Win.Layout.IGridBagConstraint, IEditType, Infragistics.Win.CalcEngine.IFormulaProvider
 
 #Region " Private Variables "
 
 	' The band member variables are public.
 	'
-	Public band As UltraGridBand
-	Friend m_width As Integer
-	Friend m_autoSizeEdit As Infragistics.Win.DefaultableBoolean = Infragistics.Win.DefaultableBoolean.Default
-	Friend m_buttonDisplayStyle As Infragistics.Win.UltraWinGrid.ButtonDisplayStyle = Infragistics.Win.UltraWinGrid.ButtonDisplayStyle.OnMouseEnter
-	Friend m_cellMultiLine As DefaultableBoolean = DefaultableBoolean.Default
 	''' <summary>
 	''' A column with no DataType or DataType2 entry keeps String as its type.
 	''' </summary>
-	Friend dataType As Type = GetType(String)
-	Friend m_maskClipMode As Infragistics.Win.UltraWinMaskedEdit.MaskMode = Infragistics.Win.UltraWinMaskedEdit.MaskMode.Raw
-	Friend m_maskDataMode As Infragistics.Win.UltraWinMaskedEdit.MaskMode = Infragistics.Win.UltraWinMaskedEdit.MaskMode.Raw
-	Friend m_maskDisplayMode As Infragistics.Win.UltraWinMaskedEdit.MaskMode = Infragistics.Win.UltraWinMaskedEdit.MaskMode.Raw
-	Friend m_nullable As Nullable = Infragistics.Win.UltraWinGrid.Nullable.Automatic
+	Friend _dataType As Type = GetType(String)
 
-	Friend m_hiddenWhenGroupBy As Infragistics.Win.DefaultableBoolean = Infragistics.Win.DefaultableBoolean.Default
-	Friend m_style As Infragistics.Win.UltraWinGrid.ColumnStyle = ColumnStyle.Default
-	Friend m_sortIndicator As SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.None
 
 	' indicates if this column header is in the group by row area
 	'
-	Friend isGroupByColumn As Boolean = False
 
 	' used in establishing groupby, only when they exists temporaily as
 	' columns get grouped and sorted.
@@ -48,70 +33,49 @@ Partial Public Class UltraGridColumn
 
 	' Used to dirty cache the GroupByHierarchy collection.
 	' 
-	Friend groupByHierarchyVersion As Int32 = 0
 
-	Friend allowGroupBy As Infragistics.Win.DefaultableBoolean = DefaultableBoolean.Default
 
 	''' <summary>
 	''' The prompt and pad characters are restored through PromptChar and PadChar, and they
 	''' default to an underscore and a space.
 	''' </summary>
-	Friend m_promptChar As Char = "_"c
-	Friend m_padChar As Char = " "c
+	Friend _promptChar As Char = "_"c
 
-	Friend m_minWidth As Int32 = 0
-	Friend m_maxWidth As Int32 = 0
 	''' <summary>
 	''' The column spans one unit unless a ColSpan entry says otherwise.
 	''' </summary>
-	Friend m_colSpan As Int16 = 1
+	Friend _colSpan As Int16 = 1
 
-	Friend widthDuringDrag As Int32 = 0
-	Friend relativeOrigin As Int32 = 0
 
-	Friend m_autoEdit As Boolean = False
 
-	Friend m_proportionalResize As Boolean = False
 
 	' Lets the column width be locked just like the band width can be locked.
 	' 
-	Friend m_lockedWidth As Boolean = False
 
-	Friend m_vertScrollBar As Boolean = False
 
-	Friend m_hidden As Boolean = False
-	Friend header As ColumnHeader = Nothing
 
-	Friend synchronizedWidth As Int32 = 0
 
 
 
 	''' <summary>
 	''' This stays -1 until the column is given a sort position.
 	''' </summary>
-	Friend sortIndex As Integer = -1
+	Friend _sortIndex As Integer = -1
 
 
-	Friend groupId As Integer = 0
 
 
-	''' <summary>
-	''' This stays -1 until the column is placed in a group.
-	''' </summary>
-	Friend indexInGroup As Integer = -1
 
 
 
 
 	' Cached card size
 	'
-	Friend cachedCardLabelSize As System.Drawing.Size = System.Drawing.Size.Empty
 
 	' Default to Default - is treated as false if the g/cb data source does'nt support 
 	' filtering  of allows filtering at grid level is off.
 	'
 
-	Friend m_allowRowSummaries As AllowRowSummaries = Infragistics.Win.UltraWinGrid.AllowRowSummaries.Default
 
 
 
@@ -123,27 +87,22 @@ Partial Public Class UltraGridColumn
 	''' <summary>
 	''' No XSD constraint flags are set until an XsdSuppliedConstraints entry is read.
 	''' </summary>
-	Friend m_xsdSuppliedConstraints As XsdConstraintFlags = XsdConstraintFlags.None
+	Friend _xsdSuppliedConstraints As XsdConstraintFlags = XsdConstraintFlags.None
 
 
 	' Cached version for the column header height to know when the column header height
 	' needs to be verified.
 	'
-	Friend verifiedColumnHeaderHeightVersionNumber As Int32 = 0 ' value of 0 causes the dirty-checking to work correctly
 
 	''' <summary>
 	''' GroupByMode and SortComparisonType are restored through their setters, with these fields
 	''' passed as the fallbacks.
 	''' </summary>
-	Friend m_groupByMode As GroupByMode = Infragistics.Win.UltraWinGrid.GroupByMode.Default
-	Friend m_sortComparisonType As SortComparisonType = Infragistics.Win.UltraWinGrid.SortComparisonType.Default
+	Friend _groupByMode As GroupByMode = Infragistics.Win.UltraWinGrid.GroupByMode.Default
 
 	' Cell appearance caching so we don't have to resolve the appearances
 	' of cells every time we need to draw a record.
-	Friend cellAppearanceCacheSequence As Int32 = 0
-	Friend selectedCellAppearanceCacheSequence As Int32 = 0
 
-	Friend cachedColumnCellDisplayStyle As CellDisplayStyle = Infragistics.Win.UltraWinGrid.CellDisplayStyle.Default
 
 #End Region
 
@@ -160,7 +119,7 @@ Partial Public Class UltraGridColumn
 
 		' The band is not deserialized.
 		'
-		Me.band = Nothing
+		Me._band = Nothing
 
 		' When deserializing, use the property setters where the code within the
 		' set block needs to run; otherwise set the underlying variables directly.
@@ -182,7 +141,7 @@ Partial Public Class UltraGridColumn
 					' This value is assigned to the field directly, so no setter code runs for
 					' it. The same applies to format, characterCasing, level, tabStop,
 					' allowGroupBy, bound and the filter and merge settings below.
-					m_sortIndicator = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(SortIndicator), m_sortIndicator), SortIndicator)
+					_sortIndicator = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(SortIndicator), _sortIndicator), SortIndicator)
 					Exit Select
 				Case "CellAppearanceHolder"
 					cellAppearanceHolder = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
@@ -191,7 +150,7 @@ Partial Public Class UltraGridColumn
 					cellButtonAppearanceHolder = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
 					Exit Select
 				Case "Format" ' nullable<string>
-					format = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), format), String)
+					_format = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), _format), String)
 					Exit Select
 				Case "CellActivation"
 					Me.CellActivation = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Activation), Me.CellActivation), Activation)
@@ -210,11 +169,11 @@ Partial Public Class UltraGridColumn
 					' converted to CharacterCasing, and the current casing is converted to
 					' Case to serve as its fallback. A later CharacterCasing entry overwrites
 					' the result.
-					Dim deserializedCase As [Case] = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType([Case]), GridUtils.CharacterCasingToCase(characterCasing)), [Case])
-					characterCasing = GridUtils.CaseToCharacterCasing(deserializedCase)
+					Dim deserializedCase As [Case] = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType([Case]), GridUtils.CharacterCasingToCase(_characterCasing)), [Case])
+					_characterCasing = GridUtils.CaseToCharacterCasing(deserializedCase)
 					Exit Select
 				Case "CharacterCasing"
-					characterCasing = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(System.Windows.Forms.CharacterCasing), characterCasing), System.Windows.Forms.CharacterCasing)
+					_characterCasing = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(System.Windows.Forms.CharacterCasing), _characterCasing), System.Windows.Forms.CharacterCasing)
 					Exit Select
 				Case "CellMultiLine"
 					Me.CellMultiLine = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me.CellMultiLine), Infragistics.Win.DefaultableBoolean)
@@ -234,18 +193,18 @@ Partial Public Class UltraGridColumn
 						' rather than throwing. That is why the System.Drawing names below
 						' need an explicit fallback. Any other name that cannot be resolved
 						' leaves dataType as Nothing.
-						dataType = System.Type.GetType(dataTypeString)
+						_dataType = System.Type.GetType(dataTypeString)
 
 						' Data types serialized by an older version may not resolve
 						' as strong named types.
 						'
-						If dataType Is Nothing Then
+						If _dataType Is Nothing Then
 							If "System.Drawing.Color" = dataTypeString Then
-								dataType = GetType(System.Drawing.Color)
+								_dataType = GetType(System.Drawing.Color)
 							ElseIf "System.Drawing.Image" = dataTypeString Then
-								dataType = GetType(System.Drawing.Image)
+								_dataType = GetType(System.Drawing.Image)
 							ElseIf "System.Drawing.Bitmap" = dataTypeString Then
-								dataType = GetType(System.Drawing.Bitmap)
+								_dataType = GetType(System.Drawing.Bitmap)
 							End If
 						End If
 					End If
@@ -255,9 +214,9 @@ Partial Public Class UltraGridColumn
 					' This entry holds a Type object rather than a name, so no string lookup
 					' is needed. A null result, or a column already bound at this point, keeps
 					' the current dataType.
-					Dim dataType2 As System.Type = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(System.Type), dataType), System.Type)
+					Dim dataType2 As System.Type = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(System.Type), _dataType), System.Type)
 					If Not dataType2 Is Nothing AndAlso IsBound = False Then
-						dataType = dataType2
+						_dataType = dataType2
 					End If
 					Exit Select
 				Case "FieldLen"
@@ -269,7 +228,7 @@ Partial Public Class UltraGridColumn
 					Me.MaxLength = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(System.Int32), Me.MaxLength), Int32)
 					Exit Select
 				Case "Header" ' ColumnHeader
-					header = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ColumnHeader), Nothing), ColumnHeader)
+					_header = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ColumnHeader), Nothing), ColumnHeader)
 					Exit Select
 				Case "Hidden"
 					Me.Hidden = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), Me.Hidden), Boolean)
@@ -281,7 +240,7 @@ Partial Public Class UltraGridColumn
 					Me.Key = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), Me.Key), String)
 					Exit Select
 				Case "Level"
-					level = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Int32), level), Int32)
+					_level = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Int32), _level), Int32)
 					Exit Select
 
 				Case "LockedWidth"
@@ -333,7 +292,7 @@ Partial Public Class UltraGridColumn
 					Me.Style = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ColumnStyle), Me.Style), ColumnStyle)
 					Exit Select
 				Case "TabStop"
-					tabStop = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), Me.tabStop), Boolean)
+					_tabStop = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), Me._tabStop), Boolean)
 					Exit Select
 				Case "Tag" ' object
 					' The Tag entry is handed to the base class to read.
@@ -360,11 +319,11 @@ Partial Public Class UltraGridColumn
 					Exit Select
 
 				Case "AllowGroupBy"
-					allowGroupBy = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), allowGroupBy), Infragistics.Win.DefaultableBoolean)
+					_allowGroupBy = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), _allowGroupBy), Infragistics.Win.DefaultableBoolean)
 					Exit Select
 
 				Case "UnboundRelativePosition"
-					unboundRelativePosition = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Int32), unboundRelativePosition), Int32)
+					_unboundRelativePosition = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Int32), _unboundRelativePosition), Int32)
 					Exit Select
 
 				Case "IsBound"
@@ -393,11 +352,11 @@ Partial Public Class UltraGridColumn
 
 
 				Case "AllowRowFiltering"
-					allowRowFiltering = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), allowRowFiltering), Infragistics.Win.DefaultableBoolean)
+					_allowRowFiltering = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), _allowRowFiltering), Infragistics.Win.DefaultableBoolean)
 					Exit Select
 
 				Case "AllowRowSummaries"
-					m_allowRowSummaries = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AllowRowSummaries), m_allowRowSummaries), Infragistics.Win.UltraWinGrid.AllowRowSummaries)
+					_allowRowSummaries = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AllowRowSummaries), _allowRowSummaries), Infragistics.Win.UltraWinGrid.AllowRowSummaries)
 					Exit Select
 
 				Case "EditorControlName"
@@ -405,19 +364,19 @@ Partial Public Class UltraGridColumn
 					Exit Select
 
 				Case "RowLayoutColumnInfo"
-					rowLayoutColumnInfo = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(RowLayoutColumnInfo), Nothing), Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo)
+					_rowLayoutColumnInfo = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(RowLayoutColumnInfo), Nothing), Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo)
 					Exit Select
 
 				Case "AutoSizeMode"
-					autoSizeMode = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ColumnAutoSizeMode), autoSizeMode), Infragistics.Win.UltraWinGrid.ColumnAutoSizeMode)
+					_autoSizeMode = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ColumnAutoSizeMode), _autoSizeMode), Infragistics.Win.UltraWinGrid.ColumnAutoSizeMode)
 					Exit Select
 
 				Case "NullText"
-					nullText = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), nullText), String)
+					_nullText = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), _nullText), String)
 					Exit Select
 
 				Case "CellDisplayStyle"
-					cellDisplayStyle = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(CellDisplayStyle), cellDisplayStyle), Infragistics.Win.UltraWinGrid.CellDisplayStyle)
+					_cellDisplayStyle = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(CellDisplayStyle), _cellDisplayStyle), Infragistics.Win.UltraWinGrid.CellDisplayStyle)
 					Exit Select
 
 				Case "DefaultCellValue"
@@ -426,15 +385,15 @@ Partial Public Class UltraGridColumn
 					Exit Select
 
 				Case "UseEditorMaskSettings"
-					useEditorMaskSettings = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), useEditorMaskSettings), Boolean)
+					_useEditorMaskSettings = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Boolean), _useEditorMaskSettings), Boolean)
 					Exit Select
 
 				Case "ShowInkButton"
-					Me.ShowInkButton = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ShowInkButton), showInkButton), Infragistics.Win.UltraWinGrid.ShowInkButton)
+					Me.ShowInkButton = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(ShowInkButton), _showInkButton), Infragistics.Win.UltraWinGrid.ShowInkButton)
 					Exit Select
 
 				Case "ShowCalculatingText"
-					Me.ShowCalculatingText = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), showCalculatingText), DefaultableBoolean)
+					Me.ShowCalculatingText = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), _showCalculatingText), DefaultableBoolean)
 					Exit Select
 
 				Case "FormulaErrorAppearance"
@@ -446,19 +405,19 @@ Partial Public Class UltraGridColumn
 					Me.Formula = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), Me.Formula), String)
 					Exit Select
 				Case "FormulaErrorValue"
-					formulaErrorValue = Infragistics.Shared.Serialization.Utils.DeserializeObjectProperty(entry)
+					_formulaErrorValue = Infragistics.Shared.Serialization.Utils.DeserializeObjectProperty(entry)
 					Exit Select
 
 				Case "MergedCellContentArea"
-					mergedCellContentArea = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(MergedCellContentArea), mergedCellContentArea), MergedCellContentArea)
+					_mergedCellContentArea = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(MergedCellContentArea), _mergedCellContentArea), MergedCellContentArea)
 					Exit Select
 
 				Case "MergedCellStyle"
-					mergedCellStyle = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(MergedCellStyle), mergedCellStyle), MergedCellStyle)
+					_mergedCellStyle = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(MergedCellStyle), _mergedCellStyle), MergedCellStyle)
 					Exit Select
 
 				Case "MergedCellEvaluationType"
-					mergedCellEvaluationType = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(MergedCellEvaluationType), mergedCellEvaluationType), MergedCellEvaluationType)
+					_mergedCellEvaluationType = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(MergedCellEvaluationType), _mergedCellEvaluationType), MergedCellEvaluationType)
 					Exit Select
 
 				Case "MergedCellAppearance"
@@ -466,27 +425,27 @@ Partial Public Class UltraGridColumn
 					Exit Select
 
 				Case "SupportDataErrorInfo"
-					supportDataErrorInfo = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), supportDataErrorInfo), DefaultableBoolean)
+					_supportDataErrorInfo = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), _supportDataErrorInfo), DefaultableBoolean)
 					Exit Select
 
 				Case "FilterEvaluationTrigger"
-					filterEvaluationTrigger = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterEvaluationTrigger), filterEvaluationTrigger), FilterEvaluationTrigger)
+					_filterEvaluationTrigger = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterEvaluationTrigger), _filterEvaluationTrigger), FilterEvaluationTrigger)
 					Exit Select
 
 				Case "FilterOperandStyle"
-					filterOperandStyle = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperandStyle), filterOperandStyle), FilterOperandStyle)
+					_filterOperandStyle = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperandStyle), _filterOperandStyle), FilterOperandStyle)
 					Exit Select
 
 				Case "FilterOperatorDefaultValue"
-					filterOperatorDefaultValue = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperatorDefaultValue), filterOperatorDefaultValue), FilterOperatorDefaultValue)
+					_filterOperatorDefaultValue = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperatorDefaultValue), _filterOperatorDefaultValue), FilterOperatorDefaultValue)
 					Exit Select
 
 				Case "FilterOperatorDropDownItems"
-					filterOperatorDropDownItems = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperatorDropDownItems), filterOperatorDropDownItems), FilterOperatorDropDownItems)
+					_filterOperatorDropDownItems = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperatorDropDownItems), _filterOperatorDropDownItems), FilterOperatorDropDownItems)
 					Exit Select
 
 				Case "FilterOperatorLocation"
-					filterOperatorLocation = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperatorLocation), filterOperatorLocation), FilterOperatorLocation)
+					_filterOperatorLocation = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterOperatorLocation), _filterOperatorLocation), FilterOperatorLocation)
 					Exit Select
 
 				Case "FilterCellAppearance"
@@ -498,11 +457,11 @@ Partial Public Class UltraGridColumn
 					Exit Select
 
 				Case "FilterComparisonType"
-					filterComparisonType = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterComparisonType), filterComparisonType), FilterComparisonType)
+					_filterComparisonType = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(FilterComparisonType), _filterComparisonType), FilterComparisonType)
 					Exit Select
 
 				Case "FilterClearButtonVisible"
-					filterClearButtonVisible = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me.filterClearButtonVisible), DefaultableBoolean)
+					_filterClearButtonVisible = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me._filterClearButtonVisible), DefaultableBoolean)
 					Exit Select
 
 				Case "MinLength"
@@ -526,15 +485,15 @@ Partial Public Class UltraGridColumn
 					Exit Select
 
 				Case "XsdSuppliedConstraints"
-					Me.XsdSuppliedConstraints = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(XsdConstraintFlags), m_xsdSuppliedConstraints), XsdConstraintFlags)
+					Me.XsdSuppliedConstraints = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(XsdConstraintFlags), _xsdSuppliedConstraints), XsdConstraintFlags)
 					Exit Select
 
 				Case "GroupByMode"
-					Me.GroupByMode = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(GroupByMode), m_groupByMode), GroupByMode)
+					Me.GroupByMode = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(GroupByMode), _groupByMode), GroupByMode)
 					Exit Select
 
 				Case "SortComparisonType"
-					Me.SortComparisonType = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(SortComparisonType), m_sortComparisonType), Infragistics.Win.UltraWinGrid.SortComparisonType)
+					Me.SortComparisonType = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(SortComparisonType), _sortComparisonType), Infragistics.Win.UltraWinGrid.SortComparisonType)
 
 			End Select
 		End While

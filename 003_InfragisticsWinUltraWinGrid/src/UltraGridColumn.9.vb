@@ -9,8 +9,6 @@ Imports Infragistics.Win.UltraWinGrid.Design
 #End Region ' Imports
 
 Partial Public Class UltraGridColumn
-    Inherits KeyedSubObjectBase
-    Implements IValueListsCollectionProvider, ILayoutItem, IGridBagConstraint
 
 #Region "Added for Internal Use"
 
@@ -48,9 +46,9 @@ Partial Public Class UltraGridColumn
         Me._relativeOrigin = source.RelativeOrigin
 
         Me.Format = source._format
-        Me.formatInfo = source.formatInfo
+        Me._formatInfo = source._formatInfo
         Me.Formula = source.Formula
-        Me.formulaErrorValue = source.formulaErrorValue
+        Me._formulaErrorValue = source._formulaErrorValue
 
         ' The synchronized width is cleared rather than copied from the source.
         Me.synchronizedWidth = 0
@@ -172,10 +170,10 @@ Partial Public Class UltraGridColumn
 
         Me.defaultAddRowCellValue = source.defaultAddRowCellValue
 
-        Me.useEditorMaskSettings = source.useEditorMaskSettings
+        Me._useEditorMaskSettings = source._useEditorMaskSettings
 
         Me.Constraint.InitializeFrom(source.Constraint, False)
-        Me.xsdSuppliedConstraints = source.xsdSuppliedConstraints
+        Me._xsdSuppliedConstraints = source._xsdSuppliedConstraints
 
         ' The editor and editor control were just copied, so the cached default editor is marked
         ' stale and the version is bumped.
@@ -229,7 +227,7 @@ Partial Public Class UltraGridColumn
     Private Sub CopyState(ByVal source As UltraGridColumn)
 
         'Copy the Minimum and Maximum Width
-        Me.minWidth = source.minWidth
+        Me._minWidth = source._minWidth
         Me._maxWidth = source._maxWidth
 
         ' A Level change is reported only when the value actually differs.
@@ -269,35 +267,35 @@ Partial Public Class UltraGridColumn
         Me.cachedIsChaptered = source.cachedIsChaptered
         ' The group-by hierarchy version is bumped only when the flag really changes and the
         ' column is in a band. This happens before the flag is set.
-        If Me.isGroupByColumn <> source.isGroupByColumn AndAlso Not Me.Band Is Nothing Then
+        If Me._isGroupByColumn <> source._isGroupByColumn AndAlso Not Me.Band Is Nothing Then
             Me.BumpGroupByHierarchyVersion()
         End If
-        Me.InternalSetIsGroupByColumn(source.isGroupByColumn)
-        Me.allowGroupBy = source.allowGroupBy
-        Me.groupByEvaluator = source.groupByEvaluator
+        Me.InternalSetIsGroupByColumn(source._isGroupByColumn)
+        Me._allowGroupBy = source._allowGroupBy
+        Me._groupByEvaluator = source._groupByEvaluator
         Me.comparer = source.comparer
-        Me.groupByComparer = source.groupByComparer
-        Me.nullText = source.nullText
-        Me.allowRowFiltering = source.allowRowFiltering
-        Me.allowRowSummaries = source.allowRowSummaries
+        Me._groupByComparer = source._groupByComparer
+        Me._nullText = source._nullText
+        Me._allowRowFiltering = source._allowRowFiltering
+        Me._allowRowSummaries = source._allowRowSummaries
         Me._autoSizeMode = source._autoSizeMode
         Me._cellDisplayStyle = source._cellDisplayStyle
-        Me.showInkButton = source.showInkButton
-        Me.showCalculatingText = source.showCalculatingText
-        Me.mergedCellContentArea = source.mergedCellContentArea
-        Me.mergedCellEvaluator = source.mergedCellEvaluator
-        Me.mergedCellStyle = source.mergedCellStyle
-        Me.mergedCellEvaluationType = source.mergedCellEvaluationType
-        Me.supportDataErrorInfo = source.supportDataErrorInfo
-        Me.filterEvaluationTrigger = source.filterEvaluationTrigger
-        Me.filterOperandStyle = source.filterOperandStyle
-        Me.filterOperatorDefaultValue = source.filterOperatorDefaultValue
-        Me.filterOperatorDropDownItems = source.filterOperatorDropDownItems
-        Me.filterOperatorLocation = source.filterOperatorLocation
-        Me.filterComparisonType = source.filterComparisonType
-        Me.filterClearButtonVisible = source.filterClearButtonVisible
-        Me.groupByMode = source.groupByMode
-        Me.sortComparisonType = source.sortComparisonType
+        Me._showInkButton = source._showInkButton
+        Me._showCalculatingText = source._showCalculatingText
+        Me._mergedCellContentArea = source._mergedCellContentArea
+        Me._mergedCellEvaluator = source._mergedCellEvaluator
+        Me._mergedCellStyle = source._mergedCellStyle
+        Me._mergedCellEvaluationType = source._mergedCellEvaluationType
+        Me._supportDataErrorInfo = source._supportDataErrorInfo
+        Me._filterEvaluationTrigger = source._filterEvaluationTrigger
+        Me._filterOperandStyle = source._filterOperandStyle
+        Me._filterOperatorDefaultValue = source._filterOperatorDefaultValue
+        Me._filterOperatorDropDownItems = source._filterOperatorDropDownItems
+        Me._filterOperatorLocation = source._filterOperatorLocation
+        Me._filterComparisonType = source._filterComparisonType
+        Me._filterClearButtonVisible = source._filterClearButtonVisible
+        Me._groupByMode = source._groupByMode
+        Me._sortComparisonType = source._sortComparisonType
     End Sub
 
     ' Added method to iterate containers for named drop downs

@@ -42,78 +42,61 @@ Private Const MIN_COL_WIDTH_SETTING As Integer = 8
 
 #Region "Member Variables"
 
-Private tempSortIndicator As SortIndicator	
 
 Private _band As UltraGridBand
 Private _cloneData As ColumnCloneData
-Private cellDisplayStyle As CellDisplayStyle
 Private defaultAddRowCellValue As Object
 
-Private propertyDescriptor As PropertyDescriptor = Nothing
-Private index As Integer = 0
 ''' <summary>
 ''' Together with hasWidthSet below, holds the column's set width. CellWidthDefault is the
 ''' measured default and is kept apart in cachedCellWidthDefault.
 ''' </summary>
-Friend width As Integer = 0
-Friend hasWidthSet As Boolean = False
-Private level As Integer = 0
+Friend _width As Integer = 0
 Private maskInputString As String
 
 ' Comparer that allows the user to specify a custom comparison function
 '
 Private comparer As IComparer = Nothing
 
-Private groupByEvaluator As IGroupByEvaluator = Nothing
 
-Private format As String = Nothing
-Private formatInfo As IFormatProvider = Nothing
 
 Private activation As Activation = Activation.AllowEdit
-Private autoSizeEdit As DefaultableBoolean = DefaultableBoolean.Default
-Private buttonDisplayStyle As ButtonDisplayStyle = ButtonDisplayStyle.OnMouseEnter
-Private characterCasing As System.Windows.Forms.CharacterCasing = System.Windows.Forms.CharacterCasing.Normal
-Private cellMultiLine As DefaultableBoolean = DefaultableBoolean.Default
-Private _dataType As System.Type = GetType( System.String )
-Private maskClipMode As MaskMode = MaskMode.Raw
-Private maskDataMode As MaskMode = MaskMode.Raw
-Private maskDisplayMode As MaskMode = MaskMode.Raw
-Private parsedMask As ParsedMask = Nothing
+Private _autoSizeEdit As DefaultableBoolean = DefaultableBoolean.Default
+Private _buttonDisplayStyle As ButtonDisplayStyle = ButtonDisplayStyle.OnMouseEnter
+Private _characterCasing As System.Windows.Forms.CharacterCasing = System.Windows.Forms.CharacterCasing.Normal
+Private _cellMultiLine As DefaultableBoolean = DefaultableBoolean.Default
+Private _maskClipMode As MaskMode = MaskMode.Raw
+Private _maskDataMode As MaskMode = MaskMode.Raw
+Private _maskDisplayMode As MaskMode = MaskMode.Raw
 
-Private nullable As Nullable = Nullable.Automatic
+Private _nullable As Nullable = Nullable.Automatic
 Private _hiddenWhenGroupBy As DefaultableBoolean = DefaultableBoolean.Default
-Private style As ColumnStyle = ColumnStyle.Default
-Private tabStop As Boolean = True
-Private sortIndicator As SortIndicator = SortIndicator.None
+Private _style As ColumnStyle = ColumnStyle.Default
+Private _tabStop As Boolean = True
+Private _sortIndicator As SortIndicator = SortIndicator.None
 Private _isGroupByColumn As Boolean = False
-Private tempIsGroupByColumn As Boolean = False
-Private groupByHierarchyVersion As Integer = 0
-Private allowGroupBy As DefaultableBoolean = DefaultableBoolean.Default
-Private promptChar As Char = DEFAULT_PROMPT_CHAR
-Private padChar As Char = DEFAULT_PAD_CHAR
+Private _groupByHierarchyVersion As Integer = 0
+Private _allowGroupBy As DefaultableBoolean = DefaultableBoolean.Default
+Private _padChar As Char = DEFAULT_PAD_CHAR
 ''' <summary>
 ''' Zero means no lower limit. CellWidthDefault applies this only when it is greater than
 ''' zero.
 ''' </summary>
-Private minWidth As Integer = 0
+Private _minWidth As Integer = 0
 ''' <summary>
 ''' Zero means no upper limit, as with minWidth.
 ''' </summary>
-Private maxWidth As Integer = 0
-Private colSpan As Short = 1
+Private _maxWidth As Integer = 0
 Private widthDuringDrag As Integer = 0
-Private relativeOrigin As Integer = 0
-Private autoEdit As Boolean = False
-Private proportionalResize As Boolean = False
-Private lockedWidth As Boolean = False
-Private vertScrollBar As Boolean = False
+Private _relativeOrigin As Integer = 0
+Private _vertScrollBar As Boolean = False
 ''' <summary>
 ''' False until Initialize runs. Initialize sets it from the sign of
 ''' unboundRelativePosition.
 ''' </summary>
 Private bound As Boolean = False
-Private firstItemInLevel As Boolean = False
-Private lastItemInLevel As Boolean = False
+Private _firstItemInLevel As Boolean = False
+Private _lastItemInLevel As Boolean = False
 
 
 Private cellAppearanceHolder As AppearanceHolder = Nothing
@@ -121,12 +104,11 @@ Private cellButtonAppearanceHolder As AppearanceHolder = Nothing
 Private maskLiteralsAppearanceHolder As AppearanceHolder = Nothing
 
 
-Private group As UltraGridGroup = Nothing
 Private _hidden As Boolean = False
 
 #Region "NAS 6.2 Extender Property"
 
-Private autoSizeMode As ColumnAutoSizeMode
+Private _autoSizeMode As ColumnAutoSizeMode
 
 #End Region ' NAS 6.2 Extender Property
 
@@ -146,9 +128,8 @@ Friend synchronizedWidth As Integer = 0
     Private valueListId As Integer = 0
     Private valueListControlName As String = Nothing
 
-Private unboundRelativePosition As Integer = 0
+Private _unboundRelativePosition As Integer = 0
 ' ------------------------------------------------------------------------------------
-Private _sortIndex As Integer = -1
 Private _groupId As Integer = 0
 ''' <summary>
 ''' -1 is the value the constructors pass when no position in a group is given.
@@ -164,16 +145,15 @@ Private cachedCardLabelSize As Size = Size.Empty
 Private cachedCellWidthDefault As Integer = 0
 ' ------------------------------------------------------------------------------------
 
-Private nullText As String = Nothing
 
-    Private allowRowFiltering As DefaultableBoolean = DefaultableBoolean.Default
-
-' ------------------------------------------------------------------------------------
-Private allowRowSummaries As AllowRowSummaries = AllowRowSummaries.Default
+    Private _allowRowFiltering As DefaultableBoolean = DefaultableBoolean.Default
 
 ' ------------------------------------------------------------------------------------
+Private _allowRowSummaries As AllowRowSummaries = AllowRowSummaries.Default
 
-Private editorOwnerInfo As EmbeddableEditorOwnerInfo = Nothing
+' ------------------------------------------------------------------------------------
+
+Private _editorOwnerInfo As EmbeddableEditorOwnerInfo = Nothing
 
 Private embeddableEditor As EmbeddableEditorBase = Nothing		
 
@@ -182,7 +162,7 @@ Private embeddableEditor As EmbeddableEditorBase = Nothing
 ' At creation time this is set to null.  After that it is nonnull if
 ' a control currently exists on the cell editor
 '
-    Private editorControl As System.Windows.Forms.Control = Nothing
+    Private _editorControl As System.Windows.Forms.Control = Nothing
 
 Private lastEmbeddableEditor As EmbeddableEditorBase = Nothing
 
@@ -204,58 +184,50 @@ Private editorControlName As String = Nothing
 
     ' Version number for the element caches. This is used to 
     ' detect when ColumnChooserListItemElements should be re-created
-    Private cellChildElementsCacheVersion As Integer = 0
+    Private _cellChildElementsCacheVersion As Integer = 0
 
-    Private rowLayoutColumnInfo As RowLayoutColumnInfo = Nothing
 
-    Private shouldCheckForImageCellValue As Boolean = True
+    Private _shouldCheckForImageCellValue As Boolean = True
 
     Private cachedIsChaptered As Boolean = False
 
     ' Enable/Disable MaskInput properties based on the UseEditorMaskSettings flag
-    Private useEditorMaskSettings As Boolean = False
 
     ' Support for showing inking button
-    Private showInkButton As ShowInkButton = ShowInkButton.Default
+    Private _showInkButton As ShowInkButton = ShowInkButton.Default
 
     ' Calculating text
-    Private showCalculatingText As DefaultableBoolean = DefaultableBoolean.Default
+    Private _showCalculatingText As DefaultableBoolean = DefaultableBoolean.Default
 
-Private formulaHolder As FormulaHolder = Nothing
 
 
     ' Excel Formula Support
-    Private formulaErrorValue As Object = Nothing
     Private formulaErrorAppearanceHolder As AppearanceHolder = Nothing
 
-    Private groupByComparer As IComparer = Nothing
 
     Private inValueListSet As Boolean = False
 
 #Region "IMergedCellOwner.CellAppearanceHolder"
 
     Private mergedCellAppearanceHolder As AppearanceHolder = Nothing
-    Private mergedCellStyle As MergedCellStyle = MergedCellStyle.Default
-    Private mergedCellEvaluationType As MergedCellEvaluationType = MergedCellEvaluationType.Default
-    Private mergedCellContentArea As MergedCellContentArea = MergedCellContentArea.Default
-    Private mergedCellEvaluator As IMergedCellEvaluator = Nothing
+    Private _mergedCellStyle As MergedCellStyle = MergedCellStyle.Default
+    Private _mergedCellEvaluationType As MergedCellEvaluationType = MergedCellEvaluationType.Default
+    Private _mergedCellContentArea As MergedCellContentArea = MergedCellContentArea.Default
 
 #End Region ' IMergedCellOwner.CellAppearanceHolder
 
-    Private supportDataErrorInfo As DefaultableBoolean = DefaultableBoolean.Default
+    Private _supportDataErrorInfo As DefaultableBoolean = DefaultableBoolean.Default
 
 #Region "_FilterRowColumn"
 
-    Private filterEvaluationTrigger As FilterEvaluationTrigger = Infragistics.Win.UltraWinGrid.FilterEvaluationTrigger.Default
-    Private filterOperandStyle As FilterOperandStyle = Infragistics.Win.UltraWinGrid.FilterOperandStyle.Default
-    Private filterOperatorDefaultValue As FilterOperatorDefaultValue = Infragistics.Win.UltraWinGrid.FilterOperatorDefaultValue.Default
-    Private filterOperatorDropDownItems As FilterOperatorDropDownItems = Infragistics.Win.UltraWinGrid.FilterOperatorDropDownItems.Default
-    Private filterOperatorLocation As FilterOperatorLocation = Infragistics.Win.UltraWinGrid.FilterOperatorLocation.Default
+    Private _filterEvaluationTrigger As FilterEvaluationTrigger = Infragistics.Win.UltraWinGrid.FilterEvaluationTrigger.Default
+    Private _filterOperandStyle As FilterOperandStyle = Infragistics.Win.UltraWinGrid.FilterOperandStyle.Default
+    Private _filterOperatorDefaultValue As FilterOperatorDefaultValue = Infragistics.Win.UltraWinGrid.FilterOperatorDefaultValue.Default
+    Private _filterOperatorDropDownItems As FilterOperatorDropDownItems = Infragistics.Win.UltraWinGrid.FilterOperatorDropDownItems.Default
+    Private _filterOperatorLocation As FilterOperatorLocation = Infragistics.Win.UltraWinGrid.FilterOperatorLocation.Default
     Private filterCellAppearanceHolder As AppearanceHolder = Nothing
     Private filterOperatorAppearanceHolder As AppearanceHolder = Nothing
 
-    Private filterOperandEditorOwnerInfo As FilterOperandEmbeddableEditorOwnerInfo = Nothing
-    Private filterOperatorEditorOwnerInfo As FilterOperatorEmbeddableEditorOwnerInfo = Nothing
 
 #Region "FilterOperatorProperty Caching"
 
@@ -267,9 +239,9 @@ Private formulaHolder As FormulaHolder = Nothing
 
 #End Region  'FilterOperatorProperty Caching
 
-    Private filterComparisonType As FilterComparisonType = Infragistics.Win.UltraWinGrid.FilterComparisonType.Default
+    Private _filterComparisonType As FilterComparisonType = Infragistics.Win.UltraWinGrid.FilterComparisonType.Default
 
-    Private filterClearButtonVisible As DefaultableBoolean = DefaultableBoolean.Default
+    Private _filterClearButtonVisible As DefaultableBoolean = DefaultableBoolean.Default
 
     Private verifiedFilterRowCacheVersion As Integer = -1
 
@@ -282,12 +254,10 @@ Private formulaHolder As FormulaHolder = Nothing
 
     Private valueConstraint As ValueConstraint = Nothing
 
-    Private _xsdSuppliedConstraints As XsdConstraintFlags = 0
 
     Private verifiedColumnHeaderHeightVersionNumber As Integer = 0
 
-    Private groupByMode As GroupByMode = GroupByMode.Default
-    Private sortComparisonType As SortComparisonType = SortComparisonType.Default
+    Private _sortComparisonType As SortComparisonType = SortComparisonType.Default
 
 #Region "Cell and SelectedCell Appearance Cache"
 
@@ -577,14 +547,14 @@ Private Sub Initialize(ByVal unboundRelativePosition As Integer, _
         ' values passed in.
         Me.Reset()
 
-Me.unboundRelativePosition = unboundRelativePosition
+Me._unboundRelativePosition = unboundRelativePosition
         ' A negative unboundRelativePosition means the column is bound. Zero or more marks an
         ' unbound column at that relative position.
         Me.bound = (unboundRelativePosition < 0)
         Me._sortIndex = sortIndex
-        Me.sortIndicator = sortIndicator
+        Me._sortIndicator = sortIndicator
         Me._isGroupByColumn = isGroupByColumn
-        Me.level = level
+        Me._level = level
 
 Me._groupId = groupId
 Me._indexInGroup = indexInGroup
@@ -725,10 +695,10 @@ End Property
             Me.defaultEditorWithCombo = Nothing
         End If
 
-        If Not Me.rowLayoutColumnInfo Is Nothing Then
-            RemoveHandler Me.rowLayoutColumnInfo.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+        If Not Me._rowLayoutColumnInfo Is Nothing Then
+            RemoveHandler Me._rowLayoutColumnInfo.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
-            Me.rowLayoutColumnInfo = Nothing
+            Me._rowLayoutColumnInfo = Nothing
         End If
 
         ' Clears the editor control through the same path used when it is set, so any wiring
@@ -749,7 +719,7 @@ End Property
     ''' </summary>
     Protected Friend Function ShouldSerialize() As Boolean
 
-        Return Not Me.IsBound OrElse Not Me.group Is Nothing OrElse (0 <> Me._groupId) OrElse _
+        Return Not Me.IsBound OrElse Not Me._group Is Nothing OrElse (0 <> Me._groupId) OrElse _
             ( _
                 Me.ShouldSerializeCellActivation() OrElse _
                 Me.ShouldSerializeAutoEdit() OrElse _
@@ -1137,8 +1107,8 @@ If Me.cachedCellWidthDefault > 0 Then
 	' check to see if CellWidthDefault is within the constraints
 	' specified by the minimum and maximum width.
 	'
-	If Me.minWidth > 0 AndAlso Me.cachedCellWidthDefault < Me.minWidth Then Return Me.minWidth
-	If Me.maxWidth > 0 AndAlso Me.cachedCellWidthDefault > Me.maxWidth Then Return Me.maxWidth
+	If Me._minWidth > 0 AndAlso Me.cachedCellWidthDefault < Me._minWidth Then Return Me._minWidth
+	If Me._maxWidth > 0 AndAlso Me.cachedCellWidthDefault > Me._maxWidth Then Return Me._maxWidth
 
 	Return Me.cachedCellWidthDefault
 End If
@@ -1211,12 +1181,12 @@ End If
             ' Calculate the default cell width based on the min width or
             ' the max width if specified.
             '
-            If Me.minWidth > 0 AndAlso Me.cachedCellWidthDefault < Me.minWidth Then
-                Return Me.minWidth
+            If Me._minWidth > 0 AndAlso Me.cachedCellWidthDefault < Me._minWidth Then
+                Return Me._minWidth
             End If
 
-            If Me.maxWidth > 0 AndAlso Me.cachedCellWidthDefault > Me.maxWidth Then
-                Return Me.maxWidth
+            If Me._maxWidth > 0 AndAlso Me.cachedCellWidthDefault > Me._maxWidth Then
+                Return Me._maxWidth
             End If
 
             Return Me.cachedCellWidthDefault

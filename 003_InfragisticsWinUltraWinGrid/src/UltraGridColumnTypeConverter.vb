@@ -1,14 +1,6 @@
 Imports System.ComponentModel
 
 Partial Public Class UltraGridColumn
-    Inherits Infragistics.Shared.KeyedSubObjectBase
-    Implements System.Runtime.Serialization.ISerializable
-    Implements IValueListsCollectionProvider
-    Implements Infragistics.Win.Layout.ILayoutItem
-    Implements Infragistics.Win.Layout.IGridBagConstraint
-    Implements IEditType
-
-    Implements Infragistics.Win.CalcEngine.IFormulaProvider
 
 
 #Region "UltraGridColumnTypeConverter Class"
@@ -43,9 +35,9 @@ Partial Public Class UltraGridColumn
                 Dim dropDown As UltraDropDownBase = Nothing
 
                 ' Validate value
-                If Not column Is Nothing AndAlso Not column.band Is Nothing AndAlso Not column.band.Layout Is Nothing Then
+                If Not column Is Nothing AndAlso Not column._band Is Nothing AndAlso Not column._band.Layout Is Nothing Then
                     ' Check if the layout of the column's band belongs to a drop-down
-                    dropDown = TryCast(column.band.Layout.Grid, UltraDropDownBase)
+                    dropDown = TryCast(column._band.Layout.Grid, UltraDropDownBase)
                 End If
 
                 ' Only columns owned by a drop-down get a filtered list. Other columns, values

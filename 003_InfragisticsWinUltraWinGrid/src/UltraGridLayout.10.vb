@@ -5,8 +5,6 @@ Imports Infragistics.Win.UltraWinEditors
 Imports Infragistics.Win.UltraWinMaskedEdit
 
 Partial Public Class UltraGridLayout
-    Inherits Infragistics.Shared.KeyedSubObjectBase
-    Implements ICloneable, ISelectionStrategyProvider, System.Runtime.Serialization.ISerializable, IImageListProvider, ISupportPresets
 
     Private Sub OnMaskEditControlInvalidChar(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinMaskedEdit.InvalidCharEventArgs)
 

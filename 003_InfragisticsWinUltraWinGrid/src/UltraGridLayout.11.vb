@@ -10,7 +10,6 @@ Imports System.Drawing
 #End Region
 
 Partial Public Class UltraGridLayout
-	Inherits KeyedSubObjectBase
 
 #Region "Public Properties"
 

@@ -18,7 +18,6 @@ Imports Infragistics.Win
 ''' Layout object for UltraGrid.
 ''' </summary>
 Partial Public Class UltraGridLayout
-    Inherits KeyedSubObjectBase
 
 #Region "Private Vars"
 
@@ -32,7 +31,7 @@ Partial Public Class UltraGridLayout
     ''' the active row scroll region when needed.
     ''' </summary>
     Friend Function PerformPageUpDownHelper(ByVal action As UltraGridAction, ByVal startRow As UltraGridRow) As UltraGridRow
-        Dim scrollRegion As RowScrollRegion = grid.ActiveRowScrollRegion
+        Dim scrollRegion As RowScrollRegion = _grid.ActiveRowScrollRegion
         Dim cellNavigation As Boolean = UltraGridAction.PageUpCell = action OrElse UltraGridAction.PageDownCell = action
 
         ' With no start row, navigation begins at the first visible row of the first band.
@@ -326,7 +325,7 @@ Partial Public Class UltraGridLayout
 
             ' Filtering applies only when the layout's grid is a drop down. Other grids get
             ' the full property list.
-            If Not props Is Nothing AndAlso Not layout Is Nothing AndAlso TypeOf layout.grid Is UltraDropDownBase Then
+            If Not props Is Nothing AndAlso Not layout Is Nothing AndAlso TypeOf layout._grid Is UltraDropDownBase Then
                 Dim count As Integer = 0
                 Dim i As Integer
                 For i = 0 To props.Count - 1

@@ -29,8 +29,6 @@ Imports Infragistics.Win
 ''' in the UltraGrid.DisplayLayout.Override property.</p>
 ''' </remarks>
 Partial Public Class UltraGridLayout
-    Inherits KeyedSubObjectBase
-    Implements ICloneable, ISelectionStrategyProvider, System.Runtime.Serialization.ISerializable, IImageListProvider, ISupportPresets
 
 #Region "Private Accessors"
 
@@ -74,19 +72,19 @@ Partial Public Class UltraGridLayout
 
         ' The field is used instead of ColScrollRegions, so a layout with no column regions
         ' yet does not allocate them just to dirty them.
-        If dirtyColMetrics AndAlso Not Nothing Is Me.m_colScrollRegions Then
-            Me.m_colScrollRegions.DirtyMetrics()
+        If dirtyColMetrics AndAlso Not Nothing Is Me._colScrollRegions Then
+            Me._colScrollRegions.DirtyMetrics()
 
             ' ValidateSynchronizedColLists rebuilds the synchronized column lists only while
             ' this flag is set.
-            Me.synchronizedColListsDirty = True
+            Me._synchronizedColListsDirty = True
         End If
 
         ' We only invalidate when the control is not in its first draw.
         ' This prevents the grey background artifact where the control
         ' did not get properly painted.
         '
-        If Not Nothing Is m_grid AndAlso Not Me.m_grid.FirstDraw Then
+        If Not Nothing Is _grid AndAlso Not Me._grid.FirstDraw Then
             Me.UIElement.DirtyChildElements(fInvalidate)
         End If
 
@@ -96,8 +94,8 @@ Partial Public Class UltraGridLayout
     ''' Dirties the column metrics of the column scroll regions.
     ''' </summary>
     Friend Sub DirtyColMetrics(ByVal setScrollToBeginning As Boolean)
-        If Not Nothing Is Me.m_colScrollRegions Then
-            Me.m_colScrollRegions.DirtyMetrics(setScrollToBeginning)
+        If Not Nothing Is Me._colScrollRegions Then
+            Me._colScrollRegions.DirtyMetrics(setScrollToBeginning)
         End If
     End Sub 'DirtyColMetrics
 
@@ -105,8 +103,8 @@ Partial Public Class UltraGridLayout
     '
     Friend Sub DirtyComboArea()
         ' Only an UltraCombo has this area. For any other control this does nothing.
-        If TypeOf Me.m_grid Is UltraCombo Then
-            Dim uiElem As UIElement = DirectCast(Me.m_grid, UltraCombo).UIElement
+        If TypeOf Me._grid Is UltraCombo Then
+            Dim uiElem As UIElement = DirectCast(Me._grid, UltraCombo).UIElement
 
             If Not uiElem Is Nothing Then
                 uiElem.DirtyChildElements()
@@ -134,7 +132,7 @@ Partial Public Class UltraGridLayout
             Me.RowScrollRegions.DirtyAllVisibleRows()
         End If
 
-        If Not Nothing Is Me.m_grid AndAlso Not Me.m_grid.FirstDraw Then
+        If Not Nothing Is Me._grid AndAlso Not Me._grid.FirstDraw Then
             Dim gridElement As UltraGridUIElement = Me.UIElement
             Dim dataAreaElem As UIElement
 
@@ -180,9 +178,9 @@ Partial Public Class UltraGridLayout
     Friend Sub BumpMergedCellVersion()
         ' Uses the field, so bands are not created and no data source is attached just to bump
         ' versions.
-        If Not Nothing Is Me.m_bands Then
+        If Not Nothing Is Me._bands Then
             Dim band As UltraGridBand
-            Dim enumerator As BandEnumerator = Me.m_bands.GetEnumerator
+            Dim enumerator As BandEnumerator = Me._bands.GetEnumerator
             While enumerator.MoveNext
                 band = DirectCast(enumerator.Current, UltraGridBand)
                 band.BumpMergedCellVersion()
@@ -268,35 +266,35 @@ Partial Public Class UltraGridLayout
 
         ' Call InProgress on the grid to see if the event matching the id was fired.
         '
-        Return Not Nothing Is Me.m_grid AndAlso Me.m_grid.IsEventInProgress(eventId)
+        Return Not Nothing Is Me._grid AndAlso Me._grid.IsEventInProgress(eventId)
 
     End Function
 
     Friend Sub ValidateSynchronizedColLists()
-        If TypeOf Me.m_grid Is UltraGrid Then
+        If TypeOf Me._grid Is UltraGrid Then
             ' While InitializeLayout is running, the rebuild is postponed and the dirty flag
             ' stays set, so a later call does the work. The event id checked depends on
             ' whether the control is an UltraGrid or a drop down.
-            If Not synchronizedColListsDirty OrElse Me.InProgress(GridEventIds.InitializeLayout) Then
+            If Not _synchronizedColListsDirty OrElse Me.InProgress(GridEventIds.InitializeLayout) Then
                 Return
             End If
         Else
-            If Not synchronizedColListsDirty OrElse Me.InProgress(DropDownEventIds.InitializeLayout) Then
+            If Not _synchronizedColListsDirty OrElse Me.InProgress(DropDownEventIds.InitializeLayout) Then
                 Return
             End If
         End If
 
         Dim vsb As ViewStyleBase = Me.ViewStyleImpl
         ' The flag is cleared before the rebuild starts.
-        synchronizedColListsDirty = False
+        _synchronizedColListsDirty = False
 
-        If Not Nothing Is Me.m_bands Then
+        If Not Nothing Is Me._bands Then
             Dim allowColSizingNonDefaultCount As Integer = 0
             ' Every visible band has its columns removed from the synchronized lists. When the
             ' view style is not a multi-band display, the loop stops after the first visible
             ' band, so only that band is counted.
-            For i As Integer = 0 To Me.m_bands.Count - 1
-                Dim band As UltraGridBand = Me.m_bands(i)
+            For i As Integer = 0 To Me._bands.Count - 1
+                Dim band As UltraGridBand = Me._bands(i)
 
                 If Not band.HiddenResolved Then
                     If band.AllowColSizingResolved <> AllowColSizing.Free Then
@@ -318,10 +316,10 @@ Partial Public Class UltraGridLayout
                 ' The allowColSizingNonDefaultCount variable above ensures we don't call BuildSynchronizedColLists
                 ' when the column sizing mode of all the bands is free (default).
                 '
-                If Me.m_bands.Count > 0 AndAlso Not Nothing Is Me.m_bands(0) Then
+                If Me._bands.Count > 0 AndAlso Not Nothing Is Me._bands(0) Then
                     ' The lists are rebuilt from band 0 only, and only when some visited band
                     ' resolves AllowColSizing to something other than Free.
-                    Me.m_bands(0).BuildSynchronizedColLists(Nothing)
+                    Me._bands(0).BuildSynchronizedColLists(Nothing)
                 End If
             End If
         End If
@@ -335,12 +333,12 @@ Partial Public Class UltraGridLayout
     ''' <seealso cref="ResetAppearance"></seealso>
     ''' </remarks>
     Public Sub ResetAppearanceHolders()
-        If Not Nothing Is Me.m_appearanceHolders Then
+        If Not Nothing Is Me._appearanceHolders Then
 
             Dim index As LayoutAppearanceIndex
-            For index = LayoutAppearanceIndex.Default To CType(Me.m_appearanceHolders.Length - 1, LayoutAppearanceIndex)
+            For index = LayoutAppearanceIndex.Default To CType(Me._appearanceHolders.Length - 1, LayoutAppearanceIndex)
 
-                If Not Nothing Is Me.m_appearanceHolders(index) Then
+                If Not Nothing Is Me._appearanceHolders(index) Then
                     ' ResetAppearance skips holders without an appearance, so empty holders
                     ' stay allocated but untouched.
                     Me.ResetAppearance(index)
@@ -353,12 +351,12 @@ Partial Public Class UltraGridLayout
  DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
  Private ReadOnly Property AppearanceHolders() As AppearanceHolder()
         Get
-            If Me.m_appearanceHolders Is Nothing Then
+            If Me._appearanceHolders Is Nothing Then
                 ' An upper bound of 3 gives four slots, 0 to 3. Every LayoutAppearanceIndex
                 ' used must fall in that range.
-                Me.m_appearanceHolders = New AppearanceHolder(3) {}
+                Me._appearanceHolders = New AppearanceHolder(3) {}
             End If
-            Return Me.m_appearanceHolders
+            Return Me._appearanceHolders
         End Get
     End Property
 
@@ -366,9 +364,9 @@ Partial Public Class UltraGridLayout
     ''' Reads only. No holder or array is allocated here.
     ''' </summary>
     Friend Function GetHasAppearance(ByVal index As LayoutAppearanceIndex) As Boolean
-        Return Not Nothing Is Me.m_appearanceHolders AndAlso _
-            Not Nothing Is Me.m_appearanceHolders(index) AndAlso _
-                Me.m_appearanceHolders(index).HasAppearance
+        Return Not Nothing Is Me._appearanceHolders AndAlso _
+            Not Nothing Is Me._appearanceHolders(index) AndAlso _
+                Me._appearanceHolders(index).HasAppearance
     End Function
 
     Private Function ShouldSerializeAppearance(ByVal index As LayoutAppearanceIndex) As Boolean
@@ -380,8 +378,8 @@ Partial Public Class UltraGridLayout
     Private Sub ResetAppearance(ByVal index As LayoutAppearanceIndex)
         ' Nothing is reset and no notification is raised unless the slot has an appearance
         ' set.
-        If Me.HasLayoutAppearance(index) AndAlso Not Nothing Is Me.m_appearanceHolders(index) Then
-            Me.m_appearanceHolders(index).Reset()
+        If Me.HasLayoutAppearance(index) AndAlso Not Nothing Is Me._appearanceHolders(index) Then
+            Me._appearanceHolders(index).Reset()
             If index = LayoutAppearanceIndex.Default Then
                 Me.OnBaseFontChanged()
             End If
@@ -393,8 +391,8 @@ Partial Public Class UltraGridLayout
         ' Before getting the appearance, check to see if the appearance holder is
         ' allocated and the appearance is set.
         '
-        If Not Nothing Is Me.m_appearanceHolders AndAlso Not Nothing Is Me.m_appearanceHolders(index) AndAlso _
-            Me.m_appearanceHolders(index).HasAppearance Then
+        If Not Nothing Is Me._appearanceHolders AndAlso Not Nothing Is Me._appearanceHolders(index) AndAlso _
+            Me._appearanceHolders(index).HasAppearance Then
             Return True
         End If
 
@@ -407,8 +405,8 @@ Partial Public Class UltraGridLayout
     Friend Function GetAppearanceIfAllocated(ByVal index As LayoutAppearanceIndex) As AppearanceBase
         ' Returns Nothing both when the slot is unallocated and when its holder has no
         ' appearance.
-        If Not Nothing Is Me.m_appearanceHolders Then
-            Dim holder As AppearanceHolder = Me.m_appearanceHolders(index)
+        If Not Nothing Is Me._appearanceHolders Then
+            Dim holder As AppearanceHolder = Me._appearanceHolders(index)
 
             If Not Nothing Is holder AndAlso holder.HasAppearance Then
                 Return holder.Appearance
@@ -424,7 +422,7 @@ Partial Public Class UltraGridLayout
         ' refers to the current Appearances collection.
         If Nothing Is Me.AppearanceHolders(index) Then
             Me.AppearanceHolders(index) = New AppearanceHolder()
-            AddHandler Me.m_appearanceHolders(index).SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            AddHandler Me._appearanceHolders(index).SubObjectPropChanged, Me.SubObjectPropChangeHandler
         End If
         Me.AppearanceHolders(index).Collection = Me.Appearances
         Return Me.AppearanceHolders(index).Appearance
@@ -433,7 +431,7 @@ Partial Public Class UltraGridLayout
     Private Sub SetAppearance(ByVal index As LayoutAppearanceIndex, ByVal appearanceValue As AppearanceBase)
         If Nothing Is Me.AppearanceHolders(index) Then
             Me.AppearanceHolders(index) = New AppearanceHolder()
-            AddHandler Me.m_appearanceHolders(index).SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            AddHandler Me._appearanceHolders(index).SubObjectPropChanged, Me.SubObjectPropChangeHandler
         End If
 
         ' This is a reference comparison. Assigning the appearance that is already set raises
@@ -456,7 +454,7 @@ Partial Public Class UltraGridLayout
         Get
             ' False when no grid is attached. A layout can be neither the display layout nor
             ' the print layout.
-            Return Not Nothing Is Me.m_grid AndAlso Me Is Me.m_grid.DisplayLayout
+            Return Not Nothing Is Me._grid AndAlso Me Is Me._grid.DisplayLayout
         End Get
     End Property
 
@@ -467,7 +465,7 @@ Partial Public Class UltraGridLayout
          DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public ReadOnly Property IsPrintLayout() As Boolean
         Get
-            Return Not Nothing Is Me.m_grid AndAlso Me Is Me.m_grid.PrintLayout
+            Return Not Nothing Is Me._grid AndAlso Me Is Me._grid.PrintLayout
         End Get
     End Property
 
@@ -587,7 +585,7 @@ Partial Public Class UltraGridLayout
 
         ' This flag is true while all the individual resets below run, and false again after
         ' the last one.
-        Me.initializingAllSubItems = True
+        Me._initializingAllSubItems = True
         Me.ResetGroupByBox()
         Me.ResetAddNewBox()
         ' The default appearance is reset first, which also resyncs the grid back color. The
@@ -632,7 +630,7 @@ Partial Public Class UltraGridLayout
         Me.ResetNewColumnLoadStyle()
         Me.ResetNewBandLoadStyle()
 
-        Me.initializingAllSubItems = False
+        Me._initializingAllSubItems = False
     End Sub
 
     ''' <summary>
@@ -643,20 +641,20 @@ Partial Public Class UltraGridLayout
     DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
     Public ReadOnly Property ColScrollRegions() As ColScrollRegionsCollection
         Get
-            If Nothing Is Me.m_colScrollRegions Then
-                Me.m_colScrollRegions = New ColScrollRegionsCollection(Me)
-                AddHandler Me.m_colScrollRegions.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            If Nothing Is Me._colScrollRegions Then
+                Me._colScrollRegions = New ColScrollRegionsCollection(Me)
+                AddHandler Me._colScrollRegions.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' An empty collection is given a first region only when a grid is attached and
             ' either InitializeLayout is running or the grid is not initializing. In every
             ' other case the collection is returned empty.
-            If Me.m_colScrollRegions.Count < 1 AndAlso Not Nothing Is Me.m_grid _
-                 AndAlso (Me.m_grid.InInitializeLayout OrElse Not m_grid.Initializing) Then
-                Me.m_colScrollRegions.InitFirstRegion()
+            If Me._colScrollRegions.Count < 1 AndAlso Not Nothing Is Me._grid _
+                 AndAlso (Me._grid.InInitializeLayout OrElse Not _grid.Initializing) Then
+                Me._colScrollRegions.InitFirstRegion()
             End If
 
-            Return Me.m_colScrollRegions
+            Return Me._colScrollRegions
         End Get
     End Property
 
@@ -665,7 +663,7 @@ Partial Public Class UltraGridLayout
     ''' </summary>
     Friend ReadOnly Property ColScrollRegionsAllocated() As Boolean
         Get
-            Return Not Nothing Is Me.m_colScrollRegions
+            Return Not Nothing Is Me._colScrollRegions
         End Get
     End Property
 
@@ -675,7 +673,7 @@ Partial Public Class UltraGridLayout
     <EditorBrowsable(EditorBrowsableState.Advanced)> _
     Protected Function ShouldSerializeColScrollRegions() As Boolean
         ' Uses the field so that a serialization check never allocates the collection.
-        Return Not Nothing Is Me.m_colScrollRegions AndAlso Me.m_colScrollRegions.ShouldSerialize()
+        Return Not Nothing Is Me._colScrollRegions AndAlso Me._colScrollRegions.ShouldSerialize()
     End Function
 
     ''' <summary>
@@ -683,8 +681,8 @@ Partial Public Class UltraGridLayout
     ''' as removing any <b>ColScrollRegion</b> items from the collection.
     ''' </summary>
     Public Sub ResetColScrollRegions()
-        If Not Nothing Is Me.m_colScrollRegions Then
-            Me.m_colScrollRegions.Reset()
+        If Not Nothing Is Me._colScrollRegions Then
+            Me._colScrollRegions.Reset()
         End If
     End Sub
 
@@ -692,19 +690,19 @@ Partial Public Class UltraGridLayout
      DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
     Public ReadOnly Property RowScrollRegions() As RowScrollRegionsCollection
         Get
-            If Nothing Is Me.m_rowScrollRegions Then
-                Me.m_rowScrollRegions = New RowScrollRegionsCollection(Me)
-                AddHandler Me.m_rowScrollRegions.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            If Nothing Is Me._rowScrollRegions Then
+                Me._rowScrollRegions = New RowScrollRegionsCollection(Me)
+                AddHandler Me._rowScrollRegions.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' The first region is created under the same rule as for the column scroll
             ' regions.
-            If Me.m_rowScrollRegions.Count < 1 AndAlso Not Nothing Is Me.m_grid _
-                 AndAlso (Me.m_grid.InInitializeLayout OrElse Not m_grid.Initializing) Then
-                Me.m_rowScrollRegions.InitFirstRegion()
+            If Me._rowScrollRegions.Count < 1 AndAlso Not Nothing Is Me._grid _
+                 AndAlso (Me._grid.InInitializeLayout OrElse Not _grid.Initializing) Then
+                Me._rowScrollRegions.InitFirstRegion()
             End If
 
-            Return Me.m_rowScrollRegions
+            Return Me._rowScrollRegions
         End Get
     End Property
 
@@ -714,7 +712,7 @@ Partial Public Class UltraGridLayout
     <EditorBrowsable(EditorBrowsableState.Advanced)> _
     Protected Function ShouldSerializeRowScrollRegions() As Boolean
         ' Uses the field so that a serialization check never allocates the collection.
-        Return Not Nothing Is Me.m_rowScrollRegions AndAlso Me.m_rowScrollRegions.ShouldSerialize()
+        Return Not Nothing Is Me._rowScrollRegions AndAlso Me._rowScrollRegions.ShouldSerialize()
     End Function
 
     ''' <summary>
@@ -722,8 +720,8 @@ Partial Public Class UltraGridLayout
     ''' as removing any <b>RowScrollRegion</b> items from the collection.
     ''' </summary>
     Public Sub ResetRowScrollRegions()
-        If Not Nothing Is Me.m_rowScrollRegions Then
-            Me.m_rowScrollRegions.Reset()
+        If Not Nothing Is Me._rowScrollRegions Then
+            Me._rowScrollRegions.Reset()
         End If
     End Sub
 
@@ -810,29 +808,29 @@ Partial Public Class UltraGridLayout
      LocalizedCategory("LC_Appearance")> _
     Public ReadOnly Property Appearances() As AppearancesCollection
         Get
-            If Nothing Is Me.m_appearances Then
-                Me.m_appearances = New AppearancesCollection(Me)
-                AddHandler Me.m_appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            If Nothing Is Me._appearances Then
+                Me._appearances = New AppearancesCollection(Me)
+                AddHandler Me._appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
-            Return Me.m_appearances
+            Return Me._appearances
         End Get
     End Property
 
     <EditorBrowsable(EditorBrowsableState.Advanced)> _
     Protected Function ShouldSerializeAppearances() As Boolean
         ' An allocated but empty collection is not serialized.
-        Return Not Nothing Is Me.m_appearances AndAlso _
-        Me.m_appearances.Count > 0
+        Return Not Nothing Is Me._appearances AndAlso _
+        Me._appearances.Count > 0
     End Function
 
     ' Private since AppearanceHolders is one of the serialization properties of
     ' UltraGridLayout and is not presented to the user.
     '
     Private Function ShouldSerializeAppearanceHolders() As Boolean
-        If Not Nothing Is Me.m_appearanceHolders Then
-            For i As Integer = 0 To Me.m_appearanceHolders.Length - 1
-                If Not Nothing Is Me.m_appearanceHolders(i) AndAlso _
-                    Me.m_appearanceHolders(i).ShouldSerialize() Then
+        If Not Nothing Is Me._appearanceHolders Then
+            For i As Integer = 0 To Me._appearanceHolders.Length - 1
+                If Not Nothing Is Me._appearanceHolders(i) AndAlso _
+                    Me._appearanceHolders(i).ShouldSerialize() Then
                     Return True
                 End If
             Next
@@ -843,8 +841,8 @@ Partial Public Class UltraGridLayout
 
     Public Sub ResetAppearances()
         ' Clearing and its notification happen only when the collection was allocated.
-        If Not Nothing Is Me.m_appearances Then
-            Me.m_appearances.Clear()
+        If Not Nothing Is Me._appearances Then
+            Me._appearances.Clear()
             Me.NotifyPropChange(PropertyIds.Appearances)
         End If
     End Sub
@@ -902,18 +900,18 @@ Partial Public Class UltraGridLayout
         Get
             ' See if the Bands collection is allocated
             '
-            If Nothing Is m_bands Then
+            If Nothing Is _bands Then
 
                 ' Instantiate a new bands collection
                 '
-                m_bands = New BandsCollection(Me)
+                _bands = New BandsCollection(Me)
                 ' A new collection always gets its root band straight away, so Bands never
                 ' comes back empty from this accessor.
-                AddHandler m_bands.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                AddHandler _bands.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 ' Create the root band
                 '
-                m_bands.InternalAdd(Nothing, Nothing, Nothing)
+                _bands.InternalAdd(Nothing, Nothing, Nothing)
 
             End If
 
@@ -921,7 +919,7 @@ Partial Public Class UltraGridLayout
             ' check for allocation should use m_bands instead.
             EnsureDataSourceAttached()
 
-            Return m_bands
+            Return _bands
 
         End Get
     End Property ' Bands
@@ -945,19 +943,19 @@ Partial Public Class UltraGridLayout
         Try
             ' If band 0 already has a binding manager, this counts as attached and the grid is
             ' not asked to verify.
-            Me.dataSourceAttachedAtLeastOnce = Not Nothing Is Me.m_bands AndAlso Me.m_bands.Count > 0 AndAlso _
-                Not Nothing Is Me.m_bands(0).BindingManager
+            Me.dataSourceAttachedAtLeastOnce = Not Nothing Is Me._bands AndAlso Me._bands.Count > 0 AndAlso _
+                Not Nothing Is Me._bands(0).BindingManager
 
             ' Attaching is tried only in a narrow state: exactly one band with no binding
             ' manager, a grid that is not initializing, and a layout that is not disposed. The
             ' grid must also have a DataSource and a BindingContext. If any of these fails,
             ' the flag stays false and the next Bands access tries again.
-            If Not Me.dataSourceAttachedAtLeastOnce AndAlso Not Nothing Is Me.m_grid AndAlso _
-                Not Me.m_grid.Initializing AndAlso Not MyBase.Disposed AndAlso _
-                Not Nothing Is Me.m_grid.DataSource AndAlso Not Nothing Is Me.m_grid.BindingContext _
+            If Not Me.dataSourceAttachedAtLeastOnce AndAlso Not Nothing Is Me._grid AndAlso _
+                Not Me._grid.Initializing AndAlso Not MyBase.Disposed AndAlso _
+                Not Nothing Is Me._grid.DataSource AndAlso Not Nothing Is Me._grid.BindingContext _
                 AndAlso 1 = Me.Bands.Count AndAlso Nothing Is Me.Bands(0).BindingManager Then
 
-                Me.m_grid.VerifyDataSourceAttached()
+                Me._grid.VerifyDataSourceAttached()
                 Me.dataSourceAttachedAtLeastOnce = True
             End If
         Finally
@@ -972,7 +970,7 @@ Partial Public Class UltraGridLayout
     End Property
 
     Friend Sub ApplyLoadedBands()
-        inApplyLoadedBands = True
+        _inApplyLoadedBands = True
 
         Try
             ' These early returns leave m_loadedBandsApplied unchanged and keep loadedBands. A
@@ -1027,15 +1025,15 @@ Partial Public Class UltraGridLayout
                     ' and that users have columns added and customized before the Rows collection
                     ' is instantiated.
                     '                   
-                    If Not Me.m_grid.InitializeLayoutFired Then
-                        Me.m_grid.FireInitializeLayout(New InitializeLayoutEventArgs(Me))
+                    If Not Me._grid.InitializeLayoutFired Then
+                        Me._grid.FireInitializeLayout(New InitializeLayoutEventArgs(Me))
                     End If
 
                     ' Dirty the rows collection instead of creating it, so that it get's created lazily 
                     ' when you actually access the Rows off the grid layout.
                     '
-                    If Not Nothing Is Me.m_rows Then
-                        Me.m_rows.DirtyRows()
+                    If Not Nothing Is Me._rows Then
+                        Me._rows.DirtyRows()
                     End If
                 End If
 
@@ -1052,21 +1050,21 @@ Partial Public Class UltraGridLayout
 
             End If
         Finally
-            inApplyLoadedBands = False
+            _inApplyLoadedBands = False
         End Try
     End Sub 'ApplyLoadedBands
 
     <EditorBrowsable(EditorBrowsableState.Advanced)> _
     Protected Function ShouldSerializeBands() As Boolean
-        If Not Nothing Is m_bands Then
+        If Not Nothing Is _bands Then
             ' When AlwaysSerializeBandsAndColumns is set, any band at all forces
             ' serialization, whether or not its values are defaults.
-            If Me.m_bands.Count > 0 AndAlso Me.AlwaysSerializeBandsAndColumns Then
+            If Me._bands.Count > 0 AndAlso Me.AlwaysSerializeBandsAndColumns Then
                 Return True
             End If
 
             Dim band As UltraGridBand
-            Dim enumerator As BandEnumerator = Me.m_bands.GetEnumerator
+            Dim enumerator As BandEnumerator = Me._bands.GetEnumerator
             While enumerator.MoveNext
                 band = CType(enumerator.Current, UltraGridBand)
                 If band.ShouldSerialize() Then
@@ -1096,19 +1094,19 @@ Partial Public Class UltraGridLayout
             If ( _
                     ( _
                         Me.GetType() Is GetType(UltraGridLayout) AndAlso _
-                        Not Me.m_bands Is Nothing AndAlso _
+                        Not Me._bands Is Nothing AndAlso _
                         Me.loadedBands.Count <= 0 _
                     ) _
                     OrElse _
                     ( _
-                        Not Me.m_grid Is Nothing AndAlso _
-                        Not Me.m_grid.Initializing AndAlso _
-                        Me.m_grid.DesignMode AndAlso _
+                        Not Me._grid Is Nothing AndAlso _
+                        Not Me._grid.Initializing AndAlso _
+                        Me._grid.DesignMode AndAlso _
                         ( _
                             Not Me.Grid.BindingManager Is Nothing OrElse _
                             Me.loadedBands.Count <= 0 _
                         ) AndAlso _
-                        (Not m_grid.InternalInSet_ListManager AndAlso Me.m_grid.IsSerializing) _
+                        (Not _grid.InternalInSet_ListManager AndAlso Me._grid.IsSerializing) _
                     ) _
                 ) Then
 
@@ -1151,9 +1149,9 @@ Partial Public Class UltraGridLayout
     End Function
 
     Public Sub ResetBands()
-        If Not Nothing Is m_bands Then
+        If Not Nothing Is _bands Then
             Dim band As UltraGridBand
-            Dim enumerator As BandEnumerator = Me.m_bands.GetEnumerator
+            Dim enumerator As BandEnumerator = Me._bands.GetEnumerator
             While enumerator.MoveNext
                 band = CType(enumerator.Current, UltraGridBand)
                 ' Each band's properties are reset, but no band is removed.
@@ -1209,11 +1207,11 @@ Partial Public Class UltraGridLayout
 
             ' Dispose off old rows.
             ' 
-            If Not Nothing Is Me.m_rows Then
+            If Not Nothing Is Me._rows Then
                 ' Only the rows are cleared and unbound here. The band and column structure
                 ' just built from the binding manager stays in place.
-                Me.m_rows.InternalClearHelper()
-                Me.m_rows.UnBind()
+                Me._rows.InternalClearHelper()
+                Me._rows.UnBind()
             End If
         Finally
             Me.m_extractDataStructureOnly = False
@@ -1240,7 +1238,7 @@ Partial Public Class UltraGridLayout
     '
     Private Sub ListManagerUpdated(ByVal bindingManager As BindingManagerBase)
 
-        If Nothing Is Me.m_grid Then Return
+        If Nothing Is Me._grid Then Return
 
         ' Calc manager notifications stay suspended while the bands are rebuilt. The Finally
         ' resumes them even when an exception is thrown or the method returns early.
@@ -1259,39 +1257,39 @@ Partial Public Class UltraGridLayout
 
                 ' Clear the banding
                 '
-                If Not Nothing Is Me.m_grid Then
-                    Me.m_grid.ClearActiveRow()
+                If Not Nothing Is Me._grid Then
+                    Me._grid.ClearActiveRow()
                 End If
 
                 ' Clear the rows stuff
                 '
-                If Not Nothing Is m_rows Then
-                    m_rows.InternalClearHelper()
+                If Not Nothing Is _rows Then
+                    _rows.InternalClearHelper()
 
-                    m_rows.UnBind()
+                    _rows.UnBind()
 
                     ' Dispose so we don't get pestered by change notifications
                     '
-                    m_rows.Dispose()
-                    m_rows = Nothing
+                    _rows.Dispose()
+                    _rows = Nothing
 
                 End If
 
-                If Not Nothing Is m_bands Then
+                If Not Nothing Is _bands Then
                     ' Dispose so we don't get pestered by change notifications
                     '
-                    Me.m_bands.Dispose()
-                    Me.m_bands = Nothing
+                    Me._bands.Dispose()
+                    Me._bands = Nothing
                 End If
 
                 ' The field check keeps unallocated regions from being created. The accessor
                 ' is then used only on a collection that already exists.
-                If Not Nothing Is m_colScrollRegions Then
-                    Me.synchronizedColListsDirty = True
+                If Not Nothing Is _colScrollRegions Then
+                    Me._synchronizedColListsDirty = True
                     Me.ColScrollRegions.DirtyMetrics(True)
                 End If
 
-                If Not Nothing Is m_rowScrollRegions Then
+                If Not Nothing Is _rowScrollRegions Then
                     Me.RowScrollRegions.DirtyAllVisibleRows(True)
                 End If
                 Me.DirtyGridElement(True)
@@ -1316,7 +1314,7 @@ Partial Public Class UltraGridLayout
             End If
 
             'get the data member from the grid
-            Dim dataMember As String = Me.m_grid.DataMember
+            Dim dataMember As String = Me._grid.DataMember
 
             ' If none of the item properties is anything other than a list, then use
             ' the first list property found as the data member.
@@ -1370,7 +1368,7 @@ Partial Public Class UltraGridLayout
 
             ' The field is safe here because the Bands calls above have allocated the
             ' collection and its root band.
-            m_bands(0).InitListManager(bindingManager, dataMember, savedBands)
+            _bands(0).InitListManager(bindingManager, dataMember, savedBands)
 
             ' If extractDataStructureOnly is true, then don't call ApplyLoadedBands.
             ' 
@@ -1389,11 +1387,11 @@ Partial Public Class UltraGridLayout
         ' loaded bands were actually applied. ApplyLoadedBands may already have fired it, so
         ' InitializeLayoutFired prevents a second firing.
         If Me.LoadedBandsApplied Then
-            If Not Me.m_grid.InitializeLayoutFired Then
-                Me.m_grid.FireInitializeLayout(New InitializeLayoutEventArgs(Me))
+            If Not Me._grid.InitializeLayoutFired Then
+                Me._grid.FireInitializeLayout(New InitializeLayoutEventArgs(Me))
             End If
 
-            Dim combo As UltraCombo = TryCast(Me.m_grid, UltraCombo)
+            Dim combo As UltraCombo = TryCast(Me._grid, UltraCombo)
             If Not Nothing Is combo Then
                 ' The combo is told only after InitializeLayout, once the loaded bands have
                 ' been applied.
@@ -1418,7 +1416,7 @@ Partial Public Class UltraGridLayout
         Get
             ' We only support cell and row selection for extended selection type.
             '
-            Dim utg As UltraGrid = TryCast(Me.m_grid, UltraGrid)
+            Dim utg As UltraGrid = TryCast(Me._grid, UltraGrid)
             ' Only an UltraGrid gets selection strategies. Any other control gets Nothing.
             If Nothing Is utg Then
                 Return Nothing
@@ -1458,7 +1456,7 @@ Partial Public Class UltraGridLayout
         Get
             ' We only support cell and row selection for extended selection type.
             '
-            Dim utg As UltraGrid = TryCast(Me.m_grid, UltraGrid)
+            Dim utg As UltraGrid = TryCast(Me._grid, UltraGrid)
             ' Only an UltraGrid gets selection strategies. Any other control gets Nothing.
             If Nothing Is utg Then
                 Return Nothing
@@ -1495,22 +1493,14 @@ Partial Public Class UltraGridLayout
     ' caches for columns if the column's hidden property is changed after the first
     ' initialization.
     '
-    Private synchronizedColListsDirty As Boolean
-    Private m_appearanceHolders() As AppearanceHolder
-    Private m_grid As UltraGridBase
 
     ' NOTE: Order of declaration of these two binding vars is important - the
     ' order of initialization and disposal is the reverse of the order of
     ' declaration.  UltraGridLayout implicitly depends upon this initialization
     ' order.
     '
-    Private m_bands As BandsCollection
-    Private m_rows As RowsCollection
 
-    Private m_colScrollRegions As ColScrollRegionsCollection
-    Private m_rowScrollRegions As RowScrollRegionsCollection
 
-    Private m_appearances As AppearancesCollection
 
     ' Selection strategy objects for Extended selection type. These are
     ' created in the get for SelectionStrategyCell and SelectionStrategyRow

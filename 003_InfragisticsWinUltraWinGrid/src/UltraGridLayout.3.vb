@@ -10,8 +10,6 @@ Imports System.Runtime.Serialization.Formatters.Soap
 #End Region 'Imports
 
 Partial Public Class UltraGridLayout
-    Inherits KeyedSubObjectBase
-    Implements ISelectionStrategyProvider
 
     Private _scrollbars As Scrollbars
     Private _viewStyle As ViewStyle
@@ -24,7 +22,6 @@ Partial Public Class UltraGridLayout
     Private _tabNavigation As TabNavigation
     Private _rows As RowsCollection
     Private _bandCardViewVersion As Integer
-    Private rowScrollRegions As RowScrollRegionsCollection
     Private _valuelists As ValueListsCollection
     Private _viewStyleImpl As ViewStyleBase
 
@@ -441,7 +438,7 @@ Partial Public Class UltraGridLayout
         ' remove scroll regions which no longer can be allocated
         Dim i As Integer
         For i = currentCount To newLimit + 1 Step -1
-            Me.rowScrollRegions.RemoveAt(i - 1)
+            Me._rowScrollRegions.RemoveAt(i - 1)
         Next i
     End Sub
 
@@ -833,9 +830,9 @@ Partial Public Class UltraGridLayout
 
     Friend Sub EnsureScrollRegionsFilled()
         ' Nothing happens when no row scroll regions have been allocated yet.
-        If Not Me.rowScrollRegions Is Nothing Then
-            For i As Integer = 0 To Me.rowScrollRegions.Count - 1
-                Me.rowScrollRegions(i).EnsureScrollRegionFilled()
+        If Not Me._rowScrollRegions Is Nothing Then
+            For i As Integer = 0 To Me._rowScrollRegions.Count - 1
+                Me._rowScrollRegions(i).EnsureScrollRegionFilled()
             Next
         End If
     End Sub

@@ -7,12 +7,9 @@ Imports Infragistics.Shared
 #End Region
 
 Partial Public Class UltraGridLayout
-    Inherits Infragistics.Shared.KeyedSubObjectBase
-    Implements System.ICloneable, ISelectionStrategyProvider, ISerializable, IImageListProvider, ISupportPresets
 
 #Region "Data Members"
 
-    Private grid As UltraGridBase
     Private bandCollection As BandsCollection
 
     ''' <summary>
@@ -339,7 +336,7 @@ Partial Public Class UltraGridLayout
             ' already be set when the property is read.
             Return If(Me.HasOverride AndAlso Me.overrideObj.ShouldSerializeHeaderClickAction(), _
                 Me.overrideObj.HeaderClickAction, _
-                Me.grid.HeaderClickActionDefault)
+                Me._grid.HeaderClickActionDefault)
         End Get
     End Property
 
@@ -512,7 +509,7 @@ Partial Public Class UltraGridLayout
 
             ' Cell tips are shown by default only when the grid is an UltraGrid. Any other
             ' UltraGridBase hides them unless an override says otherwise.
-            Return If(TypeOf Me.grid Is UltraGrid, TipStyle.Show, TipStyle.Hide)
+            Return If(TypeOf Me._grid Is UltraGrid, TipStyle.Show, TipStyle.Hide)
         End Get
     End Property
 

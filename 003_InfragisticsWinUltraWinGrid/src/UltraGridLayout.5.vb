@@ -16,8 +16,6 @@ Imports Infragistics.Win.UltraWinGrid.CalcEngine
 Imports Infragistics.Win.UltraWinGrid.Design
 
 Partial Public Class UltraGridLayout
-    Inherits KeyedSubObjectBase
-    Implements ICloneable, ISelectionStrategyProvider, ISerializable, IImageListProvider, ISupportPresets
 
 #Region "OnOverrideChanged"
 
@@ -76,8 +74,8 @@ Partial Public Class UltraGridLayout
                 ' this layout's own OnBaseFontChanged.
                 If propChange.FindPropId(CType(4, AppearancePropIds)) IsNot Nothing Then
                     ' If we have the bands, let the bands collection handle the change
-                    If (Me.bands IsNot Nothing) AndAlso (band IsNot Nothing) Then
-                        bands.OnBaseFontChanged()
+                    If (Me._bands IsNot Nothing) AndAlso (band IsNot Nothing) Then
+                        _bands.OnBaseFontChanged()
                     Else
                         Me.OnBaseFontChanged()
                     End If
@@ -297,12 +295,12 @@ Partial Public Class UltraGridLayout
             Return
         End If
 
-        If Me.bands Is Nothing Then
+        If Me._bands Is Nothing Then
             Return
         End If
 
-        For i As Integer = 0 To Me.bands.Count - 1
-            Me.bands(i).ClearCachedHeightValues()
+        For i As Integer = 0 To Me._bands.Count - 1
+            Me._bands(i).ClearCachedHeightValues()
         Next
     End Sub
 
@@ -327,7 +325,7 @@ Partial Public Class UltraGridLayout
             ' and notify anybody listening to this layout
             '
             Me.NotifyPropChange(PropertyIds.Override, propChange)
-        ElseIf propChange.Source Is Me.addNewBox Then
+        ElseIf propChange.Source Is Me._addNewBox Then
             ' Dirty the GridElement if necessary.
             Dim invalidateGridElement As Boolean = False
             If TypeOf propChange.PropId Is PropertyIds Then
@@ -358,7 +356,7 @@ Partial Public Class UltraGridLayout
 
             ' The notification is raised even when PropId is not a PropertyIds value.
             Me.NotifyPropChange(PropertyIds.AddNewBox, propChange)
-        ElseIf propChange.Source Is Me.groupByBox Then
+        ElseIf propChange.Source Is Me._groupByBox Then
             ' Dirty the GridElement if necessary.
             Dim invalidateGridElement As Boolean = False
             If TypeOf propChange.PropId Is PropertyIds Then
@@ -390,7 +388,7 @@ Partial Public Class UltraGridLayout
 
             ' The notification is raised even when PropId is not a PropertyIds value.
             Me.NotifyPropChange(PropertyIds.GroupByBox, propChange)
-        ElseIf propChange.Source Is Me.bands Then
+        ElseIf propChange.Source Is Me._bands Then
             ' and notify anybody listening to this layout
             '
             Me.NotifyPropChange(PropertyIds.Bands, propChange)
@@ -402,24 +400,24 @@ Partial Public Class UltraGridLayout
             ' notify anybody listening to this layout of the change
             '
             Me.NotifyPropChange(PropertyIds.RowScrollRegions, propChange)
-        ElseIf propChange.Source Is Me.valuelists Then
+        ElseIf propChange.Source Is Me._valuelists Then
             ' and notify anybody listening to this layout
             '
             Me.NotifyPropChange(PropertyIds.ValueLists, propChange)
-        ElseIf propChange.Source Is Me.appearances Then
+        ElseIf propChange.Source Is Me._appearances Then
             ' and notify anybody listening to this layout
             '
             Me.NotifyPropChange(CType(1000, AppearancePropIds), propChange)
-        ElseIf propChange.Source Is Me.scrollbarLook Then
+        ElseIf propChange.Source Is Me._scrollbarLook Then
             Me.NotifyPropChange(PropertyIds.ScrollBarLook, propChange)
-        ElseIf Me.appearanceHolders IsNot Nothing Then
+        ElseIf Me._appearanceHolders IsNot Nothing Then
             ' Slots in appearanceHolders can be Nothing. A holder counts only if it already
             ' has an appearance whose root is the change source.
-            For i As Integer = 0 To Me.appearanceHolders.Length - 1
+            For i As Integer = 0 To Me._appearanceHolders.Length - 1
                 ' Check for null before calling HasAppearance
-                If Me.appearanceHolders(i) IsNot Nothing AndAlso _
-                    Me.appearanceHolders(i).HasAppearance AndAlso _
-                    propChange.Source Is Me.appearanceHolders(i).RootAppearance Then
+                If Me._appearanceHolders(i) IsNot Nothing AndAlso _
+                    Me._appearanceHolders(i).HasAppearance AndAlso _
+                    propChange.Source Is Me._appearanceHolders(i).RootAppearance Then
 
                     Dim fontChanged As Boolean = propChange.FindPropId(CType(4, AppearancePropIds)) IsNot Nothing
                     Dim fontSizeChanged As Boolean = propChange.FindPropId(CType(9, AppearancePropIds)) IsNot Nothing
@@ -455,7 +453,7 @@ Partial Public Class UltraGridLayout
                     Return
                 End If
             Next
-        ElseIf propChange.Source Is Me.filterOperatorValueListAll Then
+        ElseIf propChange.Source Is Me._filterOperatorValueListAll Then
             Me.NotifyPropChange(PropertyIds.FilterOperatorsValueList, propChange)
         End If
     End Sub
@@ -467,7 +465,7 @@ Partial Public Class UltraGridLayout
     Friend Sub ClearCachedCaptionHeight()
         ' Reset the fontheight metric
         '
-        Me.cachedCaptionHeight = 0
+        Me._cachedCaptionHeight = 0
     End Sub
 
 #End Region ' ClearCachedCaptionHeight
@@ -538,12 +536,12 @@ Partial Public Class UltraGridLayout
         ' InitializeFrom throws, so a failed copy does not leave notifications switched off.
         Me.SuspendCalcManagerNotifications()
 
-        Me.initializingAllSubItems = True
+        Me._initializingAllSubItems = True
 
         Try
             Me.InitializeFrom(source, propertyCategories)
         Finally
-            Me.initializingAllSubItems = False
+            Me._initializingAllSubItems = False
 
             Me.ResumeCalcManagerNotifications()
         End Try

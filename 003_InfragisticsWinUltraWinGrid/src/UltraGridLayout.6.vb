@@ -5,11 +5,8 @@ Imports Infragistics.Shared
 Imports Infragistics.Win
 
 Partial Public Class UltraGridLayout
-    Inherits Infragistics.Shared.KeyedSubObjectBase
 
-    Private borderStyle As UIElementBorderStyle
 
-    Private bands As Infragistics.Win.UltraWinGrid.BandsCollection
 
     Private m_snaking As Boolean
 
@@ -41,7 +38,7 @@ Partial Public Class UltraGridLayout
             End If
         Else
             ' With no region passed, the grid must be set to supply the active region.
-            rowScrollRegion = Me.m_grid.ActiveRowScrollRegion
+            rowScrollRegion = Me._grid.ActiveRowScrollRegion
         End If
 
         ' Both paths can still give Nothing, which is reported as an invalid operation rather
@@ -82,7 +79,7 @@ Partial Public Class UltraGridLayout
                 ' When printing or in flat mode these borders are drawn solid,
                 ' so they can be merged.
                 '
-                If Me.IsPrintLayout OrElse (Me.m_grid IsNot Nothing AndAlso Me.m_grid.FlatMode) Then
+                If Me.IsPrintLayout OrElse (Me._grid IsNot Nothing AndAlso Me._grid.FlatMode) Then
                     Return True
                 End If
             Case UIElementBorderStyle.Default, UIElementBorderStyle.Solid, UIElementBorderStyle.Dotted
@@ -110,7 +107,7 @@ Partial Public Class UltraGridLayout
             Case UIElementBorderStyle.Inset, UIElementBorderStyle.Raised, UIElementBorderStyle.Etched
                 ' When printing or when in flat mode, just use a solid border.
                 '
-                If Me.IsPrintLayout OrElse (Me.m_grid IsNot Nothing AndAlso Me.m_grid.FlatMode) Then
+                If Me.IsPrintLayout OrElse (Me._grid IsNot Nothing AndAlso Me._grid.FlatMode) Then
                     borderThickness = 1
                 Else
                     borderThickness = 2
@@ -127,8 +124,8 @@ Partial Public Class UltraGridLayout
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Friend ReadOnly Property SizeOfImages() As Size
         Get
-            If Me.m_grid IsNot Nothing Then
-                Return Me.m_grid.GetSizeOfImages()
+            If Me._grid IsNot Nothing Then
+                Return Me._grid.GetSizeOfImages()
             End If
 
             Return New Size(0, 0)
@@ -145,17 +142,17 @@ Partial Public Class UltraGridLayout
     Friend ReadOnly Property BandZero() As UltraGridBand
         Get
             ' Nothing when there are no bands.
-            If Me.bands Is Nothing OrElse Me.bands.Count <= 0 Then
+            If Me._bands Is Nothing OrElse Me._bands.Count <= 0 Then
                 Return Nothing
             End If
 
-            Return Me.bands(0)
+            Return Me._bands(0)
         End Get
     End Property
 
     Friend Function GetActiveColScrollRegion(ByVal initializeMetrics As Boolean) As ColScrollRegion
-        If Me.m_grid IsNot Nothing Then
-            Return Me.m_grid.GetActiveColScrollRegion(initializeMetrics)
+        If Me._grid IsNot Nothing Then
+            Return Me._grid.GetActiveColScrollRegion(initializeMetrics)
         End If
 
         ' Without a grid, the layout's own region collection supplies the default active
@@ -187,7 +184,7 @@ Partial Public Class UltraGridLayout
         Get
             ' 10 is the result only when there are no bands.
             Dim minRowHeightValue As Integer = 10
-            Dim bandsLocal As BandsCollection = Me.bands
+            Dim bandsLocal As BandsCollection = Me._bands
 
             ' bands must be set; only an empty collection is handled.
             If bandsLocal.Count > 0 Then
@@ -212,8 +209,8 @@ Partial Public Class UltraGridLayout
             ' Nothing when the layout has no grid; the measuring methods then return fixed
             ' sizes.
             Dim fontValue As System.Drawing.Font = Nothing
-            If Me.m_grid IsNot Nothing Then
-                fontValue = Me.m_grid.Font
+            If Me._grid IsNot Nothing Then
+                fontValue = Me._grid.Font
             End If
 
             Return fontValue
@@ -225,8 +222,8 @@ Partial Public Class UltraGridLayout
         ' the next read.
         Me.cachedFontHeight = 0
         Me.cachedBaseFontHeight = 0
-        If Me.bands IsNot Nothing Then
-            Me.bands.OnBaseFontChanged()
+        If Me._bands IsNot Nothing Then
+            Me._bands.OnBaseFontChanged()
         End If
     End Sub
 
@@ -378,12 +375,12 @@ Partial Public Class UltraGridLayout
         Get
             ' The client rectangle is available only for a created, visible grid; otherwise
             ' this throws.
-            If Me.m_grid Is Nothing OrElse _
-                Not Me.m_grid.Created OrElse _
-                Not Me.m_grid.Visible Then
+            If Me._grid Is Nothing OrElse _
+                Not Me._grid.Created OrElse _
+                Not Me._grid.Visible Then
                 Throw New System.InvalidOperationException(Infragistics.Shared.SR.GetString("LE_InvalidOperationException_179"))
             End If
-            Return Me.m_grid.ClientRectangle
+            Return Me._grid.ClientRectangle
         End Get
     End Property
 
@@ -545,7 +542,7 @@ Partial Public Class UltraGridLayout
                     Dim newActiveCellFallback As UltraGridCell = Nothing
 
                     Dim first As UltraGridColumn = Me.ActiveRow.Band.GetFirstVisibleCol( _
-                        Me.m_grid.ActiveColScrollRegion, False)
+                        Me._grid.ActiveColScrollRegion, False)
 
                     If first IsNot Nothing Then
                         newActiveCellFallback = Me.ActiveRow.Cells(first)
@@ -573,7 +570,7 @@ Partial Public Class UltraGridLayout
                         ' and we will not get the call to its hook method SetCursor() or
                         ' ValueChanged events. Therefore, we need to update here.
                         If newActiveCellFallback Is Me.ActiveCell Then
-                            Me.m_grid.Update()
+                            Me._grid.Update()
                         End If
                     End If
                 End If
@@ -819,7 +816,7 @@ Partial Public Class UltraGridLayout
                 '
                 Dim [select] As Boolean = True
 
-                If CType(Me.m_grid, ISelectionManager).GetSelectionStrategy(CType(Me.ActiveCell, ISelectableItem)).IsMultiSelect Then
+                If CType(Me._grid, ISelectionManager).GetSelectionStrategy(CType(Me.ActiveCell, ISelectableItem)).IsMultiSelect Then
                     ' Don't span bands if shift or ctl key is down.
                     If shiftKeyDown OrElse ctlKeyDown Then
                         spanBands = False
@@ -1176,10 +1173,10 @@ TestForEndOfBand:
                         ' crossing a scroll region so move to the same column in the adjacent row. However
                         ' if it is in the same region then we aren't crossing a scroll region so don't move
                         ' to the same column.
-                        If Me.m_grid.ActiveRowScrollRegion.GetPivotItem() Is Nothing _
-                            OrElse newRow Is Me.m_grid.ActiveRowScrollRegion.GetPivotItem().GetRow() Then
+                        If Me._grid.ActiveRowScrollRegion.GetPivotItem() Is Nothing _
+                            OrElse newRow Is Me._grid.ActiveRowScrollRegion.GetPivotItem().GetRow() Then
                             Me.m_snaking = False
-                        ElseIf currentRow Is Me.m_grid.ActiveRowScrollRegion.GetPivotItem().GetRow() Then
+                        ElseIf currentRow Is Me._grid.ActiveRowScrollRegion.GetPivotItem().GetRow() Then
                             Me.m_snaking = True
                         End If
                     End If
@@ -1214,7 +1211,7 @@ TestForEndOfBand:
             ' decision, in the branch below. Each run of skipped cells adds one level of
             ' recursion.
             If newCell.IsDisabled OrElse _
-                Not CType(Me.m_grid, ISelectionManager).GetSelectionStrategy(CType(newCell, ISelectableItem)).CanItemBeNavigatedTo(CType(newCell, ISelectableItem), shiftKeyDown, ctlKeyDown) Then
+                Not CType(Me._grid, ISelectionManager).GetSelectionStrategy(CType(newCell, ISelectableItem)).CanItemBeNavigatedTo(CType(newCell, ISelectableItem), shiftKeyDown, ctlKeyDown) Then
                 ' get the next cell
                 newCell = Me.GetNextCell([next], currentRow, newCell, shiftKeyDown, ctlKeyDown, spanBands, spanRows, spanParents)
 

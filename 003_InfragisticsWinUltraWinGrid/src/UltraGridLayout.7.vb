@@ -12,13 +12,11 @@ Imports Infragistics.Win
 #Region "UltraGridLayout Class"
 
 Partial Public Class UltraGridLayout
-    Inherits Infragistics.Shared.KeyedSubObjectBase
 
 #Region "Private Variables and Properties"
 
 #Region "Object References"
 
-    Private colScrollRegions As ColScrollRegionsCollection
 
 #End Region ' Object References
 
@@ -57,9 +55,9 @@ Partial Public Class UltraGridLayout
         ' unless control and shift are pressed, which selects a snake block.
         '
         If Not currentRow Is Nothing AndAlso currentRow.IsCard Then
-            snaking = True
+            m_snaking = True
         ElseIf Not ctlKeyDown OrElse Not shiftKeyDown Then
-            snaking = False
+            m_snaking = False
         End If
 
         If currentCell.Band.UseRowLayoutResolved Then
@@ -120,7 +118,7 @@ Partial Public Class UltraGridLayout
                         nextCell = iterationRow.Cells(nextColumn)
                         ' When there is no grid there is no strategy, and the first matching
                         ' cell is taken without a navigability check.
-                        Dim strategy As ISelectionStrategy = If(m_grid IsNot Nothing, DirectCast(m_grid, ISelectionManager).GetSelectionStrategy(currentCell), Nothing)
+                        Dim strategy As ISelectionStrategy = If(_grid IsNot Nothing, DirectCast(_grid, ISelectionManager).GetSelectionStrategy(currentCell), Nothing)
                         If strategy Is Nothing OrElse strategy.CanItemBeNavigatedTo(nextCell, shiftKeyDown, ctlKeyDown) Then
                             Return nextCell
                         End If
@@ -172,7 +170,7 @@ Partial Public Class UltraGridLayout
                         nextCell = currentRow.Cells(0)
                     End If
 
-                    If Not nextCell Is Nothing AndAlso Not nextCell.IsDisabled AndAlso DirectCast(m_grid, ISelectionManager).GetSelectionStrategy(nextCell).CanItemBeNavigatedTo(nextCell, shiftKeyDown, ctlKeyDown) Then
+                    If Not nextCell Is Nothing AndAlso Not nextCell.IsDisabled AndAlso DirectCast(_grid, ISelectionManager).GetSelectionStrategy(nextCell).CanItemBeNavigatedTo(nextCell, shiftKeyDown, ctlKeyDown) Then
                         Return nextCell
                     End If
 
@@ -193,8 +191,8 @@ Partial Public Class UltraGridLayout
 
                     ' If the next row will be snake block's pivot item, then terminate the block.
                     '
-                    If Nothing Is m_grid.ActiveRowScrollRegion.GetPivotItem() OrElse nextRow Is m_grid.ActiveRowScrollRegion.GetPivotItem().GetRow() Then
-                        snaking = False
+                    If Nothing Is _grid.ActiveRowScrollRegion.GetPivotItem() OrElse nextRow Is _grid.ActiveRowScrollRegion.GetPivotItem().GetRow() Then
+                        m_snaking = False
                     End If
 
                     currentRow = nextRow
@@ -202,7 +200,7 @@ Partial Public Class UltraGridLayout
                     ' rejected by the selection strategy are passed over.
                     nextCell = currentRow.Cells(currentCell.Column)
 
-                    If Not nextCell Is Nothing AndAlso Not nextCell.IsDisabled AndAlso DirectCast(m_grid, ISelectionManager).GetSelectionStrategy(nextCell).CanItemBeNavigatedTo(nextCell, shiftKeyDown, ctlKeyDown) Then
+                    If Not nextCell Is Nothing AndAlso Not nextCell.IsDisabled AndAlso DirectCast(_grid, ISelectionManager).GetSelectionStrategy(nextCell).CanItemBeNavigatedTo(nextCell, shiftKeyDown, ctlKeyDown) Then
                         Exit Do
                     End If
                 Else
@@ -229,16 +227,16 @@ Partial Public Class UltraGridLayout
                 ' Snaking is set on card rows and cleared on reaching the pivot row, or when
                 ' there is no pivot. It is set again when moving away from the pivot row.
                 If Not currentRow Is Nothing AndAlso currentRow.IsCard Then
-                    snaking = True
-                ElseIf Nothing Is m_grid.ActiveRowScrollRegion.GetPivotItem() OrElse newRow Is m_grid.ActiveRowScrollRegion.GetPivotItem().GetRow() Then
-                    snaking = False
-                ElseIf currentRow Is m_grid.ActiveRowScrollRegion.GetPivotItem().GetRow() Then
-                    snaking = True
+                    m_snaking = True
+                ElseIf Nothing Is _grid.ActiveRowScrollRegion.GetPivotItem() OrElse newRow Is _grid.ActiveRowScrollRegion.GetPivotItem().GetRow() Then
+                    m_snaking = False
+                ElseIf currentRow Is _grid.ActiveRowScrollRegion.GetPivotItem().GetRow() Then
+                    m_snaking = True
                 End If
 
                 currentRow = newRow
             End If
-        Loop While Not newRow Is Nothing AndAlso (currentRow.IsDisabled OrElse Not DirectCast(m_grid, ISelectionManager).GetSelectionStrategy(newRow).CanItemBeNavigatedTo(currentRow, shiftKeyDown, ctlKeyDown))
+        Loop While Not newRow Is Nothing AndAlso (currentRow.IsDisabled OrElse Not DirectCast(_grid, ISelectionManager).GetSelectionStrategy(newRow).CanItemBeNavigatedTo(currentRow, shiftKeyDown, ctlKeyDown))
 
         Return newRow
     End Function
@@ -270,7 +268,7 @@ Partial Public Class UltraGridLayout
             ' The walk stops on reaching the active cell. If every cell before it is unusable,
             ' the active cell itself is returned.
             Do While Not cell Is Nothing AndAlso _
-            (cell.IsDisabled OrElse Not DirectCast(m_grid, ISelectionManager).GetSelectionStrategy(cell).CanItemBeNavigatedTo(cell, shiftKeyDown, ctlKeyDown)) AndAlso Not cell Is activeCell
+            (cell.IsDisabled OrElse Not DirectCast(_grid, ISelectionManager).GetSelectionStrategy(cell).CanItemBeNavigatedTo(cell, shiftKeyDown, ctlKeyDown)) AndAlso Not cell Is activeCell
 
                 cell = GetNextCell(forward, activeRow, cell, shiftKeyDown, ctlKeyDown, False, False, False)
 
@@ -319,7 +317,7 @@ Partial Public Class UltraGridLayout
         ' The walk stops at the active cell. If GetNextCell runs out of cells, the result is
         ' Nothing.
         Do While Not cell Is Nothing AndAlso _
-        (cell.IsDisabled OrElse Not DirectCast(m_grid, ISelectionManager).GetSelectionStrategy(cell).CanItemBeNavigatedTo(cell, shiftKeyDown, ctlKeyDown)) AndAlso Not cell Is activeCell
+        (cell.IsDisabled OrElse Not DirectCast(_grid, ISelectionManager).GetSelectionStrategy(cell).CanItemBeNavigatedTo(cell, shiftKeyDown, ctlKeyDown)) AndAlso Not cell Is activeCell
 
             cell = GetNextCell(first, activeRow, cell, shiftKeyDown, ctlKeyDown, False, False, False)
 
@@ -336,10 +334,10 @@ Partial Public Class UltraGridLayout
 
         If first Then
 
-            row = m_grid.GetRow(ChildRow.First)
+            row = _grid.GetRow(ChildRow.First)
             column = row.Band.GetFirstVisibleCol(Nothing, False)
         Else
-            Dim viewStyleBase As ViewStyleBase = viewStyleImpl
+            Dim viewStyleBase As ViewStyleBase = _viewStyleImpl
             If (viewStyleBase Is Nothing) Then
                 Return Nothing
             End If
@@ -369,7 +367,7 @@ Partial Public Class UltraGridLayout
         ' Shift and Ctrl are passed as not pressed, so selection state does not affect which
         ' cell is first or last.
         Do While Not cell Is Nothing AndAlso _
-        (cell.IsDisabled OrElse Not DirectCast(m_grid, ISelectionManager).GetSelectionStrategy(cell).CanItemBeNavigatedTo(cell, False, False)) AndAlso Not cell Is activeCell
+        (cell.IsDisabled OrElse Not DirectCast(_grid, ISelectionManager).GetSelectionStrategy(cell).CanItemBeNavigatedTo(cell, False, False)) AndAlso Not cell Is activeCell
 
             cell = GetNextCell(first, row, cell, False, False, False, False, False)
 
@@ -409,7 +407,7 @@ Partial Public Class UltraGridLayout
             End If
         End If
 
-        Do While Not row Is Nothing AndAlso (row.IsDisabled OrElse Not DirectCast(m_grid, ISelectionManager).GetSelectionStrategy(row).CanItemBeNavigatedTo(row, shiftKeyDown, ctlKeyDown)) AndAlso Not row Is activeRow
+        Do While Not row Is Nothing AndAlso (row.IsDisabled OrElse Not DirectCast(_grid, ISelectionManager).GetSelectionStrategy(row).CanItemBeNavigatedTo(row, shiftKeyDown, ctlKeyDown)) AndAlso Not row Is activeRow
             row = GetNextRow(navType, row, shiftKeyDown, ctlKeyDown, False, False, False)
 
         Loop
@@ -421,9 +419,9 @@ Partial Public Class UltraGridLayout
         Dim row As UltraGridRow = Nothing
 
         If first Then
-            row = m_grid.Rows.GetFirstVisibleRow()
+            row = _grid.Rows.GetFirstVisibleRow()
         Else
-            Dim viewStyleBase As ViewStyleBase = viewStyleImpl
+            Dim viewStyleBase As ViewStyleBase = _viewStyleImpl
             If (viewStyleBase Is Nothing) Then
                 Return Nothing
             End If
@@ -453,7 +451,7 @@ Partial Public Class UltraGridLayout
             End If
         End If
 
-        Dim viewStyleBase As ViewStyleBase = viewStyleImpl
+        Dim viewStyleBase As ViewStyleBase = _viewStyleImpl
         If (viewStyleBase Is Nothing) Then
             Return Nothing
         End If
@@ -571,10 +569,10 @@ Partial Public Class UltraGridLayout
                     End If
 
                 Case NavigateType.First
-                    newRow = m_grid.GetRow(ChildRow.First)
+                    newRow = _grid.GetRow(ChildRow.First)
                 Case NavigateType.Last
                     Dim lastRow As UltraGridRow = Nothing
-                    lastRow = m_grid.GetRow(ChildRow.Last)
+                    lastRow = _grid.GetRow(ChildRow.Last)
                     If Not lastRow Is Nothing Then
                         ' Last means the deepest last descendant of the grid's last row. The
                         ' row itself is used when it has none.
@@ -862,7 +860,7 @@ Partial Public Class UltraGridLayout
     Friend ReadOnly Property Form() As Form
         Get
             ' With no grid there is no form to look up.
-            If Me.m_grid Is Nothing Then
+            If Me._grid Is Nothing Then
                 Return Nothing
             End If
 
@@ -884,7 +882,7 @@ Partial Public Class UltraGridLayout
 
         ' Worked example: grid client at screen (100,50) and form client at screen (20,10)
         ' sized 800x600 give (-80,-40,800,600), relative to the grid.
-        gridRect = CType(Me.m_grid, Control).RectangleToScreen(CType(Me.m_grid, Control).ClientRectangle)
+        gridRect = CType(Me._grid, Control).RectangleToScreen(CType(Me._grid, Control).ClientRectangle)
         ' Without an external control this is the grid's own screen rectangle, not a
         ' grid-relative one.
         If Nothing Is externalControl Then
@@ -918,51 +916,51 @@ Partial Public Class UltraGridLayout
 #Region "Friend Methods"
 
     Friend Sub ActivateNextRegion()
-        Dim activeColScrollRegion As ColScrollRegion = m_grid.ActiveColScrollRegion
-        Dim activeRowScrollRegion As RowScrollRegion = m_grid.ActiveRowScrollRegion
-        If activeColScrollRegion Is Nothing OrElse activeRowScrollRegion Is Nothing OrElse m_grid Is Nothing Then
+        Dim activeColScrollRegion As ColScrollRegion = _grid.ActiveColScrollRegion
+        Dim activeRowScrollRegion As RowScrollRegion = _grid.ActiveRowScrollRegion
+        If activeColScrollRegion Is Nothing OrElse activeRowScrollRegion Is Nothing OrElse _grid Is Nothing Then
             Return
         End If
 
         ' Regions advance column region first. After the last column region, the next row
         ' region becomes active and column regions start again from the first.
-        Dim newScrollRegion As ColScrollRegion = colScrollRegions.GetNextVisibleRegion(activeColScrollRegion, False)
+        Dim newScrollRegion As ColScrollRegion = _colScrollRegions.GetNextVisibleRegion(activeColScrollRegion, False)
         If newScrollRegion Is Nothing Then
-            Dim nextRowScrollRegion As RowScrollRegion = m_rowScrollRegions.GetNextVisibleRegion(activeRowScrollRegion, True)
+            Dim nextRowScrollRegion As RowScrollRegion = _rowScrollRegions.GetNextVisibleRegion(activeRowScrollRegion, True)
             If Not nextRowScrollRegion Is Nothing AndAlso nextRowScrollRegion IsNot activeRowScrollRegion Then
                 ' The row region is only set when it actually changes.
-                m_grid.ActiveRowScrollRegion = nextRowScrollRegion
+                _grid.ActiveRowScrollRegion = nextRowScrollRegion
             End If
             ' Nothing asks for the first visible column region.
-            newScrollRegion = colScrollRegions.GetNextVisibleRegion(Nothing, False)
+            newScrollRegion = _colScrollRegions.GetNextVisibleRegion(Nothing, False)
         End If
 
         If Not newScrollRegion Is Nothing AndAlso newScrollRegion IsNot activeColScrollRegion Then
-            m_grid.ActiveColScrollRegion = newScrollRegion
+            _grid.ActiveColScrollRegion = newScrollRegion
         End If
 
     End Sub ' ActivateNextRegion()
 
     Friend Sub ActivatePreviousRegion()
-        Dim activeColScrollRegion As ColScrollRegion = m_grid.ActiveColScrollRegion
-        Dim activeRowScrollRegion As RowScrollRegion = m_grid.ActiveRowScrollRegion
-        If activeColScrollRegion Is Nothing OrElse activeRowScrollRegion Is Nothing OrElse m_grid Is Nothing Then
+        Dim activeColScrollRegion As ColScrollRegion = _grid.ActiveColScrollRegion
+        Dim activeRowScrollRegion As RowScrollRegion = _grid.ActiveRowScrollRegion
+        If activeColScrollRegion Is Nothing OrElse activeRowScrollRegion Is Nothing OrElse _grid Is Nothing Then
             Return
         End If
 
         ' This mirrors ActivateNextRegion in reverse. Before the first column region, it goes
         ' to the previous row region and its last column region.
-        Dim newScrollRegion As ColScrollRegion = colScrollRegions.GetPreviousVisibleRegion(activeColScrollRegion, False)
+        Dim newScrollRegion As ColScrollRegion = _colScrollRegions.GetPreviousVisibleRegion(activeColScrollRegion, False)
         If newScrollRegion Is Nothing Then
-            Dim nextRowScrollRegion As RowScrollRegion = m_rowScrollRegions.GetPreviousVisibleRegion(activeRowScrollRegion, True)
+            Dim nextRowScrollRegion As RowScrollRegion = _rowScrollRegions.GetPreviousVisibleRegion(activeRowScrollRegion, True)
             If Not nextRowScrollRegion Is Nothing AndAlso nextRowScrollRegion IsNot activeRowScrollRegion Then
-                m_grid.ActiveRowScrollRegion = nextRowScrollRegion
+                _grid.ActiveRowScrollRegion = nextRowScrollRegion
             End If
-            newScrollRegion = colScrollRegions.GetPreviousVisibleRegion(Nothing, False)
+            newScrollRegion = _colScrollRegions.GetPreviousVisibleRegion(Nothing, False)
         End If
 
         If Not newScrollRegion Is Nothing AndAlso newScrollRegion IsNot activeColScrollRegion Then
-            m_grid.ActiveColScrollRegion = newScrollRegion
+            _grid.ActiveColScrollRegion = newScrollRegion
         End If
 
     End Sub ' ActivatePreviousRegion()

@@ -31,37 +31,16 @@ Imports System.Diagnostics
 #End Region
 
 Partial Public Class UltraGridLayout
-    Inherits Infragistics.Shared.KeyedSubObjectBase
-    Implements ISerializable
-    Implements ICloneable
-    Implements ISelectionStrategyProvider
-    Implements IImageListProvider
-    Implements ISupportPresets
 
-    Private _appearanceHolders() As AppearanceHolder = Nothing
-    Private _autoFitStyle As AutoFitStyle = AutoFitStyle.None
 
-    Private initializingAllSubItems As Boolean = False
-    Private scrollingColumns As Boolean = False
-    Private ignoreDataSourePositionChange As Boolean = False
 
-    Private autoSizeCursor As Cursor = Nothing
-    Private rowAutoSizeCursor As Cursor = Nothing
-    Private lineUpCursor As Cursor = Nothing
-    Private lineDownCursor As Cursor = Nothing
 
-    Private _scrollStyle As ScrollStyle = ScrollStyle.Deferred
 
 
     Private _maxBandDepth As Integer = UltraGridBand.MAX_BAND_DEPTH
 
-    Private editorWithMask As EditorWithMask = Nothing
-    Private editorWithText As EditorWithText = Nothing
-    Private colorPickerEditor As ColorPickerEditor = Nothing
 
-    Private checkEditor As CheckEditor = Nothing
 
-    Private dateTimeEditor As DateTimeEditor = Nothing
 
     ' Event handlers for the editor control
     '
@@ -87,11 +66,8 @@ Partial Public Class UltraGridLayout
 
     Private _columnScrollbarSmallChange As Integer = ColScrollRegion.HORIZONTAL_SCROLLBAR_SMALL_CHANGE
 
-    Private _useScrollWindow As UseScrollWindow = UseScrollWindow.Both
 
-    Private _scrollBounds As ScrollBounds = ScrollBounds.ScrollToLastItem
 
-    Private _loadStyle As LoadStyle = LoadStyle.PreloadRows
 
 #Region "Filter Operator Editor"
 
@@ -114,18 +90,14 @@ Partial Public Class UltraGridLayout
 
     Private filterRowCache As FilterRowCache = Nothing
 
-    Private _newColumnLoadStyle As NewColumnLoadStyle = NewColumnLoadStyle.Show
 
-    Private _newBandLoadStyle As NewBandLoadStyle = NewBandLoadStyle.Show
 
     ' Flag to indicate if LoadLayout/InitializeLayout is running
 
     ' Tracks when the grid is in the process of scrolling
-    Friend isScrolling As Boolean = False
 
 
     Private _captionVisible As DefaultableBoolean = DefaultableBoolean.Default
-    Friend drawSequence As Integer = 1
 
     Private newColumnLoadStyleOverride As NewColumnLoadStyle? = Nothing
     Private newBandLoadStyleOverride As NewBandLoadStyle? = Nothing

@@ -21,8 +21,6 @@ Imports System.ComponentModel
 #End Region
 
 Partial Public Class UltraGridLayout
-	Inherits Infragistics.Shared.KeyedSubObjectBase
-	Implements System.ICloneable, ISelectionStrategyProvider, System.Runtime.Serialization.ISerializable, IImageListProvider, ISupportPresets
 
 #Region "Save, Load & Clone"
 
@@ -192,23 +190,23 @@ Partial Public Class UltraGridLayout
 
 		' AutoFitStyle property
 		'
-		autoFitStyle = source.autoFitStyle
+		_autoFitStyle = source._autoFitStyle
 
 		' MaxBandDepth property
 		'
-		maxBandDepth = source.maxBandDepth
+		_maxBandDepth = source._maxBandDepth
 
 		' PriorityScrolling property
 		'
-		priorityScrolling = source.priorityScrolling
+		_priorityScrolling = source._priorityScrolling
 
-		scrollStyle = source.scrollStyle
+		_scrollStyle = source._scrollStyle
 
 		' BorderStyleCaption
 		'
 		If (256 And CInt(propertyCategories)) <> 0 Then
 
-			borderStyleCaption = source.borderStyleCaption
+			_borderStyleCaption = source._borderStyleCaption
 		End If
 
 		' SigmaImage
@@ -217,54 +215,54 @@ Partial Public Class UltraGridLayout
 
 		' FilterDropDownButton images
 		'
-		filterDropDownButtonImage = source.filterDropDownButtonImage
+		_filterDropDownButtonImage = source._filterDropDownButtonImage
 
-		filterDropDownButtonImageActive = source.filterDropDownButtonImageActive
+		_filterDropDownButtonImageActive = source._filterDropDownButtonImageActive
 
 		' UseFixedHeaders
 		'
-		useFixedHeaders = source.useFixedHeaders
+		_useFixedHeaders = source._useFixedHeaders
 
 		' FixedHeaderOnImage
 		'
-		fixedHeaderOnImage = source.fixedHeaderOnImage
+		_fixedHeaderOnImage = source._fixedHeaderOnImage
 
 		' FixedHeaderOffImage
 		'
-		fixedHeaderOffImage = source.fixedHeaderOffImage
+		_fixedHeaderOffImage = source._fixedHeaderOffImage
 
 		' FixedRowOnImage
 		'
-		fixedRowOnImage = source.fixedRowOnImage
+		_fixedRowOnImage = source._fixedRowOnImage
 
 		' FixedRowOffImage
 		'
-		fixedRowOffImage = source.fixedRowOffImage
+		_fixedRowOffImage = source._fixedRowOffImage
 
 		' CaptionVisible
 		'
-		captionVisible = source.captionVisible
+		_captionVisible = source._captionVisible
 
 		' NewColumnLoadStyle
 		'
-		newColumnLoadStyle = source.newColumnLoadStyle
+		_newColumnLoadStyle = source._newColumnLoadStyle
 
 		' NewBandLoadStyle
 		'
-		newBandLoadStyle = source.newBandLoadStyle
+		_newBandLoadStyle = source._newBandLoadStyle
 
 		' ColumnScrollBarSmallChange
 		'
-		columnScrollbarSmallChange = source.columnScrollbarSmallChange
+		_columnScrollbarSmallChange = source._columnScrollbarSmallChange
 
 
 		' ScrollBounds
 		'
-		scrollBounds = source.scrollBounds
+		_scrollBounds = source._scrollBounds
 
 		' LoadStyle
 		'
-		loadStyle = source.loadStyle
+		_loadStyle = source._loadStyle
 
 		' Only copy the appearances if the 
 		' PropertyCategories.AppearanceCollection bit is set.
@@ -518,10 +516,10 @@ Partial Public Class UltraGridLayout
 
 	Private Sub ClearSelectionStrategies()
 
-		Me.selectionStrategyCell = Nothing
+		Me.m_selectionStrategyCell = Nothing
 		Me.selectionStrategyColumn = Nothing
 		Me.selectionStrategyGroupByRow = Nothing
-		Me.selectionStrategyRow = Nothing
+		Me.m_selectionStrategyRow = Nothing
 
 		If Not Me.overrideObj Is Nothing Then
 			Me.overrideObj.ClearSelectionStrategies()

@@ -47,19 +47,9 @@ Partial Public Class UltraGridLayout
 
 #Region "Private Members"
 
-    Private scrollbars As Scrollbars
-    Private viewStyle As ViewStyle
-    Private viewStyleBand As ViewStyleBand
     Private _borderStyle As UIElementBorderStyle
-    Private interBandSpacing As Integer
-    Private maxColScrollRegions As Integer
-    Private maxRowScrollRegions As Integer
 
-    Private rowConnectorColor As System.Drawing.Color
-    Private rowConnectorStyle As RowConnectorStyle
-    Private tabNavigation As TabNavigation
     Private _borderStyleCaption As UIElementBorderStyle
-    Private bandsOverallExtent As Integer
     ''' <summary>
     ''' Set in both constructors and after deserialization.
     ''' </summary>
@@ -72,20 +62,15 @@ Partial Public Class UltraGridLayout
     ''' <summary>
     ''' Indexed by LayoutAppearanceIndex, starting at Default.
     ''' </summary>
-    Private appearanceHolders() As AppearanceHolder = Nothing
+    Private _appearanceHolders() As AppearanceHolder = Nothing
     Private _grid As UltraGridBase = Nothing
     Private overrideObj As UltraGridOverride = Nothing
 
     Private _bands As BandsCollection = Nothing
     Private loadedBands As BandsSerializer = Nothing
-    Private rows As RowsCollection = Nothing
-    Private bandCardViewVersion As Integer = 0
     Private _colScrollRegions As ColScrollRegionsCollection = Nothing
     Private _rowScrollRegions As RowScrollRegionsCollection = Nothing
-    Private valuelists As ValueListsCollection = Nothing
     Private _appearances As AppearancesCollection = Nothing
-    Private selectionStrategyCell As SelectionStrategyBase = Nothing
-    Private selectionStrategyRow As SelectionStrategyBase = Nothing
     Private selectionStrategyGroupByRow As SelectionStrategyBase = Nothing
     Private selectionStrategyColumn As SelectionStrategyBase = Nothing
 
@@ -94,8 +79,6 @@ Partial Public Class UltraGridLayout
 
     Private _autoFitStyle As AutoFitStyle = Infragistics.Win.UltraWinGrid.AutoFitStyle.None
 
-    Private viewStyleImpl As ViewStyleBase = Nothing
-    Private snaking As Boolean = False
 
     Private cachedFontHeight As Integer = 0
     Private cachedBaseFontHeight As Integer = 0
@@ -103,15 +86,10 @@ Partial Public Class UltraGridLayout
     Private _initializingAllSubItems As Boolean = False
 
     Private _scrollingColumns As Boolean = False
-    Private scrollColIntoViewPending As Boolean = False
-    Private loadedBandsApplied As Boolean = False
     Private _addNewBox As AddNewBox = Nothing
     Private _groupByBox As GroupByBox = Nothing
-    Private textControlPositionDirty As Boolean = False
-    Private gettingFirstCell As Boolean = False
-    Private togglingByKybd As Boolean = False
     Private _ignoreDataSourePositionChange As Boolean = False
-    Private scrollableRowCountVersion As Integer = 0
+    Private _scrollableRowCountVersion As Integer = 0
 
     Private _scrollbarLook As Infragistics.Win.UltraWinScrollBar.ScrollBarLook = Nothing
 
@@ -122,12 +100,11 @@ Partial Public Class UltraGridLayout
     Private _lineUpCursor As System.Windows.Forms.Cursor = Nothing
     Private _lineDownCursor As System.Windows.Forms.Cursor = Nothing
 
-    Private cellChildElementsCacheVersion As Integer = 0
-    Private rowChildElementsCacheVersion As Integer = 0
+    Private _cellChildElementsCacheVersion As Integer = 0
+    Private _rowChildElementsCacheVersion As Integer = 0
     Private _scrollStyle As ScrollStyle = Infragistics.Win.UltraWinGrid.ScrollStyle.Deferred
-    Private dontFireCellChangeEvent As Boolean = False
+    Private _dontFireCellChangeEvent As Boolean = False
 
-    Private maxBandDepth As Integer = UltraGridBand.MAX_BAND_DEPTH
 
     Private maxBandDepthCurrentlyEnforced As Integer = UltraGridBand.MAX_BAND_DEPTH
 
@@ -135,51 +112,47 @@ Partial Public Class UltraGridLayout
     Private _editorWithText As EditorWithText = Nothing
     Private _colorPickerEditor As ColorPickerEditor = Nothing
     Private _checkEditor As CheckEditor = Nothing
-    Private checkEditorTriState As CheckEditor = Nothing
+    Private _checkEditorTriState As CheckEditor = Nothing
     Private _dateTimeEditor As DateTimeEditor = Nothing
 
     ' Renderer used to draw images asynchronously, such as a spinning wait animation
     ' or a loading image placeholder.
     '
-    Private imageRenderer As EmbeddableImageRenderer = Nothing
+    Private _imageRenderer As EmbeddableImageRenderer = Nothing
 
     ' ---------------------------------------------------------------------------------------
-    Private embeddableElementBeingEdited As EmbeddableUIElementBase = Nothing
-    Private embeddableElementBeingEdited_RowScrollRegion As RowScrollRegion = Nothing
-    Private embeddableElementBeingEdited_ColScrollRegion As ColScrollRegion = Nothing
-    Private cancellingEditOperationFlag As Boolean = False
-    Private forceExitEditOperationFlag As Boolean = False
+    Private _embeddableElementBeingEdited As EmbeddableUIElementBase = Nothing
+    Private _embeddableElementBeingEdited_RowScrollRegion As RowScrollRegion = Nothing
+    Private _embeddableElementBeingEdited_ColScrollRegion As ColScrollRegion = Nothing
+    Private _cancellingEditOperationFlag As Boolean = False
+    Private _forceExitEditOperationFlag As Boolean = False
     Private lastHookedEditor As EmbeddableEditorBase = Nothing
-    Private embeddableEditor_BeforeEnterEditModeEventHandler As CancelEventHandler = Nothing
-    Private embeddableEditor_AfterEnterEditModeEventHandler As EventHandler = Nothing
-    Private embeddableEditor_BeforeExitEditModeEventHandler As Infragistics.Win.BeforeExitEditModeEventHandler = Nothing
-    Private embeddableEditor_AfterExitEditModeEventHandler As EventHandler = Nothing
-    Private embeddableEditor_BeforeDropDownEventHandler As CancelEventHandler = Nothing
-    Private embeddableEditor_AfterCloseupEventHandler As EventHandler = Nothing
-    Private embeddableEditor_KeyDownEventHandler As System.Windows.Forms.KeyEventHandler = Nothing
-    Private embeddableEditor_KeyUpEventHandler As System.Windows.Forms.KeyEventHandler = Nothing
-    Private embeddableEditor_KeyPressEventHandler As System.Windows.Forms.KeyPressEventHandler = Nothing
-    Private embeddableEditor_SelectionChangedEventHandler As System.EventHandler = Nothing
+    Private _embeddableEditor_BeforeEnterEditModeEventHandler As CancelEventHandler = Nothing
+    Private _embeddableEditor_AfterEnterEditModeEventHandler As EventHandler = Nothing
+    Private _embeddableEditor_BeforeExitEditModeEventHandler As Infragistics.Win.BeforeExitEditModeEventHandler = Nothing
+    Private _embeddableEditor_AfterExitEditModeEventHandler As EventHandler = Nothing
+    Private _embeddableEditor_BeforeDropDownEventHandler As CancelEventHandler = Nothing
+    Private _embeddableEditor_AfterCloseupEventHandler As EventHandler = Nothing
+    Private _embeddableEditor_KeyDownEventHandler As System.Windows.Forms.KeyEventHandler = Nothing
+    Private _embeddableEditor_KeyUpEventHandler As System.Windows.Forms.KeyEventHandler = Nothing
+    Private _embeddableEditor_KeyPressEventHandler As System.Windows.Forms.KeyPressEventHandler = Nothing
+    Private _embeddableEditor_SelectionChangedEventHandler As System.EventHandler = Nothing
     ' ---------------------------------------------------------------------------------------
 
-    Private priorityScrolling As Boolean = False
 
-    Private filterDropDownButtonImage As Image = Nothing
-    Private filterDropDownButtonImageActive As Image = Nothing
     Private defaultActiveFilterDropDownButtonImage As Image = Nothing
     Private sigmaImage As Image = Nothing
-    Private filterDropDownButtonImageFromResource As Image = Nothing
+    Private _filterDropDownButtonImageFromResource As Image = Nothing
     Private sigmaImageFromResource As Image = Nothing
 
     ' Cache images in the resource file
-    Private cardExpansionImage As Image = Nothing
-    Private cardExpansionImageInverse As Image = Nothing
+    Private _cardExpansionImage As Image = Nothing
+    Private _cardExpansionImageInverse As Image = Nothing
 
     Private rowFiltersVersionNumber As Integer = 0
 
-    Private dontUpdateWhenSelecting As Boolean = False
 
-    Private lastAutoSizeEditEventArgs As CancelableAutoSizeEditEventArgs = Nothing
+    Private _lastAutoSizeEditEventArgs As CancelableAutoSizeEditEventArgs = Nothing
 
     ' Used by the tooltips shown on cells whose text is cut off.
     '
@@ -192,27 +165,21 @@ Partial Public Class UltraGridLayout
     Private in_EnsureDataSourceAttached As Boolean = False
     Private dataSourceAttachedAtLeastOnce As Boolean = False
 
-    Private retainRowPropertyCategories As RowPropertyCategories = RowPropertyCategories.None
+    Private _retainRowPropertyCategories As RowPropertyCategories = RowPropertyCategories.None
 
-    Private rowLayoutVersion As Integer = 0
+    Private _rowLayoutVersion As Integer = 0
 
-    Private isExportLayout As Boolean = False
+    Private _isExportLayout As Boolean = False
 
     ' The cell that is going into edit mode.
     ' 
-    Private cellGoingIntoEditMode As UltraGridCell = Nothing
+    Private _cellGoingIntoEditMode As UltraGridCell = Nothing
 
 #Region "CLR2 Changes - UseFixedHeaders"
 
-    Private useFixedHeaders As Boolean = False
-    Private fixedHeaderOnImage As Image = Nothing
-    Private fixedHeaderOffImage As Image = Nothing
-    Private fixedHeaderOnImageFromResource As Image = Nothing
-    Private fixedHeaderOffImageFromResource As Image = Nothing
+    Private _fixedHeaderOnImageFromResource As Image = Nothing
+    Private _fixedHeaderOffImageFromResource As Image = Nothing
 
-    Private fixedRowOnImage As Image = Nothing
-    Private fixedRowOffImage As Image = Nothing
-    Private columnScrollbarSmallChange As Integer = ColScrollRegion.HORIZONTAL_SCROLLBAR_SMALL_CHANGE
 
     Private _useScrollWindow As UseScrollWindow = Infragistics.Win.UltraWinGrid.UseScrollWindow.Both
 
@@ -224,21 +191,20 @@ Partial Public Class UltraGridLayout
 
 #End Region
 
-    Private grandVerifyVersion As Integer = 0
+    Private _grandVerifyVersion As Integer = 0
 
-    Private extractDataStructureOnly As Boolean = False
 
     Private _loadStyle As LoadStyle = Infragistics.Win.UltraWinGrid.LoadStyle.PreloadRows
 
-    Private calcReference As GridReference = Nothing
+    Private _calcReference As GridReference = Nothing
     Private calcManagerNotificationsSuspended_Counter As Integer = 0
 
-    Private storedCellValuesRow As UltraGridRow = Nothing
+    Private _storedCellValuesRow As UltraGridRow = Nothing
     Private storedCellValues As Hashtable = Nothing
 
-    Private dataErrorImageFromResource As Image = Nothing
+    Private _dataErrorImageFromResource As Image = Nothing
 
-    Private fixedRowsCollectionsVersion As Integer = 0
+    Private _fixedRowsCollectionsVersion As Integer = 0
 
     ' The filter operator editors are created lazily, since they are costly to create
     ' and usually only one of them is used.
@@ -246,11 +212,11 @@ Partial Public Class UltraGridLayout
     Private filterOperatorEditor_AboveOperand As EmbeddableEditorBase = Nothing
     Private filterOperatorEditor_WithOperand As EmbeddableEditorBase = Nothing
 
-    Private filterOperatorValueListAll As ValueList = Nothing
+    Private _filterOperatorValueListAll As ValueList = Nothing
     Private filterRowComboEditor As EditorWithCombo = Nothing
     Private filterRowTextEditor As EditorWithText = Nothing
-    Private filterClearButtonImageFromResource As Image = Nothing
-    Private filterRowSelectorImageFromResource As Image = Nothing
+    Private _filterClearButtonImageFromResource As Image = Nothing
+    Private _filterRowSelectorImageFromResource As Image = Nothing
 
     ' Cache of the value list items used for filtering.
     ' 
@@ -259,15 +225,14 @@ Partial Public Class UltraGridLayout
     Private _newColumnLoadStyle As NewColumnLoadStyle = Infragistics.Win.UltraWinGrid.NewColumnLoadStyle.Show
     Private _newBandLoadStyle As NewBandLoadStyle = Infragistics.Win.UltraWinGrid.NewBandLoadStyle.Show
 
-    Private inApplyLoadedBands As Boolean = False
+    Private _inApplyLoadedBands As Boolean = False
     Private _isScrolling As Boolean = False
 
-    Private columnHeaderHeightVersionNumber As Integer = 0
+    Private _columnHeaderHeightVersionNumber As Integer = 0
 #End Region ' NewColumnLoadStyle, NewBandLoadStyle
 
 #Region "CaptionVisible"
 
-    Private captionVisible As DefaultableBoolean = DefaultableBoolean.Default
 
 #End Region ' CaptionVisible
 
@@ -958,8 +923,8 @@ Partial Public Class UltraGridLayout
 
         ' Initialize the ValueLists Collection
         '
-        If Me.valuelists IsNot Nothing Then
-            Me.valuelists.InitAppearances(Me._appearances)
+        If Me._valuelists IsNot Nothing Then
+            Me._valuelists.InitAppearances(Me._appearances)
         End If
 
         If Me._colScrollRegions IsNot Nothing Then
@@ -1021,9 +986,9 @@ Partial Public Class UltraGridLayout
             Me._checkEditor = Nothing
         End If
 
-        If Me.checkEditorTriState IsNot Nothing Then
-            Me.checkEditorTriState.Dispose()
-            Me.checkEditorTriState = Nothing
+        If Me._checkEditorTriState IsNot Nothing Then
+            Me._checkEditorTriState.Dispose()
+            Me._checkEditorTriState = Nothing
         End If
 
         If Me._dateTimeEditor IsNot Nothing Then
@@ -1031,9 +996,9 @@ Partial Public Class UltraGridLayout
             Me._dateTimeEditor = Nothing
         End If
 
-        If Me.imageRenderer IsNot Nothing Then
-            Me.imageRenderer.Dispose()
-            Me.imageRenderer = Nothing
+        If Me._imageRenderer IsNot Nothing Then
+            Me._imageRenderer.Dispose()
+            Me._imageRenderer = Nothing
         End If
 
         ' Clear the cached default editors on all the columns.
@@ -1089,15 +1054,15 @@ Partial Public Class UltraGridLayout
 
         ' Walks LayoutAppearanceIndex values from Default up to the array length. Holders are
         ' unhooked, reset and released rather than disposed.
-        If Me.appearanceHolders IsNot Nothing Then
+        If Me._appearanceHolders IsNot Nothing Then
             Dim i As UltraGridLayout.LayoutAppearanceIndex = UltraGridLayout.LayoutAppearanceIndex.Default
-            While CInt(i) < Me.appearanceHolders.Length
-                If Me.appearanceHolders(CInt(i)) IsNot Nothing Then
+            While CInt(i) < Me._appearanceHolders.Length
+                If Me._appearanceHolders(CInt(i)) IsNot Nothing Then
 
                     ' Unhook subscription from the AppearanceHolder
-                    RemoveHandler Me.appearanceHolders(CInt(i)).SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
-                    Me.appearanceHolders(CInt(i)).Reset()
-                    Me.appearanceHolders(CInt(i)) = Nothing
+                    RemoveHandler Me._appearanceHolders(CInt(i)).SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
+                    Me._appearanceHolders(CInt(i)).Reset()
+                    Me._appearanceHolders(CInt(i)) = Nothing
                 End If
                 i = CType(CInt(i) + 1, UltraGridLayout.LayoutAppearanceIndex)
             End While
@@ -1138,9 +1103,9 @@ Partial Public Class UltraGridLayout
             Me.sigmaImageFromResource = Nothing
         End If
 
-        If Me.filterDropDownButtonImageFromResource IsNot Nothing Then
-            Me.filterDropDownButtonImageFromResource.Dispose()
-            Me.filterDropDownButtonImageFromResource = Nothing
+        If Me._filterDropDownButtonImageFromResource IsNot Nothing Then
+            Me._filterDropDownButtonImageFromResource.Dispose()
+            Me._filterDropDownButtonImageFromResource = Nothing
         End If
 
         If Me.defaultActiveFilterDropDownButtonImage IsNot Nothing Then
@@ -1151,19 +1116,19 @@ Partial Public Class UltraGridLayout
         Me.ClearFilterRowCache()
 
         ' Dispose of the fixed header images
-        If Me.fixedHeaderOnImageFromResource IsNot Nothing Then
-            Me.fixedHeaderOnImageFromResource.Dispose()
+        If Me._fixedHeaderOnImageFromResource IsNot Nothing Then
+            Me._fixedHeaderOnImageFromResource.Dispose()
         End If
-        Me.fixedHeaderOnImageFromResource = Nothing
+        Me._fixedHeaderOnImageFromResource = Nothing
 
-        If Me.fixedHeaderOffImageFromResource IsNot Nothing Then
-            Me.fixedHeaderOffImageFromResource.Dispose()
+        If Me._fixedHeaderOffImageFromResource IsNot Nothing Then
+            Me._fixedHeaderOffImageFromResource.Dispose()
         End If
-        Me.fixedHeaderOffImageFromResource = Nothing
+        Me._fixedHeaderOffImageFromResource = Nothing
 
-        If Me.dataErrorImageFromResource IsNot Nothing Then
-            Me.dataErrorImageFromResource.Dispose()
-            Me.dataErrorImageFromResource = Nothing
+        If Me._dataErrorImageFromResource IsNot Nothing Then
+            Me._dataErrorImageFromResource.Dispose()
+            Me._dataErrorImageFromResource = Nothing
         End If
 
         Me.DisposeCachedEditors()
@@ -1175,10 +1140,10 @@ Partial Public Class UltraGridLayout
 
         ' Dispose the rows collection which in turn recursively disposes off all the rows.
         '
-        If Me.rows IsNot Nothing Then
-            Me.rows.Dispose()
+        If Me._rows IsNot Nothing Then
+            Me._rows.Dispose()
         End If
-        Me.rows = Nothing
+        Me._rows = Nothing
 
         ' The bands are released after the rows collection has been disposed.
         If Me._bands IsNot Nothing Then
