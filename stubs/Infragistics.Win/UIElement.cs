@@ -1,0 +1,835 @@
+// Stand-in for the control suite's Windows Forms base library (Infragistics.Win): the UI
+// element tree the grid lays itself out in (UIElement and its bases, element collections,
+// draw parameters, text/image/button elements and the provider interfaces). Plain stand-ins:
+// elements keep their rectangle, parent, children and context, find one another (ancestor,
+// descendant, element at a point) and hand mouse/paint calls to their overridable members;
+// they draw nothing themselves.
+using System;
+using System.Collections;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace Infragistics.Win
+{
+	/// <summary>A rectangle of a control's surface with its child elements.</summary>
+	public abstract partial class UIElement : IDisposable
+	{
+		private UIElement parent;
+		private UIElementsCollection childElements;
+		private Rectangle rect;
+		private object primaryContext;
+		private bool enabled = true;
+		private bool disposed;
+		private bool childElementsDirty = true;
+		private IToolTipItem toolTipItem;
+
+		protected UIElement(UIElement parent)
+		{
+			this.parent = parent;
+		}
+
+		public UIElement Parent
+		{
+			get { return this.parent; }
+			set { this.parent = value; }
+		}
+
+		public UIElementsCollection ChildElements
+		{
+			get
+			{
+				if (this.childElements == null)
+					this.childElements = new UIElementsCollection();
+				return this.childElements;
+			}
+		}
+
+		public bool HasChildElements { get { return this.childElements != null && this.childElements.Count > 0; } }
+
+		public Rectangle Rect
+		{
+			get { return this.rect; }
+			set
+			{
+				if (this.rect != value)
+				{
+					this.rect = value;
+					this.childElementsDirty = true;
+				}
+			}
+		}
+
+		/// <summary>The rectangle less the borders that are drawn.</summary>
+		public Rectangle RectInsideBorders
+		{
+			get
+			{
+				Rectangle r = this.rect;
+				UIElementBorderStyle style = this.BorderStyle;
+				if (style == UIElementBorderStyle.None || style == UIElementBorderStyle.Default)
+					return r;
+				int width = (style == UIElementBorderStyle.Solid || style == UIElementBorderStyle.Dotted || style == UIElementBorderStyle.Dashed) ? 1 : 2;
+				Border3DSide sides = this.BorderSides;
+				if ((sides & Border3DSide.Left) != 0) { r.X += width; r.Width -= width; }
+				if ((sides & Border3DSide.Right) != 0) r.Width -= width;
+				if ((sides & Border3DSide.Top) != 0) { r.Y += width; r.Height -= width; }
+				if ((sides & Border3DSide.Bottom) != 0) r.Height -= width;
+				if (r.Width < 0) r.Width = 0;
+				if (r.Height < 0) r.Height = 0;
+				return r;
+			}
+		}
+
+		/// <summary>The part of the rectangle not clipped by the ancestors.</summary>
+		public Rectangle ClipRect
+		{
+			get
+			{
+				Rectangle r = this.rect;
+				for (UIElement p = this.parent; p != null; p = p.parent)
+				{
+					if (p.ClipChildren)
+						r.Intersect(p.rect);
+				}
+				return r;
+			}
+		}
+
+		public virtual Region Region { get { return null; } }
+
+		public virtual Region ThemedElementRegion { get { return null; } }
+
+		public virtual UIElementBorderStyle BorderStyle { get { return UIElementBorderStyle.None; } }
+
+		public virtual Border3DSide BorderSides { get { return Border3DSide.All; } }
+
+		public virtual UIElementButtonStyle ButtonStyle { get { return UIElementButtonStyle.Default; } }
+
+		public object PrimaryContext
+		{
+			get { return this.primaryContext; }
+			set { this.primaryContext = value; }
+		}
+
+		public bool Enabled
+		{
+			get { return this.enabled && (this.parent == null || this.parent.Enabled); }
+			set { this.enabled = value; }
+		}
+
+		public IToolTipItem ToolTipItem
+		{
+			get { return this.toolTipItem; }
+			set { this.toolTipItem = value; }
+		}
+
+		/// <summary>The element at the root of the tree: the control's element.</summary>
+		public virtual ControlUIElementBase ControlElement
+		{
+			get
+			{
+				UIElement e = this;
+				while (e.parent != null)
+					e = e.parent;
+				return e as ControlUIElementBase;
+			}
+		}
+
+		public virtual Control Control
+		{
+			get
+			{
+				ControlUIElementBase c = this.ControlElement;
+				return c != null ? c.Control : null;
+			}
+		}
+
+		public virtual Cursor Cursor { get { return null; } }
+
+		public virtual bool Adjustable { get { return false; } }
+
+		public virtual ISelectableItem SelectableItem { get { return null; } }
+
+		public virtual AccessibleObject AccessibilityInstance { get { return null; } }
+
+		public virtual bool IsAccessibleElement { get { return false; } }
+
+		public bool Disposed { get { return this.disposed; } }
+
+		protected virtual bool ClipSelf { get { return false; } }
+
+		protected virtual bool ClipChildren { get { return false; } }
+
+		protected virtual bool WantsMouseHoverNotification { get { return false; } }
+
+		protected virtual bool DrawsFocusRect { get { return false; } }
+
+		#region Context and search
+
+		public object GetContext()
+		{
+			return this.GetContext(null, true);
+		}
+
+		public object GetContext(Type type)
+		{
+			return this.GetContext(type, true);
+		}
+
+		/// <summary>The primary context if it is of the type (any context when type is Nothing), else the
+		/// parent's when asked to look up.</summary>
+		public virtual object GetContext(Type type, bool checkParentElementContexts)
+		{
+			if (this.primaryContext != null && (type == null || type.IsInstanceOfType(this.primaryContext)))
+				return this.primaryContext;
+			if (checkParentElementContexts && this.parent != null)
+				return this.parent.GetContext(type, true);
+			return null;
+		}
+
+		public static bool IsContextOfType(object context, Type type)
+		{
+			return context != null && type != null && type.IsInstanceOfType(context);
+		}
+
+		public UIElement GetAncestor(Type type)
+		{
+			for (UIElement e = this.parent; e != null; e = e.parent)
+			{
+				if (type.IsInstanceOfType(e))
+					return e;
+			}
+			return null;
+		}
+
+		public UIElement GetDescendant(Type type)
+		{
+			return this.GetDescendant(type, (object[])null);
+		}
+
+		public UIElement GetDescendant(Type type, object context)
+		{
+			return this.GetDescendant(type, context == null ? null : new object[] { context });
+		}
+
+		/// <summary>The first element below this one (itself included) of the type whose contexts
+		/// include every one given.</summary>
+		public virtual UIElement GetDescendant(Type type, object[] contexts)
+		{
+			if (type.IsInstanceOfType(this) && this.HasContexts(contexts))
+				return this;
+			if (!this.ContinueDescendantSearch(type, contexts) || this.childElements == null)
+				return null;
+			foreach (UIElement child in this.childElements)
+			{
+				UIElement found = child.GetDescendant(type, contexts);
+				if (found != null)
+					return found;
+			}
+			return null;
+		}
+
+		private bool HasContexts(object[] contexts)
+		{
+			if (contexts == null)
+				return true;
+			foreach (object context in contexts)
+			{
+				if (context == null)
+					continue;
+				if (this.GetContext(context.GetType(), true) != context)
+					return false;
+			}
+			return true;
+		}
+
+		protected virtual bool ContinueDescendantSearch(Type type, object[] contexts)
+		{
+			return true;
+		}
+
+		/// <summary>The deepest element that contains the point.</summary>
+		public UIElement ElementFromPoint(Point point)
+		{
+			return this.ElementFromPoint(point, false);
+		}
+
+		public UIElement ElementFromPoint(Point point, bool ignoreClipping)
+		{
+			if (!this.Contains(point, ignoreClipping))
+				return null;
+			if (this.childElements != null)
+			{
+				for (int i = this.childElements.Count - 1; i >= 0; i--)
+				{
+					UIElement found = this.childElements[i].ElementFromPoint(point, ignoreClipping);
+					if (found != null)
+						return found;
+				}
+			}
+			return this;
+		}
+
+		public bool Contains(Point point)
+		{
+			return this.Contains(point, false);
+		}
+
+		public virtual bool Contains(Point point, bool ignoreClipping)
+		{
+			return (ignoreClipping ? this.rect : this.ClipRect).Contains(point);
+		}
+
+		/// <summary>Takes the first element of the type (and context) out of a list of old child
+		/// elements so it can be used again.</summary>
+		public static UIElement ExtractExistingElement(UIElementsCollection elements, Type type, bool ignoreContext)
+		{
+			return ExtractExistingElement(elements, type, null, ignoreContext);
+		}
+
+		public static UIElement ExtractExistingElement(UIElementsCollection elements, Type type, object context)
+		{
+			return ExtractExistingElement(elements, type, context, context == null);
+		}
+
+		private static UIElement ExtractExistingElement(UIElementsCollection elements, Type type, object context, bool ignoreContext)
+		{
+			if (elements == null)
+				return null;
+			for (int i = 0; i < elements.Count; i++)
+			{
+				UIElement e = elements[i];
+				if (e != null && e.GetType() == type && (ignoreContext || e.primaryContext == context))
+				{
+					elements.RemoveAt(i);
+					return e;
+				}
+			}
+			return null;
+		}
+
+		/// <summary>The working area of the screen that holds the rectangle.</summary>
+		public static Rectangle GetDeskTopWorkArea(Rectangle rect)
+		{
+			return Screen.GetWorkingArea(rect);
+		}
+
+		#endregion
+
+		#region Layout
+
+		/// <summary>Marks the child elements to be positioned again.</summary>
+		public void DirtyChildElements()
+		{
+			this.DirtyChildElements(true);
+		}
+
+		public void DirtyChildElements(bool invalidate)
+		{
+			this.childElementsDirty = true;
+			if (invalidate)
+				this.Invalidate();
+		}
+
+		/// <summary>Positions the child elements when they are marked dirty.</summary>
+		public void VerifyChildElements()
+		{
+			this.VerifyChildElements(false);
+		}
+
+		public void VerifyChildElements(bool recursive)
+		{
+			this.VerifyChildElements(this.ControlElement, recursive);
+		}
+
+		protected virtual void VerifyChildElements(ControlUIElementBase controlElement, bool recursive)
+		{
+			if (this.childElementsDirty)
+			{
+				this.childElementsDirty = false;
+				this.PositionChildElements();
+			}
+			if (recursive && this.childElements != null)
+			{
+				foreach (UIElement child in this.childElements)
+					child.VerifyChildElements(controlElement, true);
+			}
+		}
+
+		protected virtual void PositionChildElements() { }
+
+		public void Offset(int deltaX, int deltaY)
+		{
+			this.Offset(deltaX, deltaY, true);
+		}
+
+		public void Offset(Point delta)
+		{
+			this.Offset(delta.X, delta.Y, true);
+		}
+
+		public virtual void Offset(int deltaX, int deltaY, bool recursive)
+		{
+			this.rect.Offset(deltaX, deltaY);
+			if (recursive && this.childElements != null)
+			{
+				foreach (UIElement child in this.childElements)
+					child.Offset(deltaX, deltaY, true);
+			}
+		}
+
+		public void Invalidate()
+		{
+			this.Invalidate(true);
+		}
+
+		public void Invalidate(bool invalidateChildren)
+		{
+			Control control = this.Control;
+			if (control != null && !control.IsDisposed)
+				control.Invalidate(this.ClipRect, invalidateChildren);
+		}
+
+		public void Refresh()
+		{
+			this.Invalidate();
+		}
+
+		#endregion
+
+		#region Appearance and drawing
+
+		protected virtual void InitAppearance(ref AppearanceData appearance, ref AppearancePropFlags requestedProps) { }
+
+		/// <summary>Resolves the asked-for appearance properties for this element.</summary>
+		public void ResolveAppearance(ref AppearanceData appearance, ref AppearancePropFlags requestedProps)
+		{
+			this.InitAppearance(ref appearance, ref requestedProps);
+		}
+
+		/// <summary>Draws the element and its children on the graphics.</summary>
+		public void Draw(Graphics graphics, Rectangle invalidRectangle, bool doubleBuffer, AlphaBlendMode alphaBlendMode)
+		{
+			this.VerifyChildElements(false);
+			UIElementDrawParams drawParams = new UIElementDrawParams(this, graphics, invalidRectangle);
+			AppearanceData data = new AppearanceData();
+			AppearancePropFlags flags = AppearancePropFlags.AllRender;
+			this.InitAppearance(ref data, ref flags);
+			drawParams.AppearanceData = data;
+			this.OnBeforeDraw();
+			if (!this.DrawTheme(ref drawParams))
+			{
+				this.DrawBackColor(ref drawParams);
+				this.DrawImageBackground(ref drawParams);
+				this.DrawImage(ref drawParams);
+				this.DrawBorders(ref drawParams);
+			}
+			this.DrawForeground(ref drawParams);
+			this.DrawChildElements(ref drawParams);
+			this.DrawFocus(ref drawParams);
+			this.OnAfterDraw(ref drawParams);
+		}
+
+		protected virtual bool DrawTheme(ref UIElementDrawParams drawParams) { return false; }
+		protected virtual void DrawBackColor(ref UIElementDrawParams drawParams) { }
+		protected virtual void DrawImageBackground(ref UIElementDrawParams drawParams) { }
+		protected virtual void DrawImage(ref UIElementDrawParams drawParams) { }
+		protected virtual void DrawBorders(ref UIElementDrawParams drawParams) { }
+		protected virtual void DrawForeground(ref UIElementDrawParams drawParams) { }
+		protected virtual void DrawFocus(ref UIElementDrawParams drawParams) { }
+		protected virtual void OnBeforeDraw() { }
+		protected virtual void OnAfterDraw(ref UIElementDrawParams drawParams) { }
+
+		protected virtual void DrawChildElements(ref UIElementDrawParams drawParams)
+		{
+			if (this.childElements == null)
+				return;
+			foreach (UIElement child in this.childElements)
+			{
+				if (child.rect.IntersectsWith(drawParams.InvalidRect))
+					child.Draw(drawParams.Graphics, drawParams.InvalidRect, false, AlphaBlendMode.Standard);
+			}
+		}
+
+		protected virtual Rectangle IntersectInvalidRect(Rectangle invalidRect)
+		{
+			return Rectangle.Intersect(invalidRect, this.rect);
+		}
+
+		#endregion
+
+		#region Input
+
+		protected virtual bool WantsInputNotification(UIElementInputType inputType, Point point) { return true; }
+
+		protected virtual bool OnMouseDown(MouseEventArgs e, bool adjustableArea, ref UIElement captureMouseForElement) { return false; }
+		protected virtual bool OnMouseUp(MouseEventArgs e) { return false; }
+		protected virtual void OnMouseMove(MouseEventArgs e) { }
+		protected virtual void OnMouseEnter() { }
+		protected virtual void OnMouseLeave() { }
+		protected virtual void OnMouseHover() { }
+		protected virtual void OnClick() { }
+		protected virtual void OnDoubleClick(bool adjustableArea) { }
+
+		public virtual bool SupportsLeftRightAdjustmentsFromPoint(Point point) { return false; }
+		public virtual bool SupportsUpDownAdjustmentsFromPoint(Point point) { return false; }
+		public virtual Cursor GetAdjustableCursor(Point point) { return null; }
+		public virtual void ApplyAdjustment(Point delta) { }
+		public virtual void GetAdjustmentRange(Point point, ref UIElementAdjustmentRangeParams range) { }
+		public virtual void OnElementAdjustmentAborted() { }
+
+		#endregion
+
+		public void Dispose()
+		{
+			if (this.disposed)
+				return;
+			this.disposed = true;
+			this.OnDispose();
+		}
+
+		protected virtual void OnDispose()
+		{
+			if (this.childElements != null)
+			{
+				foreach (UIElement child in this.childElements)
+					child.Dispose();
+				this.childElements.Clear();
+			}
+		}
+	}
+
+	public enum AlphaBlendMode { Standard = 0, Optimized, Disabled }
+
+	/// <summary>An element's child elements, in drawing order.</summary>
+	public partial class UIElementsCollection : IEnumerable
+	{
+		private readonly ArrayList list = new ArrayList();
+
+		public int Count { get { return this.list.Count; } }
+
+		public UIElement this[int index] { get { return (UIElement)this.list[index]; } }
+
+		public void Add(UIElement element) { this.list.Add(element); }
+		public void Insert(int index, UIElement element) { this.list.Insert(index, element); }
+		public void Remove(UIElement element) { this.list.Remove(element); }
+		public void RemoveAt(int index) { this.list.RemoveAt(index); }
+		public void Clear() { this.list.Clear(); }
+		public bool Contains(UIElement element) { return this.list.Contains(element); }
+		public int IndexOf(UIElement element) { return this.list.IndexOf(element); }
+		public void AddRange(UIElementsCollection elements) { if (elements != null) this.list.AddRange(elements.list); }
+		public UIElement[] All { get { return (UIElement[])this.list.ToArray(typeof(UIElement)); } }
+		public IEnumerator GetEnumerator() { return this.list.GetEnumerator(); }
+	}
+
+	/// <summary>What an element draws with.</summary>
+	public partial struct UIElementDrawParams
+	{
+		private UIElement element;
+		private Graphics graphics;
+		private Rectangle invalidRect;
+		private AppearanceData appearanceData;
+
+		public UIElementDrawParams(UIElement element, Graphics graphics, Rectangle invalidRect)
+		{
+			this.element = element;
+			this.graphics = graphics;
+			this.invalidRect = invalidRect;
+			this.appearanceData = new AppearanceData();
+		}
+
+		public UIElement Element { get { return this.element; } }
+		public Graphics Graphics { get { return this.graphics; } }
+		public Rectangle InvalidRect { get { return this.invalidRect; } }
+		public Rectangle ElementDrawingRect { get { return this.element != null ? this.element.Rect : Rectangle.Empty; } }
+
+		public AppearanceData AppearanceData
+		{
+			get { return this.appearanceData; }
+			set { this.appearanceData = value; }
+		}
+
+		public void DrawImage(Image image, Rectangle rect, bool scaleImage, ImageAttributesHolder attributes)
+		{
+			if (image != null && this.graphics != null)
+				this.graphics.DrawImage(image, rect);
+		}
+
+		public void DrawImage(Image image, Rectangle rect, bool scaleImage)
+		{
+			this.DrawImage(image, rect, scaleImage, null);
+		}
+
+		public void DrawFocusRectangle(Rectangle rect, Color foreColor, Color backColor)
+		{
+			if (this.graphics != null)
+				ControlPaint.DrawFocusRectangle(this.graphics, rect, foreColor, backColor);
+		}
+
+		public void DrawFocusRectangle(Rectangle rect)
+		{
+			if (this.graphics != null)
+				ControlPaint.DrawFocusRectangle(this.graphics, rect);
+		}
+	}
+
+	public partial class ImageAttributesHolder { }
+
+	public partial class UIElementEventArgs : EventArgs
+	{
+		private readonly UIElement element;
+
+		public UIElementEventArgs(UIElement element) { this.element = element; }
+
+		public UIElement Element { get { return this.element; } }
+	}
+
+	public partial struct UIElementAdjustmentRangeParams
+	{
+		public int deltaLeft;
+		public int deltaRight;
+		public int deltaUp;
+		public int deltaDown;
+		public int upDownAdjustmentBarTop;
+		public int upDownAdjustmentBarBottom;
+		public int leftRightAdjustmentBarLeft;
+		public int leftRightAdjustmentBarRight;
+	}
+
+	/// <summary>An element the user can size by dragging its edge.</summary>
+	public abstract partial class AdjustableUIElement : UIElement
+	{
+		private readonly bool supportsLeftRightAdjustments;
+		private readonly bool supportsUpDownAdjustments;
+
+		protected AdjustableUIElement(UIElement parent, bool supportsLeftRightAdjustments, bool supportsUpDownAdjustments) : base(parent)
+		{
+			this.supportsLeftRightAdjustments = supportsLeftRightAdjustments;
+			this.supportsUpDownAdjustments = supportsUpDownAdjustments;
+		}
+
+		public override bool Adjustable { get { return this.supportsLeftRightAdjustments || this.supportsUpDownAdjustments; } }
+
+		public override bool SupportsLeftRightAdjustmentsFromPoint(Point point) { return this.supportsLeftRightAdjustments; }
+
+		public override bool SupportsUpDownAdjustmentsFromPoint(Point point) { return this.supportsUpDownAdjustments; }
+
+		protected virtual bool CanStartAdjustment(MouseEventArgs e) { return true; }
+
+		protected virtual bool DrawAdjustmentBarWhileSizing { get { return true; } }
+
+		protected virtual void OnNewDeltaX(int newDeltaX) { }
+
+		protected virtual void OnNewDeltaY(int newDeltaY) { }
+	}
+
+	/// <summary>The element at the root of a control's element tree.</summary>
+	public abstract partial class ControlUIElementBase : UIElement
+	{
+		private readonly Control control;
+
+		protected ControlUIElementBase(Control control) : base(null)
+		{
+			this.control = control;
+		}
+
+		public override Control Control { get { return this.control; } }
+
+		public override ControlUIElementBase ControlElement { get { return this; } }
+
+		protected virtual long CurrentState { get { return 0; } }
+
+		protected virtual KeyActionMappingsBase KeyActionMappings { get { return null; } }
+
+		protected virtual bool PerformKeyAction(Enum actionCode, bool shiftKeyDown, bool ctlKeyDown) { return false; }
+
+		protected virtual bool OnPreMouseDown(ref MouseMessageInfo msgInfo) { return false; }
+
+		/// <summary>The element the mouse was last over.</summary>
+		public UIElement LastElementEntered { get; set; }
+	}
+
+	/// <summary>A mouse message handed to the control element before the element under the mouse.</summary>
+	public partial struct MouseMessageInfo
+	{
+		private MouseEventArgs args;
+		private int clickCount;
+
+		public MouseMessageInfo(MouseEventArgs args, int clickCount)
+		{
+			this.args = args;
+			this.clickCount = clickCount;
+		}
+
+		public MouseEventArgs MouseEventArgs { get { return this.args; } }
+		public int X { get { return this.args != null ? this.args.X : 0; } }
+		public int Y { get { return this.args != null ? this.args.Y : 0; } }
+		public Point Location { get { return new Point(this.X, this.Y); } }
+		public MouseButtons Button { get { return this.args != null ? this.args.Button : MouseButtons.None; } }
+		public int ClickCount { get { return this.clickCount; } }
+	}
+
+	/// <summary>Supplies the text of a dependent text element.</summary>
+	public partial interface IUIElementTextProvider
+	{
+		string GetText(DependentTextUIElement element);
+		bool IsMultiLine(DependentTextUIElement element);
+		bool WrapText(DependentTextUIElement element);
+		void GetTextPadding(DependentTextUIElement element, ref Size padding);
+		bool IsVertical(DependentTextUIElement element);
+		void AdjustTextDisplayRect(DependentTextUIElement element, ref Rectangle displayRect);
+		System.Drawing.Text.HotkeyPrefix HotkeyPrefix(DependentTextUIElement element);
+	}
+
+	/// <summary>Supplies the border, cursor and appearance of an element.</summary>
+	public partial interface IUIElementProvider
+	{
+		UIElementBorderStyle GetBorderStyle(UIElement element);
+		Cursor GetCursor(UIElement element);
+		Border3DSide GetBorderSides(UIElement element);
+		void InitElementAppearance(UIElement element, ref AppearanceData appearance, ref AppearancePropFlags requestedProps);
+	}
+
+	/// <summary>Something that shows a tool tip over an element.</summary>
+	public partial interface IToolTipItem
+	{
+		ToolTipInfo GetToolTipInfo(Point mousePosition, UIElement element, UIElement previousToolTipElement, ToolTipInfo toolTipInfoDefault);
+	}
+
+	public partial class ToolTipInfo
+	{
+		public ToolTipInfo() { }
+
+		public string ToolTipText { get; set; }
+		public string Title { get; set; }
+		public Point Location { get; set; }
+		public bool Enabled { get; set; }
+		public int AutoPopDelay { get; set; }
+		public int InitialDelay { get; set; }
+
+		public void Reset()
+		{
+			this.ToolTipText = null;
+			this.Title = null;
+			this.Location = Point.Empty;
+		}
+	}
+
+	/// <summary>Something the user can select (row, cell, column).</summary>
+	public partial interface ISelectableItem
+	{
+		bool IsDraggable { get; }
+		bool IsSelectable { get; }
+		bool IsSelected { get; }
+		bool IsTabStop { get; }
+	}
+
+	/// <summary>A text element that asks its provider for its text.</summary>
+	public partial class DependentTextUIElement : UIElement
+	{
+		private readonly IUIElementTextProvider provider;
+
+		public DependentTextUIElement(UIElement parent, IUIElementTextProvider provider) : base(parent)
+		{
+			this.provider = provider;
+		}
+
+		public IUIElementTextProvider Provider { get { return this.provider; } }
+
+		public string Text { get { return this.provider != null ? this.provider.GetText(this) : null; } }
+	}
+
+	/// <summary>An element showing a text.</summary>
+	public partial class TextUIElement : UIElement
+	{
+		private string text;
+
+		public TextUIElement(UIElement parent, string text) : base(parent)
+		{
+			this.text = text;
+		}
+
+		public string Text
+		{
+			get { return this.text; }
+			set { this.text = value; }
+		}
+
+		public bool WrapText { get; set; }
+		public bool MultiLine { get; set; }
+		public bool Vertical { get; set; }
+	}
+
+	/// <summary>An element showing an image.</summary>
+	public partial class ImageUIElement : UIElement
+	{
+		private Image image;
+
+		public ImageUIElement(UIElement parent, Image image) : base(parent)
+		{
+			this.image = image;
+		}
+
+		public Image Image
+		{
+			get { return this.image; }
+			set { this.image = value; }
+		}
+
+		public bool Scaled { get; set; }
+	}
+
+	/// <summary>A button element: clicked by mouse down and up inside it.</summary>
+	public abstract partial class ButtonUIElementBase : UIElement
+	{
+		private bool pressed;
+
+		protected ButtonUIElementBase(UIElement parent) : base(parent) { }
+
+		public bool IsButtonDown { get { return this.pressed; } }
+
+		public event UIElementEventHandler ElementClick;
+
+		protected override bool OnMouseDown(MouseEventArgs e, bool adjustableArea, ref UIElement captureMouseForElement)
+		{
+			if (e.Button != MouseButtons.Left)
+				return false;
+			this.pressed = true;
+			captureMouseForElement = this;
+			return true;
+		}
+
+		protected override bool OnMouseUp(MouseEventArgs e)
+		{
+			bool wasPressed = this.pressed;
+			this.pressed = false;
+			if (wasPressed && this.Rect.Contains(e.X, e.Y))
+				this.OnClick();
+			return wasPressed;
+		}
+
+		protected override void OnClick()
+		{
+			if (!this.ButtonClick())
+			{
+				UIElementEventHandler handler = this.ElementClick;
+				if (handler != null)
+					handler(this, new UIElementEventArgs(this));
+			}
+		}
+
+		/// <summary>Handles a click; True when handled.</summary>
+		protected virtual bool ButtonClick() { return false; }
+	}
+
+	public delegate void UIElementEventHandler(object sender, UIElementEventArgs e);
+
+	/// <summary>A button element with an image and a text.</summary>
+	public partial class ImageAndTextButtonUIElement : ButtonUIElementBase
+	{
+		public ImageAndTextButtonUIElement(UIElement parent) : base(parent) { }
+
+		public Image Image { get; set; }
+		public string Text { get; set; }
+	}
+}
