@@ -1,0 +1,8 @@
+''' <summary>
+''' Activation.
+''' </summary>
+Public Enum Activation
+	AllowEdit
+	NoEdit
+	Disabled
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' AllowColMoving.
+''' </summary>
+Public Enum AllowColMoving
+	[Default]
+	NotAllowed
+	WithinBand
+	WithinGroup
+End Enum

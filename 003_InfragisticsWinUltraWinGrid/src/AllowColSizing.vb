@@ -1,0 +1,9 @@
+''' <summary>
+''' AllowColSizing.
+''' </summary>
+Public Enum AllowColSizing
+	[Default]
+	None
+	Free
+	Synchronized
+End Enum

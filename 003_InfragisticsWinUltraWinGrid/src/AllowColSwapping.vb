@@ -1,0 +1,9 @@
+''' <summary>
+''' AllowColSwapping.
+''' </summary>
+Public Enum AllowColSwapping
+	[Default]
+	NotAllowed
+	WithinBand
+	WithinGroup
+End Enum

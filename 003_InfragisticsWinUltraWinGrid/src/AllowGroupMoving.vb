@@ -1,0 +1,8 @@
+''' <summary>
+''' AllowGroupMoving.
+''' </summary>
+Public Enum AllowGroupMoving
+	[Default]
+	NotAllowed
+	WithinBand
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' AllowGroupSwapping.
+''' </summary>
+Public Enum AllowGroupSwapping
+	[Default]
+	NotAllowed
+	WithinBand
+End Enum

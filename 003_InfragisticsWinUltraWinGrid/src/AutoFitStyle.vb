@@ -1,0 +1,8 @@
+''' <summary>
+''' AutoFitStyle.
+''' </summary>
+Public Enum AutoFitStyle
+	None
+	ResizeAllColumns
+	ExtendLastColumn
+End Enum

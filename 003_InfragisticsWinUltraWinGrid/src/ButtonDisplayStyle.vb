@@ -1,0 +1,9 @@
+''' <summary>
+''' ButtonDisplayStyle.
+''' </summary>
+Public Enum ButtonDisplayStyle
+	OnMouseEnter
+	Always
+	OnCellActivate
+	OnRowActivate
+End Enum

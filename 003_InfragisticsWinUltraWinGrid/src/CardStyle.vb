@@ -1,0 +1,9 @@
+''' <summary>
+''' CardStyle.
+''' </summary>
+Public Enum CardStyle
+	Compressed
+	MergedLabels
+	StandardLabels
+	VariableHeight
+End Enum

@@ -1,0 +1,10 @@
+''' <summary>
+''' CellClickAction.
+''' </summary>
+Public Enum CellClickAction
+	[Default]
+	Edit
+	RowSelect
+	CellSelect
+	EditAndSelectText
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' CellDisplayStyle.
+''' </summary>
+Public Enum CellDisplayStyle
+	[Default]
+	FullEditorDisplay
+	UseSpecified
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' ChildRow.
+''' </summary>
+Public Enum ChildRow
+	First
+	Last
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' ClippingOverride.
+''' </summary>
+Public Enum ClippingOverride
+	[Auto]
+	Yes
+	No
+End Enum

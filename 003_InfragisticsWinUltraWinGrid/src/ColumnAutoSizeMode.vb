@@ -1,0 +1,8 @@
+''' <summary>
+''' ColumnAutoSizeMode.
+''' </summary>
+Public Enum ColumnAutoSizeMode
+	[Default]
+	None
+	VisibleRows
+End Enum

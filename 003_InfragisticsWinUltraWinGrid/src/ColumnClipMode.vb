@@ -1,0 +1,8 @@
+''' <summary>
+''' ColumnClipMode.
+''' </summary>
+Public Enum ColumnClipMode
+	[Default]
+	RepeatClippedColumns
+	ExcludeClippedColumns
+End Enum

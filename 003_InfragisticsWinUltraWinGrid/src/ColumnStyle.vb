@@ -1,0 +1,15 @@
+''' <summary>
+''' ColumnStyle.
+''' </summary>
+Public Enum ColumnStyle
+	[Default]
+	Edit
+	EditButton
+	CheckBox
+	TriStateCheckBox
+	DropDown
+	DropDownList
+	DropDownValidate
+	DropDownCalendar
+	Button
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' ComboSelectedItemChangeContext.
+''' </summary>
+Public Enum ComboSelectedItemChangeContext
+	SelectedRow
+	SelectedIndex
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' CurrentCursor.
+''' </summary>
+Public Enum CurrentCursor
+	None
+	Valid
+	Invalid
+End Enum

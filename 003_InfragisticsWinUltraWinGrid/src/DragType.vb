@@ -1,0 +1,7 @@
+''' <summary>
+''' DragType.
+''' </summary>
+Public Enum DragType
+	Bitmap
+	Window
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' DropLocation.
+''' </summary>
+Public Enum DropLocation
+	None
+	Before
+	After
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' FilterClearButtonLocation.
+''' </summary>
+Public Enum FilterClearButtonLocation
+	[Default]
+	Row
+	Cell
+	RowAndCell
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' FilterComparisonType.
+''' </summary>
+Public Enum FilterComparisonType
+	[Default]
+	CaseSensitive
+	CaseInsensitive
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' FilterLogicalOperator.
+''' </summary>
+Public Enum FilterLogicalOperator
+	[And]
+	[Or]
+End Enum

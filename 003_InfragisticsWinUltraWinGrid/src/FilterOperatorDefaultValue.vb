@@ -1,0 +1,8 @@
+''' <summary>
+''' FilterOperatorDefaultValue.
+''' </summary>
+Public Enum FilterOperatorDefaultValue
+	[Default]
+	Equals
+	StartsWith
+End Enum

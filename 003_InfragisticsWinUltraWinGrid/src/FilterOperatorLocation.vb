@@ -1,0 +1,9 @@
+''' <summary>
+''' FilterOperatorLocation.
+''' </summary>
+Public Enum FilterOperatorLocation
+	[Default]
+	WithOperand
+	AboveOperand
+	Hidden
+End Enum

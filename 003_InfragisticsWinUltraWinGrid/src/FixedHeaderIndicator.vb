@@ -1,0 +1,8 @@
+''' <summary>
+''' FixedHeaderIndicator.
+''' </summary>
+Public Enum FixedHeaderIndicator
+	[Default]
+	Button
+	None
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' FixedRowSortOrder.
+''' </summary>
+Public Enum FixedRowSortOrder
+	[Default]
+	Sorted
+	FixOrder
+End Enum

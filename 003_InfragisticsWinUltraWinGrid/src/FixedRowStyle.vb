@@ -1,0 +1,8 @@
+''' <summary>
+''' FixedRowStyle.
+''' </summary>
+Public Enum FixedRowStyle
+	[Default]
+	Top
+	Bottom
+End Enum

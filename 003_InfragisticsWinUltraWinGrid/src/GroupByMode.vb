@@ -1,0 +1,7 @@
+''' <summary>
+''' GroupByMode.
+''' </summary>
+Public Enum GroupByMode
+	[Default]
+	Value
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' HeaderClickAction.
+''' </summary>
+Public Enum HeaderClickAction
+	[Default]
+	[Select]
+	SortSingle
+	SortMulti
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' IncludeRowTypes.
+''' </summary>
+Public Enum IncludeRowTypes
+	DataRowsOnly
+	SpecialRows
+End Enum

@@ -1,0 +1,12 @@
+''' <summary>
+''' LabelPosition.
+''' </summary>
+Public Enum LabelPosition
+	[Default]
+	None
+	Top
+	Bottom
+	Left
+	Right
+	LabelOnly
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' LoadStyle.
+''' </summary>
+Public Enum LoadStyle
+	PreloadRows
+	LoadOnDemand
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' MergedCellContentArea.
+''' </summary>
+Public Enum MergedCellContentArea
+	[Default]
+	EntireMergedCell
+	VisibleRect
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' MergedCellEvaluationType.
+''' </summary>
+Public Enum MergedCellEvaluationType
+	[Default]
+	MergeSameValue
+	MergeSameText
+End Enum

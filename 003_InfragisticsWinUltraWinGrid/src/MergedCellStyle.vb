@@ -1,0 +1,9 @@
+''' <summary>
+''' MergedCellStyle.
+''' </summary>
+Public Enum MergedCellStyle
+	[Default]
+	Never
+	OnlyWhenSorted
+	Always
+End Enum

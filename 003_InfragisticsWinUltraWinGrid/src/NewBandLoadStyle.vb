@@ -1,0 +1,7 @@
+''' <summary>
+''' NewBandLoadStyle.
+''' </summary>
+Public Enum NewBandLoadStyle
+	Show
+	Hide
+End Enum

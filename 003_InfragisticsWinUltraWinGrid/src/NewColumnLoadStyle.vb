@@ -1,0 +1,7 @@
+''' <summary>
+''' NewColumnLoadStyle.
+''' </summary>
+Public Enum NewColumnLoadStyle
+	Show
+	Hide
+End Enum

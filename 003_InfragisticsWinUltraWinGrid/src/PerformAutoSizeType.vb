@@ -1,0 +1,8 @@
+''' <summary>
+''' PerformAutoSizeType.
+''' </summary>
+Public Enum PerformAutoSizeType
+	None
+	VisibleRows
+	AllRowsInBand
+End Enum

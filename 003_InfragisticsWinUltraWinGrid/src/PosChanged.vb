@@ -1,0 +1,8 @@
+''' <summary>
+''' PosChanged.
+''' </summary>
+Public Enum PosChanged
+	Moved
+	Sized
+	Swapped
+End Enum

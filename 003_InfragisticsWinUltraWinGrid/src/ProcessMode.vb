@@ -1,0 +1,7 @@
+''' <summary>
+''' ProcessMode.
+''' </summary>
+Public Enum ProcessMode
+	Synchronous
+	Lazy
+End Enum

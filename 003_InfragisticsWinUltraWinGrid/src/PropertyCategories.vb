@@ -1,0 +1,13 @@
+''' <summary>
+''' PropertyCategories (flags).
+''' </summary>
+<Flags()> _
+Public Enum PropertyCategories
+	General = &H1
+	AppearanceCollection = &H2
+	Bands = &H4
+	ColScrollRegions = &H8
+	RowScrollRegions = &H10
+	ValueLists = &H20
+	All = &H3F
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' RowFilterAction.
+''' </summary>
+Public Enum RowFilterAction
+	[Default]
+	HideFilteredOutRows
+	DisableFilteredOutRows
+	AppearancesOnly
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' RowFilterMode.
+''' </summary>
+Public Enum RowFilterMode
+	[Default]
+	AllRowsInBand
+	SiblingRowsOnly
+End Enum

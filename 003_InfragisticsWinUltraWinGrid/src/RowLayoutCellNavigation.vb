@@ -1,0 +1,7 @@
+''' <summary>
+''' RowLayoutCellNavigation.
+''' </summary>
+Public Enum RowLayoutCellNavigation
+	[Default]
+	Adjacent
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' RowLayoutItemResizeType.
+''' </summary>
+Public Enum RowLayoutItemResizeType
+	SizeChange
+	SpanXChange
+	SpanYChange
+	LabelSpanChange
+End Enum

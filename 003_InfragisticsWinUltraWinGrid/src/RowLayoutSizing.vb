@@ -1,0 +1,9 @@
+''' <summary>
+''' RowLayoutSizing.
+''' </summary>
+Public Enum RowLayoutSizing
+	None
+	Horizontal
+	Vertical
+	Both
+End Enum

@@ -1,0 +1,11 @@
+''' <summary>
+''' RowScrollAction.
+''' </summary>
+Public Enum RowScrollAction
+	LineUp
+	LineDown
+	PageUp
+	PageDown
+	Top
+	Bottom
+End Enum

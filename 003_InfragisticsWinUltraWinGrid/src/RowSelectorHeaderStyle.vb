@@ -1,0 +1,9 @@
+''' <summary>
+''' RowSelectorHeaderStyle.
+''' </summary>
+Public Enum RowSelectorHeaderStyle
+	[Default]
+	None
+	SeparateElement
+	ExtendFirstColumn
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' RowSizing.
+''' </summary>
+Public Enum RowSizing
+	[Default]
+	Fixed
+	Free
+	Sychronized
+End Enum

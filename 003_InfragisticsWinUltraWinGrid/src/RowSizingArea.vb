@@ -1,0 +1,9 @@
+''' <summary>
+''' RowSizingArea.
+''' </summary>
+Public Enum RowSizingArea
+	[Default]
+	RowSelectorsOnly
+	RowBordersOnly
+	EntireRow
+End Enum

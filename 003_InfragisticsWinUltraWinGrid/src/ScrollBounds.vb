@@ -1,0 +1,7 @@
+''' <summary>
+''' ScrollBounds.
+''' </summary>
+Public Enum ScrollBounds
+	ScrollToLastItem
+	ScrollToFill
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' ScrollStyle.
+''' </summary>
+Public Enum ScrollStyle
+	Deferred
+	Immediate
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' SelectChange.
+''' </summary>
+Public Enum SelectChange
+	Row
+	Cell
+	Col
+	Group
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' SelectType.
+''' </summary>
+Public Enum SelectType
+	[Default]
+	None
+	[Single]
+	Extended
+End Enum

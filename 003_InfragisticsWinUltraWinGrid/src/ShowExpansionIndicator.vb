@@ -1,0 +1,8 @@
+''' <summary>
+''' ShowExpansionIndicator.
+''' </summary>
+Public Enum ShowExpansionIndicator
+	[Default]
+	Always
+	Never
+End Enum

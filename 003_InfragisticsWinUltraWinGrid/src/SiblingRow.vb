@@ -1,0 +1,9 @@
+''' <summary>
+''' SiblingRow.
+''' </summary>
+Public Enum SiblingRow
+	First
+	Last
+	[Next]
+	Previous
+End Enum

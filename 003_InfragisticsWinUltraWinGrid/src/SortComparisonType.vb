@@ -1,0 +1,8 @@
+''' <summary>
+''' SortComparisonType.
+''' </summary>
+Public Enum SortComparisonType
+	[Default]
+	CaseSensitive
+	CaseInsensitive
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' SortIndicator.
+''' </summary>
+Public Enum SortIndicator
+	None
+	Ascending
+	Descending
+	Disabled
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' SummaryPosition.
+''' </summary>
+Public Enum SummaryPosition
+	Left
+	Center
+	Right
+	UseSummaryPositionColumn
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' TabNavigation.
+''' </summary>
+Public Enum TabNavigation
+	NextCell
+	NextControl
+	NextControlOnLastCell
+End Enum

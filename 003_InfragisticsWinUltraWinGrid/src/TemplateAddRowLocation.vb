@@ -1,0 +1,8 @@
+''' <summary>
+''' TemplateAddRowLocation.
+''' </summary>
+Public Enum TemplateAddRowLocation
+	None
+	Top
+	Bottom
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' TipStyle.
+''' </summary>
+Public Enum TipStyle
+	[Default]
+	Show
+	Hide
+End Enum

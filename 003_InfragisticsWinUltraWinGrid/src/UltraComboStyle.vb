@@ -1,0 +1,7 @@
+''' <summary>
+''' UltraComboStyle.
+''' </summary>
+Public Enum UltraComboStyle
+	DropDown
+	DropDownList
+End Enum

@@ -1,0 +1,10 @@
+''' <summary>
+''' UpdateMode.
+''' </summary>
+Public Enum UpdateMode
+	OnRowChange
+	OnCellChange
+	OnRowChangeOrLostFocus
+	OnCellChangeOrLostFocus
+	OnUpdate
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' UseScrollWindow.
+''' </summary>
+Public Enum UseScrollWindow
+	None
+	VerticalOnly
+	HorizontalOnly
+	Both
+End Enum

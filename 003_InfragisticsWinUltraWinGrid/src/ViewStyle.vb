@@ -1,0 +1,7 @@
+''' <summary>
+''' ViewStyle.
+''' </summary>
+Public Enum ViewStyle
+	SingleBand
+	MultiBand
+End Enum

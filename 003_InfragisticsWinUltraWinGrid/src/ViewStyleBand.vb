@@ -1,0 +1,8 @@
+''' <summary>
+''' ViewStyleBand.
+''' </summary>
+Public Enum ViewStyleBand
+	Vertical
+	Horizontal
+	OutlookGroupBy
+End Enum
