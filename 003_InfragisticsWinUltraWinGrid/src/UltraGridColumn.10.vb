@@ -496,7 +496,7 @@ Partial Public Class UltraGridColumn
             ' so SubObjectPropChangeHandler is subscribed once per holder.
             If Me.formulaErrorAppearanceHolder Is Nothing Then
                 Me.formulaErrorAppearanceHolder = New AppearanceHolder()
-                AddHandler Me.formulaErrorAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.formulaErrorAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' The collection is re-pointed on every access so the holder resolves against the
@@ -519,7 +519,7 @@ Partial Public Class UltraGridColumn
 
                 If Me.formulaErrorAppearanceHolder Is Nothing Then
                     Me.formulaErrorAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.formulaErrorAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.formulaErrorAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.Layout Is Nothing Then
@@ -574,7 +574,7 @@ Partial Public Class UltraGridColumn
             ' the same pattern as FormulaErrorAppearance.
             If Me.mergedCellAppearanceHolder Is Nothing Then
                 Me.mergedCellAppearanceHolder = New AppearanceHolder()
-                AddHandler Me.mergedCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.mergedCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' The collection is re-pointed on every access so the holder follows the current
@@ -594,7 +594,7 @@ Partial Public Class UltraGridColumn
 
                 If Me.mergedCellAppearanceHolder Is Nothing Then
                     Me.mergedCellAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.mergedCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.mergedCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.Layout Is Nothing Then
@@ -1045,7 +1045,7 @@ Partial Public Class UltraGridColumn
             ' the same pattern as the other appearance properties.
             If Me.filterCellAppearanceHolder Is Nothing Then
                 Me.filterCellAppearanceHolder = New AppearanceHolder()
-                AddHandler Me.filterCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.filterCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' The collection is re-pointed on every access so the holder follows the current
@@ -1065,7 +1065,7 @@ Partial Public Class UltraGridColumn
 
                 If Me.filterCellAppearanceHolder Is Nothing Then
                     Me.filterCellAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.filterCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.filterCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.Layout Is Nothing Then

@@ -704,7 +704,7 @@ Partial Public Class UltraGridColumn
 		Get
 			If Me.cellAppearanceHolder Is Nothing Then
 				Me.cellAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			' The holder is re-pointed at the layout's appearance collection on every read, so
@@ -725,7 +725,7 @@ Partial Public Class UltraGridColumn
 
 				If Me.cellAppearanceHolder Is Nothing Then
 					Me.cellAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.Layout Is Nothing Then
@@ -745,7 +745,7 @@ Partial Public Class UltraGridColumn
 		Get
 			If Me.cellButtonAppearanceHolder Is Nothing Then
 				Me.cellButtonAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.cellButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.cellButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.Layout Is Nothing Then
@@ -762,7 +762,7 @@ Partial Public Class UltraGridColumn
 
 				If Me.cellButtonAppearanceHolder Is Nothing Then
 					Me.cellButtonAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.cellButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.cellButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.Layout Is Nothing Then
@@ -918,7 +918,7 @@ Partial Public Class UltraGridColumn
 				' Unsubscribing from the old list means only the current list can raise
 				' changes into this column.
 				If Not Me.Constraint.Enumeration Is Nothing AndAlso TypeOf Me.Constraint.Enumeration Is Infragistics.Win.ValueList Then
-					RemoveHandler DirectCast(Me.Constraint.Enumeration, Infragistics.Win.ValueList).SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					RemoveHandler DirectCast(Me.Constraint.Enumeration, Infragistics.Win.ValueList).SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Me.Constraint.Enumeration = Value
@@ -929,7 +929,7 @@ Partial Public Class UltraGridColumn
 				End If
 
 				If Not newValList Is Nothing Then
-					AddHandler newValList.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler newValList.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				DirtyDefaultEditor()
@@ -1093,6 +1093,12 @@ Partial Public Class UltraGridColumn
 			End If
 		End Set
 	End Property
+
+	' MinDate and MaxDate read as the widest dates when MinValue or MaxValue holds no DateTime.
+	Private Sub SetMinDateMaxDateDefault(ByRef minDate As DateTime, ByRef maxDate As DateTime)
+		minDate = DateTime.MinValue
+		maxDate = DateTime.MaxValue
+	End Sub
 
 #End Region
 

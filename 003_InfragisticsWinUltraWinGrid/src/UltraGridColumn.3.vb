@@ -616,6 +616,10 @@ Partial Public Class UltraGridColumn
 		End Set
 	End Property
 
+	Protected Function ShouldSerializeProportionalResize() As Boolean
+		Return Me._proportionalResize
+	End Function
+
 	<EditorBrowsable(EditorBrowsableState.Advanced)> _
 	Public Sub ResetProportionalResize()
 		Me.ProportionalResize = False
@@ -655,6 +659,10 @@ Partial Public Class UltraGridColumn
 			End If
 		End Set
 	End Property
+
+	Protected Function ShouldSerializeLockedWidth() As Boolean
+		Return Me._lockedWidth
+	End Function
 
 	<EditorBrowsable(EditorBrowsableState.Advanced)> _
 	Public Sub ResetLockedWidth()

@@ -224,6 +224,10 @@ Partial Public Class UltraGridColumn
         End Set
     End Property
 
+    Protected Function ShouldSerializeVertScrollBar() As Boolean
+        Return Me._vertScrollBar
+    End Function
+
     ''' <summary>
     ''' Used by the designer serailizer to reset the VertScrollBar property.
     ''' </summary>

@@ -400,6 +400,18 @@ Partial Public Class UltraGridColumn
         End If
     End Sub
 
+    Private Sub SerializeLevel(ByVal info As System.Runtime.Serialization.SerializationInfo)
+        If Me.ShouldSerializeLevel() Then
+            Utils.SerializeProperty(info, "Level", Me._level)
+        End If
+    End Sub
+
+    Private Sub SerializeUseEditorMaskSettings(ByVal info As System.Runtime.Serialization.SerializationInfo)
+        If Me.ShouldSerializeUseEditorMaskSettings() Then
+            Utils.SerializeProperty(info, "UseEditorMaskSettings", Me._useEditorMaskSettings)
+        End If
+    End Sub
+
 #End Region ' ISerializable implementation
 
 End Class

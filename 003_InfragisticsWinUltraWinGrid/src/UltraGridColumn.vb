@@ -1000,6 +1000,10 @@ Me.ResetRowLayoutColumnInfo()
         End Set
     End Property
 
+    Protected Function ShouldSerializeHidden() As Boolean
+        Return _hidden
+    End Function
+
 <EditorBrowsable(EditorBrowsableState.Advanced)> _
     Public Sub ResetHidden()
         ' Notifies even when the column was already visible, unlike the property setter.

@@ -365,7 +365,7 @@ Partial Public Class UltraGridLayout
         If Not (Me._filterOperatorValueListAll Is Nothing) Then
             ' The handler is detached before disposing, so the discarded list no longer raises
             ' change notifications through this layout.
-            RemoveHandler Me._filterOperatorValueListAll.SubObjectPropChanged, AddressOf MyBase.SubObjectPropChangeHandler
+            RemoveHandler Me._filterOperatorValueListAll.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
             Me._filterOperatorValueListAll.Dispose()
             Me._filterOperatorValueListAll = Nothing
         End If
@@ -448,7 +448,7 @@ Partial Public Class UltraGridLayout
 
                 ' The handler is attached only after the list is filled, so loading doesn't go
                 ' through the layout's change handling.
-                AddHandler Me._filterOperatorValueListAll.SubObjectPropChanged, AddressOf MyBase.SubObjectPropChangeHandler
+                AddHandler Me._filterOperatorValueListAll.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
             End If
 
             Return Me._filterOperatorValueListAll

@@ -609,7 +609,7 @@ Public Class LayoutsCollection
 
         Dim retVal As Integer
 
-        AddHandler layout.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+        AddHandler layout.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
         retVal = Me.InternalAdd(layout)
 
@@ -803,7 +803,7 @@ Public Class LayoutsCollection
 
         ' Listen to the property change.
         '
-        AddHandler layout.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+        AddHandler layout.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
         Me.InternalInsert(index, layout)
     End Sub
@@ -842,7 +842,7 @@ Public Class LayoutsCollection
 
         ' Unhook
         '
-        RemoveHandler layout.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+        RemoveHandler layout.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
         Me.InternalRemove(layout)
     End Sub
@@ -865,7 +865,7 @@ Public Class LayoutsCollection
         If Not layout Is Nothing Then
             ' Unhook
             '
-            RemoveHandler layout.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+            RemoveHandler layout.SubObjectPropChanged, Me.SubObjectPropChangeHandler
         End If
     End Sub
 
@@ -893,7 +893,7 @@ Public Class LayoutsCollection
         For i = 0 To Me.Count - 1
             ' Unhook
             '
-            RemoveHandler Me(i).SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+            RemoveHandler Me(i).SubObjectPropChanged, Me.SubObjectPropChangeHandler
         Next
 
         Me.InternalClear()

@@ -182,7 +182,7 @@ Partial Public Class UltraGridLayout
             ' handler, so its property changes propagate through this layout.
             If Me.overrideObj Is Nothing Then
                 Me.overrideObj = New UltraGridOverride(Me)
-                AddHandler Me.overrideObj.SubObjectPropChanged, AddressOf MyBase.SubObjectPropChangeHandler
+                AddHandler Me.overrideObj.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
             End If
 
             Return Me.overrideObj
@@ -243,7 +243,7 @@ Partial Public Class UltraGridLayout
             If Me._valuelists Is Nothing Then
                 Me._valuelists = New ValueListsCollection(Me.Appearances)
 
-                AddHandler Me._valuelists.SubObjectPropChanged, AddressOf MyBase.SubObjectPropChangeHandler
+                AddHandler Me._valuelists.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
             End If
 
             Return Me._valuelists
@@ -280,7 +280,7 @@ Partial Public Class UltraGridLayout
             If Me._groupByBox Is Nothing Then
                 Me._groupByBox = New GroupByBox(Me)
 
-                AddHandler Me._groupByBox.SubObjectPropChanged, AddressOf MyBase.SubObjectPropChangeHandler
+                AddHandler Me._groupByBox.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
             End If
 
             Return Me._groupByBox
@@ -314,7 +314,7 @@ Partial Public Class UltraGridLayout
             If Me._addNewBox Is Nothing Then
                 Me._addNewBox = New AddNewBox(Me)
 
-                AddHandler Me._addNewBox.SubObjectPropChanged, AddressOf MyBase.SubObjectPropChangeHandler
+                AddHandler Me._addNewBox.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
             End If
 
             Return Me._addNewBox

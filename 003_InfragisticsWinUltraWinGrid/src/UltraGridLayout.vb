@@ -895,6 +895,18 @@ Partial Public Class UltraGridLayout
         End If
     End Sub
 
+    ''' <summary>
+    ''' A caption context takes the caption appearance first; the layout's Default appearance
+    ''' then fills what is still unresolved.
+    ''' </summary>
+    Friend Sub ResolveAppearance(ByRef appData As AppearanceData, ByRef context As ResolveAppearanceContext)
+        If context.IsCaption Then
+            Me.MergeLayoutAppearances(appData, context, UltraGridLayout.LayoutAppearanceIndex.Caption)
+        End If
+
+        Me.MergeLayoutAppearances(appData, context, UltraGridLayout.LayoutAppearanceIndex.Default)
+    End Sub
+
 #End Region ' Appearance Handling Methods
 
 #Region "Serialization/Deserialization support"
