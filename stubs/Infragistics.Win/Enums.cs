@@ -74,9 +74,4 @@ namespace Infragistics.Win
 		TextHAlign, TextVAlign, TextTrimming, AlphaLevel, Key, Appearance, Appearances,
 	}
 
-	public enum ValueConstraintFlags
-	{
-		None = 0, Enumeration = 1, FixedValue = 2, MaxExclusive = 4, MaxInclusive = 8, MaxLength = 16, MinExclusive = 32,
-		MinInclusive = 64, MinLength = 128, Nullable = 256, RegexPattern = 512,
-	}
 }

@@ -1,0 +1,687 @@
+// Stand-in for the control suite's Windows Forms base library (Infragistics.Win): embeddable
+// editors (EmbeddableEditorBase, EditorWithText, EditorWithCombo, EditorWithMask,
+// DateTimeEditor, CheckEditor, ColorPickerEditor, EmbeddableImageRenderer), the owner base that
+// tells an editor about the value it shows (EmbeddableEditorOwnerBase) and the editor's
+// element. Plain stand-ins: an editor turns its owner's value into text (through the owner's
+// value list and format) and takes an edited value back; it draws nothing itself.
+using System;
+using System.Collections;
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace Infragistics.Win
+{
+	public enum ConversionDirection { EditorToOwner, OwnerToEditor }
+
+	/// <summary>Tells an editor what it shows and how: one owner serves many values, told apart by
+	/// the owner context.</summary>
+	public abstract partial class EmbeddableEditorOwnerBase
+	{
+		protected EmbeddableEditorOwnerBase() { }
+
+		public abstract object GetValue(object ownerContext);
+
+		public virtual void AccessibilityNotifyClients(object ownerContext, AccessibleEvents eventId) { }
+		public virtual bool CanProcessMouseWheel(object ownerContext) { return true; }
+		public virtual bool DesignMode { get { return false; } }
+		public virtual DefaultableBoolean DrawAsActive(object ownerContext) { return DefaultableBoolean.Default; }
+		public virtual bool EnsureValueIsInList(object ownerContext) { return false; }
+		public virtual bool EnterEditModeOnClick(object ownerContext) { return true; }
+		public virtual bool GetAutoEdit(object ownerContext) { return true; }
+		public virtual bool GetBorderStyle(object ownerContext, ref UIElementBorderStyle borderStyle) { return false; }
+		public virtual Graphics GetCachedGraphics(object ownerContext) { return DrawUtility.GetCachedGraphics(this.GetControl(ownerContext)); }
+		public virtual CharacterCasing GetCharacterCasing(object ownerContext) { return CharacterCasing.Normal; }
+		public virtual Infragistics.Shared.ValueConstraint GetConstraints(object ownerContext) { return null; }
+		public virtual ContextMenu GetContextMenu(object ownerContext) { return null; }
+		public virtual Control GetControl(object ownerContext) { return null; }
+		public virtual Type GetDataType(object ownerContext) { object v = this.GetValue(ownerContext); return v != null && !(v is DBNull) ? v.GetType() : typeof(object); }
+		public virtual EmbeddableElementDisplayStyle GetDisplayStyle(object ownerContext) { return EmbeddableElementDisplayStyle.Standard; }
+		public virtual Size GetDropDownListOffset(object ownerContext) { return Size.Empty; }
+		public virtual EmbeddableEditorBase GetEditor(object ownerContext) { return null; }
+		public virtual object GetEditorContext(object ownerContext) { return null; }
+		public virtual EmbeddableUIElementBase GetEditorElement(object ownerContext) { return null; }
+		public virtual object GetExternalContext(object ownerContext) { return ownerContext; }
+		public virtual void GetFormatInfo(object ownerContext, ref string format, ref IFormatProvider provider) { }
+		public virtual ImageList GetImageList(object ownerContext) { return null; }
+		public virtual bool GetMaskInfo(object ownerContext, ref string mask, ref UltraWinMaskedEdit.MaskMode dataMode, ref UltraWinMaskedEdit.MaskMode displayMode, ref UltraWinMaskedEdit.MaskMode clipMode) { return false; }
+		public virtual bool GetMaxLength(object ownerContext, ref int maxLength) { return false; }
+		public virtual object GetMaxValue(object ownerContext) { return null; }
+		public virtual object GetMinValue(object ownerContext) { return null; }
+		public virtual bool GetNullText(object ownerContext, ref string nullText) { return false; }
+		public virtual bool GetPadChar(object ownerContext, ref char padChar) { return false; }
+		public virtual bool GetPadding(object ownerContext, ref Size size) { return false; }
+		public virtual bool GetPromptChar(object ownerContext, ref char promptChar) { return false; }
+		public virtual ShowInkButton GetShowInkButton(object ownerContext) { return ShowInkButton.Default; }
+		public virtual bool GetSizeOfImages(object ownerContext, ref Size sizeOfImages) { return false; }
+		public virtual ScrollBars GetTextBoxScrollBars(object ownerContext) { return ScrollBars.None; }
+		public virtual IValueList GetValueList(object ownerContext) { return null; }
+		public virtual bool IsEnabled(object ownerContext) { return true; }
+		public virtual bool IsHotTrackingEnabled(object ownerContext) { return false; }
+		public virtual bool IsKeyMapped(Keys keyData, EmbeddableUIElementBase element) { return false; }
+		public virtual bool IsMultiLine(object ownerContext) { return false; }
+		public virtual bool IsNullable(object ownerContext) { return true; }
+		public virtual bool IsReadOnly(object ownerContext) { return false; }
+		public virtual bool IsVertical(object ownerContext) { return false; }
+		public virtual bool MustDisplayFromList(object ownerContext) { return false; }
+		public virtual bool MustSelectFromList(object ownerContext) { return false; }
+		public virtual bool OnEditorBeforeEnterEditMode(EmbeddableEditorBase editor, EmbeddableUIElementBase embeddableElement) { return true; }
+		public virtual void OnEditorDoubleClick(EmbeddableUIElementBase embeddableElem, EmbeddableClickEventArgs e) { }
+		public virtual void OnEditorMouseDown(EmbeddableUIElementBase embeddableElem, EmbeddableMouseDownEventArgs e) { }
+		public virtual void OnEnterEditor(EmbeddableEditorBase editor) { }
+		public virtual void OnLeaveEditor(EmbeddableEditorBase editor) { }
+		public virtual void ReleaseCachedGraphics(Graphics gr) { DrawUtility.ReleaseCachedGraphics(gr); }
+		public virtual bool ResolveAppearance(object ownerContext, ref AppearanceData appearance, ref AppearancePropFlags requestedProps, EmbeddableEditorArea area, bool hotTracking, string customArea) { return false; }
+		public virtual void SetEditorContext(object ownerContext, object editorContext) { }
+		public virtual bool ShouldDrawFocus(object ownerContext) { return false; }
+		public virtual void ShouldShowOverflowIndicator(object ownerContext, ref bool showOverflowIndicator, ref bool showToolTip, ref Image indicatorImage) { showOverflowIndicator = false; showToolTip = false; }
+		public virtual bool UseDefaultEditorCursor(object ownerContext) { return true; }
+		public virtual bool WrapText(object ownerContext) { return false; }
+	}
+
+	/// <summary>A simple owner over settings given to it; used for editors that stand alone.</summary>
+	public partial class DefaultEditorOwner : EmbeddableEditorOwnerBase
+	{
+		private readonly DefaultEditorOwnerSettings settings;
+
+		public DefaultEditorOwner() : this(new DefaultEditorOwnerSettings()) { }
+
+		public DefaultEditorOwner(DefaultEditorOwnerSettings settings) { this.settings = settings ?? new DefaultEditorOwnerSettings(); }
+
+		public DefaultEditorOwnerSettings Settings { get { return this.settings; } }
+
+		public override object GetValue(object ownerContext) { return ownerContext; }
+
+		public override Type GetDataType(object ownerContext) { return this.settings.DataType ?? base.GetDataType(ownerContext); }
+
+		public override IValueList GetValueList(object ownerContext) { return this.settings.ValueList; }
+
+		public override bool IsReadOnly(object ownerContext) { return this.settings.ReadOnly; }
+	}
+
+	public partial class DefaultEditorOwnerSettings
+	{
+		public Type DataType { get; set; }
+		public IValueList ValueList { get; set; }
+		public bool ReadOnly { get; set; }
+		public string Format { get; set; }
+		public int MaxLength { get; set; }
+	}
+
+	/// <summary>An editor that shows and edits a value inside a host element.</summary>
+	public abstract partial class EmbeddableEditorBase : IDisposable
+	{
+		private EmbeddableEditorOwnerBase defaultOwner;
+		private EmbeddableUIElementBase elementBeingEdited;
+		private object editValue;
+		private bool isInEditMode;
+		private bool isDroppedDown;
+
+		protected EmbeddableEditorBase() { }
+
+		protected EmbeddableEditorBase(EmbeddableEditorOwnerBase defaultOwner) { this.defaultOwner = defaultOwner; }
+
+		public EmbeddableEditorOwnerBase DefaultOwner { get { return this.defaultOwner; } }
+
+		public event EventHandler ValueChanged;
+		public event EventHandler SelectionChanged;
+		public event KeyEventHandler KeyDown;
+		public event KeyEventHandler KeyUp;
+		public event KeyPressEventHandler KeyPress;
+		public event CancelEventHandler BeforeEnterEditMode;
+		public event EventHandler AfterEnterEditMode;
+		public event BeforeExitEditModeEventHandler BeforeExitEditMode;
+		public event EventHandler AfterExitEditMode;
+		public event CancelEventHandler BeforeDropDown;
+		public event EventHandler AfterDropDown;
+		public event EventHandler AfterCloseUp;
+
+		public bool IsInEditMode { get { return this.isInEditMode; } }
+
+		public bool IsDroppedDown { get { return this.isDroppedDown; } }
+
+		public EmbeddableUIElementBase ElementBeingEdited { get { return this.elementBeingEdited; } }
+
+		public virtual bool SupportsDropDown { get { return false; } }
+
+		public virtual bool CanFocus { get { return this.isInEditMode; } }
+
+		public bool Focused { get { return this.isInEditMode; } }
+
+		/// <summary>The value being edited; outside edit mode, Nothing.</summary>
+		public virtual object Value
+		{
+			get { return this.editValue; }
+			set
+			{
+				if (!object.Equals(this.editValue, value))
+				{
+					this.editValue = value;
+					this.OnValueChanged();
+				}
+			}
+		}
+
+		/// <summary>The text being edited.</summary>
+		public virtual string CurrentEditText
+		{
+			get
+			{
+				if (!this.isInEditMode)
+					return null;
+				return this.DataValueToText(this.editValue, this.elementBeingEdited.Owner, this.elementBeingEdited.OwnerContext);
+			}
+		}
+
+		/// <summary>True when the text being edited makes a value of the owner's type.</summary>
+		public virtual bool IsValid
+		{
+			get
+			{
+				if (!this.isInEditMode)
+					return true;
+				object value;
+				return this.TryGetOwnerValue(this.CurrentEditText, out value);
+			}
+		}
+
+		protected void OnValueChanged()
+		{
+			EventHandler handler = this.ValueChanged;
+			if (handler != null)
+				handler(this, EventArgs.Empty);
+		}
+
+		protected void OnSelectionChanged()
+		{
+			EventHandler handler = this.SelectionChanged;
+			if (handler != null)
+				handler(this, EventArgs.Empty);
+		}
+
+		protected void RaiseKeyDown(KeyEventArgs e) { KeyEventHandler h = this.KeyDown; if (h != null) h(this, e); }
+		protected void RaiseKeyUp(KeyEventArgs e) { KeyEventHandler h = this.KeyUp; if (h != null) h(this, e); }
+		protected void RaiseKeyPress(KeyPressEventArgs e) { KeyPressEventHandler h = this.KeyPress; if (h != null) h(this, e); }
+
+		/// <summary>True when the editor can edit values of the type.</summary>
+		public virtual bool CanEditType(Type type)
+		{
+			return true;
+		}
+
+		/// <summary>True when the editor compares its values as values (not as the texts shown).</summary>
+		public virtual bool ComparesByValue(EmbeddableEditorOwnerBase owner, object ownerContext)
+		{
+			return owner == null || owner.GetValueList(ownerContext) == null;
+		}
+
+		/// <summary>The text the editor shows for the value: the value list's text when the owner has
+		/// one, else the value formatted with the owner's format; the owner's null text for nothing.</summary>
+		public virtual string DataValueToText(object valueToConvert, EmbeddableEditorOwnerBase owner, object ownerContext)
+		{
+			if (valueToConvert == null || valueToConvert is DBNull)
+			{
+				string nullText = string.Empty;
+				if (owner != null && owner.GetNullText(ownerContext, ref nullText))
+					return nullText;
+				return string.Empty;
+			}
+			IValueList valueList = owner != null ? owner.GetValueList(ownerContext) : null;
+			if (valueList != null)
+			{
+				int index = -1;
+				string text = valueList.GetText(valueToConvert, ref index);
+				if (index >= 0)
+					return text;
+			}
+			string format = null;
+			IFormatProvider provider = null;
+			if (owner != null)
+				owner.GetFormatInfo(ownerContext, ref format, ref provider);
+			IFormattable formattable = valueToConvert as IFormattable;
+			if (formattable != null && !string.IsNullOrEmpty(format))
+				return formattable.ToString(format, provider);
+			return Convert.ToString(valueToConvert, provider ?? System.Globalization.CultureInfo.CurrentCulture);
+		}
+
+		/// <summary>The value as the other side wants it: a value list's data value for a shown text,
+		/// else the value unchanged.</summary>
+		public virtual object GetDataFilteredDestinationValue(object sourceVal, ConversionDirection direction, EmbeddableEditorOwnerBase owner, object ownerContext)
+		{
+			if (direction == ConversionDirection.EditorToOwner)
+			{
+				string text = sourceVal as string;
+				if (text != null)
+				{
+					object value;
+					if (this.TryGetOwnerValue(text, owner, ownerContext, out value))
+						return value;
+				}
+			}
+			return sourceVal;
+		}
+
+		private bool TryGetOwnerValue(string text, out object value)
+		{
+			EmbeddableEditorOwnerBase owner = this.elementBeingEdited != null ? this.elementBeingEdited.Owner : this.defaultOwner;
+			object context = this.elementBeingEdited != null ? this.elementBeingEdited.OwnerContext : null;
+			return this.TryGetOwnerValue(text, owner, context, out value);
+		}
+
+		private bool TryGetOwnerValue(string text, EmbeddableEditorOwnerBase owner, object ownerContext, out object value)
+		{
+			value = text;
+			if (owner == null)
+				return true;
+			IValueList valueList = owner.GetValueList(ownerContext);
+			if (valueList != null)
+			{
+				int index = -1;
+				object listValue = valueList.GetValue(text, ref index);
+				if (index >= 0)
+				{
+					value = listValue;
+					return true;
+				}
+			}
+			if (string.IsNullOrEmpty(text))
+			{
+				value = DBNull.Value;
+				return owner.IsNullable(ownerContext);
+			}
+			Type type = owner.GetDataType(ownerContext);
+			if (type == null || type == typeof(object) || type == typeof(string))
+				return true;
+			Type underlying = Nullable.GetUnderlyingType(type) ?? type;
+			try
+			{
+				TypeConverter converter = TypeDescriptor.GetConverter(underlying);
+				value = converter.ConvertFromString(text);
+				return true;
+			}
+			catch (Exception)
+			{
+				return false;
+			}
+		}
+
+		/// <summary>The element that shows the editor inside parent, reusing previousElement when it is one.</summary>
+		public virtual EmbeddableUIElementBase GetEmbeddableElement(UIElement parent, EmbeddableEditorOwnerBase owner, object ownerContext, bool includeEditElements, bool reserveSpaceForEditElements, bool drawOuterBorders, bool isToolTip, EmbeddableUIElementBase previousElement)
+		{
+			EmbeddableUIElementBase element = previousElement != null && previousElement.Editor == this ? previousElement : this.CreateEmbeddableElement(parent, owner, ownerContext);
+			element.Parent = parent;
+			element.Initialize(this, owner, ownerContext, includeEditElements);
+			return element;
+		}
+
+		public EmbeddableUIElementBase GetEmbeddableElement(UIElement parent, EmbeddableEditorOwnerBase owner, object ownerContext, bool includeEditElements, bool reserveSpaceForEditElements, bool drawOuterBorders, EmbeddableUIElementBase previousElement)
+		{
+			return this.GetEmbeddableElement(parent, owner, ownerContext, includeEditElements, reserveSpaceForEditElements, drawOuterBorders, false, previousElement);
+		}
+
+		protected virtual EmbeddableUIElementBase CreateEmbeddableElement(UIElement parent, EmbeddableEditorOwnerBase owner, object ownerContext)
+		{
+			return new EmbeddableUIElementBase(parent, owner, this, ownerContext);
+		}
+
+		/// <summary>The size the value needs: its text measured in the control's font.</summary>
+		public virtual Size GetSize(EmbeddableEditorOwnerBase owner, object ownerContext, bool valueOnly, bool includeEditElements, bool includeBorders, int maxWidth, int maxHeight)
+		{
+			string text = this.DataValueToText(owner != null ? owner.GetValue(ownerContext) : null, owner, ownerContext);
+			Control control = owner != null ? owner.GetControl(ownerContext) : null;
+			Font font = control != null ? control.Font : Control.DefaultFont;
+			Size size = TextRenderer.MeasureText(text ?? string.Empty, font);
+			if (includeBorders)
+				size += new Size(4, 4);
+			if (maxWidth > 0 && size.Width > maxWidth)
+				size.Width = maxWidth;
+			if (maxHeight > 0 && size.Height > maxHeight)
+				size.Height = maxHeight;
+			return size;
+		}
+
+		/// <summary>Starts editing the value the element shows.</summary>
+		public virtual bool EnterEditMode(EmbeddableUIElementBase embeddableElement)
+		{
+			if (this.isInEditMode || embeddableElement == null)
+				return false;
+			CancelEventArgs args = new CancelEventArgs();
+			CancelEventHandler before = this.BeforeEnterEditMode;
+			if (before != null)
+				before(this, args);
+			if (args.Cancel)
+				return false;
+			if (embeddableElement.Owner != null && !embeddableElement.Owner.OnEditorBeforeEnterEditMode(this, embeddableElement))
+				return false;
+			this.elementBeingEdited = embeddableElement;
+			this.editValue = embeddableElement.Owner != null ? embeddableElement.Owner.GetValue(embeddableElement.OwnerContext) : null;
+			this.isInEditMode = true;
+			if (embeddableElement.Owner != null)
+				embeddableElement.Owner.OnEnterEditor(this);
+			EventHandler after = this.AfterEnterEditMode;
+			if (after != null)
+				after(this, EventArgs.Empty);
+			return true;
+		}
+
+		/// <summary>Stops editing; False when a handler kept the editor in edit mode.</summary>
+		public virtual bool ExitEditMode(bool forceExit, bool applyChanges)
+		{
+			if (!this.isInEditMode)
+				return true;
+			BeforeExitEditModeEventArgs args = new BeforeExitEditModeEventArgs(forceExit, applyChanges);
+			BeforeExitEditModeEventHandler before = this.BeforeExitEditMode;
+			if (before != null)
+				before(this, args);
+			if (args.Cancel && !forceExit)
+				return false;
+			this.CloseUp();
+			EmbeddableUIElementBase element = this.elementBeingEdited;
+			this.isInEditMode = false;
+			this.elementBeingEdited = null;
+			this.editValue = null;
+			if (element != null && element.Owner != null)
+				element.Owner.OnLeaveEditor(this);
+			EventHandler after = this.AfterExitEditMode;
+			if (after != null)
+				after(this, EventArgs.Empty);
+			return true;
+		}
+
+		public virtual bool Focus()
+		{
+			return this.isInEditMode;
+		}
+
+		public virtual void DropDown()
+		{
+			if (!this.SupportsDropDown || this.isDroppedDown || !this.isInEditMode)
+				return;
+			CancelEventArgs args = new CancelEventArgs();
+			CancelEventHandler before = this.BeforeDropDown;
+			if (before != null)
+				before(this, args);
+			if (args.Cancel)
+				return;
+			this.isDroppedDown = true;
+			EventHandler after = this.AfterDropDown;
+			if (after != null)
+				after(this, EventArgs.Empty);
+		}
+
+		public virtual void CloseUp()
+		{
+			if (!this.isDroppedDown)
+				return;
+			this.isDroppedDown = false;
+			EventHandler after = this.AfterCloseUp;
+			if (after != null)
+				after(this, EventArgs.Empty);
+		}
+
+		public virtual EmbeddableEditorBase Clone(EmbeddableEditorOwnerBase defaultOwner)
+		{
+			EmbeddableEditorBase copy = (EmbeddableEditorBase)this.MemberwiseClone();
+			copy.defaultOwner = defaultOwner;
+			copy.elementBeingEdited = null;
+			copy.isInEditMode = false;
+			copy.isDroppedDown = false;
+			return copy;
+		}
+
+		public virtual void Dispose()
+		{
+			if (this.isInEditMode)
+				this.ExitEditMode(true, false);
+		}
+	}
+
+	/// <summary>An editor that edits its value as text.</summary>
+	public partial class EditorWithText : EmbeddableEditorBase
+	{
+		public EditorWithText() { }
+
+		public EditorWithText(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
+
+		public virtual string SelectedText { get; set; }
+		public virtual int SelectionStart { get; set; }
+		public virtual int SelectionLength { get; set; }
+
+		public void SelectAll()
+		{
+			string text = this.CurrentEditText;
+			this.SelectionStart = 0;
+			this.SelectionLength = text != null ? text.Length : 0;
+		}
+	}
+
+	/// <summary>A text editor with a drop-down list (the owner's value list) and buttons.</summary>
+	public partial class EditorWithCombo : EditorWithText
+	{
+		private readonly ArrayList buttonsRight = new ArrayList();
+		private readonly ArrayList buttonsLeft = new ArrayList();
+
+		public EditorWithCombo() { }
+
+		public EditorWithCombo(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
+
+		public override bool SupportsDropDown { get { return true; } }
+
+		public IList ButtonsRight { get { return this.buttonsRight; } }
+
+		public IList ButtonsLeft { get { return this.buttonsLeft; } }
+
+		public int SelectedIndex { get; set; }
+
+		protected virtual void OnTextBoxMouseWheel(MouseEventArgs e) { }
+	}
+
+	/// <summary>A text editor that edits through an input mask.</summary>
+	public partial class EditorWithMask : EditorWithText
+	{
+		private readonly UltraWinMaskedEdit.KeyActionMappings keyActionMappings = new UltraWinMaskedEdit.KeyActionMappings();
+
+		public EditorWithMask() { }
+
+		public EditorWithMask(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
+
+		public UltraWinMaskedEdit.KeyActionMappings KeyActionMappings { get { return this.keyActionMappings; } }
+
+		public event UltraWinMaskedEdit.InvalidCharEventHandler InvalidChar;
+		public event UltraWinMaskedEdit.InvalidOperationEventHandler InvalidOperation;
+
+		protected void OnInvalidChar(UltraWinMaskedEdit.InvalidCharEventArgs e) { UltraWinMaskedEdit.InvalidCharEventHandler h = this.InvalidChar; if (h != null) h(this, e); }
+		protected void OnInvalidOperation(UltraWinMaskedEdit.InvalidOperationEventArgs e) { UltraWinMaskedEdit.InvalidOperationEventHandler h = this.InvalidOperation; if (h != null) h(this, e); }
+	}
+
+	/// <summary>An editor of dates with a drop-down calendar.</summary>
+	public partial class DateTimeEditor : EditorWithMask
+	{
+		public DateTimeEditor() { }
+
+		public DateTimeEditor(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
+
+		public override bool SupportsDropDown { get { return true; } }
+
+		public override bool CanEditType(Type type)
+		{
+			Type t = Nullable.GetUnderlyingType(type) ?? type;
+			return t == typeof(DateTime) || t == typeof(object) || t == typeof(string);
+		}
+	}
+
+	/// <summary>A check box editor.</summary>
+	public partial class CheckEditor : EmbeddableEditorBase
+	{
+		public CheckEditor() { }
+
+		public CheckEditor(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
+
+		public ContentAlignment CheckAlign { get; set; }
+
+		public override bool CanEditType(Type type)
+		{
+			Type t = Nullable.GetUnderlyingType(type) ?? type;
+			return t == typeof(bool) || t == typeof(CheckState) || t == typeof(DefaultableBoolean) || t == typeof(object) || t == typeof(string);
+		}
+	}
+
+	/// <summary>A colour editor with a drop-down picker.</summary>
+	public partial class ColorPickerEditor : EditorWithCombo
+	{
+		public ColorPickerEditor() { }
+
+		public ColorPickerEditor(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
+
+		public override bool CanEditType(Type type)
+		{
+			return type == typeof(Color) || type == typeof(object) || type == typeof(string);
+		}
+	}
+
+	/// <summary>Shows an image value; it does not edit.</summary>
+	public partial class EmbeddableImageRenderer : EmbeddableEditorBase
+	{
+		public EmbeddableImageRenderer() { }
+
+		public EmbeddableImageRenderer(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
+
+		public override bool CanEditType(Type type)
+		{
+			return typeof(Image).IsAssignableFrom(type) || type == typeof(byte[]) || type == typeof(object);
+		}
+
+		public override bool EnterEditMode(EmbeddableUIElementBase embeddableElement)
+		{
+			return false;
+		}
+	}
+
+	/// <summary>A value list shown by a combo editor.</summary>
+	public partial class ValueListEditor : EditorWithCombo
+	{
+		public ValueListEditor() { }
+	}
+
+	/// <summary>Something that hands out the editor it uses.</summary>
+	public partial interface IProvidesEmbeddableEditor
+	{
+		EmbeddableEditorBase Editor { get; }
+	}
+
+	/// <summary>The element an editor shows a value in.</summary>
+	public partial class EmbeddableUIElementBase : UIElement
+	{
+		private EmbeddableEditorOwnerBase owner;
+		private EmbeddableEditorBase editor;
+		private object ownerContext;
+		private bool includeEditElements;
+
+		public EmbeddableUIElementBase(UIElement parent, EmbeddableEditorOwnerBase owner, EmbeddableEditorBase editor, object ownerContext) : base(parent)
+		{
+			this.owner = owner;
+			this.editor = editor;
+			this.ownerContext = ownerContext;
+		}
+
+		internal void Initialize(EmbeddableEditorBase editor, EmbeddableEditorOwnerBase owner, object ownerContext, bool includeEditElements)
+		{
+			this.editor = editor;
+			this.owner = owner;
+			this.ownerContext = ownerContext;
+			this.includeEditElements = includeEditElements;
+		}
+
+		public EmbeddableEditorOwnerBase Owner { get { return this.owner; } }
+		public EmbeddableEditorBase Editor { get { return this.editor; } }
+		public object OwnerContext { get { return this.ownerContext; } }
+		public bool IncludeEditElements { get { return this.includeEditElements; } }
+		public bool IsInEditMode { get { return this.editor != null && this.editor.IsInEditMode && this.editor.ElementBeingEdited == this; } }
+
+		/// <summary>True when the value's text fits in the element.</summary>
+		public virtual bool IsDataFullyVisible
+		{
+			get
+			{
+				if (this.editor == null)
+					return true;
+				Size size = this.editor.GetSize(this.owner, this.ownerContext, true, false, false, 0, 0);
+				Rectangle r = this.RectInsideBorders;
+				return size.Width <= r.Width && size.Height <= r.Height;
+			}
+		}
+
+		public bool HasAncestor(UIElement ancestor)
+		{
+			for (UIElement e = this.Parent; e != null; e = e.Parent)
+			{
+				if (e == ancestor)
+					return true;
+			}
+			return false;
+		}
+	}
+
+	public partial class EmbeddableMouseDownEventArgs : EventArgs
+	{
+		private readonly EmbeddableUIElementBase element;
+		private readonly bool isButton;
+		private readonly MouseEventArgs mouseArgs;
+
+		public EmbeddableMouseDownEventArgs(EmbeddableUIElementBase element, bool isButton, MouseEventArgs mouseArgs)
+		{
+			this.element = element;
+			this.isButton = isButton;
+			this.mouseArgs = mouseArgs;
+		}
+
+		public EmbeddableUIElementBase Element { get { return this.element; } }
+		public bool IsButton { get { return this.isButton; } }
+		public MouseEventArgs MouseArgs { get { return this.mouseArgs; } }
+		public bool EatMessage { get; set; }
+		public bool StayInEditMode { get; set; }
+	}
+
+	public partial class EmbeddableClickEventArgs : EventArgs
+	{
+		private readonly bool isButton;
+
+		public EmbeddableClickEventArgs(bool isButton) { this.isButton = isButton; }
+
+		public bool IsButton { get { return this.isButton; } }
+	}
+
+	public delegate void BeforeExitEditModeEventHandler(object sender, BeforeExitEditModeEventArgs e);
+
+	public partial class BeforeExitEditModeEventArgs : CancelEventArgs
+	{
+		private readonly bool forceExit;
+		private readonly bool applyChanges;
+
+		public BeforeExitEditModeEventArgs(bool forceExit, bool applyChanges)
+		{
+			this.forceExit = forceExit;
+			this.applyChanges = applyChanges;
+		}
+
+		public bool ForceExit { get { return this.forceExit; } }
+		public bool ApplyChanges { get { return this.applyChanges; } }
+	}
+
+	/// <summary>Cached graphics to measure with.</summary>
+	public static partial class DrawUtility
+	{
+		public static Graphics GetCachedGraphics(Control control)
+		{
+			if (control != null && control.IsHandleCreated)
+				return control.CreateGraphics();
+			return Graphics.FromImage(new Bitmap(1, 1));
+		}
+
+		public static void ReleaseCachedGraphics(Graphics g)
+		{
+			if (g != null)
+				g.Dispose();
+		}
+	}
+}
