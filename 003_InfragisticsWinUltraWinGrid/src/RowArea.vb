@@ -1,0 +1,7 @@
+''' <summary>
+''' RowArea: the part of a row that was clicked.
+''' </summary>
+Public Enum RowArea
+	Cell
+	RowSelector
+End Enum
