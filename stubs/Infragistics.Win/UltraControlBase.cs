@@ -1,0 +1,297 @@
+// Stand-in for the control suite's Windows Forms base library (Infragistics.Win): the control
+// base of the suite's controls (UltraControlBase, a Windows Forms Control that hosts a UI
+// element tree and paints/hit-tests through it), the accessible object bases, and the
+// selection manager/strategy contracts. Plain stand-ins beyond what the grid calls.
+using System;
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+using Infragistics.Shared;
+
+namespace Infragistics.Win
+{
+	public abstract partial class UltraControlBase : Control
+	{
+		private int updateCount;
+		private bool designerChangeNotificationsDisabled;
+		private UIElement lastElementEntered;
+
+		protected UltraControlBase()
+		{
+			this.SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.ResizeRedraw | ControlStyles.UserPaint, true);
+		}
+
+		/// <summary>The element at the root of the control's element tree.</summary>
+		protected abstract ControlUIElementBase ControlUIElement { get; }
+
+		public ControlUIElementBase UIElementRoot { get { return this.ControlUIElement; } }
+
+		public event PropertyChangedEventHandler PropertyChanged;
+		public event UIElementEventHandler MouseEnterElement;
+		public event UIElementEventHandler MouseLeaveElement;
+
+		protected void NotifyPropChange(Enum propId)
+		{
+			this.NotifyPropChange(propId, null);
+		}
+
+		/// <summary>Reports a change of one of the control's properties (with the sub-object change that caused it).</summary>
+		protected void NotifyPropChange(Enum propId, PropChangeInfo trigger)
+		{
+			this.OnPropertyChanged(new PropertyChangedEventArgs(propId != null ? propId.ToString() : string.Empty));
+		}
+
+		protected virtual void OnPropertyChanged(PropertyChangedEventArgs e)
+		{
+			PropertyChangedEventHandler handler = this.PropertyChanged;
+			if (handler != null)
+				handler(this, e);
+		}
+
+		protected virtual void OnMouseEnterElement(UIElementEventArgs e)
+		{
+			UIElementEventHandler handler = this.MouseEnterElement;
+			if (handler != null)
+				handler(this, e);
+		}
+
+		protected virtual void OnMouseLeaveElement(UIElementEventArgs e)
+		{
+			UIElementEventHandler handler = this.MouseLeaveElement;
+			if (handler != null)
+				handler(this, e);
+		}
+
+		/// <summary>True while change notifications to the designer are off.</summary>
+		protected bool DesignerChangeNotificationsDisabled
+		{
+			get { return this.designerChangeNotificationsDisabled; }
+			set { this.designerChangeNotificationsDisabled = value; }
+		}
+
+		/// <summary>Stops painting until EndUpdate.</summary>
+		public virtual void BeginUpdate()
+		{
+			this.updateCount++;
+		}
+
+		public void EndUpdate()
+		{
+			this.EndUpdate(true);
+		}
+
+		public virtual void EndUpdate(bool invalidate)
+		{
+			if (this.updateCount > 0)
+				this.updateCount--;
+			if (this.updateCount == 0 && invalidate)
+				this.Invalidate();
+		}
+
+		public bool IsUpdatingBase { get { return this.updateCount > 0; } }
+
+		/// <summary>At design time, True when a click at the point goes to the control.</summary>
+		protected virtual bool IsPointDesignTimeActive(Point pt)
+		{
+			return false;
+		}
+
+		/// <summary>The child control that has the focus, if any.</summary>
+		protected Control GetFocusedChildControl()
+		{
+			foreach (Control child in this.Controls)
+			{
+				if (child.ContainsFocus)
+					return child;
+			}
+			return null;
+		}
+
+		/// <summary>Moves the focus to the next (or previous) control in the tab order.</summary>
+		protected void SetFocusToNextControl(bool forward)
+		{
+			Control parent = this.Parent;
+			while (parent != null && !(parent is ContainerControl) && parent.Parent != null)
+				parent = parent.Parent;
+			if (parent != null)
+				parent.SelectNextControl(this, forward, true, true, true);
+		}
+
+		protected override void OnPaint(PaintEventArgs e)
+		{
+			base.OnPaint(e);
+			ControlUIElementBase element = this.ControlUIElement;
+			if (element != null && this.updateCount == 0)
+			{
+				element.Rect = this.ClientRectangle;
+				element.Draw(e.Graphics, e.ClipRectangle, false, AlphaBlendMode.Standard);
+			}
+		}
+
+		protected override void OnMouseMove(MouseEventArgs e)
+		{
+			base.OnMouseMove(e);
+			ControlUIElementBase root = this.ControlUIElement;
+			UIElement element = root != null ? root.ElementFromPoint(e.Location) : null;
+			if (element != this.lastElementEntered)
+			{
+				if (this.lastElementEntered != null)
+					this.OnMouseLeaveElement(new UIElementEventArgs(this.lastElementEntered));
+				this.lastElementEntered = element;
+				if (element != null)
+					this.OnMouseEnterElement(new UIElementEventArgs(element));
+			}
+		}
+
+		protected override void OnMouseLeave(EventArgs e)
+		{
+			base.OnMouseLeave(e);
+			if (this.lastElementEntered != null)
+			{
+				this.OnMouseLeaveElement(new UIElementEventArgs(this.lastElementEntered));
+				this.lastElementEntered = null;
+			}
+		}
+
+		protected override void Dispose(bool disposing)
+		{
+			if (disposing)
+			{
+				ControlUIElementBase element = this.ControlUIElement;
+				if (element != null)
+					element.Dispose();
+			}
+			base.Dispose(disposing);
+		}
+
+		/// <summary>The accessible object of a control with an element tree.</summary>
+		public partial class UltraControlAccessibleObject : ControlAccessibleObject
+		{
+			public UltraControlAccessibleObject(Control owner) : base(owner) { }
+		}
+	}
+
+	/// <summary>An accessible object that stands for a part of a control (a row, a header).</summary>
+	public abstract partial class AccessibleObjectWrapper : AccessibleObject
+	{
+		protected AccessibleObjectWrapper() { }
+
+		/// <summary>The control whose thread the object's calls run on.</summary>
+		protected virtual Control GetMarshallingControl()
+		{
+			return null;
+		}
+	}
+
+	#region Selection
+
+	/// <summary>What a control does for its selection strategies: selecting, activating, pivot, dragging.</summary>
+	public partial interface ISelectionManager
+	{
+		bool ActivateItem(ISelectableItem item);
+		void ClearInitialSelection();
+		void DoDragScrollHorizontal(int timerInterval);
+		bool DoesDragNeedScrollHorizontal(Point mouseLoc, ref int timerInterval);
+		bool DoesDragNeedScrollVertical(Point mouseLoc, ref int timerInterval);
+		void DoDragScrollVertical(int timerInterval);
+		void EnterSnakingMode(ISelectableItem item);
+		Control GetControl();
+		ISelectableItem GetPivotItem(ISelectableItem item);
+		ISelectionStrategy GetSelectionStrategy(ISelectableItem item);
+		bool IsItemSelectableWithCurrentSelection(ISelectableItem item);
+		bool IsMaxSelectedItemsExceeded(ISelectableItem item);
+		ISelectableItem ItemNearestPoint(Point point, ISelectableItem lastItem);
+		void OnDragEnd(bool cancelled);
+		void OnDragMove(ref MouseMessageInfo msginfo);
+		bool OnDragStart(ISelectableItem item, Point mousePosition);
+		void OnMouseUp(ref MouseMessageInfo msginfo);
+		bool SelectItem(ISelectableItem item, bool clearExistingSelection);
+		bool SelectRange(ISelectableItem item, bool clearExistingSelection);
+		void SetInitialSelection(ISelectableItem item);
+		void SetPivotItem(ISelectableItem item, bool isRangeSelect);
+		void TranslateItem(ref ISelectableItem item);
+		bool UnselectItem(ISelectableItem item, bool clearExistingSelection);
+		bool UnselectRange(ISelectableItem item, bool clearExistingSelection);
+	}
+
+	/// <summary>How items are selected with mouse and keys.</summary>
+	public partial interface ISelectionStrategy
+	{
+		bool IsMultiSelect { get; }
+		bool IsSingleSelect { get; }
+		bool CanItemBeNavigatedTo(ISelectableItem item, bool shiftKeyDown, bool ctlKeyDown);
+		bool OnMouseMessage(ISelectableItem item, ref MouseMessageInfo msginfo);
+	}
+
+	/// <summary>Hands out the selection strategy for each kind of item.</summary>
+	public partial interface ISelectionStrategyProvider
+	{
+		SelectionStrategyBase SelectionStrategyCell { get; }
+		SelectionStrategyBase SelectionStrategyRow { get; }
+		SelectionStrategyBase SelectionStrategyColumn { get; }
+		SelectionStrategyBase SelectionStrategyGroupByRow { get; }
+	}
+
+	public abstract partial class SelectionStrategyBase : ISelectionStrategy
+	{
+		private readonly ISelectionManager manager;
+
+		protected SelectionStrategyBase(ISelectionManager manager) { this.manager = manager; }
+
+		public ISelectionManager SelectionManager { get { return this.manager; } }
+
+		public abstract bool IsMultiSelect { get; }
+		public abstract bool IsSingleSelect { get; }
+
+		/// <summary>Any selectable item can be navigated to.</summary>
+		public virtual bool CanItemBeNavigatedTo(ISelectableItem item, bool shiftKeyDown, bool ctlKeyDown)
+		{
+			return item != null && item.IsTabStop;
+		}
+
+		/// <summary>A left click activates the item and selects it as the strategy allows.</summary>
+		public virtual bool OnMouseMessage(ISelectableItem item, ref MouseMessageInfo msginfo)
+		{
+			if (item == null || this.manager == null)
+				return false;
+			if (!this.manager.ActivateItem(item))
+				return false;
+			if (!item.IsSelectable || (!this.IsMultiSelect && !this.IsSingleSelect))
+				return true;
+			bool ctl = (Control.ModifierKeys & Keys.Control) != 0;
+			bool shift = (Control.ModifierKeys & Keys.Shift) != 0;
+			if (this.IsMultiSelect && shift)
+				return this.manager.SelectRange(item, !ctl);
+			if (this.IsMultiSelect && ctl)
+				return item.IsSelected ? this.manager.UnselectItem(item, false) : this.manager.SelectItem(item, false);
+			this.manager.SetPivotItem(item, false);
+			return this.manager.SelectItem(item, true);
+		}
+	}
+
+	/// <summary>Nothing can be selected.</summary>
+	public partial class SelectionStrategyNone : SelectionStrategyBase
+	{
+		public SelectionStrategyNone(ISelectionManager manager) : base(manager) { }
+		public override bool IsMultiSelect { get { return false; } }
+		public override bool IsSingleSelect { get { return false; } }
+	}
+
+	/// <summary>One item at a time.</summary>
+	public partial class SelectionStrategySingle : SelectionStrategyBase
+	{
+		public SelectionStrategySingle(ISelectionManager manager) : base(manager) { }
+		public override bool IsMultiSelect { get { return false; } }
+		public override bool IsSingleSelect { get { return true; } }
+	}
+
+	/// <summary>Several items, with Shift for ranges and Ctrl to add.</summary>
+	public partial class SelectionStrategyExtended : SelectionStrategyBase
+	{
+		public SelectionStrategyExtended(ISelectionManager manager) : base(manager) { }
+		public override bool IsMultiSelect { get { return true; } }
+		public override bool IsSingleSelect { get { return false; } }
+	}
+
+	#endregion
+}
