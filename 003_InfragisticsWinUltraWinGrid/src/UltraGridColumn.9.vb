@@ -805,7 +805,7 @@ Partial Public Class UltraGridColumn
             ' The info object is created on first access. Its property changes are forwarded as
             ' this column's sub-object changes.
             If Me._rowLayoutColumnInfo Is Nothing Then
-                Me._rowLayoutColumnInfo = New ColumnLayoutInfo(Me)
+                Me._rowLayoutColumnInfo = New RowLayoutColumnInfo(Me)
                 AddHandler Me._rowLayoutColumnInfo.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
             End If
 
