@@ -1,10 +1,7 @@
 ''' <summary>
-''' Nullable.
+''' Nullable: how a column stores an empty value.
 ''' </summary>
 Public Enum Nullable
 	Automatic
-	Null
-	EmptyString
-	Nothing
 	Disallow
 End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' ColumnSizingArea: where in a band a column can be sized with the mouse.
+''' </summary>
+Public Enum ColumnSizingArea
+	[Default]
+	HeadersOnly
+	CellsOnly
+	EntireColumn
+End Enum

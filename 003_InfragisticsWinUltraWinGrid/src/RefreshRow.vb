@@ -1,0 +1,6 @@
+''' <summary>
+''' RefreshRow: what refreshing the rows does.
+''' </summary>
+Public Enum RefreshRow
+	RefreshDisplay
+End Enum
