@@ -703,7 +703,7 @@ Public Class LayoutsCollection
     End Property
 
 
-    Public Function Add() As UltraGridLayout
+    Public Overloads Function Add() As UltraGridLayout
 
         Dim layout As New UltraGridLayout()
 

@@ -10,8 +10,6 @@ Partial Public Class UltraGridLayout
 
 #Region "Data Members"
 
-    Private bandCollection As BandsCollection
-
     ''' <summary>
     ''' This counter is raised whenever cell child elements must be rebuilt. Each raise also
     ''' raises the row child elements version.
@@ -577,9 +575,9 @@ Partial Public Class UltraGridLayout
 
     Friend Sub BumpSummariesVersion()
         ' Bands that are Nothing or have no summaries are skipped. Unlike ClearGroupByColumns,
-        ' this reads the field directly without checking it, so bandCollection must be
+        ' this reads the field directly without checking it, so _bands must be
         ' non-Nothing here.
-        For Each band As UltraGridBand In Me.bandCollection
+        For Each band As UltraGridBand In Me._bands
             If Not band Is Nothing AndAlso band.HasSummaries Then
                 band.Summaries.BumpSummariesVersion()
             End If

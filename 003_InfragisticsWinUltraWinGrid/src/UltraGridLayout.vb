@@ -100,7 +100,6 @@ Partial Public Class UltraGridLayout
     Private _lineUpCursor As System.Windows.Forms.Cursor = Nothing
     Private _lineDownCursor As System.Windows.Forms.Cursor = Nothing
 
-    Private _cellChildElementsCacheVersion As Integer = 0
     Private _rowChildElementsCacheVersion As Integer = 0
     Private _scrollStyle As ScrollStyle = Infragistics.Win.UltraWinGrid.ScrollStyle.Deferred
     Private _dontFireCellChangeEvent As Boolean = False
