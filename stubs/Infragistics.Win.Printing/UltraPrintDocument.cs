@@ -1,0 +1,125 @@
+// Stand-in for the control suite's printing library (Infragistics.Win.Printing): the print
+// document base the grid's print document derives from. It is a framework PrintDocument that
+// keeps its settings through an ObjectStreamer, raises PagePrinted after each page and works
+// out the page body (the page's margin bounds).
+using System;
+using System.ComponentModel;
+using System.Drawing;
+using System.Drawing.Printing;
+using System.Runtime.Serialization;
+using Infragistics.Shared;
+using Infragistics.Shared.Serialization;
+
+namespace Infragistics.Win.Printing
+{
+	public delegate void PagePrintedEventHandler(object sender, PagePrintedEventArgs e);
+
+	public partial class PagePrintedEventArgs : EventArgs
+	{
+		private readonly int pageNumber;
+		private readonly bool hasMorePages;
+
+		public PagePrintedEventArgs(int pageNumber, bool hasMorePages)
+		{
+			this.pageNumber = pageNumber;
+			this.hasMorePages = hasMorePages;
+		}
+
+		public int PageNumber { get { return this.pageNumber; } }
+		public bool HasMorePages { get { return this.hasMorePages; } }
+	}
+
+	public enum UltraPrintDocumentPropertyIds { Reset = 1, Page, Header, Footer }
+
+	public partial class UltraPrintDocument : PrintDocument
+	{
+		private int pageNumber;
+
+		public UltraPrintDocument() : this(null) { }
+
+		public UltraPrintDocument(IContainer container)
+		{
+			if (container != null)
+				container.Add(this);
+			this.Reset(false);
+		}
+
+		public event PagePrintedEventHandler PagePrinted;
+		public event PropertyChangedEventHandler PropertyChanged;
+
+		public int PageNumber { get { return this.pageNumber; } }
+
+		/// <summary>True when pages may differ in the size of their body.</summary>
+		protected virtual bool SupportsVariableSectionSize { get { return false; } }
+
+		protected void NotifyPropChange(Enum propId)
+		{
+			PropertyChangedEventHandler handler = this.PropertyChanged;
+			if (handler != null)
+				handler(this, new PropertyChangedEventArgs(propId != null ? propId.ToString() : string.Empty));
+		}
+
+		/// <summary>Throws when the value is not a member of the enum.</summary>
+		protected void VerifyEnumPropertyIsValid(Type enumType, int value)
+		{
+			if (!Enum.IsDefined(enumType, value))
+				throw new InvalidEnumArgumentException("value", value, enumType);
+		}
+
+		/// <summary>Puts the settings back to their defaults.</summary>
+		public virtual void Reset(bool deserializing)
+		{
+			if (!deserializing)
+				this.NotifyPropChange(UltraPrintDocumentPropertyIds.Reset);
+		}
+
+		/// <summary>Writes the document's settings into the streamer.</summary>
+		protected virtual void GetObjectData(ObjectStreamer streamer)
+		{
+			if (this.DocumentName != "document")
+				streamer.Dictionary.Add("DocumentName", this.DocumentName);
+		}
+
+		/// <summary>Reads one setting written by GetObjectData.</summary>
+		protected virtual void DeserializeProperty(SerializationEntry entry)
+		{
+			if (entry.Name == "DocumentName")
+				this.DocumentName = (string)Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, typeof(string), this.DocumentName);
+		}
+
+		/// <summary>The area of the page the body is printed in.</summary>
+		protected Rectangle CalculatePageBodyArea(PrintPageEventArgs e)
+		{
+			return e.MarginBounds;
+		}
+
+		protected override void OnBeginPrint(PrintEventArgs e)
+		{
+			this.pageNumber = 0;
+			base.OnBeginPrint(e);
+		}
+
+		protected override void OnPrintPage(PrintPageEventArgs e)
+		{
+			this.pageNumber++;
+			base.OnPrintPage(e);
+			this.OnPagePrinted(new PagePrintedEventArgs(this.pageNumber, e.HasMorePages));
+		}
+
+		protected virtual void OnPagePrinted(PagePrintedEventArgs e)
+		{
+			PagePrintedEventHandler handler = this.PagePrinted;
+			if (handler != null)
+				handler(this, e);
+		}
+
+		protected override void OnEndPrint(PrintEventArgs e)
+		{
+			base.OnEndPrint(e);
+			this.OnPrintEnded();
+		}
+
+		/// <summary>Called once printing has finished.</summary>
+		protected virtual void OnPrintEnded() { }
+	}
+}

@@ -1,0 +1,92 @@
+// Stand-in for the control suite's scroll bar library (Infragistics.Win.UltraWinScrollBar):
+// the look of a control's scroll bars (appearance and view style), kept and copied.
+using System;
+using System.ComponentModel;
+using System.Runtime.Serialization;
+using Infragistics.Shared;
+
+namespace Infragistics.Win.UltraWinScrollBar
+{
+	public enum ScrollBarViewStyle { Default = 0, Standard, Office2007, XP }
+
+	public enum ScrollBarLookPropIds { Appearance = 1, ViewStyle }
+
+	[Serializable, TypeConverter(typeof(ExpandableObjectConverter))]
+	public partial class ScrollBarLook : SubObjectBase, ICloneable
+	{
+		[NonSerialized]
+		private AppearancesCollection appearances;
+		private AppearanceHolder appearanceHolder;
+		private ScrollBarViewStyle viewStyle;
+
+		public ScrollBarLook() { }
+
+		public ScrollBarLook(AppearancesCollection appearances) { this.appearances = appearances; }
+
+		public AppearanceBase Appearance
+		{
+			get
+			{
+				if (this.appearanceHolder == null)
+				{
+					this.appearanceHolder = new AppearanceHolder();
+					this.appearanceHolder.Collection = this.appearances;
+					this.appearanceHolder.SubObjectPropChanged += this.SubObjectPropChangeHandler;
+				}
+				return this.appearanceHolder.Appearance;
+			}
+			set
+			{
+				AppearanceBase current = this.Appearance;
+				this.appearanceHolder.Appearance = value;
+			}
+		}
+
+		public bool HasAppearance { get { return this.appearanceHolder != null && this.appearanceHolder.HasAppearance; } }
+
+		public ScrollBarViewStyle ViewStyle
+		{
+			get { return this.viewStyle; }
+			set
+			{
+				if (this.viewStyle != value)
+				{
+					this.viewStyle = value;
+					this.NotifyPropChange(ScrollBarLookPropIds.ViewStyle);
+				}
+			}
+		}
+
+		protected override void OnSubObjectPropChanged(PropChangeInfo propChange)
+		{
+			this.NotifyPropChange(ScrollBarLookPropIds.Appearance, propChange);
+		}
+
+		public bool ShouldSerialize()
+		{
+			return this.viewStyle != ScrollBarViewStyle.Default || (this.appearanceHolder != null && this.appearanceHolder.ShouldSerialize());
+		}
+
+		public void Reset()
+		{
+			this.viewStyle = ScrollBarViewStyle.Default;
+			if (this.appearanceHolder != null)
+				this.appearanceHolder.Reset();
+			this.NotifyPropChange(ScrollBarLookPropIds.ViewStyle);
+		}
+
+		public ScrollBarLook Clone()
+		{
+			ScrollBarLook copy = new ScrollBarLook(this.appearances);
+			copy.viewStyle = this.viewStyle;
+			if (this.appearanceHolder != null)
+			{
+				copy.appearanceHolder = this.appearanceHolder.Clone();
+				copy.appearanceHolder.SubObjectPropChanged += copy.SubObjectPropChangeHandler;
+			}
+			return copy;
+		}
+
+		object ICloneable.Clone() { return this.Clone(); }
+	}
+}
