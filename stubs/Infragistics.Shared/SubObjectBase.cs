@@ -129,7 +129,8 @@ namespace Infragistics.Shared
 		private SubObjectPropChangeEventHandler subObjectPropChanged;
 		[NonSerialized]
 		private SubObjectPropChangeEventHandler subObjectPropChangeHandler;
-		private object tag;
+		/// <summary>The storage behind Tag.</summary>
+		protected object tagValue;
 
 		public event SubObjectPropChangeEventHandler SubObjectPropChanged
 		{
@@ -172,12 +173,12 @@ namespace Infragistics.Shared
 		[TypeConverter(typeof(StringConverter))]
 		public object Tag
 		{
-			get { return this.tag; }
+			get { return this.tagValue; }
 			set
 			{
-				if (this.tag != value)
+				if (this.tagValue != value)
 				{
-					this.tag = value;
+					this.tagValue = value;
 					this.NotifyPropChange(SubObjectPropIds.Tag);
 				}
 			}
@@ -185,7 +186,7 @@ namespace Infragistics.Shared
 
 		public bool ShouldSerializeTag()
 		{
-			return this.tag != null;
+			return this.tagValue != null;
 		}
 
 		public void ResetTag()
@@ -196,21 +197,21 @@ namespace Infragistics.Shared
 		/// <summary>Writes the tag as the "Tag" entry when it can be serialized.</summary>
 		protected void SerializeTag(SerializationInfo info)
 		{
-			if (this.tag != null && Serialization.Utils.IsSafelySerializable(this.tag))
-				info.AddValue("Tag", this.tag);
+			if (this.tagValue != null && Serialization.Utils.IsSafelySerializable(this.tagValue))
+				info.AddValue("Tag", this.tagValue);
 		}
 
 		/// <summary>Reads the tag back from its "Tag" entry.</summary>
 		protected void DeserializeTag(SerializationEntry entry)
 		{
-			this.tag = entry.Value;
+			this.tagValue = entry.Value;
 		}
 
 		/// <summary>Takes the tag over from another sub-object.</summary>
 		protected void InitializeFrom(SubObjectBase source)
 		{
 			if (source != null)
-				this.tag = source.tag;
+				this.tagValue = source.tagValue;
 		}
 	}
 

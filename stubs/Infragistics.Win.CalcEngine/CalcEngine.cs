@@ -12,6 +12,11 @@ namespace Infragistics.Win.CalcEngine
 {
 	public enum ResolveReferenceType { SameBand = 0, LeftHandSide, RightHandSide }
 
+	/// <summary>What a control asks the calc manager to do.</summary>
+	public enum UltraCalcAction { Recalc = 0, AddReferenceToRecalcChain, RemoveReferenceFromRecalcChain, DirtyValue }
+
+	public delegate void UltraCalcReferenceEventHandler(object sender, UltraCalcReferenceEventArgs e);
+
 	/// <summary>A value a formula works with.</summary>
 	[Serializable]
 	public partial class UltraCalcValue
@@ -137,6 +142,10 @@ namespace Infragistics.Win.CalcEngine
 		void EnsureCalculated(IUltraCalcReference reference, bool wait);
 		void DirtyAllFormulas();
 		void ReInitialize();
+		object PerformAction(UltraCalcAction action, object data);
+		void AddParticipant(IUltraCalcParticipant participant);
+		void RemoveParticipant(IUltraCalcParticipant participant);
+		event UltraCalcReferenceEventHandler CalcEngineDirtyValue;
 	}
 
 	/// <summary>A control that takes part in the formula engine.</summary>
@@ -528,14 +537,46 @@ namespace Infragistics.Win.CalcEngine
 		}
 	}
 
+	/// <summary>A reference that could not be made: its name and why.</summary>
+	public partial class UltraCalcReferenceError : RefBase
+	{
+		private readonly string name;
+		private readonly string message;
+
+		public UltraCalcReferenceError(string name, string message)
+		{
+			this.name = name;
+			this.message = message;
+		}
+
+		public string Message { get { return this.message; } }
+
+		public override RefBase BaseParent { get { return null; } }
+		public override string ElementName { get { return this.name; } }
+		public override string AbsoluteName { get { return this.name; } }
+		public override UltraCalcValue Value
+		{
+			get { return new UltraCalcValue(new UltraCalcErrorValue(UltraCalcErrorCode.Reference, this.message)); }
+			set { }
+		}
+	}
+
 	/// <summary>A reference taken without the anchor of a particular row.</summary>
 	public partial class RefUnAnchored : RefBase
 	{
 		private readonly RefBase wrapped;
+		private RefParser relativeReference;
 
 		public RefUnAnchored(RefBase reference) { this.wrapped = reference; }
 
 		public RefBase WrappedReference { get { return this.wrapped; } }
+
+		/// <summary>The name as it was written, relative to where it is used.</summary>
+		public RefParser RelativeReference
+		{
+			get { return this.relativeReference; }
+			set { this.relativeReference = value; }
+		}
 
 		public override RefBase BaseParent { get { return this.wrapped != null ? this.wrapped.BaseParent : null; } }
 		public override string ElementName { get { return this.wrapped != null ? this.wrapped.ElementName : string.Empty; } }

@@ -185,5 +185,16 @@ namespace Infragistics.Shared
 	public partial class UltraComponentDesigner : ComponentDesigner { }
 
 	/// <summary>The property grid of the suite's property pages.</summary>
-	public partial class UltraPropPagePropertyGrid : PropertyGrid { }
+	public partial class UltraPropPagePropertyGrid : PropertyGrid
+	{
+		private object component;
+
+		/// <summary>Ties the grid to the component whose parts it shows.</summary>
+		public void Initialize(object component)
+		{
+			this.component = component;
+		}
+
+		public object Component { get { return this.component; } }
+	}
 }

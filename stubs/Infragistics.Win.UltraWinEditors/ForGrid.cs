@@ -4,6 +4,8 @@ using System;
 
 namespace Infragistics.Win.UltraWinEditors
 {
+	public delegate void EditorButtonEventHandler(object sender, EditorButtonEventArgs e);
+
 	public partial class EditorButtonEventArgs : EventArgs
 	{
 		private readonly object button;

@@ -111,10 +111,18 @@ namespace Infragistics.Win.UltraWinMaskedEdit
 	public partial class InvalidCharEventArgs : EventArgs
 	{
 		private readonly char c;
+		private readonly char displayChar;
 
-		public InvalidCharEventArgs(char c) { this.c = c; }
+		public InvalidCharEventArgs(char c) : this(c, c) { }
+
+		public InvalidCharEventArgs(char c, char displayChar)
+		{
+			this.c = c;
+			this.displayChar = displayChar;
+		}
 
 		public char Char { get { return this.c; } }
+		public char DisplayChar { get { return this.displayChar; } }
 		public bool Beep { get; set; }
 	}
 

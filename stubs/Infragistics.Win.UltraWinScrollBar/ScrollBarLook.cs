@@ -23,6 +23,14 @@ namespace Infragistics.Win.UltraWinScrollBar
 
 		public ScrollBarLook(AppearancesCollection appearances) { this.appearances = appearances; }
 
+		/// <summary>Gives the look the collection shared appearances come from.</summary>
+		public void InitializeAppearances(AppearancesCollection appearances)
+		{
+			this.appearances = appearances;
+			if (this.appearanceHolder != null)
+				this.appearanceHolder.Collection = appearances;
+		}
+
 		public AppearanceBase Appearance
 		{
 			get

@@ -15,7 +15,7 @@ namespace Infragistics.Win
 	public partial struct AppearanceData
 	{
 		private AppearancePropFlags setProps;
-		private Color backColor, backColor2, backColorDisabled, borderColor, foreColor, foreColorDisabled;
+		private Color backColor, backColor2, backColorDisabled, backColorDisabled2, borderColor, borderColor3DBase, foreColor, foreColorDisabled;
 		private Cursor cursor;
 		private object image;
 		private Image imageBackground;
@@ -27,6 +27,8 @@ namespace Infragistics.Win
 		public Color BackColor { get { return this.backColor; } set { this.backColor = value; this.Mark(AppearancePropFlags.BackColor, !value.IsEmpty); } }
 		public Color BackColor2 { get { return this.backColor2; } set { this.backColor2 = value; this.Mark(AppearancePropFlags.BackColor2, !value.IsEmpty); } }
 		public Color BackColorDisabled { get { return this.backColorDisabled; } set { this.backColorDisabled = value; this.Mark(AppearancePropFlags.BackColorDisabled, !value.IsEmpty); } }
+		public Color BackColorDisabled2 { get { return this.backColorDisabled2; } set { this.backColorDisabled2 = value; this.Mark(AppearancePropFlags.BackColorDisabled2, !value.IsEmpty); } }
+		public Color BorderColor3DBase { get { return this.borderColor3DBase; } set { this.borderColor3DBase = value; this.Mark(AppearancePropFlags.BorderColor3DBase, !value.IsEmpty); } }
 		public Color BorderColor { get { return this.borderColor; } set { this.borderColor = value; this.Mark(AppearancePropFlags.BorderColor, !value.IsEmpty); } }
 		public Color ForeColor { get { return this.foreColor; } set { this.foreColor = value; this.Mark(AppearancePropFlags.ForeColor, !value.IsEmpty); } }
 		public Color ForeColorDisabled { get { return this.foreColorDisabled; } set { this.foreColorDisabled = value; this.Mark(AppearancePropFlags.ForeColorDisabled, !value.IsEmpty); } }
@@ -103,6 +105,8 @@ namespace Infragistics.Win
 			if ((take & AppearancePropFlags.BackColor2) != 0) target.BackColor2 = source.backColor2;
 			if ((take & AppearancePropFlags.BackColorDisabled) != 0) target.BackColorDisabled = source.backColorDisabled;
 			if ((take & AppearancePropFlags.BorderColor) != 0) target.BorderColor = source.borderColor;
+			if ((take & AppearancePropFlags.BackColorDisabled2) != 0) target.BackColorDisabled2 = source.backColorDisabled2;
+			if ((take & AppearancePropFlags.BorderColor3DBase) != 0) target.BorderColor3DBase = source.borderColor3DBase;
 			if ((take & AppearancePropFlags.ForeColor) != 0) target.ForeColor = source.foreColor;
 			if ((take & AppearancePropFlags.ForeColorDisabled) != 0) target.ForeColorDisabled = source.foreColorDisabled;
 			if ((take & AppearancePropFlags.Cursor) != 0) target.Cursor = source.cursor;
@@ -396,6 +400,15 @@ namespace Infragistics.Win
 			appearance.SubObjectPropChanged -= this.SubObjectPropChangeHandler;
 			this.InternalRemove(appearance);
 			this.NotifyPropChange(AppearancePropIds.Appearances);
+		}
+
+		/// <summary>Adds copies of the other collection's appearances.</summary>
+		public void CloneAndAppendContents(AppearancesCollection source)
+		{
+			if (source == null)
+				return;
+			for (int i = 0; i < source.Count; i++)
+				this.Add((AppearanceBase)source[i].Clone());
 		}
 
 		public void Clear()

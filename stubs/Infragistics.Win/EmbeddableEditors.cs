@@ -209,6 +209,18 @@ namespace Infragistics.Win
 			return true;
 		}
 
+		/// <summary>True when the editor can show values of the type.</summary>
+		public virtual bool CanRenderType(Type type)
+		{
+			return this.CanEditType(type);
+		}
+
+		/// <summary>The type of the element GetEmbeddableElement returns.</summary>
+		public virtual Type GetEmbeddableElementType()
+		{
+			return typeof(EmbeddableUIElementBase);
+		}
+
 		/// <summary>True when the editor compares its values as values (not as the texts shown).</summary>
 		public virtual bool ComparesByValue(EmbeddableEditorOwnerBase owner, object ownerContext)
 		{
@@ -455,21 +467,42 @@ namespace Infragistics.Win
 		}
 	}
 
-	/// <summary>A text editor with a drop-down list (the owner's value list) and buttons.</summary>
-	public partial class EditorWithCombo : EditorWithText
+	public enum ButtonDisplayStyle { Always = 0, OnMouseEnter, OnFocus, OnMouseEnterOrFocus, Never }
+
+	/// <summary>A text editor with buttons at its sides; clicking one raises EditorButtonClick.</summary>
+	public partial class EmbeddableEditorButtonBase : EditorWithText
 	{
 		private readonly ArrayList buttonsRight = new ArrayList();
 		private readonly ArrayList buttonsLeft = new ArrayList();
 
+		public EmbeddableEditorButtonBase() { }
+
+		public EmbeddableEditorButtonBase(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
+
+		public event UltraWinEditors.EditorButtonEventHandler EditorButtonClick;
+
+		public IList ButtonsRight { get { return this.buttonsRight; } }
+
+		public IList ButtonsLeft { get { return this.buttonsLeft; } }
+
+		public ButtonDisplayStyle ButtonDisplayStyle { get; set; }
+
+		protected void OnEditorButtonClick(UltraWinEditors.EditorButtonEventArgs e)
+		{
+			UltraWinEditors.EditorButtonEventHandler handler = this.EditorButtonClick;
+			if (handler != null)
+				handler(this, e);
+		}
+	}
+
+	/// <summary>A text editor with a drop-down list (the owner's value list) and buttons.</summary>
+	public partial class EditorWithCombo : EmbeddableEditorButtonBase
+	{
 		public EditorWithCombo() { }
 
 		public EditorWithCombo(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
 
 		public override bool SupportsDropDown { get { return true; } }
-
-		public IList ButtonsRight { get { return this.buttonsRight; } }
-
-		public IList ButtonsLeft { get { return this.buttonsLeft; } }
 
 		public int SelectedIndex { get; set; }
 
@@ -486,6 +519,12 @@ namespace Infragistics.Win
 		public EditorWithMask(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
 
 		public UltraWinMaskedEdit.KeyActionMappings KeyActionMappings { get { return this.keyActionMappings; } }
+
+		/// <summary>The characters shown while editing (the text in the mask).</summary>
+		public string DisplayChars
+		{
+			get { return this.IsInEditMode ? this.CurrentEditText : null; }
+		}
 
 		public event UltraWinMaskedEdit.InvalidCharEventHandler InvalidChar;
 		public event UltraWinMaskedEdit.InvalidOperationEventHandler InvalidOperation;
@@ -519,6 +558,8 @@ namespace Infragistics.Win
 
 		public ContentAlignment CheckAlign { get; set; }
 
+		public bool ThreeState { get; set; }
+
 		public override bool CanEditType(Type type)
 		{
 			Type t = Nullable.GetUnderlyingType(type) ?? type;
@@ -542,6 +583,10 @@ namespace Infragistics.Win
 	/// <summary>Shows an image value; it does not edit.</summary>
 	public partial class EmbeddableImageRenderer : EmbeddableEditorBase
 	{
+		private bool drawBorderShadow = true;
+
+		public bool DrawBorderShadow { get { return this.drawBorderShadow; } set { this.drawBorderShadow = value; } }
+
 		public EmbeddableImageRenderer() { }
 
 		public EmbeddableImageRenderer(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
@@ -639,6 +684,7 @@ namespace Infragistics.Win
 		public bool IsButton { get { return this.isButton; } }
 		public MouseEventArgs MouseArgs { get { return this.mouseArgs; } }
 		public bool EatMessage { get; set; }
+		public bool NotifyParentElement { get; set; }
 		public bool StayInEditMode { get; set; }
 	}
 
@@ -668,9 +714,58 @@ namespace Infragistics.Win
 		public bool ApplyChanges { get { return this.applyChanges; } }
 	}
 
-	/// <summary>Cached graphics to measure with.</summary>
+	/// <summary>Cached graphics to measure with, text measuring and alignment.</summary>
 	public static partial class DrawUtility
 	{
+		[ThreadStatic]
+		private static int cachingCount;
+
+		public static void BeginGraphicsCaching() { cachingCount++; }
+
+		public static void EndGraphicsCaching() { if (cachingCount > 0) cachingCount--; }
+
+		public static SizeF MeasureString(Graphics graphics, string text, Font font)
+		{
+			return graphics.MeasureString(text ?? string.Empty, font);
+		}
+
+		public static SizeF MeasureString(Graphics graphics, string text, Font font, int width)
+		{
+			return graphics.MeasureString(text ?? string.Empty, font, width);
+		}
+
+		public static SizeF MeasureString(Graphics graphics, string text, Font font, int width, StringFormat format)
+		{
+			return graphics.MeasureString(text ?? string.Empty, font, width, format);
+		}
+
+		public static SizeF MeasureString(Graphics graphics, string text, Font font, PointF origin, StringFormat format)
+		{
+			return graphics.MeasureString(text ?? string.Empty, font, origin, format);
+		}
+
+		/// <summary>Places rect horizontally inside workRect as the alignment says.</summary>
+		public static void AdjustHAlign(HAlign hAlign, ref Rectangle rect, Rectangle workRect)
+		{
+			switch (hAlign)
+			{
+				case HAlign.Center: rect.X = workRect.X + (workRect.Width - rect.Width) / 2; break;
+				case HAlign.Right: rect.X = workRect.Right - rect.Width; break;
+				default: rect.X = workRect.X; break;
+			}
+		}
+
+		/// <summary>Places rect vertically inside workRect as the alignment says.</summary>
+		public static void AdjustVAlign(VAlign vAlign, ref Rectangle rect, Rectangle workRect)
+		{
+			switch (vAlign)
+			{
+				case VAlign.Middle: rect.Y = workRect.Y + (workRect.Height - rect.Height) / 2; break;
+				case VAlign.Bottom: rect.Y = workRect.Bottom - rect.Height; break;
+				default: rect.Y = workRect.Y; break;
+			}
+		}
+
 		public static Graphics GetCachedGraphics(Control control)
 		{
 			if (control != null && control.IsHandleCreated)

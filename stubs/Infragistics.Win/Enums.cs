@@ -75,3 +75,12 @@ namespace Infragistics.Win
 	}
 
 }
+
+namespace Infragistics.Win
+{
+	/// <summary>Something that tells the type of the values it edits.</summary>
+	public partial interface IEditType
+	{
+		System.Type EditType { get; }
+	}
+}

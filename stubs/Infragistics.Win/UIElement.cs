@@ -14,37 +14,42 @@ namespace Infragistics.Win
 	/// <summary>A rectangle of a control's surface with its child elements.</summary>
 	public abstract partial class UIElement : IDisposable
 	{
-		private UIElement parent;
-		private UIElementsCollection childElements;
+		/// <summary>The parent element (what Parent returns).</summary>
+		protected UIElement parentElement;
+		/// <summary>The child elements; Nothing until the first child is added. Elements that rebuild
+		/// their children take this collection over as the list of old elements to reuse.</summary>
+		protected UIElementsCollection childElementsCollection;
+		/// <summary>True when the child elements must be positioned again.</summary>
+		protected bool childElementsCollectionDirty = true;
 		private Rectangle rect;
 		private object primaryContext;
 		private bool enabled = true;
 		private bool disposed;
-		private bool childElementsDirty = true;
 		private IToolTipItem toolTipItem;
 
 		protected UIElement(UIElement parent)
 		{
-			this.parent = parent;
+			this.parentElement = parent;
 		}
 
 		public UIElement Parent
 		{
-			get { return this.parent; }
-			set { this.parent = value; }
+			get { return this.parentElement; }
+			set { this.parentElement = value; }
 		}
 
 		public UIElementsCollection ChildElements
 		{
 			get
 			{
-				if (this.childElements == null)
-					this.childElements = new UIElementsCollection();
-				return this.childElements;
+				if (this.childElementsCollection == null)
+					this.childElementsCollection = new UIElementsCollection();
+				return this.childElementsCollection;
 			}
 		}
 
-		public bool HasChildElements { get { return this.childElements != null && this.childElements.Count > 0; } }
+
+		public bool HasChildElements { get { return this.childElementsCollection != null && this.childElementsCollection.Count > 0; } }
 
 		public Rectangle Rect
 		{
@@ -54,7 +59,7 @@ namespace Infragistics.Win
 				if (this.rect != value)
 				{
 					this.rect = value;
-					this.childElementsDirty = true;
+					this.childElementsCollectionDirty = true;
 				}
 			}
 		}
@@ -86,7 +91,7 @@ namespace Infragistics.Win
 			get
 			{
 				Rectangle r = this.rect;
-				for (UIElement p = this.parent; p != null; p = p.parent)
+				for (UIElement p = this.parentElement; p != null; p = p.parentElement)
 				{
 					if (p.ClipChildren)
 						r.Intersect(p.rect);
@@ -113,7 +118,7 @@ namespace Infragistics.Win
 
 		public bool Enabled
 		{
-			get { return this.enabled && (this.parent == null || this.parent.Enabled); }
+			get { return this.enabled && (this.parentElement == null || this.parentElement.Enabled); }
 			set { this.enabled = value; }
 		}
 
@@ -129,8 +134,8 @@ namespace Infragistics.Win
 			get
 			{
 				UIElement e = this;
-				while (e.parent != null)
-					e = e.parent;
+				while (e.parentElement != null)
+					e = e.parentElement;
 				return e as ControlUIElementBase;
 			}
 		}
@@ -153,6 +158,37 @@ namespace Infragistics.Win
 		public virtual AccessibleObject AccessibilityInstance { get { return null; } }
 
 		public virtual bool IsAccessibleElement { get { return false; } }
+
+		/// <summary>The accessible object of the deepest accessible element at the screen point.</summary>
+		public AccessibleObject HitTest(int x, int y)
+		{
+			Control control = this.Control;
+			if (control == null)
+				return null;
+			Point point = control.PointToClient(new Point(x, y));
+			for (UIElement e = this.ElementFromPoint(point); e != null; e = e.parentElement)
+			{
+				if (e.IsAccessibleElement && e.AccessibilityInstance != null)
+					return e.AccessibilityInstance;
+			}
+			return null;
+		}
+
+		/// <summary>The accessible object of the first (or last) accessible child element.</summary>
+		public AccessibleObject Navigate(AccessibleNavigation navdir)
+		{
+			if (this.childElementsCollection == null)
+				return null;
+			bool fromEnd = navdir == AccessibleNavigation.LastChild || navdir == AccessibleNavigation.Up || navdir == AccessibleNavigation.Left || navdir == AccessibleNavigation.Previous;
+			int count = this.childElementsCollection.Count;
+			for (int i = 0; i < count; i++)
+			{
+				UIElement child = this.childElementsCollection[fromEnd ? count - 1 - i : i];
+				if (child != null && child.IsAccessibleElement && child.AccessibilityInstance != null)
+					return child.AccessibilityInstance;
+			}
+			return null;
+		}
 
 		public bool Disposed { get { return this.disposed; } }
 
@@ -182,9 +218,28 @@ namespace Infragistics.Win
 		{
 			if (this.primaryContext != null && (type == null || type.IsInstanceOfType(this.primaryContext)))
 				return this.primaryContext;
-			if (checkParentElementContexts && this.parent != null)
-				return this.parent.GetContext(type, true);
+			if (checkParentElementContexts && this.parentElement != null)
+				return this.parentElement.GetContext(type, true);
 			return null;
+		}
+
+		/// <summary>True when the context is this element's (or, when asked, an ancestor's).</summary>
+		public bool HasContext(object context, bool checkParentElementContexts)
+		{
+			if (context == null)
+				return false;
+			for (UIElement e = this; e != null; e = checkParentElementContexts ? e.parentElement : null)
+			{
+				if (e.primaryContext == context)
+					return true;
+			}
+			return false;
+		}
+
+		/// <summary>True when no ancestor clips any part of the element.</summary>
+		public bool IsFullyVisible
+		{
+			get { return this.ClipRect == this.rect; }
 		}
 
 		public static bool IsContextOfType(object context, Type type)
@@ -194,7 +249,7 @@ namespace Infragistics.Win
 
 		public UIElement GetAncestor(Type type)
 		{
-			for (UIElement e = this.parent; e != null; e = e.parent)
+			for (UIElement e = this.parentElement; e != null; e = e.parentElement)
 			{
 				if (type.IsInstanceOfType(e))
 					return e;
@@ -218,10 +273,12 @@ namespace Infragistics.Win
 		{
 			if (type.IsInstanceOfType(this) && this.HasContexts(contexts))
 				return this;
-			if (!this.ContinueDescendantSearch(type, contexts) || this.childElements == null)
+			if (!this.ContinueDescendantSearch(type, contexts) || this.childElementsCollection == null)
 				return null;
-			foreach (UIElement child in this.childElements)
+			foreach (UIElement child in this.childElementsCollection)
 			{
+				if (child == null)
+					continue;
 				UIElement found = child.GetDescendant(type, contexts);
 				if (found != null)
 					return found;
@@ -258,11 +315,12 @@ namespace Infragistics.Win
 		{
 			if (!this.Contains(point, ignoreClipping))
 				return null;
-			if (this.childElements != null)
+			if (this.childElementsCollection != null)
 			{
-				for (int i = this.childElements.Count - 1; i >= 0; i--)
+				for (int i = this.childElementsCollection.Count - 1; i >= 0; i--)
 				{
-					UIElement found = this.childElements[i].ElementFromPoint(point, ignoreClipping);
+					UIElement child = this.childElementsCollection[i];
+					UIElement found = child != null ? child.ElementFromPoint(point, ignoreClipping) : null;
 					if (found != null)
 						return found;
 				}
@@ -326,7 +384,7 @@ namespace Infragistics.Win
 
 		public void DirtyChildElements(bool invalidate)
 		{
-			this.childElementsDirty = true;
+			this.childElementsCollectionDirty = true;
 			if (invalidate)
 				this.Invalidate();
 		}
@@ -344,15 +402,18 @@ namespace Infragistics.Win
 
 		protected virtual void VerifyChildElements(ControlUIElementBase controlElement, bool recursive)
 		{
-			if (this.childElementsDirty)
+			if (this.childElementsCollectionDirty)
 			{
-				this.childElementsDirty = false;
+				this.childElementsCollectionDirty = false;
 				this.PositionChildElements();
 			}
-			if (recursive && this.childElements != null)
+			if (recursive && this.childElementsCollection != null)
 			{
-				foreach (UIElement child in this.childElements)
-					child.VerifyChildElements(controlElement, true);
+				foreach (UIElement child in this.childElementsCollection)
+				{
+					if (child != null)
+						child.VerifyChildElements(controlElement, true);
+				}
 			}
 		}
 
@@ -371,10 +432,13 @@ namespace Infragistics.Win
 		public virtual void Offset(int deltaX, int deltaY, bool recursive)
 		{
 			this.rect.Offset(deltaX, deltaY);
-			if (recursive && this.childElements != null)
+			if (recursive && this.childElementsCollection != null)
 			{
-				foreach (UIElement child in this.childElements)
-					child.Offset(deltaX, deltaY, true);
+				foreach (UIElement child in this.childElementsCollection)
+				{
+					if (child != null)
+						child.Offset(deltaX, deltaY, true);
+				}
 			}
 		}
 
@@ -442,11 +506,11 @@ namespace Infragistics.Win
 
 		protected virtual void DrawChildElements(ref UIElementDrawParams drawParams)
 		{
-			if (this.childElements == null)
+			if (this.childElementsCollection == null)
 				return;
-			foreach (UIElement child in this.childElements)
+			foreach (UIElement child in this.childElementsCollection)
 			{
-				if (child.rect.IntersectsWith(drawParams.InvalidRect))
+				if (child != null && child.rect.IntersectsWith(drawParams.InvalidRect))
 					child.Draw(drawParams.Graphics, drawParams.InvalidRect, false, AlphaBlendMode.Standard);
 			}
 		}
@@ -490,11 +554,14 @@ namespace Infragistics.Win
 
 		protected virtual void OnDispose()
 		{
-			if (this.childElements != null)
+			if (this.childElementsCollection != null)
 			{
-				foreach (UIElement child in this.childElements)
-					child.Dispose();
-				this.childElements.Clear();
+				foreach (UIElement child in this.childElementsCollection)
+				{
+					if (child != null)
+						child.Dispose();
+				}
+				this.childElementsCollection.Clear();
 			}
 		}
 	}
@@ -508,7 +575,11 @@ namespace Infragistics.Win
 
 		public int Count { get { return this.list.Count; } }
 
-		public UIElement this[int index] { get { return (UIElement)this.list[index]; } }
+		public UIElement this[int index]
+		{
+			get { return (UIElement)this.list[index]; }
+			set { this.list[index] = value; }
+		}
 
 		public void Add(UIElement element) { this.list.Add(element); }
 		public void Insert(int index, UIElement element) { this.list.Insert(index, element); }
@@ -584,16 +655,74 @@ namespace Infragistics.Win
 		public UIElement Element { get { return this.element; } }
 	}
 
+	/// <summary>How far an adjustment may go each way, and where the bars are drawn while it goes.</summary>
 	public partial struct UIElementAdjustmentRangeParams
 	{
-		public int deltaLeft;
-		public int deltaRight;
-		public int deltaUp;
-		public int deltaDown;
-		public int upDownAdjustmentBarTop;
-		public int upDownAdjustmentBarBottom;
-		public int leftRightAdjustmentBarLeft;
-		public int leftRightAdjustmentBarRight;
+		public int maxDeltaLeft;
+		public int maxDeltaRight;
+		public int maxDeltaUp;
+		public int maxDeltaDown;
+		public Rectangle upDownAdjustmentBar;
+		public Rectangle leftRightAdjustmentBar;
+	}
+
+	/// <summary>The accessible object of an element.</summary>
+	public partial class UIElementAccessibleObject
+	{
+		private readonly UIElement element;
+		private readonly AccessibleRole role;
+		private readonly string name;
+		private AccessibleObject accessibleObject;
+
+		public UIElementAccessibleObject(UIElement element, AccessibleRole role, string name)
+		{
+			this.element = element;
+			this.role = role;
+			this.name = name;
+		}
+
+		public UIElement UIElement { get { return this.element; } }
+
+		/// <summary>The framework accessible object that stands for the element.</summary>
+		public AccessibleObject AccessibleObject
+		{
+			get
+			{
+				if (this.accessibleObject == null)
+					this.accessibleObject = new ElementAccessibleObject(this);
+				return this.accessibleObject;
+			}
+		}
+
+		private sealed class ElementAccessibleObject : AccessibleObject
+		{
+			private readonly UIElementAccessibleObject owner;
+
+			public ElementAccessibleObject(UIElementAccessibleObject owner) { this.owner = owner; }
+
+			public override string Name { get { return this.owner.name; } set { } }
+			public override AccessibleRole Role { get { return this.owner.role; } }
+
+			public override System.Drawing.Rectangle Bounds
+			{
+				get
+				{
+					UIElement e = this.owner.element;
+					Control c = e != null ? e.Control : null;
+					return c != null ? c.RectangleToScreen(e.Rect) : Rectangle.Empty;
+				}
+			}
+		}
+	}
+
+	/// <summary>The base of text elements.</summary>
+	public abstract partial class TextUIElementBase : UIElement
+	{
+		protected TextUIElementBase(UIElement parent) : base(parent) { }
+
+		public virtual bool MultiLine { get; set; }
+		public virtual bool Vertical { get; set; }
+		public virtual bool WrapText { get; set; }
 	}
 
 	/// <summary>An element the user can size by dragging its edge.</summary>
@@ -725,7 +854,7 @@ namespace Infragistics.Win
 	}
 
 	/// <summary>A text element that asks its provider for its text.</summary>
-	public partial class DependentTextUIElement : UIElement
+	public partial class DependentTextUIElement : TextUIElementBase
 	{
 		private readonly IUIElementTextProvider provider;
 
@@ -740,7 +869,7 @@ namespace Infragistics.Win
 	}
 
 	/// <summary>An element showing a text.</summary>
-	public partial class TextUIElement : UIElement
+	public partial class TextUIElement : TextUIElementBase
 	{
 		private string text;
 
@@ -755,9 +884,6 @@ namespace Infragistics.Win
 			set { this.text = value; }
 		}
 
-		public bool WrapText { get; set; }
-		public bool MultiLine { get; set; }
-		public bool Vertical { get; set; }
 	}
 
 	/// <summary>An element showing an image.</summary>

@@ -168,6 +168,17 @@ namespace Infragistics.Win
 		public partial class UltraControlAccessibleObject : ControlAccessibleObject
 		{
 			public UltraControlAccessibleObject(Control owner) : base(owner) { }
+
+			/// <summary>The accessible object of the child control that has the focus.</summary>
+			protected AccessibleObject GetFocusedChildControl()
+			{
+				foreach (Control child in this.Owner.Controls)
+				{
+					if (child.ContainsFocus)
+						return child.AccessibilityObject;
+				}
+				return null;
+			}
 		}
 	}
 
@@ -220,6 +231,7 @@ namespace Infragistics.Win
 		bool IsMultiSelect { get; }
 		bool IsSingleSelect { get; }
 		bool CanItemBeNavigatedTo(ISelectableItem item, bool shiftKeyDown, bool ctlKeyDown);
+		bool ProcessKeyBoardItem(ISelectableItem item, bool shiftKeyDown, bool ctlKeyDown, bool forceToggle);
 		bool OnMouseMessage(ISelectableItem item, ref MouseMessageInfo msginfo);
 	}
 
@@ -247,6 +259,24 @@ namespace Infragistics.Win
 		public virtual bool CanItemBeNavigatedTo(ISelectableItem item, bool shiftKeyDown, bool ctlKeyDown)
 		{
 			return item != null && item.IsTabStop;
+		}
+
+		/// <summary>Keyboard navigation to the item: activates it and selects it as the strategy allows
+		/// (Shift extends, Ctrl moves without selecting, a toggle command flips the item).</summary>
+		public virtual bool ProcessKeyBoardItem(ISelectableItem item, bool shiftKeyDown, bool ctlKeyDown, bool forceToggle)
+		{
+			if (item == null || this.manager == null || !this.manager.ActivateItem(item))
+				return false;
+			if (!item.IsSelectable || (!this.IsMultiSelect && !this.IsSingleSelect))
+				return true;
+			if (forceToggle)
+				return item.IsSelected ? this.manager.UnselectItem(item, false) : this.manager.SelectItem(item, !this.IsMultiSelect);
+			if (this.IsMultiSelect && shiftKeyDown)
+				return this.manager.SelectRange(item, !ctlKeyDown);
+			if (this.IsMultiSelect && ctlKeyDown)
+				return true;
+			this.manager.SetPivotItem(item, false);
+			return this.manager.SelectItem(item, true);
 		}
 
 		/// <summary>A left click activates the item and selects it as the strategy allows.</summary>

@@ -47,6 +47,7 @@ namespace Infragistics.Win
 	public partial interface IValueListOwner
 	{
 		Control Control { get; }
+		Control EditControl { get; }
 		void OnSelectedItemChanged();
 		void OnCloseUp();
 		void OnSelectionChangeCommitted();
@@ -425,6 +426,9 @@ namespace Infragistics.Win
 
 		internal AppearancesCollection AppearancesSource { get { return this.appearances; } }
 
+		/// <summary>The collection shared appearances come from (given by InitAppearances).</summary>
+		public AppearancesCollection Appearances { get { return this.appearances; } }
+
 		/// <summary>Gives the list (and its items' appearance holders) the collection shared appearances come from.</summary>
 		public void InitAppearances(AppearancesCollection appearances)
 		{
@@ -716,6 +720,14 @@ namespace Infragistics.Win
 		public ValueListsCollection() { }
 
 		public ValueListsCollection(IValueListsCollectionProvider provider) { this.provider = provider; }
+
+		public ValueListsCollection(AppearancesCollection appearances) { this.appearances = appearances; }
+
+		/// <summary>Gives every value list the collection's appearances again (after loading).</summary>
+		public void InitAppearanceHolders()
+		{
+			this.InitAppearances(this.appearances);
+		}
 
 		protected ValueListsCollection(SerializationInfo info, StreamingContext context)
 		{
