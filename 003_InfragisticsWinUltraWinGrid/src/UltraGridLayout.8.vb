@@ -88,7 +88,7 @@ Partial Public Class UltraGridLayout
 
 #End Region
 
-    Private filterRowCache As FilterRowCache = Nothing
+    Private filterRowCache As Object() = Nothing
 
 
 
