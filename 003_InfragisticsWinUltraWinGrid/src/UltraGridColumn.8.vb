@@ -16,24 +16,10 @@ Partial Public Class UltraGridColumn
 
 #Region " Private Variables "
 
-	' The band member variables are public.
-	'
 	''' <summary>
 	''' A column with no DataType or DataType2 entry keeps String as its type.
 	''' </summary>
 	Friend _dataType As Type = GetType(String)
-
-
-	' indicates if this column header is in the group by row area
-	'
-
-	' used in establishing groupby, only when they exists temporaily as
-	' columns get grouped and sorted.
-	'
-
-	' Used to dirty cache the GroupByHierarchy collection.
-	' 
-
 
 	''' <summary>
 	''' The prompt and pad characters are restored through PromptChar and PadChar, and they
@@ -46,63 +32,21 @@ Partial Public Class UltraGridColumn
 	''' </summary>
 	Friend _colSpan As Int16 = 1
 
-
-
-
-	' Lets the column width be locked just like the band width can be locked.
-	' 
-
-
-
-
-
-
 	''' <summary>
 	''' This stays -1 until the column is given a sort position.
 	''' </summary>
 	Friend _sortIndex As Integer = -1
-
-
-
-
-
-
-
-
-	' Cached card size
-	'
-
-	' Default to Default - is treated as false if the g/cb data source does'nt support 
-	' filtering  of allows filtering at grid level is off.
-	'
-
-
-
-
-	' The data column is cached so cells can directly use it rather
-	' than going through the data source, currency and property descriptors
-	' collections.
-	'
 
 	''' <summary>
 	''' No XSD constraint flags are set until an XsdSuppliedConstraints entry is read.
 	''' </summary>
 	Friend _xsdSuppliedConstraints As XsdConstraintFlags = XsdConstraintFlags.None
 
-
-	' Cached version for the column header height to know when the column header height
-	' needs to be verified.
-	'
-
 	''' <summary>
 	''' GroupByMode and SortComparisonType are restored through their setters, with these fields
 	''' passed as the fallbacks.
 	''' </summary>
 	Friend _groupByMode As GroupByMode = Infragistics.Win.UltraWinGrid.GroupByMode.Default
-
-	' Cell appearance caching so we don't have to resolve the appearances
-	' of cells every time we need to draw a record.
-
 
 #End Region
 
