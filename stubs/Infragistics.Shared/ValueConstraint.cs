@@ -69,6 +69,14 @@ namespace Infragistics.Shared
 			if ((flags & ValueConstraintFlags.Nullable) != 0 && !source.allowNull) this.allowNull = false;
 		}
 
+		public void InitializeFrom(ValueConstraint source, bool includeValidateAsType)
+		{
+			Type type = this.validateAsType;
+			this.InitializeFrom(source);
+			if (!includeValidateAsType)
+				this.validateAsType = type;
+		}
+
 		public void InitializeFrom(ValueConstraint source)
 		{
 			this.Reset();

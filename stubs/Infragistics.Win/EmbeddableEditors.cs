@@ -79,35 +79,6 @@ namespace Infragistics.Win
 		public virtual bool WrapText(object ownerContext) { return false; }
 	}
 
-	/// <summary>A simple owner over settings given to it; used for editors that stand alone.</summary>
-	public partial class DefaultEditorOwner : EmbeddableEditorOwnerBase
-	{
-		private readonly DefaultEditorOwnerSettings settings;
-
-		public DefaultEditorOwner() : this(new DefaultEditorOwnerSettings()) { }
-
-		public DefaultEditorOwner(DefaultEditorOwnerSettings settings) { this.settings = settings ?? new DefaultEditorOwnerSettings(); }
-
-		public DefaultEditorOwnerSettings Settings { get { return this.settings; } }
-
-		public override object GetValue(object ownerContext) { return ownerContext; }
-
-		public override Type GetDataType(object ownerContext) { return this.settings.DataType ?? base.GetDataType(ownerContext); }
-
-		public override IValueList GetValueList(object ownerContext) { return this.settings.ValueList; }
-
-		public override bool IsReadOnly(object ownerContext) { return this.settings.ReadOnly; }
-	}
-
-	public partial class DefaultEditorOwnerSettings
-	{
-		public Type DataType { get; set; }
-		public IValueList ValueList { get; set; }
-		public bool ReadOnly { get; set; }
-		public string Format { get; set; }
-		public int MaxLength { get; set; }
-	}
-
 	/// <summary>An editor that shows and edits a value inside a host element.</summary>
 	public abstract partial class EmbeddableEditorBase : IDisposable
 	{

@@ -340,6 +340,24 @@ namespace Infragistics.Win
 
 		/// <summary>Takes the first element of the type (and context) out of a list of old child
 		/// elements so it can be used again.</summary>
+		/// <summary>Takes the first element of the type out of a list of old elements (or only finds it).</summary>
+		public static object ExtractExistingElement(IList elements, Type type, bool removeExtractedElement)
+		{
+			if (elements == null)
+				return null;
+			for (int i = 0; i < elements.Count; i++)
+			{
+				object e = elements[i];
+				if (e != null && e.GetType() == type)
+				{
+					if (removeExtractedElement)
+						elements.RemoveAt(i);
+					return e;
+				}
+			}
+			return null;
+		}
+
 		public static UIElement ExtractExistingElement(UIElementsCollection elements, Type type, bool ignoreContext)
 		{
 			return ExtractExistingElement(elements, type, null, ignoreContext);
@@ -626,6 +644,16 @@ namespace Infragistics.Win
 				this.graphics.DrawImage(image, rect);
 		}
 
+		public void DrawImage(Image image, Rectangle rect, bool scaleImage, System.Drawing.Imaging.ImageAttributes attributes, bool preserveAspectRatio)
+		{
+			if (image == null || this.graphics == null)
+				return;
+			if (attributes == null)
+				this.graphics.DrawImage(image, rect);
+			else
+				this.graphics.DrawImage(image, rect, 0, 0, image.Width, image.Height, GraphicsUnit.Pixel, attributes);
+		}
+
 		public void DrawImage(Image image, Rectangle rect, bool scaleImage)
 		{
 			this.DrawImage(image, rect, scaleImage, null);
@@ -762,6 +790,15 @@ namespace Infragistics.Win
 			this.control = control;
 		}
 
+		protected ControlUIElementBase(Control control, IUltraControl ultraControl) : this(control)
+		{
+			this.ultraControl = ultraControl;
+		}
+
+		private readonly IUltraControl ultraControl;
+
+		public IUltraControl UltraControl { get { return this.ultraControl; } }
+
 		public override Control Control { get { return this.control; } }
 
 		public override ControlUIElementBase ControlElement { get { return this; } }
@@ -776,6 +813,11 @@ namespace Infragistics.Win
 
 		/// <summary>The element the mouse was last over.</summary>
 		public UIElement LastElementEntered { get; set; }
+	}
+
+	/// <summary>A control of the suite, as its control element knows it.</summary>
+	public partial interface IUltraControl
+	{
 	}
 
 	/// <summary>A mouse message handed to the control element before the element under the mouse.</summary>

@@ -10,7 +10,7 @@ using Infragistics.Shared;
 
 namespace Infragistics.Win
 {
-	public abstract partial class UltraControlBase : Control
+	public abstract partial class UltraControlBase : Control, IUltraControl, IUltraControlElement
 	{
 		private int updateCount;
 		private bool designerChangeNotificationsDisabled;
@@ -24,7 +24,7 @@ namespace Infragistics.Win
 		/// <summary>The element at the root of the control's element tree.</summary>
 		protected abstract ControlUIElementBase ControlUIElement { get; }
 
-		public ControlUIElementBase UIElementRoot { get { return this.ControlUIElement; } }
+		UIElement IUltraControlElement.MainUIElement { get { return this.ControlUIElement; } }
 
 		public event PropertyChangedEventHandler PropertyChanged;
 		public event UIElementEventHandler MouseEnterElement;
