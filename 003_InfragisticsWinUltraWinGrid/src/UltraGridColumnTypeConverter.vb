@@ -9,7 +9,6 @@ Partial Public Class UltraGridColumn
     ''' Type converter for this class
     ''' </summary>
     Partial Public NotInheritable Class UltraGridColumnTypeConverter
-        Inherits System.ComponentModel.ExpandableObjectConverter
 
 
 #Region "Private Methods"
