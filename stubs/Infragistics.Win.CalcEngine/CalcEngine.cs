@@ -127,7 +127,7 @@ namespace Infragistics.Win.CalcEngine
 	/// <summary>The formula engine a control hands its formulas to.</summary>
 	public partial interface IUltraCalcManager
 	{
-		IUltraCalcFormula CompileFormula(IUltraCalcReference baseReference, string formula, bool suppressSyntaxErrorEvent);
+		IUltraCalcFormula CompileFormula(IUltraCalcReference baseReference, string formula);
 		void AddFormula(IUltraCalcFormula formula);
 		void RemoveFormula(IUltraCalcFormula formula);
 		void AddReference(IUltraCalcReference reference);

@@ -65,7 +65,7 @@ namespace Infragistics.Win
 		public virtual bool IsVertical(object ownerContext) { return false; }
 		public virtual bool MustDisplayFromList(object ownerContext) { return false; }
 		public virtual bool MustSelectFromList(object ownerContext) { return false; }
-		public virtual bool OnEditorBeforeEnterEditMode(EmbeddableEditorBase editor, EmbeddableUIElementBase embeddableElement) { return true; }
+		protected internal virtual bool OnEditorBeforeEnterEditMode(EmbeddableEditorBase editor, EmbeddableUIElementBase embeddableElement) { return true; }
 		public virtual void OnEditorDoubleClick(EmbeddableUIElementBase embeddableElem, EmbeddableClickEventArgs e) { }
 		public virtual void OnEditorMouseDown(EmbeddableUIElementBase embeddableElem, EmbeddableMouseDownEventArgs e) { }
 		public virtual void OnEnterEditor(EmbeddableEditorBase editor) { }
