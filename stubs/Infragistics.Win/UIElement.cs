@@ -27,6 +27,8 @@ namespace Infragistics.Win
 		private bool disposed;
 		private IToolTipItem toolTipItem;
 
+		protected UIElement() : this(null) { }
+
 		protected UIElement(UIElement parent)
 		{
 			this.parentElement = parent;
