@@ -235,6 +235,17 @@ namespace Infragistics.Shared
 			base.InternalRemove(index);
 		}
 
+		[System.Runtime.Serialization.OnDeserialized]
+		private void OnKeyedCollectionDeserialized(System.Runtime.Serialization.StreamingContext context)
+		{
+			for (int i = 0; i < this.Count; i++)
+			{
+				KeyedSubObjectBase item = this.GetItem(i) as KeyedSubObjectBase;
+				if (item != null)
+					item.SetPrimaryCollection(this);
+			}
+		}
+
 		protected override void InternalClear()
 		{
 			for (int i = 0; i < this.Count; i++)

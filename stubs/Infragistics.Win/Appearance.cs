@@ -423,6 +423,13 @@ namespace Infragistics.Win
 		{
 			this.NotifyPropChange(AppearancePropIds.Appearance, propChange);
 		}
+
+		[OnDeserialized]
+		private void OnAppearancesDeserialized(StreamingContext context)
+		{
+			for (int i = 0; i < this.Count; i++)
+				this[i].SubObjectPropChanged += this.SubObjectPropChangeHandler;
+		}
 	}
 
 	/// <summary>Holds an owner's appearance: made on first use, or shared from the collection by key.</summary>
