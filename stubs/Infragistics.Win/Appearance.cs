@@ -277,6 +277,13 @@ namespace Infragistics.Win
 			}
 		}
 
+		[OnDeserialized]
+		private void OnAppearanceDeserialized(StreamingContext context)
+		{
+			if (this.fontData != null)
+				this.fontData.SubObjectPropChanged += this.SubObjectPropChangeHandler;
+		}
+
 		void ISerializable.GetObjectData(SerializationInfo info, StreamingContext context)
 		{
 			if (this.ShouldSerializeKey()) info.AddValue("Key", this.Key);
@@ -449,11 +456,18 @@ namespace Infragistics.Win
 			{
 				switch (entry.Name)
 				{
-					case "Appearance": this.Appearance = entry.Value as AppearanceBase; break;
+					case "Appearance": this.appearance = entry.Value as AppearanceBase; break;
 					case "Key": this.appearanceKey = entry.Value as string; break;
 					case "Tag": this.DeserializeTag(entry); break;
 				}
 			}
+		}
+
+		[OnDeserialized]
+		private void OnHolderDeserialized(StreamingContext context)
+		{
+			if (this.appearance != null)
+				this.appearance.SubObjectPropChanged += this.SubObjectPropChangeHandler;
 		}
 
 		void ISerializable.GetObjectData(SerializationInfo info, StreamingContext context)

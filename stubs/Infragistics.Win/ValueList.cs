@@ -347,17 +347,26 @@ namespace Infragistics.Win
 					case "InternalID": this.internalID = Convert.ToInt32(entry.Value); break;
 					case "DisplayStyle": this.displayStyle = (ValueListDisplayStyle)Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, typeof(ValueListDisplayStyle), this.displayStyle); break;
 					case "SortStyle": this.sortStyle = (ValueListSortStyle)Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, typeof(ValueListSortStyle), this.sortStyle); break;
-					case "Items":
-						ValueListItem[] loaded = entry.Value as ValueListItem[];
-						if (loaded != null)
-						{
-							foreach (ValueListItem item in loaded)
-								this.ValueListItems.Add(item);
-						}
-						break;
+					case "Items": this.loadedItems = entry.Value as ValueListItem[]; break;
 					case "Tag": this.DeserializeTag(entry); break;
 				}
 			}
+		}
+
+		[NonSerialized]
+		private ValueListItem[] loadedItems;
+
+		[OnDeserialized]
+		private void OnValueListDeserialized(StreamingContext context)
+		{
+			if (this.loadedItems == null)
+				return;
+			foreach (ValueListItem item in this.loadedItems)
+			{
+				if (item != null)
+					this.ValueListItems.Add(item);
+			}
+			this.loadedItems = null;
 		}
 
 		void ISerializable.GetObjectData(SerializationInfo info, StreamingContext context)
@@ -729,16 +738,30 @@ namespace Infragistics.Win
 			this.InitAppearances(this.appearances);
 		}
 
+		[NonSerialized]
+		private ArrayList loadedLists;
+
 		protected ValueListsCollection(SerializationInfo info, StreamingContext context)
 		{
+			this.loadedLists = new ArrayList();
 			foreach (SerializationEntry entry in info)
 			{
 				ValueList list = entry.Value as ValueList;
 				if (list != null)
-					this.Add(list);
+					this.loadedLists.Add(list);
 				else if (entry.Name == "Tag")
 					this.DeserializeTag(entry);
 			}
+		}
+
+		[OnDeserialized]
+		private void OnValueListsDeserialized(StreamingContext context)
+		{
+			if (this.loadedLists == null)
+				return;
+			foreach (ValueList list in this.loadedLists)
+				this.Add(list);
+			this.loadedLists = null;
 		}
 
 		void ISerializable.GetObjectData(SerializationInfo info, StreamingContext context)
