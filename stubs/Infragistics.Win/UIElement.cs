@@ -198,7 +198,7 @@ namespace Infragistics.Win
 
 		protected virtual bool ClipChildren { get { return false; } }
 
-		protected virtual bool WantsMouseHoverNotification { get { return false; } }
+		protected internal virtual bool WantsMouseHoverNotification { get { return false; } }
 
 		protected virtual bool DrawsFocusRect { get { return false; } }
 
@@ -544,16 +544,16 @@ namespace Infragistics.Win
 
 		#region Input
 
-		protected virtual bool WantsInputNotification(UIElementInputType inputType, Point point) { return true; }
+		protected internal virtual bool WantsInputNotification(UIElementInputType inputType, Point point) { return true; }
 
-		protected virtual bool OnMouseDown(MouseEventArgs e, bool adjustableArea, ref UIElement captureMouseForElement) { return false; }
-		protected virtual bool OnMouseUp(MouseEventArgs e) { return false; }
-		protected virtual void OnMouseMove(MouseEventArgs e) { }
-		protected virtual void OnMouseEnter() { }
-		protected virtual void OnMouseLeave() { }
-		protected virtual void OnMouseHover() { }
-		protected virtual void OnClick() { }
-		protected virtual void OnDoubleClick(bool adjustableArea) { }
+		protected internal virtual bool OnMouseDown(MouseEventArgs e, bool adjustableArea, ref UIElement captureMouseForElement) { return false; }
+		protected internal virtual bool OnMouseUp(MouseEventArgs e) { return false; }
+		protected internal virtual void OnMouseMove(MouseEventArgs e) { }
+		protected internal virtual void OnMouseEnter() { }
+		protected internal virtual void OnMouseLeave() { }
+		protected internal virtual void OnMouseHover() { }
+		protected internal virtual void OnClick() { }
+		protected internal virtual void OnDoubleClick(bool adjustableArea) { }
 
 		public virtual bool SupportsLeftRightAdjustmentsFromPoint(Point point) { return false; }
 		public virtual bool SupportsUpDownAdjustmentsFromPoint(Point point) { return false; }
@@ -811,7 +811,7 @@ namespace Infragistics.Win
 
 		protected virtual bool PerformKeyAction(Enum actionCode, bool shiftKeyDown, bool ctlKeyDown) { return false; }
 
-		protected virtual bool OnPreMouseDown(ref MouseMessageInfo msgInfo) { return false; }
+		protected internal virtual bool OnPreMouseDown(ref MouseMessageInfo msgInfo) { return false; }
 
 		/// <summary>The element the mouse was last over.</summary>
 		public UIElement LastElementEntered { get; set; }
@@ -960,7 +960,7 @@ namespace Infragistics.Win
 
 		public event UIElementEventHandler ElementClick;
 
-		protected override bool OnMouseDown(MouseEventArgs e, bool adjustableArea, ref UIElement captureMouseForElement)
+		protected internal override bool OnMouseDown(MouseEventArgs e, bool adjustableArea, ref UIElement captureMouseForElement)
 		{
 			if (e.Button != MouseButtons.Left)
 				return false;
@@ -969,7 +969,7 @@ namespace Infragistics.Win
 			return true;
 		}
 
-		protected override bool OnMouseUp(MouseEventArgs e)
+		protected internal override bool OnMouseUp(MouseEventArgs e)
 		{
 			bool wasPressed = this.pressed;
 			this.pressed = false;
@@ -978,7 +978,7 @@ namespace Infragistics.Win
 			return wasPressed;
 		}
 
-		protected override void OnClick()
+		protected internal override void OnClick()
 		{
 			if (!this.ButtonClick())
 			{

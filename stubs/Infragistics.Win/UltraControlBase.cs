@@ -128,19 +128,113 @@ namespace Infragistics.Win
 			}
 		}
 
+		private UIElement mouseDownElement;
+		private UIElement captureElement;
+
+		private UIElement ElementAt(Point point)
+		{
+			ControlUIElementBase root = this.ControlUIElement;
+			return root != null ? root.ElementFromPoint(point) : null;
+		}
+
+		/// <summary>Hands the press to the element under the mouse, or the first of its ancestors that takes it.</summary>
+		protected override void OnMouseDown(MouseEventArgs e)
+		{
+			base.OnMouseDown(e);
+			this.mouseDownElement = null;
+			this.captureElement = null;
+			ControlUIElementBase root = this.ControlUIElement;
+			if (root == null)
+				return;
+			MouseMessageInfo info = new MouseMessageInfo(e, e.Clicks);
+			if (root.OnPreMouseDown(ref info))
+				return;
+			for (UIElement element = this.ElementAt(e.Location); element != null; element = element.Parent)
+			{
+				if (!element.Enabled || !element.WantsInputNotification(UIElementInputType.MouseDown, e.Location))
+					continue;
+				UIElement capture = null;
+				bool adjustableArea = element.Adjustable && (element.SupportsLeftRightAdjustmentsFromPoint(e.Location) || element.SupportsUpDownAdjustmentsFromPoint(e.Location));
+				bool handled = element.OnMouseDown(e, adjustableArea, ref capture);
+				this.mouseDownElement = element;
+				this.captureElement = capture;
+				if (handled)
+					break;
+			}
+		}
+
+		/// <summary>Hands the release to the element that took the press; a release over it is a click.</summary>
+		protected override void OnMouseUp(MouseEventArgs e)
+		{
+			base.OnMouseUp(e);
+			UIElement target = this.captureElement ?? this.mouseDownElement;
+			UIElement pressed = this.mouseDownElement;
+			this.captureElement = null;
+			this.mouseDownElement = null;
+			if (target == null)
+				return;
+			target.OnMouseUp(e);
+			if (pressed != null && !(pressed is ButtonUIElementBase))
+			{
+				for (UIElement element = this.ElementAt(e.Location); element != null; element = element.Parent)
+				{
+					if (element == pressed)
+					{
+						pressed.OnClick();
+						break;
+					}
+				}
+			}
+		}
+
+		protected override void OnDoubleClick(EventArgs e)
+		{
+			base.OnDoubleClick(e);
+			UIElement element = this.ElementAt(this.PointToClient(Control.MousePosition));
+			for (; element != null; element = element.Parent)
+			{
+				if (element.WantsInputNotification(UIElementInputType.MouseDoubleClick, this.PointToClient(Control.MousePosition)))
+				{
+					element.OnDoubleClick(false);
+					break;
+				}
+			}
+		}
+
+		protected override void OnMouseHover(EventArgs e)
+		{
+			base.OnMouseHover(e);
+			for (UIElement element = this.lastElementEntered; element != null; element = element.Parent)
+			{
+				if (element.WantsMouseHoverNotification)
+				{
+					element.OnMouseHover();
+					break;
+				}
+			}
+		}
+
 		protected override void OnMouseMove(MouseEventArgs e)
 		{
 			base.OnMouseMove(e);
-			ControlUIElementBase root = this.ControlUIElement;
-			UIElement element = root != null ? root.ElementFromPoint(e.Location) : null;
+			UIElement element = this.ElementAt(e.Location);
 			if (element != this.lastElementEntered)
 			{
 				if (this.lastElementEntered != null)
+				{
+					this.lastElementEntered.OnMouseLeave();
 					this.OnMouseLeaveElement(new UIElementEventArgs(this.lastElementEntered));
+				}
 				this.lastElementEntered = element;
 				if (element != null)
+				{
+					element.OnMouseEnter();
 					this.OnMouseEnterElement(new UIElementEventArgs(element));
+				}
 			}
+			UIElement target = this.captureElement ?? element;
+			if (target != null)
+				target.OnMouseMove(e);
 		}
 
 		protected override void OnMouseLeave(EventArgs e)
@@ -148,20 +242,10 @@ namespace Infragistics.Win
 			base.OnMouseLeave(e);
 			if (this.lastElementEntered != null)
 			{
+				this.lastElementEntered.OnMouseLeave();
 				this.OnMouseLeaveElement(new UIElementEventArgs(this.lastElementEntered));
 				this.lastElementEntered = null;
 			}
-		}
-
-		protected override void Dispose(bool disposing)
-		{
-			if (disposing)
-			{
-				ControlUIElementBase element = this.ControlUIElement;
-				if (element != null)
-					element.Dispose();
-			}
-			base.Dispose(disposing);
 		}
 
 		/// <summary>The accessible object of a control with an element tree.</summary>
