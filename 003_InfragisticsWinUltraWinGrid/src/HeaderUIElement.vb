@@ -12,9 +12,12 @@ Public Class HeaderUIElement
 		Me.InitAppearance(appData, requestedProps)
 	End Sub
 
-	' Sizes the header (outside row-layout mode) to the new extent.
+	' Sizes the header's column (outside row-layout mode) to the new extent.
 	Friend Shared Sub ApplyAdjustmentNonRowLayoutMode(ByVal header As HeaderBase, ByVal newExtent As Integer)
-		header.Extent = Math.Max(0, newExtent)
+		Dim columnHeader As ColumnHeader = TryCast(header, ColumnHeader)
+		If Not columnHeader Is Nothing AndAlso Not columnHeader.Column Is Nothing Then
+			columnHeader.Column.Width = Math.Max(0, newExtent)
+		End If
 	End Sub
 
 	' Sizes the header's column (outside row-layout mode) to fit its cells.
