@@ -12,6 +12,19 @@ Public Class CellUIElement
 		MyBase.New(parent, column)
 	End Sub
 
+	' The merged cell element drawn over this cell, when the cell is merged with others.
+	Private mergedCellElementValue As MergedCellUIElement = Nothing
+
+	Friend ReadOnly Property MergedCellElement() As MergedCellUIElement
+		Get
+			Return Me.mergedCellElementValue
+		End Get
+	End Property
+
+	Friend Sub SetMergedCellElement(ByVal element As MergedCellUIElement)
+		Me.mergedCellElementValue = element
+	End Sub
+
 	Friend Overrides Sub PositionChildElementsHelper(ByVal column As UltraGridColumn, ByVal row As UltraGridRow, ByVal rsr As RowScrollRegion, ByVal csr As ColScrollRegion)
 	End Sub
 
