@@ -1,5 +1,5 @@
 ''' <summary>
-''' Activation.
+''' Activation: whether a cell or row can be activated and edited.
 ''' </summary>
 Public Enum Activation
 	AllowEdit

@@ -1,5 +1,5 @@
 ''' <summary>
-''' AllowAddNew.
+''' AllowAddNew: whether and how rows can be added to a band.
 ''' </summary>
 Public Enum AllowAddNew
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' AllowColMoving.
+''' AllowColMoving: where a column can be moved to.
 ''' </summary>
 Public Enum AllowColMoving
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' AllowColSizing.
+''' AllowColSizing: how columns can be sized with the mouse.
 ''' </summary>
 Public Enum AllowColSizing
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' AllowColSwapping.
+''' AllowColSwapping: where a column can be swapped to.
 ''' </summary>
 Public Enum AllowColSwapping
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' AllowGroupMoving.
+''' AllowGroupMoving: where a group can be moved to.
 ''' </summary>
 Public Enum AllowGroupMoving
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' AllowGroupSwapping.
+''' AllowGroupSwapping: where a group can be swapped to.
 ''' </summary>
 Public Enum AllowGroupSwapping
 	[Default]

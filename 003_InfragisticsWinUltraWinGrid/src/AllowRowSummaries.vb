@@ -1,5 +1,5 @@
 ''' <summary>
-''' AllowRowSummaries.
+''' AllowRowSummaries: whether, and with which summaries, a person can add summaries to a column.
 ''' </summary>
 Public Enum AllowRowSummaries
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' AutoFitStyle.
+''' AutoFitStyle: how columns are sized to fit the grid's width.
 ''' </summary>
 Public Enum AutoFitStyle
 	None

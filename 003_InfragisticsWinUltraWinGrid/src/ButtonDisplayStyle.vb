@@ -1,5 +1,5 @@
 ''' <summary>
-''' ButtonDisplayStyle.
+''' ButtonDisplayStyle: when a cell's buttons are shown.
 ''' </summary>
 Public Enum ButtonDisplayStyle
 	OnMouseEnter

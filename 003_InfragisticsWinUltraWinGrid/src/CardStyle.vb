@@ -1,5 +1,5 @@
 ''' <summary>
-''' CardStyle.
+''' CardStyle: how a band shown as cards lays out its labels.
 ''' </summary>
 Public Enum CardStyle
 	Compressed

@@ -1,5 +1,5 @@
 ''' <summary>
-''' CellClickAction.
+''' CellClickAction: what clicking a cell does.
 ''' </summary>
 Public Enum CellClickAction
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' ChildRow.
+''' ChildRow: which child row to return.
 ''' </summary>
 Public Enum ChildRow
 	First

@@ -1,5 +1,5 @@
 ''' <summary>
-''' ClippingOverride.
+''' ClippingOverride: whether drawing clips to the visible area.
 ''' </summary>
 Public Enum ClippingOverride
 	[Auto]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' ColumnAutoSizeMode.
+''' ColumnAutoSizeMode: which rows a column sizes itself to fit when auto-sized.
 ''' </summary>
 Public Enum ColumnAutoSizeMode
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' ColumnStyle.
+''' ColumnStyle: the editor a column's cells use.
 ''' </summary>
 Public Enum ColumnStyle
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' ComboSelectedItemChangeContext.
+''' ComboSelectedItemChangeContext: which property of a combo changed its selected item.
 ''' </summary>
 Public Enum ComboSelectedItemChangeContext
 	SelectedRow

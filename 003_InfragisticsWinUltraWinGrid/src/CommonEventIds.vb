@@ -1,5 +1,5 @@
 ''' <summary>
-''' CommonEventIds.
+''' CommonEventIds: identifies the events that both the grid and the drop-down raise.
 ''' </summary>
 Public Enum CommonEventIds
 	AfterColPosChanged

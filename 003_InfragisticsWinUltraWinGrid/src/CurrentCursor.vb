@@ -1,5 +1,5 @@
 ''' <summary>
-''' CurrentCursor.
+''' CurrentCursor: the cursor shown while something is dragged.
 ''' </summary>
 Public Enum CurrentCursor
 	None

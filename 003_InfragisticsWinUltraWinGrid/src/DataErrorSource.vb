@@ -1,5 +1,5 @@
 ''' <summary>
-''' DataErrorSource.
+''' DataErrorSource: the operation that caused a data error.
 ''' </summary>
 Public Enum DataErrorSource
 	CellUpdate

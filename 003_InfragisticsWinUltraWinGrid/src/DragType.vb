@@ -1,5 +1,5 @@
 ''' <summary>
-''' DragType.
+''' DragType: how a dragged item is shown.
 ''' </summary>
 Public Enum DragType
 	Bitmap

@@ -1,5 +1,5 @@
 ''' <summary>
-''' DropDownEventIds.
+''' DropDownEventIds: identifies the events of the drop-down.
 ''' </summary>
 Public Enum DropDownEventIds
 	AfterCloseUp

@@ -1,5 +1,5 @@
 ''' <summary>
-''' DropLocation.
+''' DropLocation: where a dragged item is dropped relative to the item under it.
 ''' </summary>
 Public Enum DropLocation
 	None

@@ -1,5 +1,5 @@
 ''' <summary>
-''' FilterClearButtonLocation.
+''' FilterClearButtonLocation: where the filter row shows its clear buttons.
 ''' </summary>
 Public Enum FilterClearButtonLocation
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' FilterComparisonType.
+''' FilterComparisonType: whether filter conditions compare text with case.
 ''' </summary>
 Public Enum FilterComparisonType
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' FilterEvaluationTrigger.
+''' FilterEvaluationTrigger: when a value typed in the filter row is applied.
 ''' </summary>
 Public Enum FilterEvaluationTrigger
 	[Default]

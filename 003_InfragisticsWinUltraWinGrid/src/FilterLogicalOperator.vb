@@ -1,5 +1,5 @@
 ''' <summary>
-''' FilterLogicalOperator.
+''' FilterLogicalOperator: how a column filter combines its conditions.
 ''' </summary>
 Public Enum FilterLogicalOperator
 	[And]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' FilterOperandStyle.
+''' FilterOperandStyle: how a filter row cell takes its operand.
 ''' </summary>
 Public Enum FilterOperandStyle
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' FilterOperatorDefaultValue.
+''' FilterOperatorDefaultValue: the operator a filter row cell starts with.
 ''' </summary>
 Public Enum FilterOperatorDefaultValue
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' FilterOperatorDropDownItems (flags).
+''' FilterOperatorDropDownItems: the operators a filter row cell offers.
 ''' </summary>
 <Flags()> _
 Public Enum FilterOperatorDropDownItems

@@ -1,5 +1,5 @@
 ''' <summary>
-''' FilterOperatorLocation.
+''' FilterOperatorLocation: where a filter row cell shows its operator.
 ''' </summary>
 Public Enum FilterOperatorLocation
 	[Default]

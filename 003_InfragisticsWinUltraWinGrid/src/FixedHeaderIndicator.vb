@@ -1,5 +1,5 @@
 ''' <summary>
-''' FixedHeaderIndicator.
+''' FixedHeaderIndicator: whether headers show the indicator that fixes them.
 ''' </summary>
 Public Enum FixedHeaderIndicator
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' FixedRowSortOrder.
+''' FixedRowSortOrder: whether fixed rows are sorted with the other rows.
 ''' </summary>
 Public Enum FixedRowSortOrder
 	[Default]

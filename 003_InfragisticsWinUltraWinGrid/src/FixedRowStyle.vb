@@ -1,5 +1,5 @@
 ''' <summary>
-''' FixedRowStyle.
+''' FixedRowStyle: where fixed rows are shown.
 ''' </summary>
 Public Enum FixedRowStyle
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' GridEventIds.
+''' GridEventIds: identifies the grid's events.
 ''' </summary>
 Public Enum GridEventIds
 	AfterCellListCloseUp

@@ -1,5 +1,5 @@
 ''' <summary>
-''' GroupByMode.
+''' GroupByMode: what rows are grouped by.
 ''' </summary>
 Public Enum GroupByMode
 	[Default]

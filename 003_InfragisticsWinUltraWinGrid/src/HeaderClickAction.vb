@@ -1,5 +1,5 @@
 ''' <summary>
-''' HeaderClickAction.
+''' HeaderClickAction: what clicking a header does.
 ''' </summary>
 Public Enum HeaderClickAction
 	[Default]

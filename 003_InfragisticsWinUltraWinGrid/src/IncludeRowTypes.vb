@@ -1,5 +1,5 @@
 ''' <summary>
-''' IncludeRowTypes.
+''' IncludeRowTypes: which rows a navigation includes.
 ''' </summary>
 Public Enum IncludeRowTypes
 	DataRowsOnly

@@ -1,5 +1,5 @@
 ''' <summary>
-''' LabelPosition.
+''' LabelPosition: where a column's label is placed in a row layout.
 ''' </summary>
 Public Enum LabelPosition
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' LoadStyle.
+''' LoadStyle: when rows are loaded from the data source.
 ''' </summary>
 Public Enum LoadStyle
 	PreloadRows

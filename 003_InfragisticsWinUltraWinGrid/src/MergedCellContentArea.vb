@@ -1,5 +1,5 @@
 ''' <summary>
-''' MergedCellContentArea.
+''' MergedCellContentArea: the area a merged cell draws its content in.
 ''' </summary>
 Public Enum MergedCellContentArea
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' MergedCellEvaluationType.
+''' MergedCellEvaluationType: what cells must share to be merged.
 ''' </summary>
 Public Enum MergedCellEvaluationType
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' MergedCellStyle.
+''' MergedCellStyle: when cells with equal values are merged.
 ''' </summary>
 Public Enum MergedCellStyle
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' NavigateType.
+''' NavigateType: which item to move to.
 ''' </summary>
 Public Enum NavigateType
 	First

@@ -1,5 +1,5 @@
 ''' <summary>
-''' NewBandLoadStyle.
+''' NewBandLoadStyle: whether bands that a loaded layout lacks are shown.
 ''' </summary>
 Public Enum NewBandLoadStyle
 	Show

@@ -1,5 +1,5 @@
 ''' <summary>
-''' NewColumnLoadStyle.
+''' NewColumnLoadStyle: whether columns that a loaded layout lacks are shown.
 ''' </summary>
 Public Enum NewColumnLoadStyle
 	Show

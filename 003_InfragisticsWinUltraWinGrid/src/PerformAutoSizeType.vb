@@ -1,5 +1,5 @@
 ''' <summary>
-''' PerformAutoSizeType.
+''' PerformAutoSizeType: which rows a column is sized to fit.
 ''' </summary>
 Public Enum PerformAutoSizeType
 	None

@@ -1,5 +1,5 @@
 ''' <summary>
-''' PosChanged.
+''' PosChanged: how a column's position changed.
 ''' </summary>
 Public Enum PosChanged
 	Moved

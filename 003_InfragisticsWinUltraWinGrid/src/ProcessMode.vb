@@ -1,5 +1,5 @@
 ''' <summary>
-''' ProcessMode.
+''' ProcessMode: when sorting or filtering is applied to the rows.
 ''' </summary>
 Public Enum ProcessMode
 	Synchronous

@@ -1,5 +1,5 @@
 ''' <summary>
-''' PropertyCategories (flags).
+''' PropertyCategories: which parts of a layout are copied, saved or loaded.
 ''' </summary>
 <Flags()> _
 Public Enum PropertyCategories

@@ -1,5 +1,5 @@
 ''' <summary>
-''' RowConnectorStyle.
+''' RowConnectorStyle: the lines drawn between parent and child rows.
 ''' </summary>
 Public Enum RowConnectorStyle
 	[Default]

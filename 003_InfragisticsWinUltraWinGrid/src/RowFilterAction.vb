@@ -1,5 +1,5 @@
 ''' <summary>
-''' RowFilterAction.
+''' RowFilterAction: what happens to rows a filter excludes.
 ''' </summary>
 Public Enum RowFilterAction
 	[Default]

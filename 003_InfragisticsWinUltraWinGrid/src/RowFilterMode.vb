@@ -1,5 +1,5 @@
 ''' <summary>
-''' RowFilterMode.
+''' RowFilterMode: which rows a column filter applies to.
 ''' </summary>
 Public Enum RowFilterMode
 	[Default]

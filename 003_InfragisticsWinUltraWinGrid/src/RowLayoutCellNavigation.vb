@@ -1,5 +1,5 @@
 ''' <summary>
-''' RowLayoutCellNavigation.
+''' RowLayoutCellNavigation: how arrow keys move between cells in a row layout.
 ''' </summary>
 Public Enum RowLayoutCellNavigation
 	[Default]

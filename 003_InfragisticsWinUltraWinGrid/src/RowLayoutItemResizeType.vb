@@ -1,5 +1,5 @@
 ''' <summary>
-''' RowLayoutItemResizeType.
+''' RowLayoutItemResizeType: what changed when a row-layout item was resized.
 ''' </summary>
 Public Enum RowLayoutItemResizeType
 	SizeChange

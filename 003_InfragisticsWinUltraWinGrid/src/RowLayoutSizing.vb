@@ -1,5 +1,5 @@
 ''' <summary>
-''' RowLayoutSizing.
+''' RowLayoutSizing: how items of a row layout can be sized.
 ''' </summary>
 Public Enum RowLayoutSizing
 	None

@@ -1,5 +1,5 @@
 ''' <summary>
-''' RowScrollAction.
+''' RowScrollAction: how a row scroll region scrolls.
 ''' </summary>
 Public Enum RowScrollAction
 	LineUp

@@ -1,5 +1,5 @@
 ''' <summary>
-''' RowSelectorHeaderStyle.
+''' RowSelectorHeaderStyle: how the area above the row selectors is drawn.
 ''' </summary>
 Public Enum RowSelectorHeaderStyle
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' RowSizing.
+''' RowSizing: how rows can be sized.
 ''' </summary>
 Public Enum RowSizing
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' RowSizingArea.
+''' RowSizingArea: where rows can be sized with the mouse.
 ''' </summary>
 Public Enum RowSizingArea
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' ScrollBounds.
+''' ScrollBounds: how far the rows can be scrolled.
 ''' </summary>
 Public Enum ScrollBounds
 	ScrollToLastItem

@@ -1,5 +1,5 @@
 ''' <summary>
-''' ScrollStyle.
+''' ScrollStyle: when the rows follow the scroll thumb.
 ''' </summary>
 Public Enum ScrollStyle
 	Deferred

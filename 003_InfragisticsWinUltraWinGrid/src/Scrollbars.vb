@@ -1,5 +1,5 @@
 ''' <summary>
-''' Scrollbars.
+''' Scrollbars: which scroll bars are shown.
 ''' </summary>
 Public Enum Scrollbars
 	Automatic

@@ -1,5 +1,5 @@
 ''' <summary>
-''' SelectChange.
+''' SelectChange: what kind of item's selection changes.
 ''' </summary>
 Public Enum SelectChange
 	Row

@@ -1,5 +1,5 @@
 ''' <summary>
-''' SelectType.
+''' SelectType: how many items can be selected.
 ''' </summary>
 Public Enum SelectType
 	[Default]

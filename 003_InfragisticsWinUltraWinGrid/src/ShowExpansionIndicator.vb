@@ -1,5 +1,5 @@
 ''' <summary>
-''' ShowExpansionIndicator.
+''' ShowExpansionIndicator: when rows show their expansion indicator.
 ''' </summary>
 Public Enum ShowExpansionIndicator
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' SiblingRow.
+''' SiblingRow: which sibling row to return.
 ''' </summary>
 Public Enum SiblingRow
 	First

@@ -1,5 +1,5 @@
 ''' <summary>
-''' SortComparisonType.
+''' SortComparisonType: whether sorting compares text with case.
 ''' </summary>
 Public Enum SortComparisonType
 	[Default]

@@ -1,5 +1,5 @@
 ''' <summary>
-''' SortIndicator.
+''' SortIndicator: how a column is sorted.
 ''' </summary>
 Public Enum SortIndicator
 	None

@@ -1,5 +1,5 @@
 ''' <summary>
-''' SummaryDisplayAreas (flags).
+''' SummaryDisplayAreas: where a summary's values are shown.
 ''' </summary>
 <Flags()> _
 Public Enum SummaryDisplayAreas

@@ -1,5 +1,5 @@
 ''' <summary>
-''' SummaryPosition.
+''' SummaryPosition: where a summary's value is shown in the summary footer.
 ''' </summary>
 Public Enum SummaryPosition
 	Left

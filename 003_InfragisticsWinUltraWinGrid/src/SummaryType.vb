@@ -1,5 +1,5 @@
 ''' <summary>
-''' SummaryType.
+''' SummaryType: how a summary calculates its value.
 ''' </summary>
 Public Enum SummaryType
 	Average

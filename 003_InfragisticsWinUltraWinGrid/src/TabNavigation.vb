@@ -1,5 +1,5 @@
 ''' <summary>
-''' TabNavigation.
+''' TabNavigation: where the Tab key moves the focus.
 ''' </summary>
 Public Enum TabNavigation
 	NextCell

@@ -1,5 +1,5 @@
 ''' <summary>
-''' TemplateAddRowLocation.
+''' TemplateAddRowLocation: where the template add-row is shown.
 ''' </summary>
 Public Enum TemplateAddRowLocation
 	None

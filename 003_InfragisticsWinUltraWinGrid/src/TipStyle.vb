@@ -1,5 +1,5 @@
 ''' <summary>
-''' TipStyle.
+''' TipStyle: whether tool tips are shown.
 ''' </summary>
 Public Enum TipStyle
 	[Default]

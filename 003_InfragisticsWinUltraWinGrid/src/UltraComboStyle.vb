@@ -1,5 +1,5 @@
 ''' <summary>
-''' UltraComboStyle.
+''' UltraComboStyle: whether a combo's text can be edited.
 ''' </summary>
 Public Enum UltraComboStyle
 	DropDown

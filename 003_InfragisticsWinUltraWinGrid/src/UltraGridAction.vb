@@ -1,5 +1,5 @@
 ''' <summary>
-''' UltraGridAction.
+''' UltraGridAction: the actions keys are mapped to.
 ''' </summary>
 Public Enum UltraGridAction
 	AboveCell

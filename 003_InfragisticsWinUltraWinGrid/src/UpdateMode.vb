@@ -1,5 +1,5 @@
 ''' <summary>
-''' UpdateMode.
+''' UpdateMode: when changes are written to the data source.
 ''' </summary>
 Public Enum UpdateMode
 	OnRowChange

@@ -1,5 +1,5 @@
 ''' <summary>
-''' UseScrollWindow.
+''' UseScrollWindow: which scrolling moves the drawn rows instead of redrawing them.
 ''' </summary>
 Public Enum UseScrollWindow
 	None

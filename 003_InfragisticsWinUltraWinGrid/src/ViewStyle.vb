@@ -1,5 +1,5 @@
 ''' <summary>
-''' ViewStyle.
+''' ViewStyle: whether the grid shows one band or all of them.
 ''' </summary>
 Public Enum ViewStyle
 	SingleBand

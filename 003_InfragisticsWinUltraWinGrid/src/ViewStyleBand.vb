@@ -1,5 +1,5 @@
 ''' <summary>
-''' ViewStyleBand.
+''' ViewStyleBand: how a band's rows are laid out.
 ''' </summary>
 Public Enum ViewStyleBand
 	Vertical

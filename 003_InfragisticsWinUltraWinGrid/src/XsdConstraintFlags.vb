@@ -1,5 +1,5 @@
 ''' <summary>
-''' XsdConstraintFlags (flags).
+''' XsdConstraintFlags: which constraints of a column came from an XSD schema.
 ''' </summary>
 <Flags()> _
 Public Enum XsdConstraintFlags
