@@ -3,5 +3,6 @@
 ''' </summary>
 Public Enum Nullable
 	Automatic
+	[Nothing]
 	Disallow
 End Enum
