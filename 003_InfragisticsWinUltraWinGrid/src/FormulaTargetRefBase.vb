@@ -11,7 +11,6 @@ Friend MustInherit Class FormulaTargetRefBase
 #Region "Data Members"
 
     Private m_containingFormulaRef As FormulaRefBase = Nothing
-    Private m_value As CalcReference.UltraCalcValue = Nothing
 
     ' The formula's counters this target's value was last verified against.
     Friend verifiedValueDirtyCounter As Integer = -1
@@ -47,16 +46,6 @@ Friend MustInherit Class FormulaTargetRefBase
         Get
             Return Me.m_containingFormulaRef IsNot Nothing AndAlso Me.m_containingFormulaRef.RecalcDeferred
         End Get
-    End Property
-
-    ' The value the formula calculated for this target.
-    Public Overrides Property Value() As CalcReference.UltraCalcValue
-        Get
-            Return Me.m_value
-        End Get
-        Set(ByVal value As CalcReference.UltraCalcValue)
-            Me.m_value = value
-        End Set
     End Property
 
 #End Region ' BaseClass
