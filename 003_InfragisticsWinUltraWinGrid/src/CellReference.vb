@@ -35,7 +35,14 @@ Friend Class CellReference
 
     Public Overrides ReadOnly Property BaseParent() As CalcReference.RefBase
         Get
-            Return RefUtils.GetRowReference(Me.m_cell.Row)
+            Return Me.RowReference
+        End Get
+    End Property
+
+    ' The reference of the cell's row.
+    Private ReadOnly Property RowReference() As RowReferenceBase
+        Get
+            Return DirectCast(RefUtils.GetRowReference(Me.m_cell.Row), RowReferenceBase)
         End Get
     End Property
 
@@ -53,11 +60,11 @@ Friend Class CellReference
 
     ' Names in the cell's scope are the other cells of its row.
     Public Overrides Function FindItem(ByVal name As String) As CalcReference.IUltraCalcReference
-        Return RefUtils.GetRowReference(Me.m_cell.Row).FindItem(name)
+        Return Me.RowReference.FindItem(name)
     End Function
 
     Public Overrides Function FindSummaryItem(ByVal name As String) As CalcReference.IUltraCalcReference
-        Return RefUtils.GetRowReference(Me.m_cell.Row).FindSummaryItem(name)
+        Return Me.RowReference.FindSummaryItem(name)
     End Function
 
     Public Overrides Function FindAll(ByVal name As String) As CalcReference.IUltraCalcReference
