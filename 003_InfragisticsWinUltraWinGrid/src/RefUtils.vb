@@ -85,7 +85,7 @@ Friend NotInheritable Class RefUtils
         Return Nothing
     End Function
 
-    Friend Shared Function GetColumnReference(ByVal column As UltraGridColumn) As CalcReference.IUltraCalcReference
+    Friend Shared Function GetColumnReference(ByVal column As UltraGridColumn) As ColumnReference
         Return column.CalcReference
     End Function
 
@@ -103,7 +103,7 @@ Friend NotInheritable Class RefUtils
         Return Nothing
     End Function
 
-    Friend Shared Function GetSummarySettingsReference(ByVal summary As SummarySettings) As CalcReference.IUltraCalcReference
+    Friend Shared Function GetSummarySettingsReference(ByVal summary As SummarySettings) As SummarySettingsReference
         Return summary.CalcReference
     End Function
 
