@@ -16,12 +16,12 @@ public class ListFieldSerializer : IStoreFieldReader, IFieldDataLoader {
         throw new StoreFormatException(StringTable.a(""));
     }
     public virtual StoreFieldType GetStoreFieldType() {
-        StoreFieldType storeFieldType = StoreFieldType.z;
-        storeFieldType.a(true);
+        StoreFieldType storeFieldType = StoreFieldType.Null;
+        storeFieldType.HasExtension = true;
         return storeFieldType;
     }
     public virtual object GetFieldData(string name, int index, StoreFieldType fieldType) {
-        if (fieldType.b() && StoreFieldType.a(fieldType.a(), StoreFieldType.z)) {
+        if (fieldType.HasExtension && fieldType.TypeWithoutExtension == StoreFieldType.Null) {
             if (this.list == null) {
                 return null;
             }
@@ -41,7 +41,7 @@ public class ListFieldSerializer : IStoreFieldReader, IFieldDataLoader {
             list = new ArrayList();
         }
         list.Clear();
-        if (fieldType.b() && StoreFieldType.a(fieldType.a(), StoreFieldType.z)) {
+        if (fieldType.HasExtension && fieldType.TypeWithoutExtension == StoreFieldType.Null) {
             object[] array = (object[])data;
             for (int i = 0; i < array.Length; i++) {
                 object item = array[i];

@@ -43,12 +43,12 @@ public class ObjectRecord {
             this.Descriptor = descriptor;
             store.RegisterStoreStructureDescriptor(descriptor, false);
         }
-        if (information.c()) {
+        if (information.IsNullable) {
             store.WriteStoreStructureInstanceId(this.TypeInfo);
         }
-        if (this.Descriptor.a() == StoreStructureLayout.Fixed || this.Descriptor.a() == StoreStructureLayout.Variable) {
+        if (this.Descriptor.Layout == StoreStructureLayout.Fixed || this.Descriptor.Layout == StoreStructureLayout.Variable) {
             StoredObject storedObject = ObjectStoreHelper.BuildObjectData(this, this.Instance);
-            FieldData[] fieldData = storedObject.a();
+            FieldData[] fieldData = storedObject.Fields;
             this.Descriptor.WriteNumFields(fieldData.Length, store);
             FieldData[] array = fieldData;
             for (int i = 0; i < array.Length; i++) {
@@ -56,7 +56,7 @@ public class ObjectRecord {
                 store.SaveFieldData(this, fi);
             }
         } else {
-            if (this.Descriptor.a() == StoreStructureLayout.VariableNonDescribed) {
+            if (this.Descriptor.Layout == StoreStructureLayout.VariableNonDescribed) {
                 ICustomSaveable saveable = this.Instance as ICustomSaveable;
                 if (saveable != null) {
                     byte[] data = saveable.CustomSave();
@@ -74,23 +74,23 @@ public class ObjectRecord {
     public virtual object Load(IStoreObjectStream control, StoreFieldType information) {
         ReadDescriptor(control);
         if (this.loadIntoExisting) {
-            if (information.c()) {
+            if (information.IsNullable) {
                 this.TypeInfo = control.ReadStoreStructureInstanceId();
             }
         } else {
-            this.instance = control.CreateLoadingObject(this.Descriptor);
+            this.instance = control.CreateLoadingObject(this.Structure);
             if (this.instance == null) {
-                control.GenerateException(new StoreFormatException(string.Format(StringTable.a(""), this.Structure.a().ToString(), this.Descriptor.a())), false);
+                control.GenerateException(new StoreFormatException(string.Format(StringTable.a(""), this.Structure.Id.ToString(), this.Descriptor.Layout)), false);
                 return null;
             }
-            if (information.c()) {
+            if (information.IsNullable) {
                 this.TypeInfo = control.ReadStoreStructureInstanceId();
             }
         }
-        if (information.c()) {
+        if (information.IsNullable) {
             control.RegisterObject(this.TypeInfo, this.Instance);
         }
-        if (this.Descriptor.a() == StoreStructureLayout.VariableNonDescribed) {
+        if (this.Descriptor.Layout == StoreStructureLayout.VariableNonDescribed) {
             byte[] data = control.Binary();
             ICustomLoadable loadable = this.Instance as ICustomLoadable;
             if (loadable != null) {
@@ -104,7 +104,7 @@ public class ObjectRecord {
             object info = null;
             for (int i = 0; i < numFields; i++) {
                 StoreField field = this.Descriptor.GetNextField(i, control);
-                initializedFields[field.a()] = field.a();
+                initializedFields[field.Name] = field.Name;
                 ObjectStoreHelper.SaveField(this.Instance, field, this, control, ref info);
             }
             ObjectStoreHelper.CheckMissingFields(this.Instance, initializedFields, control);
@@ -120,7 +120,7 @@ public class ObjectRecord {
     protected virtual void InitializeStoreStructureId(object value, IStoreObjectStream store) {
         PersistentTypeAttribute attr = ObjectStoreHelper.FindStructureAttribute(value);
         if (attr != null) {
-            this.Structure = attr.a;
+            this.Structure = attr.DescriptorId;
         } else {
             store.GenerateException(new StoreFormatException(string.Format(StringTable.a(""), value.GetType().Name)), false);
         }
@@ -130,14 +130,14 @@ public class ObjectRecord {
             StructureId id = store.ReadStoreStructureDescriptorId();
             this.Descriptor = store.GetRegisteredStoreStructureDescriptor(id, true);
             if (this.Descriptor == null) {
-                store.GenerateException(new StoreFormatException(string.Format(StringTable.a(""), id.a())), false);
+                store.GenerateException(new StoreFormatException(string.Format(StringTable.a(""), id.Id)), false);
             }
         } else {
             this.Descriptor = new StoreStructure();
             this.Descriptor.Load(store);
             store.RegisterStoreStructureDescriptor(this.Descriptor, true);
         }
-        this.Structure = this.Descriptor.a();
+        this.Structure = this.Descriptor.Id;
     }
     protected virtual StoreStructure CreateStoreStructureDescriptor(StructureId id, IStoreObjectStream context) {
         StoreStructure descriptor = new StoreStructure(this.Structure, id);

@@ -22,14 +22,14 @@ public class ObjectStoreHelper {
             performSave = persister.PreSaveObjectData(storedObject);
         }
         if (performSave) {
-            if (control.Descriptor.a() == StoreStructureLayout.Fixed) {
+            if (control.Descriptor.Layout == StoreStructureLayout.Fixed) {
                 object obj = null;
-                StoreField[] fields = control.Descriptor.Fields;
+                StoreField[] fields = (StoreField[])control.Descriptor.Fields.ToArray(typeof(StoreField));
                 for (int i = 0; i < fields.Length; i++) {
                     StoreField field = fields[i];
                     AddFieldData(value, field, storedObject, ref obj);
                 }
-            } else if (control.Descriptor.a() == StoreStructureLayout.Variable) {
+            } else if (control.Descriptor.Layout == StoreStructureLayout.Variable) {
                 AddAllFieldData(value, storedObject);
             }
         }
@@ -42,7 +42,7 @@ public class ObjectStoreHelper {
         bool performAutoBind = true;
         IObjectDataBinder binder = value as IObjectDataBinder;
         if (binder != null) {
-            performAutoBind = binder.PerformAutomaticBinding(control.Descriptor, field.a(), field.a());
+            performAutoBind = binder.PerformAutomaticBinding(control.Structure, field.Name, field.DataType);
         }
         if (performAutoBind) {
             Hashtable fields = (Hashtable)customInfo;
@@ -50,14 +50,14 @@ public class ObjectStoreHelper {
                 fields = GetFieldMap(value.GetType());
                 customInfo = fields;
             }
-            FieldDescriptor fieldInfo = (FieldDescriptor)fields[field.a()];
+            FieldDescriptor fieldInfo = (FieldDescriptor)fields[field.Name];
             if (fieldInfo != null) {
                 fieldInfo.SetObjectData(value, field, store);
             } else {
                 object fieldValue = LoadFieldValue(field, store, null);
                 IMissingFieldHandler handler = value as IMissingFieldHandler;
                 if (handler != null) {
-                    handler.SetExtraFieldData(field.a(), field.a(), fieldValue);
+                    handler.SetExtraFieldData(field.Name, field.DataType, fieldValue);
                 }
             }
         } else {
@@ -66,7 +66,7 @@ public class ObjectStoreHelper {
             object outValue = null;
             IInPlaceLoader loader = inPlaceObj as IInPlaceLoader;
             if (loader != null) {
-                bPerformInPlaceLoad = loader.PerformInPlaceLoad(field.a(), field.a(), out outValue);
+                bPerformInPlaceLoad = loader.PerformInPlaceLoad(field.Name, field.DataType, out outValue);
             }
             object fieldValue = null;
             if (bPerformInPlaceLoad) {
@@ -74,40 +74,40 @@ public class ObjectStoreHelper {
             } else {
                 fieldValue = LoadFieldValue(field, store, null);
             }
-            inPlaceObj.SetObjectData(control.Descriptor, field.a(), field.a(), fieldValue, bPerformInPlaceLoad);
+            inPlaceObj.SetObjectData(control.Structure, field.Name, field.DataType, fieldValue, bPerformInPlaceLoad);
         }
     }
     public static void CheckMissingFields(object value, Hashtable initializedFields, IStoreObjectStream store) {
         Hashtable hashtable = GetFieldMap(value.GetType());
         IMissingFieldHandler handler = value as IMissingFieldHandler;
         foreach (FieldDescriptor info in hashtable.Values) {
-            if (!initializedFields.ContainsKey(info.a().a())) {
+            if (!initializedFields.ContainsKey(info.Field.Name)) {
                 if (handler != null) {
-                    bool result = handler.InitializeMissingField(info.a().a(), info.a().a(), info.b());
+                    bool result = handler.InitializeMissingField(info.Field.Name, info.Field.DataType, info.IsOptional);
                     if (!result) {
-                        store.GenerateException(new StoreFormatException(string.Format(StringTable.a(""), info.a().a(), value.GetType().Name)), false);
+                        store.GenerateException(new StoreFormatException(string.Format(StringTable.a(""), info.Field.Name, value.GetType().Name)), false);
                     }
-                } else if (!info.b()) {
-                    store.GenerateException(new StoreFormatException(string.Format(StringTable.a(""), info.a().a(), value.GetType().Name)), false);
+                } else if (!info.IsOptional) {
+                    store.GenerateException(new StoreFormatException(string.Format(StringTable.a(""), info.Field.Name, value.GetType().Name)), false);
                 }
             }
         }
     }
     public static object LoadFieldValue(StoreField information, IStoreObjectStream store, object value) {
-        if (information.a().e()) {
-            return information.a().clb(store);
+        if (information.FieldType.IsFixedSize) {
+            return information.FieldType.ReadObject(store);
         }
-        if (information.a().a()) {
-            return information.a().ckz(store);
+        if (information.FieldType.IsUnknown) {
+            return information.FieldType.ReadBinary(store);
         }
-        if (information.a().c()) {
+        if (information.FieldType.IsNullable) {
             if (value != null) {
                 store.LoadExistingObject(value);
                 return value;
             }
             return store.LoadObject();
         }
-        if (information.a().d()) {
+        if (information.FieldType.IsStruct) {
             return store.LoadObject();
         }
         return null;
@@ -125,7 +125,7 @@ public class ObjectStoreHelper {
                 object[] attributes = t.GetCustomAttributes(typeof(PersistentTypeAttribute), false);
                 for (int i = 0; i < attributes.Length; i++) {
                     PersistentTypeAttribute current = (PersistentTypeAttribute)attributes[i];
-                    if (current.a) {
+                    if (!current.IsFrameworkType) {
                         retVal = current;
                         break;
                     }
@@ -157,7 +157,7 @@ public class ObjectStoreHelper {
             Hashtable fields = GetFieldMap(type);
             IEnumerator enumerator = fields.Values.GetEnumerator();
             while (enumerator.MoveNext()) {
-                retVal.Add(((FieldDescriptor)enumerator.Current).a());
+                retVal.Add(((FieldDescriptor)enumerator.Current).Field);
             }
             retVal.Sort();
             sortedFieldNamesCache[type] = retVal;
@@ -170,7 +170,7 @@ public class ObjectStoreHelper {
             fields = GetFieldMap(value.GetType());
             customInfo = fields;
         }
-        FieldDescriptor fieldInfo = (FieldDescriptor)fields[field.a()];
+        FieldDescriptor fieldInfo = (FieldDescriptor)fields[field.Name];
         if (fieldInfo == null) {
             return;
         }
@@ -179,7 +179,7 @@ public class ObjectStoreHelper {
     protected static void AddAllFieldData(object value, StoredObject unitInfo) {
         Hashtable hashtable = GetFieldMap(value.GetType());
         foreach (FieldDescriptor info in hashtable.Values) {
-            unitInfo.AddFieldData(info.a(), info.GetObjectData(value));
+            unitInfo.AddFieldData(info.Field, info.GetObjectData(value));
         }
     }
     protected static FieldAttribute GetFieldAttribute(MemberInfo member) {
@@ -218,20 +218,20 @@ public class ObjectStoreHelper {
                     FieldInfo fieldInfo = array[i];
                     FieldAttribute classPersistedMemberInformation = GetFieldAttribute(fieldInfo);
                     if (classPersistedMemberInformation != null) {
-                        StoreField prop = new StoreField(classPersistedMemberInformation.a);
-                        prop.SetType(fieldInfo.FieldType, classPersistedMemberInformation.a);
+                        StoreField prop = new StoreField(classPersistedMemberInformation.Name);
+                        prop.SetType(fieldInfo.FieldType, classPersistedMemberInformation.Index);
                         ItemTypeAttribute customRoutingInfo = GetTypeAttribute(fieldInfo);
-                        if (customRoutingInfo != null && typeof(IStoreFieldReader).IsAssignableFrom(customRoutingInfo.a)) {
-                            IStoreFieldReader freeform = (IStoreFieldReader)Activator.CreateInstance(customRoutingInfo.a, true);
+                        if (customRoutingInfo != null && typeof(IStoreFieldReader).IsAssignableFrom(customRoutingInfo.ItemType)) {
+                            IStoreFieldReader freeform = (IStoreFieldReader)Activator.CreateInstance(customRoutingInfo.ItemType, true);
                             prop.ChangeType(freeform.GetStoreFieldType());
                         }
-                        Type routedType = ((customRoutingInfo == null) ? null : customRoutingInfo.a);
+                        Type routedType = ((customRoutingInfo == null) ? null : customRoutingInfo.ItemType);
                         OptionalAttribute customValidationInfo = GetOptionalAttribute(fieldInfo);
-                        FieldDescriptor infInt = new FieldDescriptor(prop, fieldInfo, routedType, customValidationInfo != null, classPersistedMemberInformation.a);
-                        if (retVal.ContainsKey(prop.a())) {
-                            throw new StoreFormatException(string.Format(StringTable.a(""), prop.a(), type.Name));
+                        FieldDescriptor infInt = new FieldDescriptor(prop, fieldInfo, routedType, customValidationInfo != null, classPersistedMemberInformation.Index);
+                        if (retVal.ContainsKey(prop.Name)) {
+                            throw new StoreFormatException(string.Format(StringTable.a(""), prop.Name, type.Name));
                         }
-                        retVal[prop.a()] = infInt;
+                        retVal[prop.Name] = infInt;
                     }
                 }
                 PropertyInfo[] properties = typeIter.GetProperties(BindingFlags.DeclaredOnly | BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public);
@@ -240,20 +240,20 @@ public class ObjectStoreHelper {
                     PropertyInfo propertyInfo = array2[i];
                     FieldAttribute classPersistedMemberInformation = GetFieldAttribute(propertyInfo);
                     if (classPersistedMemberInformation != null) {
-                        StoreField prop = new StoreField(classPersistedMemberInformation.a);
-                        prop.SetType(propertyInfo.PropertyType, classPersistedMemberInformation.a);
+                        StoreField prop = new StoreField(classPersistedMemberInformation.Name);
+                        prop.SetType(propertyInfo.PropertyType, classPersistedMemberInformation.Index);
                         ItemTypeAttribute customRoutingInfo = GetTypeAttribute(propertyInfo);
-                        if (customRoutingInfo != null && typeof(IStoreFieldReader).IsAssignableFrom(customRoutingInfo.a)) {
-                            IStoreFieldReader freeform = (IStoreFieldReader)Activator.CreateInstance(customRoutingInfo.a, true);
+                        if (customRoutingInfo != null && typeof(IStoreFieldReader).IsAssignableFrom(customRoutingInfo.ItemType)) {
+                            IStoreFieldReader freeform = (IStoreFieldReader)Activator.CreateInstance(customRoutingInfo.ItemType, true);
                             prop.ChangeType(freeform.GetStoreFieldType());
                         }
-                        Type routedType = ((customRoutingInfo == null) ? null : customRoutingInfo.a);
+                        Type routedType = ((customRoutingInfo == null) ? null : customRoutingInfo.ItemType);
                         OptionalAttribute customValidationInfo = GetOptionalAttribute(propertyInfo);
-                        FieldDescriptor infInt = new FieldDescriptor(prop, propertyInfo, routedType, customValidationInfo != null, classPersistedMemberInformation.a);
-                        if (retVal.ContainsKey(prop.a())) {
-                            throw new StoreFormatException(string.Format(StringTable.a(""), prop.a(), type.Name));
+                        FieldDescriptor infInt = new FieldDescriptor(prop, propertyInfo, routedType, customValidationInfo != null, classPersistedMemberInformation.Index);
+                        if (retVal.ContainsKey(prop.Name)) {
+                            throw new StoreFormatException(string.Format(StringTable.a(""), prop.Name, type.Name));
                         }
-                        retVal[prop.a()] = infInt;
+                        retVal[prop.Name] = infInt;
                     }
                 }
                 typeIter = typeIter.BaseType;

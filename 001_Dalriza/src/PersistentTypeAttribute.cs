@@ -13,6 +13,15 @@ public class PersistentTypeAttribute : Attribute
 	private bool isRequired = false;
 
 	/// <summary>
+	/// Describes the stored layout of the type: its guid, the layout's version and its kind.
+	/// </summary>
+	public PersistentTypeAttribute(string guid, int version, StoreStructureLayout layout)
+	{
+		descriptorId = new StructureDescriptorId(new Guid(guid), version);
+		this.layout = layout;
+	}
+
+	/// <summary>
 	/// Gets and sets whether the type is flagged as a framework type.
 	/// </summary>
 	public bool IsFrameworkType

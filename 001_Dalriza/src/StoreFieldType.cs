@@ -41,6 +41,55 @@ public struct StoreFieldType
 
     private byte code;
 
+    static StoreFieldType()
+    {
+        Boolean = new StoreFieldType(0);
+        Byte = new StoreFieldType(1);
+        Char = new StoreFieldType(2);
+        DateTime = new StoreFieldType(3);
+        DbNull = new StoreFieldType(4);
+        Decimal = new StoreFieldType(5);
+        Double = new StoreFieldType(6);
+        Guid = new StoreFieldType(8);
+        Int16 = new StoreFieldType(9);
+        Int32 = new StoreFieldType(10);
+        Int64 = new StoreFieldType(11);
+        SByte = new StoreFieldType(12);
+        Single = new StoreFieldType(13);
+        String = new StoreFieldType(14);
+        UInt16 = new StoreFieldType(15);
+        UInt32 = new StoreFieldType(16);
+        UInt64 = new StoreFieldType(17);
+        TimeSpan = new StoreFieldType(18);
+        Point = new StoreFieldType(19);
+        PointF = new StoreFieldType(20);
+        Rectangle = new StoreFieldType(21);
+        RectangleF = new StoreFieldType(22);
+        Size = new StoreFieldType(23);
+        SizeF = new StoreFieldType(24);
+        Color = new StoreFieldType(25);
+        Null = new StoreFieldType(26);
+        Unknown = new StoreFieldType(27);
+        Structure = new StoreFieldType(28);
+
+        int32Type = typeof(int);
+        booleanType = typeof(bool);
+        dateTimeType = typeof(System.DateTime);
+        byteType = typeof(byte);
+        stringType = typeof(string);
+        guidType = typeof(System.Guid);
+
+        structureTypes = new Hashtable();
+        structureTypes[typeof(System.TimeSpan)] = TimeSpan;
+        structureTypes[typeof(System.Drawing.Point)] = Point;
+        structureTypes[typeof(System.Drawing.PointF)] = PointF;
+        structureTypes[typeof(System.Drawing.Rectangle)] = Rectangle;
+        structureTypes[typeof(System.Drawing.RectangleF)] = RectangleF;
+        structureTypes[typeof(System.Drawing.Size)] = Size;
+        structureTypes[typeof(System.Drawing.SizeF)] = SizeF;
+        structureTypes[typeof(System.Drawing.Color)] = Color;
+    }
+
     public StoreFieldType(byte code)
     {
         this.code = code;
@@ -324,6 +373,57 @@ public struct StoreFieldType
             lengths[index] = length;
         }
         return CreateArray(lengths);
+    }
+
+    public void WriteArray(System.Array array, IStoreObjectStream stream)
+    {
+        IStoreStream output = (IStoreStream)stream;
+        output.Write(array.Rank > 1);
+        if (array.Rank > 1)
+        {
+            output.WriteCount(array.Rank);
+        }
+        for (int index = 0; index < array.Rank; index++)
+        {
+            output.WriteCount(array.GetLength(index));
+        }
+        if (BaseType == Byte && array.Rank == 1)
+        {
+            WriteRawArray(array, stream);
+            return;
+        }
+        foreach (object item in array)
+        {
+            if (IsFixedSizeCode(BaseType.Code))
+            {
+                WriteValue(item, BaseType.Code, stream);
+            }
+            else
+            {
+                output.SaveObject(item);
+            }
+        }
+    }
+
+    public void ReadArrayItems(System.Array array, IStoreObjectStream stream)
+    {
+        if (BaseType == Byte && array.Rank == 1)
+        {
+            ReadRawArray(array, stream);
+            return;
+        }
+        int[] indices = new int[array.Rank];
+        for (int count = 0; count < array.Length; count++)
+        {
+            int rest = count;
+            for (int dimension = array.Rank - 1; dimension >= 0; dimension--)
+            {
+                indices[dimension] = rest % array.GetLength(dimension);
+                rest /= array.GetLength(dimension);
+            }
+            object item = IsFixedSizeCode(BaseType.Code) ? ReadValue(BaseType.Code, stream) : stream.LoadObject();
+            array.SetValue(item, indices);
+        }
     }
 
     private void WriteValue(object value, byte valueCode, IStoreObjectStream stream)

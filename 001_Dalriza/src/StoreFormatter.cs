@@ -481,7 +481,7 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 
 	protected virtual StoreFieldType ReadStoreFieldType()
 	{
-		return StoreFieldType.Read(this);
+		return StoreFieldType.ReadFrom(this);
 	}
 	
 	protected virtual void SaveObject(object obj)
@@ -496,15 +496,15 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 			}
 		}
 
-		StoreFieldType fieldType = StoreFieldType.Get(obj);
+		StoreFieldType fieldType = StoreFieldType.FromValue(obj);
 		if (obj is ISerializationSurrogate)
 			fieldType = ((ISerializationSurrogate)obj).GetSaveObjectFieldType();
-		fieldType.Save(this);
+		fieldType.WriteTo(this);
 		if(null == obj)
 		{
 			WriteStoreStructureNullReference();
 		}
-		else if (fieldType.IsPrimitive())
+		else if (fieldType.IsFixedSize)
 		{
 			WritePrimitiveValue(obj, fieldType);
 		}
@@ -513,7 +513,7 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 			bool bAlreadyExist;
 			ObjectId objId;
 
-			if (fieldType.IsReferenceType())
+			if (fieldType.IsNullable)
 			{
 				object objToRegister = obj;
 				if (obj is ISerializationSurrogate)
@@ -530,17 +530,17 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 			{
 				WriteStoreStructureReference(objId);
 			}
-			else if (fieldType.IsArray())
+			else if (fieldType.IsArray)
 			{
 				WriteRecordType(StoreRecordType.NewArray);
 				WriteStoreStructureInstanceId(objId);
-				fieldType.SaveArray((System.Array)obj, this);
+				fieldType.WriteArray((System.Array)obj, this);
 			}
-			else if (fieldType.IsStringType())
+			else if (fieldType.IsString)
 			{
 				WriteRecordType(StoreRecordType.NewString);
 				WriteStoreStructureInstanceId(objId);
-				fieldType.SaveString(obj, this);
+				fieldType.WriteString(obj, this);
 			}
 			else
 			{
@@ -559,7 +559,7 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 		}
 
 		StoreFieldType objectFieldType = ReadStoreFieldType();
-		if (objectFieldType.IsReferenceType() || objectFieldType.IsArrayType())
+		if (objectFieldType.IsNullable || objectFieldType.IsArray)
 		{
 			StoreRecordType recordType;
 			recordType = ReadRecordType();
@@ -571,7 +571,7 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 			else if (recordType == StoreRecordType.Reference)
 			{
 				this.GenerateException(new StoreFormatException(StringTable.Get(StringTable.StoreReader_NoReferenceWithExistingObject)),true);
-				if (objectFieldType.IsReferenceType())
+				if (objectFieldType.IsNullable)
 				{
 					this.ReadStoreStructureInstanceId();
 				}
@@ -605,7 +605,7 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 
 		StoreFieldType objectFieldType = ReadStoreFieldType();
 
-		if (objectFieldType.IsReferenceType() || objectFieldType.IsArrayType())
+		if (objectFieldType.IsNullable || objectFieldType.IsArray)
 		{
 			StoreRecordType recordType;
 			recordType = ReadRecordType();
@@ -630,22 +630,22 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 				case StoreRecordType.NewString:
 					ObjectId stringId;
 					stringId = ReadStoreStructureInstanceId ();
-					ret = objectFieldType.LoadString (this);
+					ret = objectFieldType.ReadString (this);
 					RegisterObject (stringId, ret);
 					break;
 				case StoreRecordType.NewArray:
 					ObjectId arrayId;
 					arrayId = ReadStoreStructureInstanceId ();
-					ret = objectFieldType.CreateArray (this);
+					ret = objectFieldType.ReadArray (this);
 					RegisterObject(arrayId, ret);
-					objectFieldType.LoadArray((System.Array)ret, this);
+					objectFieldType.ReadArrayItems((System.Array)ret, this);
 					break;
 				default:
 					GenerateException(new StoreFormatException(String.Format(StringTable.Get(StringTable.StoreReader_BadTypeCode),(byte)recordType)),false);
 					break;
 			}
 		}
-		else if (objectFieldType.IsValueType())
+		else if (objectFieldType.IsStruct)
 		{
 			GenerateException(new StoreFormatException(StringTable.Get(StringTable.StoreReader_NoValueTypeWithoutExistingObject)),false);
 		}
@@ -679,13 +679,13 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 
 	protected virtual void WritePrimitiveValue(object obj, StoreFieldType fieldType)
 	{
-		fieldType.SavePrimitiveValue(obj,this);
+		fieldType.WriteObject(obj,this);
 	}
 
 	protected virtual object ReadPrimitiveValue(StoreFieldType fieldType)
 	{
-		if (fieldType.IsPrimitive())
-			return fieldType.LoadPrimitiveValue(this);
+		if (fieldType.IsFixedSize)
+			return fieldType.ReadObject(this);
 		
 		GenerateException(new StoreFormatException(StringTable.Get(StringTable.StoreReader_InvalidPrimitiveValueType)),false);
 		return null;
@@ -712,7 +712,7 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 
 	protected virtual StructureId GetStoreStructureDescriptorId(ObjectRecord persistor, out bool alreadyExist)
 	{
-		return descriptorIdGenerator.GetId(persistor.Descriptor(),out alreadyExist);
+		return descriptorIdGenerator.GetId(persistor.Structure,out alreadyExist);
 	}
 
 	protected virtual void WriteStoreStructureId(StructureDescriptorId objectId)
@@ -733,17 +733,17 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 	protected virtual void RegisterStoreStructureDescriptor(StoreStructure descriptor, bool readOnly)
 	{
 		if (readOnly)
-			readOnlyStoreStructureDescriptorIDMapper.RegisterObject (descriptor, descriptor.Id().Value());
+			readOnlyStoreStructureDescriptorIDMapper.RegisterObject (descriptor, descriptor.StoreId.Id);
 		else
-			readOrWriteStoreStructureDescriptorIDMapper.RegisterObject(descriptor,descriptor.Id().Value());
+			readOrWriteStoreStructureDescriptorIDMapper.RegisterObject(descriptor,descriptor.StoreId.Id);
 	}
 
 	protected virtual StoreStructure GetRegisteredStoreStructureDescriptor(StructureId descriptorId, bool readOnly)
 	{
 		if (readOnly)
-			return readOnlyStoreStructureDescriptorIDMapper.GetObject (descriptorId.Value()) as StoreStructure;
+			return readOnlyStoreStructureDescriptorIDMapper.GetObject (descriptorId.Id) as StoreStructure;
 		else
-			return readOrWriteStoreStructureDescriptorIDMapper.GetObject(descriptorId.Value()) as StoreStructure;
+			return readOrWriteStoreStructureDescriptorIDMapper.GetObject(descriptorId.Id) as StoreStructure;
 	}
 
 	protected virtual void WriteStoreStructureDescriptor(ObjectRecord persistor, StoreStructure descriptor)
@@ -753,7 +753,7 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 
 	protected virtual void SaveFieldData(ObjectRecord persistor, FieldData fieldValues)
 	{
-		fieldValues.SaveFieldData(this, persistor.Descriptor().Layout() == StoreStructureLayout.Fixed);
+		fieldValues.SaveFieldData(this, persistor.Descriptor.Layout == StoreStructureLayout.Fixed);
 	}
 
 	protected virtual StructureDescriptorId ReadStoreStructureId()
@@ -791,13 +791,13 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 			if (obj.GetType().IsValueType)
 				return;
 
-			loadObjectIDManager.RegisterObject(obj,objectId.Value());
+			loadObjectIDManager.RegisterObject(obj,objectId.Id);
 		}
 	}
 
 	protected virtual object GetRegisteredObjectInstance(ObjectId objectId)
 	{
-		return loadObjectIDManager.GetObject(objectId.Value());
+		return loadObjectIDManager.GetObject(objectId.Id);
 	}
 
 	protected virtual void WriteCount(int count)

@@ -73,8 +73,8 @@ public class StoreStructure
 	public virtual void Save(IStoreObjectStream oOutput,ObjectRecord blocks)
 	{
 		// Descriptor ID, StoreStructure ID, Layout
-		oOutput.WriteStoreStructureDescriptorId(Id);
-		oOutput.WriteStoreStructureId(StoreId);
+		oOutput.WriteStoreStructureId(Id);
+		oOutput.WriteStoreStructureDescriptorId(StoreId);
 		oOutput.Write((byte)Layout);
 
 		if(StoreStructureLayout.Fixed==Layout)
@@ -96,9 +96,9 @@ public class StoreStructure
 	public virtual void Load(IStoreObjectStream iInput)
 	{
 		//Get the descriptor ID
-		Id = iInput.ReadStoreStructureDescriptorId();
+		Id = iInput.ReadStoreStructureId();
 		//Get the StoreStructure ID
-		StoreId = iInput.ReadStoreStructureId();
+		StoreId = iInput.ReadStoreStructureDescriptorId();
 		//Get the Layout
 		Layout = (StoreStructureLayout)iInput.Byte();
 

@@ -175,9 +175,9 @@ public class StoredObject : IObjectDataBinder, IObjectDataPersister
 			throw new StoreFormatException(string.Format(StringTable.GetString("ېہӹ֌כ۩گӹ \"$ۧʵͯƍˇ͙̉̕͝Ʊ͉̉ʾ ޔּ̈́̉ޔ̔߈̔$!$ۧʵ̝̅ƍˇ͙̉̕͝Ʊ͉̉ʾۮۮ̔̈́̉Ӱܼ̔̈́̉װ!!"), iName));
 
 		StoreFieldType dfd = StoreFieldType.FromValue(value);
-		if( !dfd.IsAssignableFrom(data.FieldType) && !( value is ISerializationSurrogate ) )	//Check that the one stored is a supertype of the one expected...
+		if( !dfd.IsCompatibleWith(data.FieldType) && !( value is ISerializationSurrogate ) )	//Check that the one stored is a supertype of the one expected...
 		{
-			if( ! ( value == null && (data.FieldType.IsNullable() || data.FieldType.HasConverter()) 
+			if( ! ( value == null && (data.FieldType.IsNullable || data.FieldType.HasExtension) 
 				)
 				)
 				//May be null if a converter is installed.

@@ -1,0 +1,7 @@
+/// <summary>
+/// An object stored as its own bytes (non-described layout).
+/// </summary>
+public interface ICustomSaveable
+{
+	byte[] CustomSave();
+}

@@ -1,0 +1,7 @@
+/// <summary>
+/// A loaded object that hands back another as the real one.
+/// </summary>
+public interface IObjectReference
+{
+	object GetRealObject();
+}
