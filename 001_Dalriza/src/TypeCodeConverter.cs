@@ -105,7 +105,7 @@ public class TypeCodeConverter
 				{
 					return TELNOLIXTypeCode.ModelSerializable;
 				}
-				else if ( BinaryStoreWriter.a ( value ) )
+				else if ( BinaryStoreWriter.CanWrite ( value ) )
 				{
 					return TELNOLIXTypeCode.Internal;
 				}

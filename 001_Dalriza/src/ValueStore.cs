@@ -59,7 +59,7 @@ using System.Collections;
         {
             // The stored value is written into the access before the base handler runs, so
             // listeners see the current value.
-            access.a( this.values[access.a().e()] );
+            access.Value = this.values[access.Mapping.Name];
             base.OnGetValue( access );
         }
 
@@ -75,7 +75,7 @@ using System.Collections;
             base.OnSetValue( access );
             // Stored after the base handler runs, so the base can still act on the value being
             // set.
-            this.values[access.a().e()] = access.a();
+            this.values[access.Mapping.Name] = access.Value;
         }
         #endregion
 

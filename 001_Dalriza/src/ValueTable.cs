@@ -39,7 +39,7 @@ using System.Runtime.CompilerServices;
 		{
 			// Clears the mappings, the values and the sub-tables, unlike ClearValues, which keeps
 			// the mappings and the sub-tables.
-			this.a().Clear();
+			this.Mappings.Clear();
 			this.values.Clear();
 
 			tables.Clear();
@@ -75,13 +75,13 @@ using System.Runtime.CompilerServices;
 		{
 			// The sub-table keeps its mapping name so that OnTableValueChanged can find the
 			// mapping again when the sub-table reports a change.
-			table.SetTableName( mapping.e() );
+			table.SetTableName( mapping.Name );
 
-			this.a().d(mapping);
+			this.Mappings.Add(mapping);
 			
-			base[mapping.e()] = table;
+			base[mapping.Name] = table;
 			
-			this.tables[mapping.e()] = table;
+			this.tables[mapping.Name] = table;
 			// Adding the same table twice subscribes twice, and its changes are then passed up
 			// twice.
 			table.valueChanged += new ValueChangedHandler(this.OnTableValueChanged);
@@ -106,7 +106,7 @@ using System.Runtime.CompilerServices;
 			object value;
 			ValueTable table;
 
-			foreach (PropertyMapping mapping in this.a())
+			foreach (PropertyMapping mapping in this.Mappings)
 			{
 				if (mapping.PropertyInfo != null)
 				{
@@ -114,15 +114,15 @@ using System.Runtime.CompilerServices;
 
 					// A mapped sub-table is filled from the property's value rather than replaced,
 					// so the table instance and its subscription stay in place.
-					if (this.tables.ContainsKey(mapping.e()))
+					if (this.tables.ContainsKey(mapping.Name))
 					{
-						table = GetTable(mapping.e());
-						base[mapping.e()] = table;
+						table = GetTable(mapping.Name);
+						base[mapping.Name] = table;
 						table.InitializeValues(value);
 					}
 					else
 					{
-						base[mapping.e()] = value;
+						base[mapping.Name] = value;
 					}
 				}
 			}
@@ -168,11 +168,11 @@ using System.Runtime.CompilerServices;
 		{
 			// Read before the base call overwrites the entry, so the change event carries both the
 			// old and the new value.
-			object oldValue = base[access.a().e()];
+			object oldValue = base[access.Mapping.Name];
 			
 			base.OnSetValue(access);
 
-			ChangeArgs args = new ChangeArgs(access.a(), oldValue, access.a());
+			ChangeArgs args = new ChangeArgs(access.Mapping, oldValue, access.Value);
 			
 			this.OnPropertyValueChanged(args);		
 
@@ -206,14 +206,14 @@ using System.Runtime.CompilerServices;
 			{
 				ValueTable table = (ValueTable)sender;
 
-				PropertyMapping mapping = this.a().c( table.GetTableName() );
+				PropertyMapping mapping = this.Mappings.Find( table.GetTableName() );
 
 				if (mapping != null)
 				{
 					// The mapping is replaced with the parent's mapping for the sub-table before
 					// the change is passed on, so the parent's listeners see the change under that
 					// name.
-					args.a(mapping);
+					args.Mapping = mapping;
 					this.OnPropertyValueChanged(args);
 				}
 			}
