@@ -49,7 +49,7 @@ public class ChainedCommandRouter
 						if(attrib is ValueFlagAttribute)
 						{
 							ValueFlagAttribute smAttrib = (ValueFlagAttribute)attrib;
-							RegisterCommandMethod(method, smAttrib.Value, smAttrib.Flag);
+							RegisterCommandMethod(method, smAttrib.Id, smAttrib.Flag);
 						}
 						else if(attrib is CommandIdAttribute)
 						{
@@ -58,7 +58,7 @@ public class ChainedCommandRouter
 						else if(attrib is RangeAttribute)
 						{
 							RangeAttribute casted = (RangeAttribute)attrib;
-							RegisterCommandMethodRange(method, casted.Minimum, casted.Maximum, casted.Inclusive);
+							RegisterCommandMethodRange(method, casted.OptionID, casted.Maximum, casted.Inclusive);
 						}
 						else if(attrib is CommandRangeAttribute)
 						{

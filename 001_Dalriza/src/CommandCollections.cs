@@ -658,7 +658,7 @@ public class CommandEvent
 	{
 		if(m_messageContext is Infragistics.Win.UltraWinToolbars.ToolBase)
 		{
-			CommandRouter router = CommandRouter.ActiveContext;
+			CommandRouter router = CommandRouter.Instance;
 			if(router != null)
 			{
 				router.GetToolValue((Infragistics.Win.UltraWinToolbars.ToolBase)m_messageContext, 
@@ -1053,7 +1053,7 @@ public sealed class ShortcutKey : IObjectDataPersister, IObjectDataBinder
 		{
 			case "ContextId":
 				m_contextId = (long)objectData;
-				CommandRouter ui = CommandRouter.ActiveContext;
+				CommandRouter ui = CommandRouter.Instance;
 				ActionNode context = ui.GetContext(m_contextId);
 				m_context = context;
 				break;

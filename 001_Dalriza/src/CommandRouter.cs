@@ -63,7 +63,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		System.Windows.Forms.Application.Idle += new System.EventHandler(this.EH_ApplicationIdle);
 		System.Windows.Forms.Application.AddMessageFilter(this);
 		KeyboardMappingScheme scheme = new KeyboardMappingScheme(StringTable.a("\u0001>?<;/6.\u0007"));
-		scheme.t(false);
+		scheme.SetCustom(false);
 		this.AddScheme(scheme, true);
 		m_keyboardMappingScheme = scheme;
 		m_baseKeyboardMappingScheme = scheme;
@@ -87,7 +87,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		string defaultText = StringTable.a("");
 		object[] args = new object[1];
 		args[0] = argument;
-		return LocalizedText.a(key, defaultText, args);
+		return LocalizedText.Format(key, defaultText, args);
 	}
 
 	public static string InvokeWithArguments(string first, string second)
@@ -97,7 +97,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		object[] args = new object[2];
 		args[0] = first;
 		args[1] = second;
-		return LocalizedText.a(key, defaultText, args);
+		return LocalizedText.Format(key, defaultText, args);
 	}
 
 	// '''<summary>
@@ -122,8 +122,8 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 			}
 
 			// The incoming message is a keydown message - check for both keydown and syskeydown
-			Win32.WindowsMessages msg = (Win32.WindowsMessages) m.Msg;
-			if(msg == Win32.WindowsMessages.WM_KEYDOWN || msg == Win32.WindowsMessages.WM_SYSKEYDOWN)
+			Dalriza.Common.Win32.WindowsMessages msg = (Dalriza.Common.Win32.WindowsMessages) m.Msg;
+			if(msg == Dalriza.Common.Win32.WindowsMessages.WM_KEYDOWN || msg == Dalriza.Common.Win32.WindowsMessages.WM_SYSKEYDOWN)
 			{
 				int keycodeunsigned = (int) m.WParam;
 				bool bChordMatch = m_bProcessingChord;
@@ -160,7 +160,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		}
 		catch(Exception exc)
 		{
-			ErrorPolicy.a().a(exc, true);
+			ErrorPolicy.GetInstance().ReportError(exc, true);
 			return false;
 		}
 	}
@@ -285,7 +285,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		{
 			idleTimer = new System.Threading.Timer(new TimerCallback(CommandRouter.UpdateUI), this, 250, 250);
 		}
-		m_cachedKeyboardMappingSchemes[Scheme.q()] = Scheme;
+		m_cachedKeyboardMappingSchemes[Scheme.GetName()] = Scheme;
 	}
 
 	public void RemoveScheme(string key)
@@ -306,20 +306,20 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		{
 			m_keyboardMappingScheme = scheme;
 
-			m_keyToShortcutsMap.a();
+			m_keyToShortcutsMap.Clear();
 			if(m_keyboardMappingScheme != null)
 			{
 				foreach(CommandDefinition command in m_commandInstances.Values)
 				{
 					command.ClearShortcuts();
 
-					ArrayList shortcuts = m_keyboardMappingScheme.e(command.CommandId);
+					ArrayList shortcuts = m_keyboardMappingScheme.GetShortcuts(command.CommandId);
 					if(shortcuts != null)
 					{
 						foreach(ShortcutKey shortcut in shortcuts)
 						{
 							command.AddShortcut(shortcut);
-							m_keyToShortcutsMap.a(command, shortcut);
+							m_keyToShortcutsMap.Add(command, shortcut);
 						}
 					}
 				}
@@ -470,14 +470,14 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 	{
 		CommandDefinition cmd = new CommandDefinition(name, id, description);
 		this.RegisterCommand(cmd);
-		m_keyboardMappingScheme.c(id, new ShortcutKey(keyCode, Keys.None, this.ActiveContext));
+		m_keyboardMappingScheme.AddShortcut(id, new ShortcutKey(keyCode, Keys.None, this.ActiveContext));
 	}
 
 	public void AddCommandWithKeyChord(string name, long id, string description, Keys firstChord, Keys secondChord)
 	{
 		CommandDefinition cmd = new CommandDefinition(name, id, description);
 		this.RegisterCommand(cmd);
-		m_keyboardMappingScheme.c(id, new ShortcutKey(firstChord, secondChord, this.ActiveContext));
+		m_keyboardMappingScheme.AddShortcut(id, new ShortcutKey(firstChord, secondChord, this.ActiveContext));
 	}
 
 	public void AddCommandWithContext(string name, long id, string description, Keys firstChord, long contextId)
@@ -485,7 +485,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		CommandDefinition cmd = new CommandDefinition(name, id, description);
 		this.RegisterCommand(cmd);
 		ActionNode context = this.GetContext(contextId);
-		m_keyboardMappingScheme.c(id, new ShortcutKey(firstChord, Keys.None, context));
+		m_keyboardMappingScheme.AddShortcut(id, new ShortcutKey(firstChord, Keys.None, context));
 	}
 
 	public void AddCommandWithKeyContext(string name, long id, string description, Keys firstChord, Keys secondChord, long contextId)
@@ -493,7 +493,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		CommandDefinition cmd = new CommandDefinition(name, id, description);
 		this.RegisterCommand(cmd);
 		ActionNode context = this.GetContext(contextId);
-		m_keyboardMappingScheme.c(id, new ShortcutKey(firstChord, secondChord, context));
+		m_keyboardMappingScheme.AddShortcut(id, new ShortcutKey(firstChord, secondChord, context));
 	}
 
 	public void SetCommandActive(long id)
@@ -549,24 +549,24 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 
 	public void BindKey(long id, Keys keyCode)
 	{
-		m_keyboardMappingScheme.c(id, new ShortcutKey(keyCode, Keys.None, this.ActiveContext));
+		m_keyboardMappingScheme.AddShortcut(id, new ShortcutKey(keyCode, Keys.None, this.ActiveContext));
 	}
 
 	public void BindKeyChord(long id, Keys Chord1, Keys Chord2)
 	{
-		m_keyboardMappingScheme.c(id, new ShortcutKey(Chord1, Chord2, this.ActiveContext));
+		m_keyboardMappingScheme.AddShortcut(id, new ShortcutKey(Chord1, Chord2, this.ActiveContext));
 	}
 
 	public void BindKeyContext(long id, Keys Chord, long contextId)
 	{
 		ActionNode context = this.GetContext(contextId);
-		m_keyboardMappingScheme.c(id, new ShortcutKey(Chord, Keys.None, context));
+		m_keyboardMappingScheme.AddShortcut(id, new ShortcutKey(Chord, Keys.None, context));
 	}
 
 	public void BindKeyChordContext(long id, Keys firstChord, Keys secondChord, long contextId)
 	{
 		ActionNode context = this.GetContext(contextId);
-		m_keyboardMappingScheme.c(id, new ShortcutKey(firstChord, secondChord, context));
+		m_keyboardMappingScheme.AddShortcut(id, new ShortcutKey(firstChord, secondChord, context));
 	}
 
 	public bool CheckCommandEnabled(long CommandId, CommandHandler commandHandler, bool UpdateUI)
@@ -607,9 +607,9 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 			{
 				routed = commandHandler.RouteCommand(InstantiatedCommand, CommandHandleCode.CanExecute, userState);
 			}
-			if(routed == false && ErrorPolicy.a()!= null)
+			if(routed == false && ErrorPolicy.GetInstance()!= null)
 			{
-				routed = ErrorPolicy.a().RouteCommand(InstantiatedCommand, CommandHandleCode.CanExecute, userState);
+				routed = ErrorPolicy.GetInstance().RouteCommand(InstantiatedCommand, CommandHandleCode.CanExecute, userState);
 			}
 			return routed;
 		}
@@ -634,9 +634,9 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 			{
 				routed = commandHandler.RouteCommand(InstantiatedCommand, CommandHandleCode.Execute, userState);
 			}
-			if(routed == false && ErrorPolicy.a()!= null)
+			if(routed == false && ErrorPolicy.GetInstance()!= null)
 			{
-				routed = ErrorPolicy.a().RouteCommand(InstantiatedCommand, CommandHandleCode.Execute, userState);
+				routed = ErrorPolicy.GetInstance().RouteCommand(InstantiatedCommand, CommandHandleCode.Execute, userState);
 			}
 			return routed;			
 		}
@@ -668,9 +668,9 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 			{					
 				routed = commandHandler.RouteCommand(InstantiatedCommand, CommandHandleCode.UpdateUI, currentStatus);
 			}
-			if(routed == false && ErrorPolicy.a()!= null)
+			if(routed == false && ErrorPolicy.GetInstance()!= null)
 			{
-				routed = ErrorPolicy.a().RouteCommand(InstantiatedCommand, CommandHandleCode.UpdateUI, currentStatus);
+				routed = ErrorPolicy.GetInstance().RouteCommand(InstantiatedCommand, CommandHandleCode.UpdateUI, currentStatus);
 			}
 		}			
 		catch (Exception exc)
@@ -712,9 +712,9 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 			{
 				eventRouted = commandHandler.RouteCommand(InstantiatedCommand, CommandHandleCode.NotifyEvent, commandEventArgs);
 			}
-			if(eventRouted == false && ErrorPolicy.a() != null)
+			if(eventRouted == false && ErrorPolicy.GetInstance() != null)
 			{
-				eventRouted = ErrorPolicy.a().RouteCommand(InstantiatedCommand, CommandHandleCode.NotifyEvent, commandEventArgs);
+				eventRouted = ErrorPolicy.GetInstance().RouteCommand(InstantiatedCommand, CommandHandleCode.NotifyEvent, commandEventArgs);
 			}
 		}
 		catch(Exception exc) 
@@ -732,14 +732,14 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 	
 	public void ReloadSchemes(bool save)
 	{			
-		this.ActivateScheme(m_keyboardMappingScheme.q());
+		this.ActivateScheme(m_keyboardMappingScheme.GetName());
 
 		KeyboardMappingScheme baseScheme = this.BaseScheme;
 		if(baseScheme != null)
 		{
 			foreach(long key in m_commandInstances.Keys)
 			{
-				baseScheme.a(key);
+				baseScheme.EnsureCommand(key);
 			}
 		}
 								
@@ -783,11 +783,11 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		try
 		{
 			IStreamSerializer serializer = writer.SaveBinary(stream);
-			serializer.Save(stream, m_keyboardMappingScheme != null ? m_keyboardMappingScheme.q() : null);
+			serializer.Save(stream, m_keyboardMappingScheme != null ? m_keyboardMappingScheme.GetName() : null);
 			ArrayList schemes = new ArrayList();
 			foreach(KeyboardMappingScheme scheme in m_cachedKeyboardMappingSchemes.Values)
 			{
-				if(scheme.s())
+				if(scheme.IsCustom())
 				{
 					schemes.Add(scheme);
 				}
@@ -798,7 +798,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		}
 		catch(Exception exc)
 		{
-			ErrorPolicy.a().a(exc, false);
+			ErrorPolicy.GetInstance().ReportError(exc, false);
 			result = new byte[0];
 		}
 		return result;
@@ -817,7 +817,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 			{
 				if(this.BaseScheme != null)
 				{
-					scheme.j(this.BaseScheme);
+					scheme.SetBaseScheme(this.BaseScheme);
 				}
 				this.AddScheme(scheme, true);
 			}
@@ -1435,7 +1435,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 	{
 		if(m_bProcessingChord == true)
 		{
-			ChordState.cqc();
+			ChordState.Reset();
 			ActionNode currentContext = this.GetCurrentCommandContext();
 			ChordNotifier notifier = this.ResolveChordNotifier();
 			if(notifier != null)
@@ -1460,7 +1460,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		// otherwise react to keypress.
 		if(m_bProcessingChord == false)
 		{
-			cmdMapList = m_keyToShortcutsMap.a(keycodeunsigned, key, currentContext);
+			cmdMapList = m_keyToShortcutsMap.FindMatches(keycodeunsigned, key, currentContext);
 		}
 		else 
 		{
@@ -1469,7 +1469,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 			cmdMapList = this.GetMatchingShortcutsFromSavedChordMatches(keycodeunsigned, key);
 			if(cmdMapList == null || cmdMapList.Count == 0)
 			{
-				ChordState.cqc();
+				ChordState.Reset();
 				if(notifier != null)
 				{
 					Keys secondChord = (Keys) (keycodeunsigned | (int) key);
@@ -1504,7 +1504,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 			}
 			if(chordFound == false)
 			{
-				CommandDefinition foundCmd = m_keyToShortcutsMap.cfl(match);
+				CommandDefinition foundCmd = m_keyToShortcutsMap.GetCommand(match);
 				if(foundCmd != null)
 				{
 					// Determine enabled or disabled
@@ -1670,7 +1670,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 	{
 		using(KeyboardMappingDialog form = new KeyboardMappingDialog())
 		{
-			form.a();
+			form.LoadCommands();
 			form.ShowDialog();
 		}
 	}
@@ -1794,7 +1794,7 @@ public sealed class CommandRouter : System.Windows.Forms.IMessageFilter
 		}
 		catch (Exception e1)
 		{
-			ErrorPolicy.a().a(e1, true);
+			ErrorPolicy.GetInstance().ReportError(e1, true);
 		}
 	}
 
