@@ -27,7 +27,7 @@ public sealed class Assertions
 				"4/66" ) , message );
 
 			ExceptionHandler.LogAndThrowWithDetails ( -1 , new ArgumentException 
-				( ExceptionHandler.a ( ) ) , text );
+				( ExceptionHandler.InfoText ) , text );
 		}
 	}
 	
@@ -44,7 +44,7 @@ public sealed class Assertions
 				"4/66" ) );
 
 			ExceptionHandler.LogAndThrowWithDetails ( -1 , new ArgumentException
-				( ExceptionHandler.a () ) , text );
+				( ExceptionHandler.InfoText ) , text );
 		}
 	}
 	[Conditional ("TELNOLIX_CHECK_ARGUMENTS"), Conditional ( "TELNOLIX_CHECK_ALL" ), DebuggerStepThroughAttribute]
@@ -58,7 +58,7 @@ public sealed class Assertions
 				"" ) ) , message );
 
 			ExceptionHandler.LogAndThrowWithDetails ( -1 , new ArgumentNullException 
-				( ExceptionHandler.a ( ) ) , text );
+				( ExceptionHandler.InfoText ) , text );
 		}
 	}
 	[Conditional ( "TELNOLIX_CHECK_ARGUMENTS" ), Conditional ( "TELNOLIX_CHECK_ALL" ), DebuggerStepThroughAttribute]
@@ -71,7 +71,7 @@ public sealed class Assertions
 				"" ) ) );
 
 			ExceptionHandler.LogAndThrowWithDetails ( -1 , new ArgumentNullException 
-				( ExceptionHandler.a ( ) ) , text );
+				( ExceptionHandler.InfoText ) , text );
 		}
 	}
 	[Conditional ( "TELNOLIX_CHECK_PRECONDITION" ), Conditional ( "TELNOLIX_CHECK_INVARIANT" ), Conditional ( "TELNOLIX_CHECK_POSTCONDITION" ), Conditional ( "TELNOLIX_CHECK_ALL" ), DebuggerStepThroughAttribute]
@@ -82,7 +82,7 @@ public sealed class Assertions
 			if ( ! condition )
 			{
 				ExceptionHandler.LogAndThrowWithDetails ( -1 ,
-					new PreconditionException2 ( ExceptionHandler.a ( ) ) , message );
+					new PreconditionException2 ( ExceptionHandler.InfoText ) , message );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -109,7 +109,7 @@ public sealed class Assertions
 			if ( ! condition )
 			{
 				ExceptionHandler.LogAndThrowWithDetails ( -1 ,
-					new PreconditionException2 ( ExceptionHandler.a ( ) , innerException ) , message );
+					new PreconditionException2 ( ExceptionHandler.InfoText , innerException ) , message );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -134,7 +134,7 @@ public sealed class Assertions
 		{
 			if ( ! condition )
 			{
-				ExceptionHandler.LogAndThrowWithDetails ( -1 , new PreconditionException2 ( ExceptionHandler.a ( ) ) , StringTable.a ( "" ) );
+				ExceptionHandler.LogAndThrowWithDetails ( -1 , new PreconditionException2 ( ExceptionHandler.InfoText ) , StringTable.a ( "" ) );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -159,7 +159,7 @@ public sealed class Assertions
 			if ( ! condition )
 			{
 				ExceptionHandler.LogAndThrowWithDetails ( -1 , 
-					new PostconditionException2 ( ExceptionHandler.a ( ) ) , message );
+					new PostconditionException2 ( ExceptionHandler.InfoText ) , message );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -185,7 +185,7 @@ public sealed class Assertions
 		{
 			if ( ! condition )
 			{
-				ExceptionHandler.LogAndThrowWithDetails ( -1 , new PostconditionException2 ( ExceptionHandler.a ( ) , innerException ) , message );
+				ExceptionHandler.LogAndThrowWithDetails ( -1 , new PostconditionException2 ( ExceptionHandler.InfoText , innerException ) , message );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -211,7 +211,7 @@ public sealed class Assertions
 			if ( ! condition )
 			{
 				ExceptionHandler.LogAndThrowWithDetails ( -1 , 
-					new PostconditionException2 ( ExceptionHandler.a () ) , StringTable.a ( "" ) );
+					new PostconditionException2 ( ExceptionHandler.InfoText ) , StringTable.a ( "" ) );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -236,7 +236,7 @@ public sealed class Assertions
 			if ( ! condition )
 			{
 				ExceptionHandler.LogAndThrowWithDetails ( -1 , 
-					new InvariantException2 ( ExceptionHandler.a () ) , message );
+					new InvariantException2 ( ExceptionHandler.InfoText ) , message );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -262,7 +262,7 @@ public sealed class Assertions
 		{
 			if ( ! condition )
 			{
-				ExceptionHandler.LogAndThrowWithDetails ( -1 , new InvariantException2 ( ExceptionHandler.a () , innerException ) , message );
+				ExceptionHandler.LogAndThrowWithDetails ( -1 , new InvariantException2 ( ExceptionHandler.InfoText , innerException ) , message );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -287,7 +287,7 @@ public sealed class Assertions
 		{
 			if ( ! condition )
 			{
-				ExceptionHandler.LogAndThrowWithDetails ( -1 , new InvariantException2 ( ExceptionHandler.a () ) , StringTable.a ( "" ) );
+				ExceptionHandler.LogAndThrowWithDetails ( -1 , new InvariantException2 ( ExceptionHandler.InfoText ) , StringTable.a ( "" ) );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -312,7 +312,7 @@ public sealed class Assertions
 			if ( ! condition )
 			{
 				ExceptionHandler.LogAndThrowWithDetails ( -1 , 
-					new AssertionFailedException ( ExceptionHandler.a () ) , message );
+					new AssertionFailedException ( ExceptionHandler.InfoText ) , message );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -338,7 +338,7 @@ public sealed class Assertions
 		{
 			if ( ! condition )
 			{
-				ExceptionHandler.LogAndThrowWithDetails( -1 , new AssertionFailedException ( ExceptionHandler.a () , innerException ) , message );
+				ExceptionHandler.LogAndThrowWithDetails( -1 , new AssertionFailedException ( ExceptionHandler.InfoText , innerException ) , message );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -363,7 +363,7 @@ public sealed class Assertions
 		{
 			if ( ! condition )
 			{
-				ExceptionHandler.LogAndThrowWithDetails ( -1 , new AssertionFailedException ( ExceptionHandler.a () ) , StringTable.a ( "" ) );
+				ExceptionHandler.LogAndThrowWithDetails ( -1 , new AssertionFailedException ( ExceptionHandler.InfoText ) , StringTable.a ( "" ) );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -388,7 +388,7 @@ public sealed class Assertions
 		{
 			if ( ! condition )
 			{
-				ExceptionHandler.LogAndThrowWithDetails ( -1 , new AssertionFailedException ( ExceptionHandler.a () ) , message );
+				ExceptionHandler.LogAndThrowWithDetails ( -1 , new AssertionFailedException ( ExceptionHandler.InfoText ) , message );
 			}
 		}
 		else if ( ! Assertions.inTraceAssert )
@@ -412,7 +412,7 @@ public sealed class Assertions
 		{
 			if ( ! condition )
 			{
-				ExceptionHandler.LogAndThrowWithDetails ( -1 , new AssertionFailedException ( ExceptionHandler.a ( ) ) , 
+				ExceptionHandler.LogAndThrowWithDetails ( -1 , new AssertionFailedException ( ExceptionHandler.InfoText ) , 
 					StringTable.a ( "\x001B))?(.354z<;36?>t" ) );
 			}
 		}

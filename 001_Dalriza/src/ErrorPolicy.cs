@@ -34,12 +34,12 @@ public class ErrorPolicy : CommandHandler
 		return false;
 	}
 
-	/// <summary>Records the error in the trace; unless silent, shows it to the person.</summary>
+	/// <summary>Records the error (ExceptionHandler.LogException); unless silent, shows the error dialog.</summary>
 	public virtual void ReportError(Exception exception, bool silent)
 	{
-		Trace.WriteLine(exception.ToString());
+		ExceptionHandler.LogException(exception);
 		if (!silent)
-			System.Windows.Forms.MessageBox.Show(exception.Message);
+			ExceptionHandler.ShowErrorDialog(System.Windows.Forms.Application.ProductName, string.Empty, ExceptionHandler.GetStandardExceptionId(exception), exception, false);
 	}
 
 	/// <summary>Sends an error report with the person's message; the plain policy writes it to the trace.</summary>

@@ -39,7 +39,7 @@ public class ExceptionDialog : Form {
     }
 
     protected virtual string CreateExceptionReport(int errorCode, Exception exception, string context) {
-        return ExceptionHandler.CreateReport(this.applicationName, errorCode, exception, context);
+        return ExceptionHandler.GetStandardExceptionMessage(this.applicationName, errorCode, exception, context);
     }
 
     protected override void Dispose(bool disposing) {

@@ -38,7 +38,7 @@ public class ExceptionHandler
 			, ex.Message
 			, ex.Source
 			, txMessage
-			, ApplicationHost.cbh);
+			, ApplicationHost.NewLine);
 		LastStandardExceptionMsg = fInfo;
 		throw ex;
 	}
@@ -54,7 +54,7 @@ public class ExceptionHandler
 			, fEx.GetType().ToString()
 			, fEx.Message
 			, fEx.Source
-			, ApplicationHost.cbh);
+			, ApplicationHost.NewLine);
 		LastStandardExceptionMsg = fInfo;
 		throw fEx;
 	}
@@ -67,27 +67,27 @@ public class ExceptionHandler
 			StringTable.a("g6cmFF:r8.x+fjE6gFAjE9gOls4*pTc+j%")
 			, fAppname
 			, System.Windows.Forms.Application.ProductVersion
-			, ApplicationHost.cbh);
+			, ApplicationHost.NewLine);
 		builder.AppendFormat(
 			StringTable.a("g6cmFF:r8.x+fjE6gFAjE9gOls4*wc+q%")
 			, System.Environment.OSVersion.ToString()
-			, ApplicationHost.cbh);
+			, ApplicationHost.NewLine);
 		builder.AppendFormat(
 			StringTable.a("g6cmFF:r8.x+fjE6gFAjE9gOls4*sc-vc+w%")
 			, System.Globalization.CultureInfo.CurrentCulture.EnglishName
-			, ApplicationHost.cbh);
+			, ApplicationHost.NewLine);
 		builder.AppendFormat(
 			StringTable.a("g6cmFF:r8.x+fjE6gFAjE9gOls7dp*gDc+p8ct0~")
-			, ApplicationHost.cbh);
+			, ApplicationHost.NewLine);
 		builder.AppendFormat(
 			StringTable.a("g6cmFF:r8.x+fjE6gFAjE9gOls4ac-3Lxrz+*hE611gAg%")
 			, fExNum
 			, Encode(fEx.GetType().Name)
-			, ApplicationHost.cbh);
+			, ApplicationHost.NewLine);
 		builder.AppendFormat(
 			StringTable.a("g6cmFF:r8.x+fjE6gFAjE9gOls5ac-0za~p~~")
 			, Encode(txErrorMessage)
-			, ApplicationHost.cbh);
+			, ApplicationHost.NewLine);
 		// append the inner exceptions
 		Exception fInnerEx = fEx;
 
@@ -96,17 +96,17 @@ public class ExceptionHandler
 			builder.AppendFormat(
 				StringTable.a("g6cmFF:r8.x+fjE6gFAjE9gOls5ac-7l8A+wr6bsD++#~")
 				, Encode(fInnerEx.StackTrace)
-				, ApplicationHost.cbh);
+				, ApplicationHost.NewLine);
 			builder.AppendFormat(
 				StringTable.a("g6cmFF:r8.x+fjE6gFAjE9gOls5ac-5GJ+-++LwsDl9O+/0hE6jCcEsD++#~")
 				, Encode(fInnerEx.Source)
-				, ApplicationHost.cbh);
+				, ApplicationHost.NewLine);
 			builder.AppendFormat(
 				StringTable.a("g6cmFF:r8.x+fjE6gFAjE9gOls5ac-9iv+++L6%oDl1+~")
 				, Encode(fInnerEx.Message)
-				, ApplicationHost.cbh);
+				, ApplicationHost.NewLine);
 			builder.Append(StringTable.a("0~oD^0a+j%"));
-			builder.Append(ApplicationHost.cbh);
+			builder.Append(ApplicationHost.NewLine);
 			fInnerEx = fInnerEx.InnerException;
 		}
 
@@ -146,7 +146,7 @@ public class ExceptionHandler
 		using (ExceptionDialog fGUI = new ExceptionDialog(fExNum, fEx, LastExceptionMessage, txAppname, asExInfo))
 		{
 			fGUI.DetailsVisible = bSilent;
-			ApplicationHost.a(fGUI, null);
+			ApplicationHost.ShowDialog(fGUI, null);
 		}
 	}
 

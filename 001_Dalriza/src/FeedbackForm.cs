@@ -71,12 +71,12 @@ public class FeedbackForm :  Form
 		{
 			stringBuilderAlm.Append( StringTable.a("\u0015.2?("));
 		}
-		stringBuilderAlm.Append( ApplicationHost.cbh);
+		stringBuilderAlm.Append( ApplicationHost.NewLine);
 
-		stringBuilderAlm.AppendFormat( StringTable.a("\u001A\t/80?9.`z!j'!k'"), summaryTextBox.Text, ApplicationHost.cbh);
-		stringBuilderAlm.AppendFormat( StringTable.a("\u001A\u0019577?4.)`z!j'!k'"), detailsTextBox.Text, ApplicationHost.cbh);
-		stringBuilderAlm.AppendFormat( StringTable.a("\u001A\u0017;#z/)?z.?).37543;6`z!j'!k'"), optionCheckBox.Checked ? StringTable.a("\u0003?)") : StringTable.a("\u00145"), ApplicationHost.cbh);
-		stringBuilderAlm.AppendFormat( StringTable.a("\u001A\u001F7;36`!j'!k'"), contactTextBox.Text, ApplicationHost.cbh);
+		stringBuilderAlm.AppendFormat( StringTable.a("\u001A\t/80?9.`z!j'!k'"), summaryTextBox.Text, ApplicationHost.NewLine);
+		stringBuilderAlm.AppendFormat( StringTable.a("\u001A\u0019577?4.)`z!j'!k'"), detailsTextBox.Text, ApplicationHost.NewLine);
+		stringBuilderAlm.AppendFormat( StringTable.a("\u001A\u0017;#z/)?z.?).37543;6`z!j'!k'"), optionCheckBox.Checked ? StringTable.a("\u0003?)") : StringTable.a("\u00145"), ApplicationHost.NewLine);
+		stringBuilderAlm.AppendFormat( StringTable.a("\u001A\u001F7;36`!j'!k'"), contactTextBox.Text, ApplicationHost.NewLine);
 
 		return stringBuilderAlm.ToString();
 	}
@@ -269,7 +269,7 @@ public class FeedbackForm :  Form
 		try
 		{
 
-			ErrorPolicy.a().cnk( GetFeedbackReport());
+			ErrorPolicy.GetInstance().SendFeedback( GetFeedbackReport());
 		}
 		finally
 		{
