@@ -19,6 +19,23 @@ public class ApplicationHost
 	/// <summary>The line break of reports.</summary>
 	public static readonly string NewLine = Environment.NewLine;
 
+	/// <summary>The line break a report field's text may hold; a text control keeps it as one character.</summary>
+	public static readonly string SubstituteFieldMarker = "\r\n";
+
+	/// <summary>Unit conversions of page measures.</summary>
+	public class CalculationHelper
+	{
+		private CalculationHelper()
+		{
+		}
+
+		/// <summary>Converts hundredths of an inch to twips (1440 to the inch).</summary>
+		public static int InchToTwip100(int hundredths)
+		{
+			return hundredths * 1440 / 100;
+		}
+	}
+
 	/// <summary>The version the application shows.</summary>
 	public static string VersionText
 	{
