@@ -28,6 +28,13 @@ public class DragController : ControllerBase
 		return Math.Min(100 * num / range, 100);
 	}
 
+	public DragController(ControllerHost host)
+		: base(host)
+	{
+		this.AllowDrag = true;
+		this.RightButtonDragAllowedFlag = true;
+	}
+
 	protected IControllerItem ControllerItem;
 
 	protected bool AllowDrag;
@@ -120,8 +127,8 @@ public class DragController : ControllerBase
 	{
 		if (this.HasCapture)
 		{
-			e.a(true);
-			e.b(true);
+			e.Handled = true;
+			e.Captured = true;
 		}
 		if (this.SuppressNextMouseMove)
 		{
@@ -135,13 +142,13 @@ public class DragController : ControllerBase
 			base.OnMouseMove(ref e);
 			break;
 		case DragController.DragControllerState.PotentialMouseDrag:
-			if (this.ShouldStartDrag(e.a()))
+			if (this.ShouldStartDrag(e.Location))
 			{
 				ControllerMouseEvent dragEvent = e;
-				dragEvent.a(this.MouseDownPoint);
+				dragEvent.Location = this.MouseDownPoint;
 				if (this.atx is IClipboardHandler)
 				{
-					dragEvent.a(this.l().AdjustDragScrollPoint(this.ControllerItem, dragEvent.a()));
+					dragEvent.Location = this.l().AdjustDragScrollPoint(this.ControllerItem, dragEvent.Location);
 				}
 				bool flag = this.StartDrag(ref dragEvent);
 				if (flag)
@@ -261,7 +268,7 @@ public class DragController : ControllerBase
 			{
 				int interval;
 				bool flag;
-				if (this.l().DoesDragNeedScrollHorizontal(this.ControllerItem, e.a(), out interval, out flag))
+				if (this.l().DoesDragNeedScrollHorizontal(this.ControllerItem, e.Location, out interval, out flag))
 				{
 					if (this.SetHorizontalScrollTimer(DragController.GetIntervalForDistance(interval)))
 					{
@@ -275,7 +282,7 @@ public class DragController : ControllerBase
 				}
 				int interval2;
 				bool flag2;
-				if (this.l().DoesDragNeedScrollVertical(this.ControllerItem, e.a(), out interval2, out flag2))
+				if (this.l().DoesDragNeedScrollVertical(this.ControllerItem, e.Location, out interval2, out flag2))
 				{
 					if (this.SetVerticalScrollTimer(DragController.GetIntervalForDistance(interval2)))
 					{
@@ -287,7 +294,7 @@ public class DragController : ControllerBase
 				{
 					this.KillVerticalScrollTimer();
 				}
-				e.a(this.l().AdjustDragScrollPoint(this.ControllerItem, e.a()));
+				e.Location = this.l().AdjustDragScrollPoint(this.ControllerItem, e.Location);
 			}
 			catch (Exception)
 			{
@@ -305,7 +312,7 @@ public class DragController : ControllerBase
 
 	protected virtual bool MouseButtonDownHandler(ref ControllerMouseEvent e)
 	{
-		this.MouseDownPoint = e.a();
+		this.MouseDownPoint = e.Location;
 		bool result = false;
 		if (this.AllowDrag && this.IsPotentialDrag(ref e))
 		{
@@ -315,8 +322,8 @@ public class DragController : ControllerBase
 				this.DragState = DragController.DragControllerState.PotentialMouseDrag;
 				this.atx.GetControl().Capture = true;
 				result = true;
-				e.a(true);
-				e.b(true);
+				e.Handled = true;
+				e.Captured = true;
 			}
 		}
 		return result;
@@ -337,7 +344,7 @@ public class DragController : ControllerBase
 		case DragController.DragControllerState.PerformingMouseDrag:
 			if (this.atx is IClipboardHandler)
 			{
-				e.a(this.l().AdjustDragScrollPoint(this.ControllerItem, e.a()));
+				e.Location = this.l().AdjustDragScrollPoint(this.ControllerItem, e.Location);
 			}
 			this.EndDrag(ref e);
 			break;

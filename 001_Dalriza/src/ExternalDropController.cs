@@ -90,27 +90,27 @@ public class ExternalDropController : DragController
 
 	protected override bool OnLeftMouseButtonDown(ref ControllerMouseEvent e)
 	{
-		if (e.a())
+		if (e.Handled)
 		{
 			return false;
 		}
-		e.a(true);
+		e.Handled = true;
 		return false;
 	}
 
 	protected override void OnLeftMouseButtonUp(ref ControllerMouseEvent e)
 	{
-		if (e.a())
+		if (e.Handled)
 		{
 			return;
 		}
 		base.OnLeftMouseButtonUp(ref e);
-		e.a(true);
+		e.Handled = true;
 	}
 
 	protected override bool OnRightMouseButtonDown(ref ControllerMouseEvent e)
 	{
-		return e.a() && false;
+		return e.Handled && false;
 	}
 
 	protected override void OnRightMouseButtonUp(ref ControllerMouseEvent e)
@@ -133,18 +133,18 @@ public class ExternalDropController : DragController
 		{
 			return false;
 		}
-		return this.e().OnDragItemStart(e.a(), (Control.ModifierKeys & Keys.Control) != Keys.None);
+		return this.e().OnDragItemStart(e.Location, (Control.ModifierKeys & Keys.Control) != Keys.None);
 	}
 
 	protected override void DragMove(ref ControllerMouseEvent e)
 	{
-		this.e().OnDragItemMove(e.a(), (Control.ModifierKeys & Keys.Control) != Keys.None);
+		this.e().OnDragItemMove(e.Location, (Control.ModifierKeys & Keys.Control) != Keys.None);
 	}
 
 	protected override void EndDrag(ref ControllerMouseEvent e)
 	{
-		this.e().OnDragItemEnd(e.a(), (Control.ModifierKeys & Keys.Control) != Keys.None, false);
-		e.a(true);
+		this.e().OnDragItemEnd(e.Location, (Control.ModifierKeys & Keys.Control) != Keys.None, false);
+		e.Handled = true;
 	}
 
 	protected override void CancelDrag()

@@ -20,7 +20,7 @@ public class HoverController : ControllerBase
 	{
 		if (this.pendingHotItem == null && !this.hotItemAssigned)
 		{
-			this.pendingHotItem = this.ControllerClient.HitTest(e.a());
+			this.pendingHotItem = this.ControllerClient.HitTest(e.Location);
 		}
 		if (this.pendingHotItem == null)
 		{
@@ -33,7 +33,7 @@ public class HoverController : ControllerBase
 		{
 			if (this.pendingHotItem.Matches(this.hotItem))
 			{
-				this.MouseOver(this.hotItem, e.a());
+				this.MouseOver(this.hotItem, e.Location);
 			}
 			else
 			{

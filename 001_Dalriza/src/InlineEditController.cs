@@ -125,7 +125,7 @@ public class InlineEditController : ControllerBase
 
 	protected override void OnLeftMouseButtonUp(ref ControllerMouseEvent e)
 	{
-		if (e.a())
+		if (e.Handled)
 		{
 			return;
 		}

@@ -112,12 +112,12 @@ public class InsertionPointDragController : DragController
 
 	protected override bool OnLeftMouseButtonDown(ref ControllerMouseEvent e)
 	{
-		if (e.a())
+		if (e.Handled)
 		{
 			return false;
 		}
 		bool ctrl_for_drag_select = (Control.ModifierKeys & Keys.Control) != Keys.None;
-		IComparableMatch position = this.c().GetInsertionPosition(e.a(), ctrl_for_drag_select);
+		IComparableMatch position = this.c().GetInsertionPosition(e.Location, ctrl_for_drag_select);
 		bool flag = true;
 		bool flag2 = true;
 		bool flag3 = false;
@@ -207,7 +207,7 @@ public class InsertionPointDragController : DragController
 	protected override void DragMove(ref ControllerMouseEvent e)
 	{
 		bool ctrl_for_drag_select = (Control.ModifierKeys & Keys.Control) != Keys.None;
-		IComparableMatch position = this.c().GetInsertionPosition(e.a(), ctrl_for_drag_select);
+		IComparableMatch position = this.c().GetInsertionPosition(e.Location, ctrl_for_drag_select);
 		if (position != null)
 		{
 			IComparableMatch currentInsertionPosition = this.c().GetCurrentInsertionPosition();

@@ -33,21 +33,21 @@ public class ItemClickController:ControllerBase
 	}
 	protected override bool OnLeftMouseButtonDown(ref ControllerMouseEvent mouseEvent)
 	{
-		if (currentItem == null) currentItem = atx.HitTest(mouseEvent.a());
+		if (currentItem == null) currentItem = atx.HitTest(mouseEvent.Location);
 		bool controlPressed = 0 != (Control.ModifierKeys & Keys.Control);
 		if (currentItem != null)
 		{
 			IClickHandler handler = currentItem as IClickHandler;
 			if (currentItem.IsClickable)
 			{
-				if (handler == null || handler.IsClickRegion(mouseEvent.a(), controlPressed, atx))
+				if (handler == null || handler.IsClickRegion(mouseEvent.Location, controlPressed, atx))
 				{
 					if (currentItem.IsDoubleClickable && clickState == Dalriza.Controller.ItemClickControllerState.Clicked && currentItem.Matches(clickedItem))
 					{
 						System.Drawing.Size doubleClickSize = System.Windows.Forms.SystemInformation.DoubleClickSize;
-						if (Math.Abs(mouseEvent.a().X - lastClickLocation.X) < doubleClickSize.Width)
+						if (Math.Abs(mouseEvent.Location.X - lastClickLocation.X) < doubleClickSize.Width)
 						{
-							if (Math.Abs(mouseEvent.a().Y - lastClickLocation.Y) < doubleClickSize.Height)
+							if (Math.Abs(mouseEvent.Location.Y - lastClickLocation.Y) < doubleClickSize.Height)
 							{
 								clickState = Dalriza.Controller.ItemClickControllerState.PotentialDoubleClick;
 								StopDoubleClickTimer();
@@ -62,7 +62,7 @@ public class ItemClickController:ControllerBase
 						clickedItem = currentItem;
 						clickState = Dalriza.Controller.ItemClickControllerState.PotentialClick;
 					}
-					lastClickLocation = mouseEvent.a();
+					lastClickLocation = mouseEvent.Location;
 					return false;
 				}
 				else
@@ -90,10 +90,10 @@ public class ItemClickController:ControllerBase
 		{
 			if (clickedItem != null)
 			{
-				if (clickHandler != null) clickHandler.ItemClicked(mouseEvent.a(), controlPressed, atx);
+				if (clickHandler != null) clickHandler.ItemClicked(mouseEvent.Location, controlPressed, atx);
 				if (this.atx is IDataTipHandler)
 				{
-					((IDataTipHandler)this.atx).ItemClicked(clickedItem, mouseEvent.a(), controlPressed);
+					((IDataTipHandler)this.atx).ItemClicked(clickedItem, mouseEvent.Location, controlPressed);
 				}
 			}
 			StartDoubleClickTimer();
@@ -105,10 +105,10 @@ public class ItemClickController:ControllerBase
 			{
 				if (clickedItem != null)
 				{
-					if (clickHandler != null) clickHandler.ItemDoubleClicked(mouseEvent.a(), controlPressed, atx);
+					if (clickHandler != null) clickHandler.ItemDoubleClicked(mouseEvent.Location, controlPressed, atx);
 					if (this.atx is IDataTipHandler)
 					{
-						((IDataTipHandler)this.atx).ItemDoubleClicked(clickedItem, mouseEvent.a(), controlPressed);
+						((IDataTipHandler)this.atx).ItemDoubleClicked(clickedItem, mouseEvent.Location, controlPressed);
 					}
 				}
 				Reset();
@@ -179,11 +179,11 @@ public class ItemDragController:DragController
 	}
 	protected override bool OnLeftMouseButtonDown(ref ControllerMouseEvent mouseEvent)
 	{
-		if (mouseEvent.a()) return false;
+		if (mouseEvent.Handled) return false;
 		IControllerItem item = CurrentItem;
 		if (hitTestWhenNoItem && item == null)
 		{
-			item = atx.HitTest(mouseEvent.a());
+			item = atx.HitTest(mouseEvent.Location);
 			SetCurrentControllerItem(item);
 		}
 		if (item != null && item.IsDraggable)
@@ -205,16 +205,16 @@ public class ItemDragController:DragController
 	}
 	protected override bool StartDrag(ref ControllerMouseEvent mouseEvent)
 	{
-		return this.e().OnDragItemStart(mouseEvent.a(), 0 != (Control.ModifierKeys & Keys.Control));
+		return this.e().OnDragItemStart(mouseEvent.Location, 0 != (Control.ModifierKeys & Keys.Control));
 	}
 	protected override void DragMove(ref ControllerMouseEvent mouseEvent)
 	{
-		this.e().OnDragItemMove(mouseEvent.a(), 0 != (Control.ModifierKeys & Keys.Control));
+		this.e().OnDragItemMove(mouseEvent.Location, 0 != (Control.ModifierKeys & Keys.Control));
 	}
 	protected override void EndDrag(ref ControllerMouseEvent mouseEvent)
 	{
-		this.e().OnDragItemEnd(mouseEvent.a(), 0 != (Control.ModifierKeys & Keys.Control), false);
-		mouseEvent.a(true);
+		this.e().OnDragItemEnd(mouseEvent.Location, 0 != (Control.ModifierKeys & Keys.Control), false);
+		mouseEvent.Handled = true;
 	}
 	protected override void CancelDrag()
 	{
@@ -232,7 +232,7 @@ public class ItemToolController:DragController
 	public ItemToolController(IToolHost host):base(host as ControllerHost){RightButtonDragAllowed = false;}
 	public override void OnMouseMove(ref ControllerMouseEvent mouseEvent)
 	{
-		if (DragState == Dalriza.Controller.ControllerDragState.NotDragging) this.r().ItemToolMouseMove(mouseEvent.a());
+		if (DragState == DragController.DragControllerState.Ready) this.r().ItemToolMouseMove(mouseEvent.Location);
 		base.OnMouseMove(ref mouseEvent);
 	}
 	protected override bool OnLeftMouseButtonDown(ref ControllerMouseEvent mouseEvent)
@@ -242,23 +242,23 @@ public class ItemToolController:DragController
 	}
 	protected override void OnLeftMouseButtonUp(ref ControllerMouseEvent mouseEvent)
 	{
-		if (!dragPerformed) this.r().ItemToolClick(mouseEvent.a());
+		if (!dragPerformed) this.r().ItemToolClick(mouseEvent.Location);
 		base.OnLeftMouseButtonUp(ref mouseEvent);
 	}
 	protected override bool StartDrag(ref ControllerMouseEvent mouseEvent)
 	{
-		bool started = this.r().ItemToolDragStart(mouseEvent.a(), 0 != (Control.ModifierKeys & Keys.Control));
+		bool started = this.r().ItemToolDragStart(mouseEvent.Location, 0 != (Control.ModifierKeys & Keys.Control));
 		if (started) dragPerformed = true;
 		return started;
 	}
 	protected override void DragMove(ref ControllerMouseEvent mouseEvent)
 	{
-		this.r().ItemToolDragMove(mouseEvent.a(), 0 != (Control.ModifierKeys & Keys.Control));
+		this.r().ItemToolDragMove(mouseEvent.Location, 0 != (Control.ModifierKeys & Keys.Control));
 	}
 	protected override void EndDrag(ref ControllerMouseEvent mouseEvent)
 	{
-		this.r().ItemToolDragEnd(mouseEvent.a(), 0 != (Control.ModifierKeys & Keys.Control), false);
-		mouseEvent.a(true);
+		this.r().ItemToolDragEnd(mouseEvent.Location, 0 != (Control.ModifierKeys & Keys.Control), false);
+		mouseEvent.Handled = true;
 	}
 	protected override void CancelDrag()
 	{
@@ -294,7 +294,7 @@ public class CompositeController:ControllerBase
 				}
 				else
 				{
-					if (mouseEvent.a()) return handled;
+					if (mouseEvent.Handled) return handled;
 				}
 			}
 			else captureController = null;
@@ -302,7 +302,7 @@ public class CompositeController:ControllerBase
 		bool hit = atx.PerformHitTest(ref mouseEvent);
 		if (hit)
 		{
-			hoveredItem = atx.HitTest(mouseEvent.a());
+			hoveredItem = atx.HitTest(mouseEvent.Location);
 		}
 		else hoveredItem = null;
 		System.Collections.ArrayList controllers = atx.GetMouseControllers(hoveredItem, ref mouseEvent);
@@ -334,7 +334,7 @@ public class CompositeController:ControllerBase
 				else
 				{
 					captureController.OnMouseMove(ref mouseEvent);
-					if (mouseEvent.a()) return;
+					if (mouseEvent.Handled) return;
 				}
 			}
 			else captureController = null;
@@ -342,7 +342,7 @@ public class CompositeController:ControllerBase
 		bool hit = atx.PerformHitTest(ref mouseEvent);
 		if (hit)
 		{
-			hoveredItem = atx.HitTest(mouseEvent.a());
+			hoveredItem = atx.HitTest(mouseEvent.Location);
 		}
 		else hoveredItem = null;
 		System.Collections.ArrayList controllers = atx.GetMouseControllers(hoveredItem, ref mouseEvent);
@@ -363,7 +363,7 @@ public class CompositeController:ControllerBase
 		bool hit = atx.PerformHitTest(ref mouseEvent);
 		if (hit)
 		{
-			hoveredItem = atx.HitTest(mouseEvent.a());
+			hoveredItem = atx.HitTest(mouseEvent.Location);
 		}
 		else hoveredItem = null;
 		System.Collections.ArrayList controllers = atx.GetMouseControllers(hoveredItem, ref mouseEvent);
@@ -408,7 +408,7 @@ public class CompositeController:ControllerBase
 				else
 				{
 					captureController.OnMouseLeave(ref mouseEvent);
-					if (mouseEvent.a()) return;
+					if (mouseEvent.Handled) return;
 				}
 			}
 			else captureController = null;
@@ -544,13 +544,13 @@ public class ItemSelectionController:DragController
 	}
 	protected override bool OnLeftMouseButtonDown(ref ControllerMouseEvent mouseEvent)
 	{
-		if (mouseEvent.a()) return false;
+		if (mouseEvent.Handled) return false;
 		pendingSelectItem = null;
 		bool controlPressed = 0 != (Control.ModifierKeys & Keys.Control);
 		bool shiftPressed = 0 != (Control.ModifierKeys & Keys.Shift);
 		IControllerItem current = CurrentItem;
 		IDragHandler handler = this.f();
-		IControllerItem item = handler.SelectItemHitTest(mouseEvent.a(), current);
+		IControllerItem item = handler.SelectItemHitTest(mouseEvent.Location, current);
 		item = handler.TranslateItem(item);
 		bool canDrag = true, canChange = true;
 		if (item != null && item.IsSelectable)
@@ -610,7 +610,7 @@ public class ItemSelectionController:DragController
 					if (pivotEnabled) this.g().SetPivotItem(item);
 				}
 			}
-			mouseEvent.a(true);
+			mouseEvent.Handled = true;
 			SetCurrentControllerItem(item);
 			if (canDrag && item.IsDraggable)
 			{
@@ -634,7 +634,7 @@ public class ItemSelectionController:DragController
 		{
 			base.OnLeftMouseButtonUp(ref mouseEvent);
 			bool shiftPressed = 0 != (Control.ModifierKeys & Keys.Shift);
-			if (!mouseEvent.a() && pendingSelectItem != null)
+			if (!mouseEvent.Handled && pendingSelectItem != null)
 			{
 				bool canChange = true, canDrag = true;
 				canChange = this.f().CanChangeSelection(ref canDrag);
@@ -652,13 +652,13 @@ public class ItemSelectionController:DragController
 	}
 	protected override bool OnRightMouseButtonDown(ref ControllerMouseEvent mouseEvent)
 	{
-		if (mouseEvent.a()) return false;
+		if (mouseEvent.Handled) return false;
 		contextDragging = false;
 		bool controlPressed = 0 != (Control.ModifierKeys & Keys.Control);
 		bool shiftPressed = 0 != (Control.ModifierKeys & Keys.Shift);
 		IControllerItem current = CurrentItem;
 		IDragHandler handler = this.f();
-		IControllerItem item = handler.SelectItemHitTest(mouseEvent.a(), current);
+		IControllerItem item = handler.SelectItemHitTest(mouseEvent.Location, current);
 		item = handler.TranslateItem(item);
 		bool canChange = true, canDrag = true;
 		if (item != null && item.IsSelectable)
@@ -690,7 +690,7 @@ public class ItemSelectionController:DragController
 				canChange = handler.CanChangeSelection(ref canDrag);
 				if (canChange) handler.SelectItem(item, shiftPressed && multiSelect);
 			}
-			mouseEvent.a(true);
+			mouseEvent.Handled = true;
 			SetCurrentControllerItem(item);
 			if (canDrag && item.IsDraggable)
 			{
@@ -714,8 +714,8 @@ public class ItemSelectionController:DragController
 		if (!contextDragging && atx is IContextMenuHost)
 		{
 			System.Object memento = null;
-			if (ControllerItem != null && ControllerItem is IContextMenuProvider) memento = ((IContextMenuProvider)ControllerItem).GetContextMenuMemento(mouseEvent.a(), atx);
-			this.k().ShowContextMenu(mouseEvent.a(), ControllerItem, memento);
+			if (ControllerItem != null && ControllerItem is IContextMenuProvider) memento = ((IContextMenuProvider)ControllerItem).GetContextMenuMemento(mouseEvent.Location, atx);
+			this.k().ShowContextMenu(mouseEvent.Location, ControllerItem, memento);
 		}
 	}
 	protected override bool PrepareForDrag(ref ControllerMouseEvent mouseEvent, bool flag)
@@ -733,20 +733,20 @@ public class ItemSelectionController:DragController
 		{
 			contextDragging = true;
 		}
-		return this.e().OnDragItemStart(mouseEvent.a(), 0 != (Control.ModifierKeys & Keys.Control));
+		return this.e().OnDragItemStart(mouseEvent.Location, 0 != (Control.ModifierKeys & Keys.Control));
 	}
 	protected override void DragMove(ref ControllerMouseEvent mouseEvent)
 	{
-		this.e().OnDragItemMove(mouseEvent.a(), 0 != (Control.ModifierKeys & Keys.Control));
+		this.e().OnDragItemMove(mouseEvent.Location, 0 != (Control.ModifierKeys & Keys.Control));
 	}
 	protected override void EndDrag(ref ControllerMouseEvent mouseEvent)
 	{
 		if (contextDragging && atx is IContextMenuHost)
 		{
-			this.k().ContextDragEnd(mouseEvent.a(), 0 != (Control.ModifierKeys & Keys.Control));
+			this.k().ContextDragEnd(mouseEvent.Location, 0 != (Control.ModifierKeys & Keys.Control));
 		}
-		else this.e().OnDragItemEnd(mouseEvent.a(), 0 != (Control.ModifierKeys & Keys.Control), false);
-		mouseEvent.a(true);
+		else this.e().OnDragItemEnd(mouseEvent.Location, 0 != (Control.ModifierKeys & Keys.Control), false);
+		mouseEvent.Handled = true;
 	}
 	protected override void CancelDrag()
 	{
