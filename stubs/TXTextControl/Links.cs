@@ -68,6 +68,22 @@ namespace TXTextControl
 		}
 
 		public int ID { get; set; }
+		public bool Deleteable { get; set; }
+		public bool DoubledInputPosition { get; set; }
+		public bool Editable { get; set; }
+		public bool ShowActivated { get; set; }
+	}
+
+	/// <summary>The position where typed text goes in.</summary>
+	public partial class InputPosition
+	{
+		public InputPosition(int textPosition)
+		{
+			TextPosition = textPosition;
+		}
+
+		/// <summary>Zero-based text position.</summary>
+		public int TextPosition { get; private set; }
 	}
 
 	public partial class HypertextLinkEventArgs : EventArgs

@@ -82,6 +82,22 @@ namespace TXTextControl
 		{
 			cachedText = null;
 			base.OnTextChanged(e);
+			OnChanged(e);
+		}
+
+		/// <summary>Raised when the content changes.</summary>
+		public event EventHandler Changed;
+
+		protected virtual void OnChanged(EventArgs e)
+		{
+			if (Changed != null)
+				Changed(this, e);
+		}
+
+		/// <summary>Where typed text goes in.</summary>
+		public InputPosition InputPosition
+		{
+			get { return new InputPosition(SelectionStart); }
 		}
 
 		internal string CurrentText
