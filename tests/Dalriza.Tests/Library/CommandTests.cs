@@ -1,0 +1,118 @@
+using System.Collections;
+using System.Windows.Forms;
+using Dalriza.Command;
+using Infragistics.Win.UltraWinToolbars;
+using Xunit;
+
+namespace Dalriza.Tests.Library
+{
+	public class CommandTests
+	{
+		private const long RefreshId = 9001;
+		private const long ChordId = 9002;
+
+		private class Handler : CommandHandler
+		{
+			public ArrayList Calls = new ArrayList();
+			private ChainedCommandRouter router;
+
+			public Handler()
+			{
+				router = new ChainedCommandRouter(typeof(Handler), null, null);
+			}
+
+			public bool RouteCommand(CommandDefinition command, CommandHandleCode code, object param)
+			{
+				return router.Handle(this, command, code, param);
+			}
+
+			[ValueFlag(RefreshId)]
+			private void OnRefresh(CommandDefinition command)
+			{
+				Calls.Add("refresh " + command.CommandId);
+			}
+
+			[ValueFlag(ChordId)]
+			private void OnChord(CommandDefinition command)
+			{
+				Calls.Add("chord " + command.CommandId);
+			}
+		}
+
+		private class Policy : ErrorPolicy
+		{
+			public Handler Target = new Handler();
+
+			public override bool RouteCommand(CommandDefinition command, CommandHandleCode code, object param)
+			{
+				return Target.RouteCommand(command, code, param);
+			}
+		}
+
+		private static void KeyDown(Keys key)
+		{
+			IMessageFilter filter = CommandRouter.GetInstance();
+			Message message = Message.Create(System.IntPtr.Zero, (int)Dalriza.Common.Win32.WindowsMessages.WM_KEYDOWN, (System.IntPtr)(int)key, System.IntPtr.Zero);
+			filter.PreFilterMessage(ref message);
+		}
+
+		[Fact]
+		public void TheRouterRunsACommandOnAToolClickAndOnAShortcutOrChord()
+		{
+			CommandRouter router = CommandRouter.GetInstance();
+			router.AddCommandWithKey("Refresh", RefreshId, "", Keys.F5);
+			router.AddCommandWithKeyChord("Chord", ChordId, "", Keys.F6, Keys.F7);
+			router.ReloadSchemes(false);
+
+			using (Form form = new Form())
+			using (UltraToolbarsManager manager = new UltraToolbarsManager())
+			{
+				manager.Tools.Add(new ButtonTool("Refresh"));
+				UltraToolbar menu = new UltraToolbar("Main");
+				menu.IsMainMenuBar = true;
+				menu.Tools.Add(manager.Tools["Refresh"]);
+				manager.Toolbars.Add(menu);
+				manager.DockWithinContainer = form;
+
+				Handler handler = new Handler();
+				router.RegisterToolbarsManagerWithHandler(manager, handler);
+				router.RegisterTool(RefreshId, manager, "Refresh");
+
+				MenuStrip strip = form.MainMenuStrip;
+				strip.Items["Refresh"].PerformClick();
+				Assert.Equal(new object[] { "refresh " + RefreshId }, handler.Calls.ToArray());
+				router.UnregisterToolbarsManager(manager);
+			}
+
+			Policy policy = new Policy();
+			KeyDown(Keys.F5);
+			KeyDown(Keys.F6);
+			Assert.Equal(new object[] { "refresh " + RefreshId }, policy.Target.Calls.ToArray());
+			KeyDown(Keys.F7);
+			Assert.Equal(new object[] { "refresh " + RefreshId, "chord " + ChordId }, policy.Target.Calls.ToArray());
+		}
+
+		[Fact]
+		public void TheUndoManagerUndoesAndRedoesInOrder()
+		{
+			ArrayList log = new ArrayList();
+			UndoManager2 undo = new UndoManager2();
+			undo.Record(new DelegateCommandAction("one", delegate { log.Add("undo one"); return false; }, delegate { log.Add("redo one"); return false; }));
+			CompositeAction both = new CompositeAction("both");
+			both.AddAction(new DelegateCommandAction("a", delegate { log.Add("undo a"); return false; }, delegate { log.Add("redo a"); return false; }));
+			both.AddAction(new DelegateCommandAction("b", delegate { log.Add("undo b"); return false; }, delegate { log.Add("redo b"); return false; }));
+			undo.Record(new ActionWrapper(both));
+
+			undo.Undo();
+			undo.Undo();
+			undo.Redo();
+			Assert.Equal(new object[] { "undo b", "undo a", "undo one", "redo one" }, log.ToArray());
+			Assert.True(undo.HasUndo);
+			Assert.True(undo.HasRedo);
+
+			undo.Record(new DelegateCommandAction("no undo", null, null));
+			Assert.False(undo.HasUndo);
+			Assert.False(undo.HasRedo);
+		}
+	}
+}
