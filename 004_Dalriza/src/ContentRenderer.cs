@@ -29,7 +29,7 @@ public partial class ContentRenderer: LayoutElement
 
 		if(m_view==null || (int)eventType>=3)
 		{
-			m_view = this.Model.CreateElementUI(Application.ResourceStrings.GetString("TXTND001"), this) as ElementView;
+			m_view = this.Model.CreateElementUI(ResourceLookup.GetString("TXTND001"), this) as ElementView;
 		}
 		if(m_view!=null)
 			m_view.Update(eventType);

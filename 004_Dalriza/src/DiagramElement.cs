@@ -378,7 +378,7 @@ public abstract class DiagramElement : Element2
 	#region Copy Support
 	public SequenceElementList CreateSelectionCopy(ArrayList roots)
 	{
-		SequenceElementList selection = new SequenceElementList(OwningDocument);
+		SequenceElementList selection = new SequenceElementList(OwningSheet);
 		selection.SetExpanded(false);
 		CollectUnselectedElementsToSelection(roots, selection);
 		return selection;
@@ -386,7 +386,7 @@ public abstract class DiagramElement : Element2
 
 	public SequenceElementList CreateSelectionCut(ArrayList roots)
 	{
-		SequenceElementList selection = new SequenceElementList(OwningDocument);
+		SequenceElementList selection = new SequenceElementList(OwningSheet);
 		selection.SetExpanded(true);
 		CollectUnselectedElementsToSelection(roots, selection);
 		return selection;
@@ -545,8 +545,8 @@ public abstract class DiagramElement : Element2
 
 			if(templateSubElements != null)
 			{
-				newElements = new StrictArrayList(templateSubElements.GetCompareAction(), templateSubElements.Count);
-				newElements.SetAddAction(templateSubElements.GetAddAction());
+				newElements = new StrictArrayList(templateSubElements.ElementType, templateSubElements.Count);
+				newElements.IsUniqueElements = templateSubElements.IsUniqueElements;
 				_subElements = newElements;
 			}
 			else

@@ -13,6 +13,13 @@ public class DiagramPrintBase : IDiagramView, IDisposable
 		Dispose(true);
 	}
 
+	public DiagramPrintBase()
+	{
+		mUIFactory = new UIFactory();
+		mScaleFactor = new SizeF(1f, 1f);
+		InitializeUIFactory();
+	}
+
 	~DiagramPrintBase()
 	{
 		Dispose(false);

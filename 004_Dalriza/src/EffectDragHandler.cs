@@ -18,7 +18,7 @@ public partial class EffectDragHandler : IBodyDragHandler, IDragDropHandler, IDi
     /// Initializes a new instance of the <see cref="EffectDragHandler"/> class.
     /// </summary>
     /// <param name="body">body to which for source/target drop events</param>
-    public EffectDragHandler( dE body, bool allowCopy ) 
+    public EffectDragHandler( DragContext body, bool allowCopy ) 
     {
         DiagramView = null;
         movecursor = null;

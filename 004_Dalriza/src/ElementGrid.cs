@@ -38,7 +38,7 @@ public partial class ElementGrid: LayoutElement
 		{
 			if((int)eventType>=3 || m_element==null)
 			{
-				m_element = model.CreateElementUI(Application.ResourceStrings.GetString("MRNOD001"), parentElement) as ContentRenderer;
+				m_element = model.CreateElementUI(ResourceLookup.GetString("MRNOD001"), parentElement) as ContentRenderer;
 			}
 			if(m_element!=null)
 			    m_element.Update(eventType);
@@ -201,7 +201,7 @@ public partial class ElementGrid: LayoutElement
 	public void AddWeighted(double width)
 	{
 		if(width<=0)
-			throw new System.ArgumentException(Application.ResourceStrings.GetString("MRNOD002"), Application.ResourceStrings.GetString("MRNOD003"));
+			throw new System.ArgumentException(ResourceLookup.GetString("MRNOD002"), ResourceLookup.GetString("MRNOD003"));
 		ArrayList vCurrentRow = GetGroup(m_currentRow);
 		if(vCurrentRow!=null)
 		{

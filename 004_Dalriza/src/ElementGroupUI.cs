@@ -23,11 +23,11 @@ public partial class ElementGroupUI : DiagramElementUI
 	{
 		Size minSize = new Size(0, 0);
 
-		IDataTipProvider info = ElementModel;
+		SequenceHeader info = ElementModel;
 		int spacing = 0;
 		if (info != null)
 		{
-			spacing = Diagram.PerformDUScaling((info.HeaderLayout == IDataTipProvider.HeaderLayoutAlgorithm.JustFit || info.HeaderLayout == IDataTipProvider.HeaderLayoutAlgorithm.EvenlySpaced) ? info.MinimumSpacing : info.HeaderSpacing, false);
+			spacing = Diagram.PerformDUScaling((info.HeaderLayout == SequenceHeader.HeaderLayoutAlgorithm.JustFit || info.HeaderLayout == SequenceHeader.HeaderLayoutAlgorithm.EvenlySpaced) ? info.MinimumSpacing : info.HeaderSpacing, false);
 		}
 		minSize.Width += spacing;
 
@@ -60,7 +60,7 @@ public partial class ElementGroupUI : DiagramElementUI
 
 	public override void PositionElements()
 	{
-		IDataTipProvider info = ElementModel;
+		SequenceHeader info = ElementModel;
 		if (info == null)
 			return;
 
@@ -92,15 +92,15 @@ public partial class ElementGroupUI : DiagramElementUI
 		singleSpacing = Math.Min(singleSpacing, spacing);
 
 		int newSpacing = singleSpacing;
-		if (info.HeaderLayout == IDataTipProvider.HeaderLayoutAlgorithm.JustFit)
+		if (info.HeaderLayout == SequenceHeader.HeaderLayoutAlgorithm.JustFit)
 		{
 			newSpacing = minSpacing;
 		}
-		else if (info.HeaderLayout == IDataTipProvider.HeaderLayoutAlgorithm.FarAsPossible)
+		else if (info.HeaderLayout == SequenceHeader.HeaderLayoutAlgorithm.FarAsPossible)
 		{
 			newSpacing = spacing;
 		}
-		else if (info.HeaderLayout == IDataTipProvider.HeaderLayoutAlgorithm.EvenlySpaced)
+		else if (info.HeaderLayout == SequenceHeader.HeaderLayoutAlgorithm.EvenlySpaced)
 		{
 			foreach (ElementUI elem in subElementUIList)
 			{
@@ -117,11 +117,11 @@ public partial class ElementGroupUI : DiagramElementUI
 		int gaps = totalWidth + ((totalCount-1) * newSpacing);
 
 		Size headerOffset = new Size(0, 0);
-		if (info.Alignment == IDataTipProvider.HeaderAlignment.Left)
+		if (info.Alignment == SequenceHeader.HeaderAlignment.Left)
 		{
 			headerOffset.Width = newSpacing/2;
 		}
-		else if (info.Alignment == IDataTipProvider.HeaderAlignment.Center)
+		else if (info.Alignment == SequenceHeader.HeaderAlignment.Center)
 		{
 			headerOffset.Width = Rectangle.Width/2-gaps/2 + 1;
 		}
@@ -257,7 +257,7 @@ public partial class ElementGroupUI : DiagramElementUI
 
 	protected override void BuildElementUIs(ModelUpdateEventType type)
 	{
-		IDataTipProvider info = ElementModel;
+		SequenceHeader info = ElementModel;
 		if (info != null)
 		{
 			_endMarker = (LifelineUI) Diagram.CreateElementUI(StringDecoder.DecodeString("\u0012?;>?(\u001F4,3(547?4."), this); 
@@ -301,12 +301,12 @@ public partial class ElementGroupUI : DiagramElementUI
 		return point.X < center;
 	}
 
-	public new IDataTipProvider ElementModel
+	public new SequenceHeader ElementModel
 	{
-		get { return (IDataTipProvider) Element; }
+		get { return (SequenceHeader) Element; }
 	}
 
-	public void SetHeaderElement(IDataTipProvider header)
+	public void SetHeaderElement(SequenceHeader header)
 	{
 		Element = header;
 	}

@@ -288,7 +288,7 @@ public class ElementUI :
 
 			// Header elements are in the Header layer
 			// by default.
-			if (layer == ZLayer.None)
+			if (layer == ZLayer.Default)
 				return ZLayer.Header;
 
 			return layer;

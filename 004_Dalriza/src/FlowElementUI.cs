@@ -333,7 +333,7 @@ public class FlowElementUI : DiagramElementUI, IDataTipProvider
         {
             ZLayer layer = base.Layer;
 
-            if(layer == ZLayer.None)
+            if(layer == ZLayer.Default)
             {
                 if(IsFlowElementUI)
                     layer = ZLayer.BodyFlow;

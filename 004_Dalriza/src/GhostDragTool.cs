@@ -44,7 +44,7 @@ public class GhostDragTool : EffectDragHandler
 		Point logical = View.ConvertClientToLogical(pt);
 		// Erase the old reversible frames before drawing the new ones; drawing twice in one spot
 		// would invert it back.
-		CurrentEffect();
+		ApplyCursor();
 		DrawFrames(logical);
 		m_last_point = logical;
 

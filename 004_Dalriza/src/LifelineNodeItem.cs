@@ -59,7 +59,7 @@ public class LifelineNodeItem:GuidelinedElementUI
 			ElementBase.Appearance2 resolvedAppearance = ResolvedAppearance;
 			int x;
 			int y;
-			((FlowElementUI)this).ElementModel.FindTimePoint(this, _lifeline, LifelineBox, out x, out y, false);
+			((FlowElementUI)this).ElementModel().FindTimePoint(this, _lifeline, LifelineBox, out x, out y, false);
 			int w = ComputeGuidelineOffset( x, y, false);
 			
 			Rectangle contentRectangle = _stringBuilder.Layout(resolvedAppearance.StateColors,w);
@@ -148,7 +148,7 @@ public class LifelineNodeItem:GuidelinedElementUI
 			ElementBase.Appearance2 resolvedAppearance = ResolvedAppearance;
 			int x;
 			int y;
-			((FlowElementUI)this).ElementModel.FindTimePoint(this, _lifeline, LifelineBox, out x, out y, flowDraw);
+			((FlowElementUI)this).ElementModel().FindTimePoint(this, _lifeline, LifelineBox, out x, out y, flowDraw);
 			int w = ComputeGuidelineOffset( x, y, flowDraw);
 			
 			Rectangle contentRectangle = _stringBuilder.Layout(resolvedAppearance.StateColors,w);

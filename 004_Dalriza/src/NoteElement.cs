@@ -54,7 +54,7 @@ public class NoteElement : DiagramElementUI
             return;
         }
 
-        if ( m_pSequenceDiagramElementUI == null || reason >= ModelUpdateEventType.Reload )
+        if ( m_pSequenceDiagramElementUI == null || reason >= ModelUpdateEventType.ModelChange )
         {
             m_pSequenceDiagramElementUI = ParentPage.CreateElementUI(ElementUIContext.SequenceDiagram, this) as ContentRenderer;
         }

@@ -66,7 +66,7 @@ public class NoteView : FlowElementUI
 		BoundingBox = new Rectangle(0,0,-1,-1);
 
 		// See if we need to recreate the summary element
-		if (this.m_summary == null || t >= ModelUpdateEventType.Info)
+		if (this.m_summary == null || t >= ModelUpdateEventType.ModelChange)
 		{
 			m_summary = Model.CreateElementUI("", this) as ContentRenderer;
 		}

@@ -11,7 +11,7 @@ using Dalriza.SDB.Diagram;
 /// <summary>
 /// Diagram item that shows a relationship.
 /// </summary>
-public class RelationshipItem:GuidelinedElementUI, ActorElement, IHoverable
+public class RelationshipItem:GuidelinedElementUI, IClickable, IHoverable
 {
 	public static readonly Colour DefaultAppearance;
 

@@ -18,6 +18,14 @@ public partial class SequenceBody : DiagramElement
 	private bool m_auto_numbering;
 	private Colour m_border_color;
 
+	private static readonly Colour DEFAULT_ACTOR_COLOR = new Colour();
+	private static readonly Colour DEFAULT_FOOTER_COLOR = new Colour();
+	private static readonly Colour DEFAULT_LIFELINE_COLOR = new Colour();
+	private static readonly Colour DEFAULT_BORDER_COLOR = new Colour();
+	private const bool DEFAULT_SHOW_LIFELINES = true;
+	private const bool DEFAULT_SHOW_FOOTERS = true;
+	private const bool DEFAULT_AUTO_NUMBERING = false;
+
 	public SequenceBody()
 	{
 		m_actor_color = DEFAULT_ACTOR_COLOR;
@@ -31,7 +39,7 @@ public partial class SequenceBody : DiagramElement
 		// Elements are held in a list restricted to ElementBase with an initial capacity of 20,
 		// locked before it is assigned as the model's element list.
 		StrictArrayList elements = new StrictArrayList(typeof(ElementBase), 20);
-		elements.IsLocked = true;
+		elements.IsUniqueElements = true;
 	
 		OModelElements = elements;
 	}
@@ -91,6 +99,11 @@ public partial class SequenceBody : DiagramElement
 	public string IndexToText(int index)
 	{
 		return index.ToString();
+	}
+
+	public override string ElementTypeName
+	{
+		get {return ResourceLookup.ComposeKey(StringDecoder.DecodeString(""), StringDecoder.DecodeString("\u00185>#"));}
 	}
 
 	public override string SerializationTypeString
@@ -218,7 +231,7 @@ public partial class SequenceBody : DiagramElement
 		// the inserted state.
 		if (recordHistory)
 		{
-			InsertCommand cmd = new InsertCommand(ec.Owner, base.OwningDocument, ec, new DropTarget(location, InsertionPositionArea.Body), 10, StringDecoder.DecodeString("\u001E(5*"));
+			InsertCommand cmd = new InsertCommand(ec.Parent, base.OwningDocument, ec, new DropTarget(location, InsertionPositionArea.Body), 10, StringDecoder.DecodeString("\u001E(5*"));
 			base.OwningDocument.AddCommandAction(cmd, true);
 		}
 
@@ -270,7 +283,7 @@ public partial class SequenceBody : DiagramElement
 
 	protected SequenceElementList CreateSelectionCopy(ArrayList elements)
 	{
-		SequenceElementList ec = new SequenceElementList(base.OwningDocument);
+		SequenceElementList ec = new SequenceElementList(base.OwningSheet);
 		ec.SetElementType(SequenceDiagramElementType.Body);
 		ec.SetExpanded(false);
 		
@@ -280,7 +293,7 @@ public partial class SequenceBody : DiagramElement
 
 	protected SequenceElementList CreateSelectionCut(ArrayList elements)
 	{
-		SequenceElementList ec = new SequenceElementList(base.OwningDocument);
+		SequenceElementList ec = new SequenceElementList(base.OwningSheet);
 		ec.SetElementType(SequenceDiagramElementType.Body);
 		ec.SetExpanded(true);
 		
@@ -296,7 +309,7 @@ public partial class SequenceBody : DiagramElement
 	{
 		// A buffer from this document either duplicates elements in place or moves them; a buffer
 		// from another document is first bound to this model.
-		if (ReferenceEquals(ec.Owner, base.OwningDocument))
+		if (ReferenceEquals(ec.Parent, base.OwningSheet))
 		{
 			if(ec.AllowInternalDuplicates)
 			{
@@ -461,7 +474,7 @@ public partial class SequenceBody : DiagramElement
 	/// Hides the base OwningDocument and exposes its data tip provider, or null when the body has
 	/// no document.
 	/// </summary>
-	public new IDataTipProvider OwningDocument
+	public new SequenceHeader OwningDocument
 	{
 		get
 		{

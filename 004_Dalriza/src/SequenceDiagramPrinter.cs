@@ -5,6 +5,7 @@ using System.Drawing.Printing;
 using Dalriza.SDB;
 using Dalriza.SDB.Sequence;
 using Dalriza.SDB.Diagram;
+using Dalriza.SDE;
 
 /// <summary>
 /// Renderer for printing and previewing the Diagram object.
@@ -50,7 +51,7 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 
 		if (SequenceDiagram != null)
 		{
-			if (titleElementPrinter == null || t >= ModelUpdateEventType.Layout)
+			if (titleElementPrinter == null || t >= ModelUpdateEventType.ModelChange)
 			{
                 titleElementPrinter = (SequenceDiagramView)CreateElementUI(StringDecoder.DecodeString("\t?+/?49?\u001E3;=(;7\u000E3.6?"), null);
 			}
@@ -59,7 +60,7 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
                 titleElementPrinter.Update(t);
 			}
 
-            if (descriptionElementPrinter == null || t >= ModelUpdateEventType.Layout)
+            if (descriptionElementPrinter == null || t >= ModelUpdateEventType.ModelChange)
             {
                 descriptionElementPrinter = (NoteElement)CreateElementUI(StringDecoder.DecodeString("\t?+/?49?\u001E3;=(;7\u001E?)9(3*.354"), null);
             }
@@ -68,7 +69,7 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
                 descriptionElementPrinter.Update(t);
             }
 
-			if (m_diagramHeaderPrinter == null || t >= ModelUpdateEventType.Layout)
+			if (m_diagramHeaderPrinter == null || t >= ModelUpdateEventType.ModelChange)
 			{
 				m_diagramHeaderPrinter = (ElementGroupUI)CreateElementUI(SequenceDiagram.Header, null);
 			}
@@ -77,7 +78,7 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 				m_diagramHeaderPrinter.Update(t);
 			}
 
-			if (m_diagramBodyPrinter == null || t >= ModelUpdateEventType.Layout)
+			if (m_diagramBodyPrinter == null || t >= ModelUpdateEventType.ModelChange)
 			{
 				m_diagramBodyPrinter = (BodyElementUI)CreateElementUI(SequenceDiagram.Body, null);
 			}
@@ -310,16 +311,17 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 	/// </summary>
 	protected override void InitializeUIFactory()
 	{
-        UIFactory factory = this.Factory;
+        UIFactory factory = this.ElementFactory;
 
 		factory.RegisterMapping("DiagramElement", typeof(ElementView));
 		factory.RegisterMapping("ListElement", typeof(ContentRenderer));
+		factory.RegisterMapping(string.Empty, typeof(ContentRenderer));
         factory.RegisterMapping("CollectionElement", typeof(ElementGrid));
 		factory.RegisterMapping(StringDecoder.DecodeString("\t?+/?49?\u001E3;=(;7\u000E3.6?"), typeof(SequenceDiagramView));
 		factory.RegisterMapping(StringDecoder.DecodeString("\t?+/?49?\u001E3;=(;7\u001E?)9(3*.354"), typeof(NoteElement));
 		factory.RegisterMapping(StringDecoder.DecodeString("\u0012?;>?(\u001F4,3(547?4."), typeof(LifelineUI));
 		factory.RegisterMapping(StringDecoder.DecodeString("\u001E59/7?4.;.354\u00145.?"), typeof(AnnotationElementUI));
-		factory.RegisterMapping(typeof(IDataTipProvider), typeof(ElementGroupUI));
+		factory.RegisterMapping(typeof(SequenceHeader), typeof(ElementGroupUI));
 		factory.RegisterMapping(typeof(ObjectElement), typeof(LifelineUI2));
 		factory.RegisterMapping(typeof(ActorElement), typeof(MessageUI));
 		factory.RegisterMapping(typeof(SimpleElement), typeof(SimpleElementUI));
@@ -344,7 +346,7 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 		factory.RegisterMapping(typeof(FreeNote), typeof(FreeNoteView));
 		factory.RegisterMapping(typeof(RelationshipDefinition), typeof(RelationshipItem));
 		factory.RegisterMapping(typeof(MessageDefinition), typeof(MessageItem));
-		factory.RegisterMapping(typeof(ReferenceMarker), typeof(ReferenceMarkerElement));
+		factory.RegisterMapping(typeof(ReferenceMarkerModel), typeof(ReferenceMarkerElement));
 		factory.RegisterMapping(typeof(TimerSet), typeof(TimerSetView));
 		factory.RegisterMapping(typeof(TimerReset), typeof(TimerResetView));
 		factory.RegisterMapping(typeof(TimerSignal), typeof(TimerSignalView));

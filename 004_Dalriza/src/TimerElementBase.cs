@@ -77,6 +77,11 @@ public abstract class TimerElementBase : GuidelinedElementUI
 		return base.IsCompatibleItemType(itemType);
 	}
 
+	/// <summary>
+	/// The lifeline element the timer stands on.
+	/// </summary>
+	protected abstract ElementData GetSource();
+
 	protected virtual string GetTimerText()
 	{
 		return string.Empty;
@@ -101,7 +106,7 @@ public abstract class TimerElementBase : GuidelinedElementUI
 				try
 				{
 					g.SetClip(path, CombineMode.Intersect);
-					BackgroundPainter.Fill(g, appearance.FillAppearance, Rectangle.Ceiling(path.GetBounds()), null);
+					BackgroundPainter.Paint(g, appearance.FillAppearance, Rectangle.Ceiling(path.GetBounds()), null);
 				}
 				finally
 				{

@@ -1,0 +1,340 @@
+using System;
+using System.Collections;
+using System.Drawing;
+using System.Drawing.Drawing2D;
+using Dalriza.SDB;
+using Dalriza.SDB.Sequence;
+
+/// <summary>
+/// The view of a diagram's body: it holds the views of the body's elements, one lifeline under
+/// each lifelined header element, and the guidelines the messages stand on; it lays the flow
+/// elements out from top to bottom in their order and paints them layer by layer.
+/// </summary>
+public class BodyElementUI : DiagramElementUI
+{
+	/// <summary>Space above the first element and below the last.</summary>
+	public static readonly Colour DefaultBodyMargin = Colour.Create(0.125, Colour.INCH);
+	/// <summary>Space between two flow elements.</summary>
+	public static readonly Colour DefaultElementSpacing = Colour.Create(0.1, Colour.INCH);
+	/// <summary>The least height of a body.</summary>
+	public static readonly Colour DefaultMinimumHeight = Colour.Create(0.5, Colour.INCH);
+
+	private ArrayList m_lifelines = new ArrayList();
+	private ArrayList m_guidelines = new ArrayList();
+	private bool m_buildingLifelines;
+	private int m_lifelineBottom;
+
+	public BodyElementUI()
+	{
+		subElementUIList = new ArrayList();
+	}
+
+	#region Building
+	public override void Update(ModelUpdateEventType updateType)
+	{
+		base.Update(updateType);
+		BuildLifelines(updateType);
+		BuildGuidelines();
+	}
+
+	/// <summary>
+	/// One lifeline under each header element that has one (left to right).
+	/// </summary>
+	protected virtual void BuildLifelines(ModelUpdateEventType updateType)
+	{
+		m_lifelines.Clear();
+		ElementGroupUI header = HeaderUI;
+		if (header == null || Diagram == null)
+			return;
+		foreach (ElementUI headerElement in header.GetLifelinedElements(true))
+		{
+			Lifeline2 lifeline = CreateElementUI(StringDecoder.DecodeString("\u00185>#\u00163<?634?"), this) as Lifeline2;
+			if (lifeline == null)
+				lifeline = new Lifeline2();
+			lifeline.SetContext(Diagram);
+			lifeline.Parent = this;
+			lifeline.Element = headerElement.Element;
+			lifeline.HeaderUI = headerElement;
+			lifeline.Update(updateType);
+			m_lifelines.Add(lifeline);
+		}
+	}
+
+	/// <summary>
+	/// The guidelines of the guidelined elements, shared where elements allow it.
+	/// </summary>
+	protected virtual void BuildGuidelines()
+	{
+		m_guidelines.Clear();
+		int identifier = 0;
+		foreach (DiagramElementUI child in subElementUIList)
+		{
+			GuidelinedElementUI guidelined = child as GuidelinedElementUI;
+			if (guidelined != null)
+				identifier = guidelined.CreateGuidelineUIs(identifier, m_guidelines, false);
+		}
+	}
+
+	/// <summary>
+	/// A view of the kind the key names, for a view inside the body.
+	/// </summary>
+	public LayoutElement CreateElementUI(string key, LayoutElement parent)
+	{
+		return Diagram == null ? null : Diagram.CreateElementUI(key, parent);
+	}
+	#endregion
+
+	#region Lifelines
+	/// <summary>
+	/// The header's view, which places the lifelines.
+	/// </summary>
+	public ElementGroupUI HeaderUI
+	{
+		get
+		{
+			IDiagramElementUI host = Diagram as IDiagramElementUI;
+			return host == null ? null : host.HeaderUI;
+		}
+	}
+
+	public ArrayList Lifelines
+	{
+		get {return m_lifelines;}
+	}
+
+	public ArrayList Guidelines
+	{
+		get {return m_guidelines;}
+	}
+
+	/// <summary>
+	/// The lifeline of a header element, or null.
+	/// </summary>
+	public Lifeline2 FindLifeline(ElementData element)
+	{
+		if (element == null)
+			return null;
+		foreach (Lifeline2 lifeline in m_lifelines)
+		{
+			if (lifeline.Element == element)
+				return lifeline;
+		}
+		return null;
+	}
+
+	/// <summary>
+	/// True while the layout follows the lifelines down to where they end.
+	/// </summary>
+	public bool IsBuildingLifelines
+	{
+		get {return m_buildingLifelines;}
+	}
+
+	/// <summary>
+	/// Where the lifelines end.
+	/// </summary>
+	public int LifelineBottom
+	{
+		get {return m_lifelineBottom;}
+	}
+
+	/// <summary>
+	/// Notes how far down an element reaches on the lifelines.
+	/// </summary>
+	public void SetLifelineRange(FlowElementUI element, int top, Rectangle parent)
+	{
+		m_lifelineBottom = Math.Max(m_lifelineBottom, Math.Max(top, element.DiagramRectangle.Bottom));
+	}
+
+	/// <summary>
+	/// The room an element on a lifeline has to its left and right: up to half the distance to
+	/// the neighbouring lifelines (to the body's edges for the outer ones).
+	/// </summary>
+	public void GetRouteExtents(FlowElementUI element, Lifeline2 lifeline, Guideline2 guideline, out int availLeft, out int availRight, bool shared)
+	{
+		int x = lifeline.Location.X;
+		int left = Bounds.Left;
+		int right = Bounds.Right;
+		foreach (Lifeline2 other in m_lifelines)
+		{
+			if (other == lifeline || !other.IsVisible)
+				continue;
+			int otherX = other.Location.X;
+			if (otherX < x)
+				left = Math.Max(left, (x + otherX) / 2);
+			else if (otherX > x)
+				right = Math.Min(right, (x + otherX) / 2);
+		}
+		int margin = DefaultMargin;
+		availLeft = Math.Max(margin, x - left - margin);
+		availRight = Math.Max(margin, right - x - margin);
+	}
+
+	/// <summary>
+	/// Half of it stands above and half below a guideline between two elements.
+	/// </summary>
+	public int GetGuidelineSpacing()
+	{
+		return Diagram == null ? 0 : Diagram.PerformDUScaling(DefaultElementSpacing, true);
+	}
+
+	public static bool AreOnSharedGuideline(FlowElementUI first, FlowElementUI second)
+	{
+		GuidelinedElementUI a = first as GuidelinedElementUI;
+		GuidelinedElementUI b = second as GuidelinedElementUI;
+		return a != null && b != null && a.ElementModel() != null && a.ElementModel() == b.ElementModel();
+	}
+	#endregion
+
+	#region Layout
+	/// <summary>
+	/// Places the lifelines under their header elements.
+	/// </summary>
+	public void Layout()
+	{
+		foreach (Lifeline2 lifeline in m_lifelines)
+			lifeline.PlaceUnderHeader(Bounds.Top);
+	}
+
+	public int LeftControlWidth {get {return 0;}}
+	public int LeftUnassignedWidth {get {return 0;}}
+	public int RightControlWidth {get {return 0;}}
+	public int RightUnassignedWidth {get {return 0;}}
+
+	public override Size MinimumRequiredSize()
+	{
+		Rectangle saved = Bounds;
+		int height = FlowElements(new Rectangle(saved.Left, 0, Math.Max(saved.Width, 1), 0));
+		int minimum = Diagram == null ? 0 : Diagram.PerformDUScaling(DefaultMinimumHeight, true);
+		return new Size(saved.Width, Math.Max(height, minimum));
+	}
+
+	public override void PositionElements()
+	{
+		Layout();
+		m_buildingLifelines = false;
+		m_lifelineBottom = Bounds.Top;
+		int bottom = FlowElements(Bounds);
+		m_lifelineBottom = Math.Max(Bounds.Bottom, Bounds.Top + bottom);
+		foreach (Lifeline2 lifeline in m_lifelines)
+			lifeline.SetRange(Bounds.Top, m_lifelineBottom);
+		foreach (Guideline2 guideline in m_guidelines)
+			guideline.SetExtent(Bounds.Left, Bounds.Right);
+		foreach (DiagramElementUI child in subElementUIList)
+		{
+			FlowElementUI flow = child as FlowElementUI;
+			if (flow != null && flow.IsDisplayable)
+				flow.PostLayoutProcessing(Bounds);
+		}
+	}
+
+	/// <summary>
+	/// Lays the flow elements out from the area's top, each below the one before; returns the
+	/// height they take (margins included).
+	/// </summary>
+	protected int FlowElements(Rectangle area)
+	{
+		if (Diagram == null)
+			return 0;
+		int margin = Diagram.PerformDUScaling(DefaultBodyMargin, true);
+		int spacing = Diagram.PerformDUScaling(DefaultElementSpacing, true);
+		Rectangle flowArea = new Rectangle(area.Left, area.Top + margin, area.Width, area.Height);
+		FlowElementUI previous = null;
+		int bottom = area.Top + margin;
+		foreach (DiagramElementUI child in subElementUIList)
+		{
+			FlowElementUI flow = child as FlowElementUI;
+			if (flow == null || !flow.IsDisplayable)
+				continue;
+			if (flow.IsFreeLayout)
+			{
+				flow.PerformFixedLayout(area, area.Location);
+				flow.PositionElements();
+				continue;
+			}
+			flow.ComputeFlowRectangle(previous, flowArea, 2 * spacing, spacing);
+			flow.PositionElements();
+			bottom = Math.Max(bottom, flow.GetBottomForFlowSpacing());
+			previous = flow;
+		}
+		return bottom + margin - area.Top;
+	}
+	#endregion
+
+	#region Painting
+	protected override void PreDrawSubElements(Graphics graphics, Rectangle clippingRect, ZLayer layer)
+	{
+		if (layer == ZLayer.Lifeline)
+		{
+			foreach (Lifeline2 lifeline in m_lifelines)
+			{
+				if (lifeline.IsVisible)
+					lifeline.Draw(graphics, clippingRect);
+			}
+		}
+		else if (layer == ZLayer.Guideline)
+		{
+			foreach (Guideline2 guideline in m_guidelines)
+				guideline.Draw(graphics, clippingRect);
+		}
+	}
+
+	/// <summary>
+	/// Paints the part of the body that falls on a page.
+	/// </summary>
+	public void PrintPage(int page, Size printSize, Graphics graphics, Size pageSize, Dalriza.SDE.SlotList slots, int top, ZLayer layer)
+	{
+		GraphicsState state = graphics.Save();
+		try
+		{
+			int offset = ComputeOffsetForPage(page, printSize, slots, top);
+			graphics.TranslateTransform(0, -offset);
+			Draw(graphics, Rectangle.Empty, layer);
+		}
+		finally
+		{
+			graphics.Restore(state);
+		}
+	}
+
+	/// <summary>
+	/// How far down the body a page starts (pages follow each other down the body, a row of
+	/// them for a diagram wider than a page).
+	/// </summary>
+	public int ComputeOffsetForPage(int page, Size printSize, Dalriza.SDE.SlotList slots, int top)
+	{
+		int rows = Math.Max(1, printSize.Height);
+		int row = Math.Max(0, (page - 1) % rows);
+		return row == 0 ? 0 : top + row * Math.Max(1, Bounds.Height / rows);
+	}
+
+	public bool DisplayElementDocumentationDataTips
+	{
+		get
+		{
+			IDiagramElementUI host = Diagram as IDiagramElementUI;
+			return host != null && host.DisplayElementDocumentationDataTips;
+		}
+	}
+	#endregion
+
+	public new SequenceBody ElementModel
+	{
+		get {return Element as SequenceBody;}
+	}
+
+	public override bool IsSelectable
+	{
+		get {return false;}
+	}
+
+	public override bool IsDraggable
+	{
+		get {return false;}
+	}
+
+	public override bool IsBodyElementUI
+	{
+		get {return true;}
+	}
+}

@@ -1,0 +1,82 @@
+using System;
+using System.Collections;
+using Dalriza.SDB;
+
+/// <summary>
+/// The model a document holds: the root of the model tree (folders, classifiers, diagrams), its
+/// undo history, and the update event the views follow.
+/// </summary>
+[ElementKind(1)]
+public class DiagramModel : ModelNode
+{
+	private UndoManager2 m_undo = new UndoManager2();
+	private bool m_modified;
+
+	public event EventHandler ModelUpdated;
+
+	public DiagramModel()
+	{
+	}
+
+	public override string SerializationTypeString
+	{
+		get {return "MODEL";}
+	}
+
+	public override bool IsContainer
+	{
+		get {return true;}
+	}
+
+	public UndoManager2 UndoManager
+	{
+		get {return m_undo;}
+	}
+
+	public bool IsModified
+	{
+		get {return m_modified;}
+		set {m_modified = value;}
+	}
+
+	public override void SetDirty(ModelUpdateEventType eventType)
+	{
+		if (eventType != ModelUpdateEventType.None)
+		{
+			m_modified = true;
+			if (ModelUpdated != null)
+				ModelUpdated(this, EventArgs.Empty);
+		}
+	}
+
+	/// <summary>
+	/// Puts an action done on the model on the undo stack.
+	/// </summary>
+	public void RecordAction(ActionBase action, bool modified)
+	{
+		m_undo.Record(action);
+		m_undo.ClearRedo();
+		if (modified)
+			m_modified = true;
+	}
+
+	/// <summary>
+	/// The diagrams (nodes that hold one) of the model, depth first.
+	/// </summary>
+	public ArrayList GetDiagramNodes()
+	{
+		ArrayList list = new ArrayList();
+		CollectDiagrams(this, list);
+		return list;
+	}
+
+	private static void CollectDiagrams(ModelNode node, ArrayList list)
+	{
+		foreach (ModelNode child in node.ChildNodes)
+		{
+			if (child.Content != null)
+				list.Add(child);
+			CollectDiagrams(child, list);
+		}
+	}
+}

@@ -1,0 +1,54 @@
+using System;
+using System.Collections;
+using Dalriza.SDB;
+using Dalriza.SDB.Sequence;
+
+/// <summary>
+/// Base of the elements in a diagram's header: the lifelines that body elements run between.
+/// </summary>
+public abstract class ElementData : DiagramElement
+{
+	/// <summary>
+	/// The appearance of a header element.
+	/// </summary>
+	[Serializable]
+	public class ElementAppearance : AppearanceValues
+	{
+		/// <summary>A padding left to the diagram's default.</summary>
+		public static readonly Colour Undefined = new Colour(-1, Colour.INCH);
+		/// <summary>No size given.</summary>
+		public static readonly Colour NoId = new Colour(0, Colour.INCH);
+
+		public override AppearanceSettings Clone()
+		{
+			ElementAppearance copy = new ElementAppearance();
+			copy.CopyFrom(this);
+			return copy;
+		}
+	}
+
+	protected override AppearanceSettings CreateAppearance()
+	{
+		return new ElementAppearance();
+	}
+
+	public override bool IsHeaderElement
+	{
+		get {return true;}
+	}
+
+	public override bool IsFlowElement
+	{
+		get {return false;}
+	}
+
+	public override string ElementTypeName
+	{
+		get {return GetType().Name;}
+	}
+
+	public override string ElementName
+	{
+		get {return Text;}
+	}
+}

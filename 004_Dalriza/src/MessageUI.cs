@@ -1,0 +1,21 @@
+using Dalriza.SDB;
+
+/// <summary>
+/// The view of an actor lifeline's head (its box has rounded corners).
+/// </summary>
+public class MessageUI : LifelineElementUI
+{
+	public MessageUI()
+	{
+	}
+
+	protected override TextBoxStyle HeadBoxStyle
+	{
+		get {return TextBoxStyle.RoundedRectangle;}
+	}
+
+	public override long ItemType
+	{
+		get {return 2;}
+	}
+}
