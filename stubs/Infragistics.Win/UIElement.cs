@@ -249,6 +249,17 @@ namespace Infragistics.Win
 			return context != null && type != null && type.IsInstanceOfType(context);
 		}
 
+		/// <summary>True when the element lies (at any depth) below the ancestor.</summary>
+		public bool IsDescendantOf(UIElement ancestor)
+		{
+			for (UIElement e = this.parentElement; e != null; e = e.parentElement)
+			{
+				if (e == ancestor)
+					return true;
+			}
+			return false;
+		}
+
 		public UIElement GetAncestor(Type type)
 		{
 			for (UIElement e = this.parentElement; e != null; e = e.parentElement)
@@ -1001,5 +1012,23 @@ namespace Infragistics.Win
 
 		public Image Image { get; set; }
 		public string Text { get; set; }
+	}
+
+	/// <summary>The plus/minus sign that opens and closes something: a click toggles it.</summary>
+	public partial class ExpansionIndicatorUIElement : UIElement
+	{
+		public ExpansionIndicatorUIElement(UIElement parent) : base(parent) { }
+
+		/// <summary>True while what the indicator stands for is open.</summary>
+		public virtual bool IsOpen { get { return false; } }
+
+		/// <summary>Opens what is closed and closes what is open.</summary>
+		protected virtual void Toggle() { }
+
+		protected internal override void OnClick()
+		{
+			this.Toggle();
+			this.Invalidate();
+		}
 	}
 }
