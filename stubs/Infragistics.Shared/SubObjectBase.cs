@@ -13,15 +13,27 @@ namespace Infragistics.Shared
 {
 	public delegate void SubObjectPropChangeEventHandler(PropChangeInfo propChange);
 
+	public delegate void PropertyChangedEventHandler(object sender, PropertyChangedEventArgs e);
+
+	/// <summary>A control's or component's property change, with the chain of sub-object changes that caused it.</summary>
+	public partial class PropertyChangedEventArgs : EventArgs
+	{
+		private readonly PropChangeInfo changeInfo;
+
+		public PropertyChangedEventArgs(PropChangeInfo changeInfo) { this.changeInfo = changeInfo; }
+
+		public PropChangeInfo ChangeInfo { get { return this.changeInfo; } }
+	}
+
 	/// <summary>One property change: the object it happened on, the property's id and the change
 	/// on a sub-object that caused it, if any.</summary>
 	public partial class PropChangeInfo
 	{
 		private readonly object source;
-		private readonly Enum propId;
+		private readonly object propId;
 		private readonly PropChangeInfo trigger;
 
-		public PropChangeInfo(object source, Enum propId, PropChangeInfo trigger)
+		public PropChangeInfo(object source, object propId, PropChangeInfo trigger)
 		{
 			this.source = source;
 			this.propId = propId;
@@ -29,11 +41,11 @@ namespace Infragistics.Shared
 		}
 
 		public object Source { get { return this.source; } }
-		public Enum PropId { get { return this.propId; } }
+		public object PropId { get { return this.propId; } }
 		public PropChangeInfo Trigger { get { return this.trigger; } }
 
 		/// <summary>The first change in the chain (this one first, then its triggers) with the given id.</summary>
-		public PropChangeInfo FindPropId(Enum propId)
+		public PropChangeInfo FindPropId(object propId)
 		{
 			for (PropChangeInfo info = this; info != null; info = info.trigger)
 			{

@@ -45,7 +45,7 @@ namespace Infragistics.Win.Printing
 		}
 
 		public event PagePrintedEventHandler PagePrinted;
-		public event PropertyChangedEventHandler PropertyChanged;
+		public event Infragistics.Shared.PropertyChangedEventHandler PropertyChanged;
 
 		public int PageNumber { get { return this.pageNumber; } }
 
@@ -54,9 +54,9 @@ namespace Infragistics.Win.Printing
 
 		protected void NotifyPropChange(Enum propId)
 		{
-			PropertyChangedEventHandler handler = this.PropertyChanged;
+			Infragistics.Shared.PropertyChangedEventHandler handler = this.PropertyChanged;
 			if (handler != null)
-				handler(this, new PropertyChangedEventArgs(propId != null ? propId.ToString() : string.Empty));
+				handler(this, new Infragistics.Shared.PropertyChangedEventArgs(new PropChangeInfo(this, propId, null)));
 		}
 
 		/// <summary>Throws when the value is not a member of the enum.</summary>

@@ -26,7 +26,7 @@ namespace Infragistics.Win
 
 		UIElement IUltraControlElement.MainUIElement { get { return this.ControlUIElement; } }
 
-		public event PropertyChangedEventHandler PropertyChanged;
+		public event Infragistics.Shared.PropertyChangedEventHandler PropertyChanged;
 		public event UIElementEventHandler MouseEnterElement;
 		public event UIElementEventHandler MouseLeaveElement;
 
@@ -38,12 +38,12 @@ namespace Infragistics.Win
 		/// <summary>Reports a change of one of the control's properties (with the sub-object change that caused it).</summary>
 		protected void NotifyPropChange(Enum propId, PropChangeInfo trigger)
 		{
-			this.OnPropertyChanged(new PropertyChangedEventArgs(propId != null ? propId.ToString() : string.Empty));
+			this.OnPropertyChanged(new Infragistics.Shared.PropertyChangedEventArgs(new PropChangeInfo(this, propId, trigger)));
 		}
 
-		protected virtual void OnPropertyChanged(PropertyChangedEventArgs e)
+		protected virtual void OnPropertyChanged(Infragistics.Shared.PropertyChangedEventArgs e)
 		{
-			PropertyChangedEventHandler handler = this.PropertyChanged;
+			Infragistics.Shared.PropertyChangedEventHandler handler = this.PropertyChanged;
 			if (handler != null)
 				handler(this, e);
 		}
