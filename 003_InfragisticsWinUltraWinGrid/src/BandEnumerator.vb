@@ -1,10 +1,17 @@
+''' <summary>
+''' Walks a BandsCollection; Current is typed as a band.
+''' </summary>
 Public Class BandEnumerator
 	Inherits DisposableObjectEnumeratorBase
 
-	Friend ReadOnly Property Current() As Object
+	Public Sub New(ByVal bands As BandsCollection)
+		MyBase.New(bands)
+	End Sub
 
-	Friend Function MoveNext() As Object
-		Return Nothing
-	End Function
+	Public Shadows ReadOnly Property Current() As UltraGridBand
+		Get
+			Return CType(MyBase.Current, UltraGridBand)
+		End Get
+	End Property
 
 End Class

@@ -1,14 +1,12 @@
+''' <summary>
+''' The bands a layout was loaded with (from a stream or the designer), kept until the grid is
+''' bound and they are applied to the bands of the data.
+''' </summary>
 Public Class BandsSerializer
+	Inherits BandsCollection
 
-	Friend Sub Add(ByVal ParamArray args() As Object)
-	End Sub
-
-	Friend Sub Clear(ByVal ParamArray args() As Object)
-	End Sub
-
-	Friend ReadOnly Property Count() As Integer
-
-	Friend Sub InitLayout(ByVal ParamArray args() As Object)
+	Friend Sub New(ByVal layout As UltraGridLayout)
+		MyBase.New(layout)
 	End Sub
 
 End Class

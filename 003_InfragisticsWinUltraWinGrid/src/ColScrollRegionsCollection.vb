@@ -41,4 +41,18 @@ Public Class ColScrollRegionsCollection
 
 	Friend ReadOnly Property SubObjectPropChanged() As Object
 
+	Friend Sub CheckIfSizeChanged(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Function GetNextVisibleRegion(ByVal ParamArray args() As Object) As ColScrollRegion
+		Return Nothing
+	End Function
+
+	Friend Function GetPreviousVisibleRegion(ByVal ParamArray args() As Object) As ColScrollRegion
+		Return Nothing
+	End Function
+
+	Friend Sub InitializeFrom(ByVal ParamArray args() As Object)
+	End Sub
+
 End Class

@@ -1,10 +1,17 @@
+''' <summary>
+''' Walks a ColumnsCollection; Current is typed as a column.
+''' </summary>
 Public Class ColumnEnumerator
 	Inherits DisposableObjectEnumeratorBase
 
-	Friend ReadOnly Property Current() As Object
+	Public Sub New(ByVal columns As IEnumerable)
+		MyBase.New(columns)
+	End Sub
 
-	Friend Function MoveNext() As Object
-		Return Nothing
-	End Function
+	Public Shadows ReadOnly Property Current() As UltraGridColumn
+		Get
+			Return CType(MyBase.Current, UltraGridColumn)
+		End Get
+	End Property
 
 End Class

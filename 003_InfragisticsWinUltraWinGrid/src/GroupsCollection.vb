@@ -9,4 +9,10 @@ Public Class GroupsCollection
 
 	Friend ReadOnly Property Count() As Integer
 
+	Friend ReadOnly Property All() As Object
+
+	Friend Function GetGroupFromInternalID(ByVal ParamArray args() As Object) As Integer
+		Return Nothing
+	End Function
+
 End Class

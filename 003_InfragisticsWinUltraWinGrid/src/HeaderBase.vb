@@ -27,4 +27,9 @@ Public Class HeaderBase
 	Friend Sub Synchronize(ByVal ParamArray args() As Object)
 	End Sub
 
+	Friend ReadOnly Property FixedHeaderIndicatorResolved() As Object
+
+	Friend Sub InternalSetFixed(ByVal ParamArray args() As Object)
+	End Sub
+
 End Class

@@ -46,4 +46,19 @@ Public Class RowLayoutColumnInfo
 
 	Friend ReadOnly Property SubObjectPropChanged() As Object
 
+	Friend ReadOnly Property CachedItemRectCell() As UltraGridCell
+
+	Friend ReadOnly Property CellInsets() As Object
+
+	Friend Sub InitColumn(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property MinimumCellSize() As Size
+
+	Friend ReadOnly Property SpansEntireLayoutHeight() As Integer
+
+	Friend ReadOnly Property WeightX() As Object
+
+	Friend ReadOnly Property WeightY() As Object
+
 End Class

@@ -40,4 +40,13 @@ Public Class RowScrollRegionsCollection
 
 	Friend ReadOnly Property SubObjectPropChanged() As Object
 
+	Friend Sub CheckIfSizeChanged(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub InitializeFrom(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub RemoveAt(ByVal ParamArray args() As Object)
+	End Sub
+
 End Class

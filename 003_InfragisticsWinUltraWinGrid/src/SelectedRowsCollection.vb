@@ -3,4 +3,7 @@ Public Class SelectedRowsCollection
 
 	Friend ReadOnly Property Count() As Integer
 
+	Friend Sub Clear(ByVal ParamArray args() As Object)
+	End Sub
+
 End Class

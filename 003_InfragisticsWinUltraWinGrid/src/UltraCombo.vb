@@ -13,10 +13,6 @@ Public Class UltraCombo
 
 	Friend ReadOnly Property CharacterCasing() As Object
 
-	Friend ReadOnly Property ContainsFocus() As Boolean
-
-	Friend ReadOnly Property ContextMenu() As Object
-
 	Friend ReadOnly Property CurrentState() As Object
 
 	Friend ReadOnly Property DisplayStyle() As EmbeddableElementDisplayStyle
@@ -26,13 +22,6 @@ Public Class UltraCombo
 	Friend Property DropDownStyle() As Object
 
 	Friend ReadOnly Property EditorOwner() As Object
-
-	Friend ReadOnly Property Enabled() As Boolean
-
-	Friend Sub Focus(ByVal ParamArray args() As Object)
-	End Sub
-
-	Friend ReadOnly Property Focused() As Boolean
 
 	Friend ReadOnly Property HasAppearance() As Boolean
 
@@ -51,8 +40,6 @@ Public Class UltraCombo
 
 	Friend ReadOnly Property MaxLength() As Object
 
-	Friend ReadOnly Property Padding() As Integer
-
 	Friend ReadOnly Property ReadOnly() As Object
 
 	Friend Sub ResolveAppearance(ByVal ParamArray args() As Object)
@@ -61,5 +48,18 @@ Public Class UltraCombo
 	Friend ReadOnly Property UIElement() As UIElement
 
 	Friend ReadOnly Property Value() As Object
+
+	Friend ReadOnly Property ContainsFocus() As Boolean
+
+	Friend ReadOnly Property ContextMenu() As Object
+
+	Friend ReadOnly Property Enabled() As Boolean
+
+	Friend Sub Focus(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property Focused() As Boolean
+
+	Friend ReadOnly Property Padding() As Integer
 
 End Class

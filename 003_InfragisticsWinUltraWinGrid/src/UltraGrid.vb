@@ -1,32 +1,281 @@
+''' <summary>
+''' The grid control: shows the rows of its DataSource in bands of columns, with sorting,
+''' summaries and filters. What the display and the data need lives in the base class and the
+''' DisplayLayout; this class adds the grid's events, its selection and its active cell.
+''' </summary>
 Public Class UltraGrid
 	Inherits UltraGridBase
 
-	Friend Property ActiveCell() As UltraGridCell
+#Region "Private Members"
 
-	Friend ReadOnly Property ActiveCellInternal() As Object
+	Private eventManagerValue As GridEventManager = Nothing
+	Private selectedValue As Selected = Nothing
+	Private printManagerValue As PrintManager = Nothing
+	Private activeCellValue As UltraGridCell = Nothing
 
-	Friend ReadOnly Property AfterRowInsert() As Object
+#End Region
 
-	Friend ReadOnly Property AfterRowsDeleted() As Object
+#Region "Constructor"
 
-	Friend ReadOnly Property AfterRowUpdate() As Object
-
-	Friend ReadOnly Property AfterSelectChange() As Object
-
-	Friend ReadOnly Property BeforeCellListDropDown() As Object
-
-	Friend ReadOnly Property BeforeRowsDeleted() As Object
-
-	Friend ReadOnly Property BeforeSelectChange() As Object
-
-	Friend Sub BeginUpdate(ByVal ParamArray args() As Object)
+	''' <summary>
+	''' Creates an instance.
+	''' </summary>
+	Public Sub New()
+		' The licence is validated like the drop-down's; a missing licence file is swallowed.
+		Try
+			System.ComponentModel.LicenseManager.Validate(GetType(UltraGrid), Me)
+		Catch ex As System.IO.FileNotFoundException
+		End Try
 	End Sub
 
-	Friend ReadOnly Property Capture() As Boolean
+#End Region
 
-	Friend ReadOnly Property CellChange() As Object
+#Region "Events"
 
-	Friend ReadOnly Property CellListSelect() As Object
+	Public Event InitializeLayout As InitializeLayoutEventHandler
+	Public Event InitializeRow As InitializeRowEventHandler
+	Public Event AfterRowInsert As RowEventHandler
+	Public Event AfterRowUpdate As RowEventHandler
+	Public Event AfterRowsDeleted As EventHandler
+	Public Event BeforeRowsDeleted As BeforeRowsDeletedEventHandler
+	Public Event BeforeSelectChange As BeforeSelectChangeEventHandler
+	Public Event AfterSelectChange As AfterSelectChangeEventHandler
+	Public Event CellChange As CellEventHandler
+	Public Event CellListSelect As CellEventHandler
+	Public Event BeforeCellListDropDown As CancelableCellEventHandler
+	Public Event SummaryValueChanged As SummaryValueChangedEventHandler
+
+	''' <summary>
+	''' The object that tracks which events are being fired and which are disabled.
+	''' </summary>
+	Public ReadOnly Property EventManager() As GridEventManager
+		Get
+			If Me.eventManagerValue Is Nothing Then
+				Me.eventManagerValue = New GridEventManager(Me)
+			End If
+			Return Me.eventManagerValue
+		End Get
+	End Property
+
+	''' <summary>
+	''' Raises the grid event with the given id, unless the event manager holds it back.
+	''' </summary>
+	Friend Sub FireEvent(ByVal id As GridEventIds, ByVal e As EventArgs)
+		If Not Me.EventManager.CanFireEvent(id) Then
+			Return
+		End If
+
+		Me.EventManager.IncrementInProgress(id)
+		Try
+			Select Case id
+				Case GridEventIds.InitializeLayout
+					RaiseEvent InitializeLayout(Me, CType(e, InitializeLayoutEventArgs))
+				Case GridEventIds.InitializeRow
+					RaiseEvent InitializeRow(Me, CType(e, InitializeRowEventArgs))
+				Case GridEventIds.AfterRowInsert
+					RaiseEvent AfterRowInsert(Me, CType(e, RowEventArgs))
+				Case GridEventIds.AfterRowUpdate
+					RaiseEvent AfterRowUpdate(Me, CType(e, RowEventArgs))
+				Case GridEventIds.AfterRowsDeleted
+					RaiseEvent AfterRowsDeleted(Me, If(e, EventArgs.Empty))
+				Case GridEventIds.BeforeRowsDeleted
+					RaiseEvent BeforeRowsDeleted(Me, CType(e, BeforeRowsDeletedEventArgs))
+				Case GridEventIds.BeforeSelectChange
+					RaiseEvent BeforeSelectChange(Me, CType(e, BeforeSelectChangeEventArgs))
+				Case GridEventIds.AfterSelectChange
+					RaiseEvent AfterSelectChange(Me, CType(e, AfterSelectChangeEventArgs))
+				Case GridEventIds.CellChange
+					RaiseEvent CellChange(Me, CType(e, CellEventArgs))
+				Case GridEventIds.CellListSelect
+					RaiseEvent CellListSelect(Me, CType(e, CellEventArgs))
+				Case GridEventIds.BeforeCellListDropDown
+					RaiseEvent BeforeCellListDropDown(Me, CType(e, CancelableCellEventArgs))
+				Case GridEventIds.SummaryValueChanged
+					RaiseEvent SummaryValueChanged(Me, CType(e, SummaryValueChangedEventArgs))
+				Case GridEventIds.BeforeSortChange
+					Me.OnBeforeSortChange(CType(e, BeforeSortChangeEventArgs))
+				Case GridEventIds.AfterSortChange
+					Me.OnAfterSortChange(CType(e, BandEventArgs))
+				Case GridEventIds.FilterRow
+					Me.OnFilterRow(CType(e, FilterRowEventArgs))
+				Case GridEventIds.BeforeRowFilterChanged
+					Me.OnBeforeRowFilterChanged(CType(e, BeforeRowFilterChangedEventArgs))
+				Case GridEventIds.AfterRowFilterChanged
+					Me.OnAfterRowFilterChanged(CType(e, AfterRowFilterChangedEventArgs))
+				Case GridEventIds.FilterCellValueChanged
+					Me.OnFilterCellValueChanged(CType(e, FilterCellValueChangedEventArgs))
+				Case GridEventIds.InitializeRowsCollection
+					Me.OnInitializeRowsCollection(CType(e, InitializeRowsCollectionEventArgs))
+				Case GridEventIds.BeforeColPosChanged
+					Me.OnBeforeColPosChanged(CType(e, BeforeColPosChangedEventArgs))
+				Case GridEventIds.AfterColPosChanged
+					Me.OnAfterColPosChanged(CType(e, AfterColPosChangedEventArgs))
+			End Select
+		Finally
+			Me.EventManager.DecrementInProgress(id)
+		End Try
+	End Sub
+
+#End Region
+
+#Region "UltraGridBase overrides"
+
+	Friend Overrides Function FireCommonEvent(ByVal id As CommonEventIds, ByVal e As EventArgs, ByVal checkInProgress As Boolean) As Boolean
+		Dim eventId As GridEventIds
+
+		' Each common id is mapped to the grid's own id of the same name.
+		Select Case id
+			Case CommonEventIds.AfterSortChange
+				eventId = GridEventIds.AfterSortChange
+			Case CommonEventIds.BeforeSortChange
+				eventId = GridEventIds.BeforeSortChange
+			Case CommonEventIds.FilterRow
+				eventId = GridEventIds.FilterRow
+			Case CommonEventIds.BeforeColPosChanged
+				eventId = GridEventIds.BeforeColPosChanged
+			Case CommonEventIds.AfterColPosChanged
+				eventId = GridEventIds.AfterColPosChanged
+			Case CommonEventIds.AfterRowFilterChanged
+				eventId = GridEventIds.AfterRowFilterChanged
+			Case CommonEventIds.BeforeRowFilterChanged
+				eventId = GridEventIds.BeforeRowFilterChanged
+			Case CommonEventIds.FilterCellValueChanged
+				eventId = GridEventIds.FilterCellValueChanged
+			Case CommonEventIds.InitializeRowsCollection
+				eventId = GridEventIds.InitializeRowsCollection
+			Case Else
+				Return False
+		End Select
+
+		If checkInProgress AndAlso Me.EventManager.InProgress(eventId) Then
+			Return False
+		End If
+
+		Me.FireEvent(eventId, e)
+		Return True
+	End Function
+
+	Friend Overrides ReadOnly Property HeaderClickActionDefault() As HeaderClickAction
+		Get
+			Return HeaderClickAction.SortSingle
+		End Get
+	End Property
+
+	Protected Friend Overrides Function GetCurrentState() As Long
+		Return 0
+	End Function
+
+	Protected Friend Overrides Function GetKeyActionMappings() As KeyActionMappingsBase
+		Return Nothing
+	End Function
+
+	Protected Friend Overrides Function OnActiveRowChange(ByVal newActiveRow As UltraGridRow, ByVal scrollIntoView As Boolean) As Boolean
+		Dim oldRow As UltraGridRow = Me.currentActiveRow
+		If Not oldRow Is Nothing Then
+			oldRow.InvalidateItemAllRegions()
+		End If
+		Me.currentActiveRow = newActiveRow
+		If Not newActiveRow Is Nothing Then
+			newActiveRow.InvalidateItemAllRegions()
+		End If
+		Return True
+	End Function
+
+	Protected Friend Overrides Function OnActiveRowCleared(ByVal update As Boolean) As Boolean
+		If Not Me.currentActiveRow Is Nothing Then
+			' Pending changes of the row are written to the list when asked to.
+			If update Then
+				Me.currentActiveRow.Update()
+			End If
+			Me.currentActiveRow.InvalidateItemAllRegions()
+		End If
+		Me.currentActiveRow = Nothing
+		Me.activeCellValue = Nothing
+		Return True
+	End Function
+
+	Protected Friend Overrides Function PerformKeyAction(ByVal actionCode As [Enum], ByVal shiftKeyDown As Boolean, ByVal ctlKeyDown As Boolean) As Boolean
+		Return False
+	End Function
+
+	Protected Friend Overrides Sub FireInitializeRow(ByVal e As InitializeRowEventArgs)
+		Me.FireEvent(GridEventIds.InitializeRow, e)
+	End Sub
+
+	Protected Friend Overrides Sub FireInitializeLayout(ByVal e As InitializeLayoutEventArgs)
+		MyBase.FireInitializeLayout(e)
+		Me.FireEvent(GridEventIds.InitializeLayout, e)
+	End Sub
+
+	Protected Friend Overrides ReadOnly Property InInitializeLayout() As Boolean
+		Get
+			Return Me.EventManager.InProgress(GridEventIds.InitializeLayout)
+		End Get
+	End Property
+
+	Protected Friend Overrides Function IsEventInProgress(ByVal eventId As [Enum]) As Boolean
+		Return Me.EventManager.InProgress(CType(eventId, GridEventIds))
+	End Function
+
+	Protected Overrides ReadOnly Property ControlUIElement() As ControlUIElementBase
+		Get
+			If Not Me.DisplayLayout Is Nothing Then
+				Return Me.DisplayLayout.UIElement
+			End If
+			Return Nothing
+		End Get
+	End Property
+
+#End Region
+
+#Region "Selection and active cell"
+
+	''' <summary>
+	''' The selected rows and cells.
+	''' </summary>
+	Public ReadOnly Property Selected() As Selected
+		Get
+			If Me.selectedValue Is Nothing Then
+				Me.selectedValue = New Selected()
+			End If
+			Return Me.selectedValue
+		End Get
+	End Property
+
+	Friend ReadOnly Property HasSelectedBeenAllocated() As Boolean
+		Get
+			Return Not Me.selectedValue Is Nothing
+		End Get
+	End Property
+
+	''' <summary>
+	''' The active cell; setting it makes its row the active row.
+	''' </summary>
+	Public Property ActiveCell() As UltraGridCell
+		Get
+			' A cell of a row that is no longer active is not reported.
+			If Not Me.activeCellValue Is Nothing AndAlso Not Me.activeCellValue.Row Is Me.ActiveRow Then
+				Me.activeCellValue = Nothing
+			End If
+			Return Me.activeCellValue
+		End Get
+		Set(ByVal value As UltraGridCell)
+			If Not value Is Nothing Then
+				Me.ActiveRow = value.Row
+			End If
+			Me.activeCellValue = value
+		End Set
+	End Property
+
+	Friend ReadOnly Property PrintManager() As PrintManager
+		Get
+			Return Me.printManagerValue
+		End Get
+	End Property
+
+#End Region
+
+	Friend ReadOnly Property ActiveCellInternal() As Object
 
 	Friend Function ClearAllSelected() As Object
 		Return Nothing
@@ -44,8 +293,6 @@ Public Class UltraGrid
 	Friend Sub DisposePrintHelper(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend Property Dock() As Object
-
 	Friend Sub DragSpanEnd(ByVal ParamArray args() As Object)
 	End Sub
 
@@ -57,20 +304,7 @@ Public Class UltraGrid
 	Friend Sub EnsureTempActiveRowAssigned(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend ReadOnly Property EventManager() As Object
-
-	Friend Function FindForm() As Object
-		Return Nothing
-	End Function
-
-	Friend Sub FireEvent(ByVal ParamArray args() As Object)
-	End Sub
-
-	Friend ReadOnly Property Focused() As Boolean
-
 	Friend ReadOnly Property gridBagLayoutDragStrategy() As Object
-
-	Friend ReadOnly Property HasSelectedBeenAllocated() As Boolean
 
 	Friend ReadOnly Property HasSwapDropDown() As Boolean
 
@@ -87,22 +321,10 @@ Public Class UltraGrid
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property IsHandleCreated() As Boolean
-
-	Friend ReadOnly Property IsUpdating() As Boolean
-
 	Friend ReadOnly Property KeyActionMappings() As KeyActionMappings
 
 	Friend Sub PerformAction(ByVal ParamArray args() As Object)
 	End Sub
-
-	Friend Function PointToClient(ByVal ParamArray args() As Object) As Point
-		Return Nothing
-	End Function
-
-	Friend Function PointToScreen(ByVal ParamArray args() As Object) As Object
-		Return Nothing
-	End Function
 
 	Friend Function PrintDocumentHelper(ByVal ParamArray args() As Object) As Object
 		Return Nothing
@@ -110,16 +332,8 @@ Public Class UltraGrid
 
 	Friend ReadOnly Property Printing_DontInitializeRows() As RowsCollection
 
-	Friend ReadOnly Property PrintManager() As PrintManager
-
-	Friend Function RectangleToScreen(ByVal ParamArray args() As Object) As Object
-		Return Nothing
-	End Function
-
 	Friend Sub ResetGridBagLayoutDragStrategy(ByVal ParamArray args() As Object)
 	End Sub
-
-	Friend ReadOnly Property Selected() As Selected
 
 	Friend ReadOnly Property SpanResizeCursorHoriz() As Object
 
@@ -131,15 +345,6 @@ Public Class UltraGrid
 
 	Friend ReadOnly Property SwapDropDown() As Object
 
-	Friend Property TabIndex() As Integer
-
-	Friend Property Text() As String
-
-	Friend Sub Update(ByVal ParamArray args() As Object)
-	End Sub
-
 	Friend Property UpdateMode() As Object
-
-	Friend Property Visible() As Boolean
 
 End Class

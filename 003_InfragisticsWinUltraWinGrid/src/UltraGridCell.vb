@@ -1,46 +1,216 @@
+''' <summary>
+''' The cell of a row under a column. Its Value is the row's value of the column (read and written
+''' through the row's list object); Text is that value formatted by the column.
+''' </summary>
 Public Class UltraGridCell
 	Inherits SubObjectBase
 
-	Friend ReadOnly Property AccessibilityObject() As Object
+	Private ReadOnly cellsValue As CellsCollection
+	Private ReadOnly columnValue As UltraGridColumn
+	Private unboundValueField As Object = Nothing
+	Private hiddenValue As Boolean = False
+	Private selectedValue As Boolean = False
+	Private dataChangedValue As Boolean = False
+	Private activationValue As Activation = Activation.AllowEdit
+	Friend EmbeddableEditorContext As Object = Nothing
 
-	Friend Sub Activate(ByVal ParamArray args() As Object)
+	Friend Sub New(ByVal cells As CellsCollection, ByVal column As UltraGridColumn)
+		Me.cellsValue = cells
+		Me.columnValue = column
 	End Sub
 
-	Friend ReadOnly Property ActivationResolved() As Activation
+	Public ReadOnly Property Row() As UltraGridRow
+		Get
+			Return Me.cellsValue.Row
+		End Get
+	End Property
 
-	Friend ReadOnly Property Band() As UltraGridBand
+	Public ReadOnly Property Column() As UltraGridColumn
+		Get
+			Return Me.columnValue
+		End Get
+	End Property
+
+	Public ReadOnly Property Band() As UltraGridBand
+		Get
+			Return Me.columnValue.Band
+		End Get
+	End Property
+
+	Friend ReadOnly Property Layout() As UltraGridLayout
+		Get
+			Return Me.columnValue.Layout
+		End Get
+	End Property
+
+	''' <summary>
+	''' The row's value of the column; setting it writes it to the row's list object.
+	''' </summary>
+	Public Overridable Property Value() As Object
+		Get
+			Return Me.Row.GetCellValue(Me.columnValue)
+		End Get
+		Set(ByVal value As Object)
+			Me.Row.SetCellValue(Me.columnValue, value, False)
+			Me.dataChangedValue = True
+		End Set
+	End Property
+
+	''' <summary>
+	''' The value of an unbound column, kept in the cell.
+	''' </summary>
+	Friend Property UnboundValue() As Object
+		Get
+			Return Me.unboundValueField
+		End Get
+		Set(ByVal value As Object)
+			Me.unboundValueField = value
+		End Set
+	End Property
+
+	''' <summary>
+	''' The value as text, formatted by the column's Format; a null value shows the column's
+	''' NullText.
+	''' </summary>
+	Public ReadOnly Property Text() As String
+		Get
+			Dim v As Object = Me.Value
+			If v Is Nothing OrElse TypeOf v Is DBNull Then
+				Return If(Me.columnValue.NullText, String.Empty)
+			End If
+			Dim format As String = Me.columnValue.Format
+			Dim formattable As IFormattable = TryCast(v, IFormattable)
+			If Not format Is Nothing AndAlso format.Length > 0 AndAlso Not formattable Is Nothing Then
+				Return formattable.ToString(format, Me.columnValue.FormatInfo)
+			End If
+			Return v.ToString()
+		End Get
+	End Property
+
+	Public Overridable Property Hidden() As Boolean
+		Get
+			Return Me.hiddenValue
+		End Get
+		Set(ByVal value As Boolean)
+			Me.hiddenValue = value
+		End Set
+	End Property
+
+	Public Property Selected() As Boolean
+		Get
+			Return Me.selectedValue
+		End Get
+		Set(ByVal value As Boolean)
+			Me.selectedValue = value
+		End Set
+	End Property
+
+	Public Property Activation() As Activation
+		Get
+			Return Me.activationValue
+		End Get
+		Set(ByVal value As Activation)
+			Me.activationValue = value
+		End Set
+	End Property
+
+	Friend Overridable ReadOnly Property ActivationResolved() As Activation
+		Get
+			If Activation.AllowEdit <> Me.activationValue Then
+				Return Me.activationValue
+			End If
+			Return Me.Row.GetResolvedCellActivation(Me.columnValue)
+		End Get
+	End Property
+
+	Friend Overridable ReadOnly Property CanBeModified() As Boolean
+		Get
+			Return Activation.AllowEdit = Me.ActivationResolved
+		End Get
+	End Property
+
+	Friend Overridable ReadOnly Property NullableResolved() As Nullable
+		Get
+			Return Me.columnValue.Nullable
+		End Get
+	End Property
+
+	Public ReadOnly Property DataChanged() As Boolean
+		Get
+			Return Me.dataChangedValue
+		End Get
+	End Property
+
+	Friend Sub SetDataChanged(ByVal value As Boolean)
+		Me.dataChangedValue = value
+	End Sub
+
+	Friend ReadOnly Property IsFilterRowCell() As Boolean
+		Get
+			Return Me.Row.IsFilterRow
+		End Get
+	End Property
+
+	Friend ReadOnly Property IsActiveCell() As Boolean
+		Get
+			Dim grid As UltraGrid = If(Me.Layout Is Nothing, Nothing, TryCast(Me.Layout.Grid, UltraGrid))
+			Return Not grid Is Nothing AndAlso grid.ActiveCell Is Me
+		End Get
+	End Property
+
+	''' <summary>
+	''' Makes the cell the grid's active cell.
+	''' </summary>
+	Public Sub Activate()
+		Dim grid As UltraGrid = If(Me.Layout Is Nothing, Nothing, TryCast(Me.Layout.Grid, UltraGrid))
+		If Not grid Is Nothing Then
+			grid.ActiveCell = Me
+			Me.OnActiveStateChanged(True)
+		End If
+	End Sub
+
+	Friend Overridable Sub OnActiveStateChanged(ByVal activated As Boolean)
+	End Sub
+
+	Friend Overridable Sub OnAfterCellEnterEditMode()
+	End Sub
+
+	Friend Overridable Sub OnAfterCellExitEditMode()
+	End Sub
+
+	Friend Overridable Sub CellChangeHelper(ByVal sender As Object, ByVal ev As EventArgs)
+		Dim grid As UltraGrid = If(Me.Layout Is Nothing, Nothing, TryCast(Me.Layout.Grid, UltraGrid))
+		If Not grid Is Nothing Then
+			grid.FireEvent(GridEventIds.CellChange, New CellEventArgs(Me))
+		End If
+	End Sub
+
+	Public Overrides Function ToString() As String
+		Return Me.Text
+	End Function
+
+	Friend ReadOnly Property AccessibilityObject() As Object
 
 	Friend ReadOnly Property CalcReference() As Object
-
-	Friend ReadOnly Property CanBeModified() As Boolean
 
 	Friend Sub CancelUpdate(ByVal ParamArray args() As Object)
 	End Sub
 
 	Friend ReadOnly Property CanEnterEditMode() As Boolean
 
-	Friend Sub CellChangeHelper(ByVal ParamArray args() As Object)
-	End Sub
-
 	Friend ReadOnly Property CellClickActionResolved() As CellClickAction
 
 	Friend ReadOnly Property CellDisplayStyle() As CellDisplayStyle
 
-	Friend ReadOnly Property Column() As UltraGridColumn
-
 	Friend Function CommitEditValue(ByVal ParamArray args() As Object) As Object
 		Return Nothing
 	End Function
-
-	Friend ReadOnly Property DataChanged() As Boolean
 
 	Friend ReadOnly Property Editor() As EmbeddableEditorBase
 
 	Friend ReadOnly Property EditorControl() As Object
 
 	Friend ReadOnly Property EditorResolved() As EmbeddableEditorBase
-
-	Friend Property EmbeddableEditorContext() As Object
 
 	Friend Function EnterEditMode(ByVal ParamArray args() As Object) As Object
 		Return Nothing
@@ -49,8 +219,6 @@ Public Class UltraGridCell
 	Friend Function ExitEditMode(ByVal ParamArray args() As Object) As Object
 		Return Nothing
 	End Function
-
-	Friend Property Hidden() As Boolean
 
 	Friend Sub HideDropDown(ByVal ParamArray args() As Object)
 	End Sub
@@ -63,31 +231,9 @@ Public Class UltraGridCell
 	Friend Sub InvalidateItem(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend ReadOnly Property IsActiveCell() As Boolean
-
 	Friend ReadOnly Property IsDisabled() As Boolean
 
-	Friend ReadOnly Property IsFilterRowCell() As Boolean
-
 	Friend ReadOnly Property IsInEditMode() As Boolean
-
-	Friend ReadOnly Property Layout() As UltraGridLayout
-
-	Friend Sub OnActiveStateChanged(ByVal ParamArray args() As Object)
-	End Sub
-
-	Friend Sub OnAfterCellEnterEditMode(ByVal ParamArray args() As Object)
-	End Sub
-
-	Friend Sub OnAfterCellExitEditMode(ByVal ParamArray args() As Object)
-	End Sub
-
-	Friend ReadOnly Property Row() As AllowAddNew
-
-	Friend ReadOnly Property Selected() As Boolean
-
-	Friend Sub SetDataChanged(ByVal ParamArray args() As Object)
-	End Sub
 
 	Friend Sub SetFocusAndActivate(ByVal ParamArray args() As Object)
 	End Sub
@@ -110,10 +256,12 @@ Public Class UltraGridCell
 
 	Friend ReadOnly Property ToolTipTextResolved() As String
 
-	Friend ReadOnly Property Value() As Object
-
 	Friend ReadOnly Property ValueList() As ValueList
 
 	Friend ReadOnly Property ValueListResolved() As IValueList
+
+	Friend Function HasCell(ByVal ParamArray args() As Object) As Boolean
+		Return Nothing
+	End Function
 
 End Class

@@ -23,4 +23,18 @@ Public Class UltraGridGroup
 	Friend Sub SetPositionInfo(ByVal ParamArray args() As Object)
 	End Sub
 
+	Friend Sub AdjustAllColumnWidths(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub CalculateHeaderRect(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Sub GetColumnWidthRange(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property InternalID() As Integer
+
+	Friend Sub ResolveAppearance(ByVal ParamArray args() As Object)
+	End Sub
+
 End Class

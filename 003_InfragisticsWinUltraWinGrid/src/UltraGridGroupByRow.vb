@@ -3,4 +3,6 @@ Public Class UltraGridGroupByRow
 
 	Friend Property EditorContext() As Object
 
+	Friend ReadOnly Property Column() As UltraGridColumn
+
 End Class

@@ -392,4 +392,16 @@ Public Class UltraGridOverride
 
 	Friend ReadOnly Property TipStyleScroll() As Object
 
+	Friend ReadOnly Property FilterComparisonType() As FilterComparisonType
+
+	Friend ReadOnly Property HasMaskLiteralsAppearance() As Boolean
+
+	Friend ReadOnly Property MaskLiteralsAppearance() As AppearanceBase
+
+	Friend ReadOnly Property ShowCalculatingText() As String
+
+	Friend ReadOnly Property ShowInkButton() As ShowInkButton
+
+	Friend ReadOnly Property SortComparisonType() As SortComparisonType
+
 End Class

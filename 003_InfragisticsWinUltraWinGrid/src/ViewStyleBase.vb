@@ -12,4 +12,10 @@ Public MustInherit Class ViewStyleBase
 
 	Friend ReadOnly Property SupportsGroupByRows() As RowsCollection
 
+	Friend ReadOnly Property HasFixedHeaders() As Boolean
+
+	Friend Function IsLastRow(ByVal ParamArray args() As Object) As Boolean
+		Return Nothing
+	End Function
+
 End Class
