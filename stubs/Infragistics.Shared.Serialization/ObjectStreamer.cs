@@ -8,12 +8,47 @@ using System.ComponentModel.Design.Serialization;
 
 namespace Infragistics.Shared.Serialization
 {
-	/// <summary>Collects a component's settings by name.</summary>
-	public partial class ObjectStreamer
+	/// <summary>Collects a component's settings by name, with the name of the assembly that wrote them.
+	/// Written, it stores each setting; read back, its Dictionary holds each setting's SerializationEntry.</summary>
+	[Serializable]
+	public partial class ObjectStreamer : System.Runtime.Serialization.ISerializable
 	{
-		private readonly Hashtable dictionary = new Hashtable();
+		private const string AssemblyNameEntry = "ObjectStreamer.AssemblyName";
+
+		private readonly string assemblyName;
+		private readonly Hashtable dictionary;
+
+		public ObjectStreamer(string assemblyName, int capacity)
+		{
+			this.assemblyName = assemblyName;
+			this.dictionary = new Hashtable(Math.Max(0, capacity));
+		}
+
+		protected ObjectStreamer(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
+		{
+			this.dictionary = new Hashtable(info.MemberCount);
+			foreach (System.Runtime.Serialization.SerializationEntry entry in info)
+			{
+				if (entry.Name == AssemblyNameEntry)
+					this.assemblyName = entry.Value as string;
+				else
+					this.dictionary[entry.Name] = entry;
+			}
+		}
+
+		public string AssemblyName { get { return this.assemblyName; } }
 
 		public IDictionary Dictionary { get { return this.dictionary; } }
+
+		public virtual void GetObjectData(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
+		{
+			info.AddValue(AssemblyNameEntry, this.assemblyName);
+			foreach (DictionaryEntry entry in this.dictionary)
+			{
+				object value = entry.Value is System.Runtime.Serialization.SerializationEntry ? ((System.Runtime.Serialization.SerializationEntry)entry.Value).Value : entry.Value;
+				info.AddValue((string)entry.Key, value);
+			}
+		}
 	}
 
 	public partial class CodeDomSerializationInfo

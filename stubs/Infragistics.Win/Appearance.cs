@@ -379,7 +379,16 @@ namespace Infragistics.Win
 	[Serializable]
 	public partial class AppearancesCollection : KeyedSubObjectsCollectionBase
 	{
+		[NonSerialized]
+		private IComponent component;
+
 		public AppearancesCollection() { }
+
+		/// <summary>Ties the collection to the component that owns it.</summary>
+		public void Initialize(IComponent component)
+		{
+			this.component = component;
+		}
 
 		public override bool IsReadOnly { get { return false; } }
 

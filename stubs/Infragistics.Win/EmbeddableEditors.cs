@@ -693,6 +693,29 @@ namespace Infragistics.Win
 
 		public static void BeginGraphicsCaching() { cachingCount++; }
 
+		/// <summary>The widths of the borders a style draws on the given sides.</summary>
+		public static Padding CalculateBorderWidths(UIElementBorderStyle borderStyle, Border3DSide sides, UIElement element)
+		{
+			int width;
+			switch (borderStyle)
+			{
+				case UIElementBorderStyle.None:
+				case UIElementBorderStyle.Default:
+					width = 0;
+					break;
+				case UIElementBorderStyle.Inset:
+				case UIElementBorderStyle.Raised:
+				case UIElementBorderStyle.Etched:
+					width = 2;
+					break;
+				default:
+					width = 1;
+					break;
+			}
+			return new Padding((sides & Border3DSide.Left) != 0 ? width : 0, (sides & Border3DSide.Top) != 0 ? width : 0,
+				(sides & Border3DSide.Right) != 0 ? width : 0, (sides & Border3DSide.Bottom) != 0 ? width : 0);
+		}
+
 		public static void EndGraphicsCaching() { if (cachingCount > 0) cachingCount--; }
 
 		public static SizeF MeasureString(Graphics graphics, string text, Font font)

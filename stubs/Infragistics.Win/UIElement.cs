@@ -72,15 +72,11 @@ namespace Infragistics.Win
 			get
 			{
 				Rectangle r = this.rect;
-				UIElementBorderStyle style = this.BorderStyle;
-				if (style == UIElementBorderStyle.None || style == UIElementBorderStyle.Default)
-					return r;
-				int width = (style == UIElementBorderStyle.Solid || style == UIElementBorderStyle.Dotted || style == UIElementBorderStyle.Dashed) ? 1 : 2;
-				Border3DSide sides = this.BorderSides;
-				if ((sides & Border3DSide.Left) != 0) { r.X += width; r.Width -= width; }
-				if ((sides & Border3DSide.Right) != 0) r.Width -= width;
-				if ((sides & Border3DSide.Top) != 0) { r.Y += width; r.Height -= width; }
-				if ((sides & Border3DSide.Bottom) != 0) r.Height -= width;
+				Padding borders = DrawUtility.CalculateBorderWidths(this.BorderStyle, this.BorderSides, this);
+				r.X += borders.Left;
+				r.Y += borders.Top;
+				r.Width -= borders.Horizontal;
+				r.Height -= borders.Vertical;
 				if (r.Width < 0) r.Width = 0;
 				if (r.Height < 0) r.Height = 0;
 				return r;
@@ -193,6 +189,11 @@ namespace Infragistics.Win
 		}
 
 		public bool Disposed { get { return this.disposed; } }
+
+		private bool drawing;
+
+		/// <summary>True while the element is drawing itself.</summary>
+		public virtual bool IsDrawing { get { return this.drawing || (this.parentElement != null && this.parentElement.IsDrawing); } }
 
 		protected virtual bool ClipSelf { get { return false; } }
 
@@ -413,7 +414,7 @@ namespace Infragistics.Win
 			this.DirtyChildElements(true);
 		}
 
-		public void DirtyChildElements(bool invalidate)
+		public virtual void DirtyChildElements(bool invalidate)
 		{
 			this.childElementsCollectionDirty = true;
 			if (invalidate)
@@ -478,7 +479,7 @@ namespace Infragistics.Win
 			this.Invalidate(true);
 		}
 
-		public void Invalidate(bool invalidateChildren)
+		public virtual void Invalidate(bool invalidateChildren)
 		{
 			Control control = this.Control;
 			if (control != null && !control.IsDisposed)
@@ -504,6 +505,19 @@ namespace Infragistics.Win
 
 		/// <summary>Draws the element and its children on the graphics.</summary>
 		public void Draw(Graphics graphics, Rectangle invalidRectangle, bool doubleBuffer, AlphaBlendMode alphaBlendMode)
+		{
+			this.drawing = true;
+			try
+			{
+				this.DrawSelf(graphics, invalidRectangle);
+			}
+			finally
+			{
+				this.drawing = false;
+			}
+		}
+
+		private void DrawSelf(Graphics graphics, Rectangle invalidRectangle)
 		{
 			this.VerifyChildElements(false);
 			UIElementDrawParams drawParams = new UIElementDrawParams(this, graphics, invalidRectangle);
@@ -597,7 +611,7 @@ namespace Infragistics.Win
 		}
 	}
 
-	public enum AlphaBlendMode { Standard = 0, Optimized, Disabled }
+	public enum AlphaBlendMode { Optimized = 0, Standard = 1, Disabled = 2 }
 
 	/// <summary>An element's child elements, in drawing order.</summary>
 	public partial class UIElementsCollection : IEnumerable
