@@ -808,16 +808,16 @@ namespace Infragistics.Win
 	}
 
 	/// <summary>The element at the root of a control's element tree.</summary>
-	public abstract partial class ControlUIElementBase : UIElement
+	public partial class ControlUIElementBase : UIElement
 	{
 		private readonly Control control;
 
-		protected ControlUIElementBase(Control control) : base(null)
+		public ControlUIElementBase(Control control) : base(null)
 		{
 			this.control = control;
 		}
 
-		protected ControlUIElementBase(Control control, IUltraControl ultraControl) : this(control)
+		public ControlUIElementBase(Control control, IUltraControl ultraControl) : this(control)
 		{
 			this.ultraControl = ultraControl;
 		}
