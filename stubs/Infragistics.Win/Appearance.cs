@@ -22,6 +22,7 @@ namespace Infragistics.Win
 		private HAlign imageHAlign, textHAlign;
 		private VAlign imageVAlign, textVAlign;
 		private GradientStyle backGradientStyle;
+		private TextTrimming textTrimming;
 		private FontData fontData;
 
 		public Color BackColor { get { return this.backColor; } set { this.backColor = value; this.Mark(AppearancePropFlags.BackColor, !value.IsEmpty); } }
@@ -40,6 +41,7 @@ namespace Infragistics.Win
 		public HAlign TextHAlign { get { return this.textHAlign; } set { this.textHAlign = value; this.Mark(AppearancePropFlags.TextHAlign, value != HAlign.Default); } }
 		public VAlign TextVAlign { get { return this.textVAlign; } set { this.textVAlign = value; this.Mark(AppearancePropFlags.TextVAlign, value != VAlign.Default); } }
 		public GradientStyle BackGradientStyle { get { return this.backGradientStyle; } set { this.backGradientStyle = value; this.Mark(AppearancePropFlags.BackGradientStyle, value != GradientStyle.Default); } }
+		public TextTrimming TextTrimming { get { return this.textTrimming; } set { this.textTrimming = value; this.Mark(AppearancePropFlags.TextTrimming, value != TextTrimming.Default); } }
 
 		public FontData FontData
 		{
@@ -117,6 +119,7 @@ namespace Infragistics.Win
 			if ((take & AppearancePropFlags.TextHAlign) != 0) target.TextHAlign = source.textHAlign;
 			if ((take & AppearancePropFlags.TextVAlign) != 0) target.TextVAlign = source.textVAlign;
 			if ((take & AppearancePropFlags.BackGradientStyle) != 0) target.BackGradientStyle = source.backGradientStyle;
+			if ((take & AppearancePropFlags.TextTrimming) != 0) target.TextTrimming = source.textTrimming;
 			if ((take & AppearancePropFlags.FontData) != 0) target.FontData.InitializeFrom(source.fontData);
 			props &= ~take;
 		}
@@ -333,6 +336,7 @@ namespace Infragistics.Win
 		public override HAlign TextHAlign { get { return this.data.TextHAlign; } set { this.data.TextHAlign = value; this.Changed(AppearancePropIds.TextHAlign); } }
 		public override VAlign TextVAlign { get { return this.data.TextVAlign; } set { this.data.TextVAlign = value; this.Changed(AppearancePropIds.TextVAlign); } }
 		public override GradientStyle BackGradientStyle { get { return this.data.BackGradientStyle; } set { this.data.BackGradientStyle = value; this.Changed(AppearancePropIds.BackGradientStyle); } }
+		public TextTrimming TextTrimming { get { return this.data.TextTrimming; } set { this.data.TextTrimming = value; this.Changed(AppearancePropIds.TextTrimming); } }
 
 		public override FontData FontData
 		{

@@ -27,6 +27,8 @@ namespace Infragistics.Win
 
 	public enum PresetType { Appearance, Behavior, Layout }
 
+	public enum TextTrimming { Default = 0, None, Character, Word, EllipsisCharacter, EllipsisWord, EllipsisPath }
+
 	public enum GradientStyle { Default = 0, None, Vertical, Horizontal, BackwardDiagonal, ForwardDiagonal, Elliptical, Rectangular, Circular, VerticalBump, HorizontalBump, GlassTop37, GlassTop50 }
 
 	public enum ValueListDisplayStyle { Default = 0, DisplayText, DataValue, DisplayTextAndPicture, DataValueAndPicture, Picture }
