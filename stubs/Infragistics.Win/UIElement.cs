@@ -1019,13 +1019,62 @@ namespace Infragistics.Win
 
 	public delegate void UIElementEventHandler(object sender, UIElementEventArgs e);
 
-	/// <summary>A button element with an image and a text.</summary>
+	/// <summary>A button element with an image and a text, placed side by side inside its borders.</summary>
 	public partial class ImageAndTextButtonUIElement : ButtonUIElementBase
 	{
+		private UIElementButtonStyle style;
+		private bool useTextPlacement = true;
+		private ScaleImage scaleImage = ScaleImage.Never;
+
 		public ImageAndTextButtonUIElement(UIElement parent) : base(parent) { }
 
 		public Image Image { get; set; }
 		public string Text { get; set; }
+
+		public UIElementButtonStyle Style { get { return this.style; } set { this.style = value; } }
+
+		public override UIElementButtonStyle ButtonStyle { get { return this.style; } }
+
+		/// <summary>True to place the image where the text placement says; False centres it.</summary>
+		public bool UseTextPlacement { get { return this.useTextPlacement; } set { this.useTextPlacement = value; } }
+
+		public ScaleImage ScaleImage { get { return this.scaleImage; } set { this.scaleImage = value; } }
+
+		protected override void PositionChildElements()
+		{
+			UIElementsCollection old = this.childElementsCollection;
+			this.childElementsCollection = null;
+			Rectangle work = this.RectInsideBorders;
+			if (this.Image != null)
+			{
+				ImageUIElement imageElement = ExtractExistingElement(old, typeof(ImageUIElement), true) as ImageUIElement ?? new ImageUIElement(this, this.Image);
+				imageElement.Image = this.Image;
+				Size size = this.Image.Size;
+				if (this.scaleImage == ScaleImage.Always || (this.scaleImage == ScaleImage.OnlyWhenNeeded && (size.Width > work.Width || size.Height > work.Height)))
+				{
+					int side = Math.Min(work.Width, work.Height);
+					size = new Size(side, side);
+					imageElement.Scaled = true;
+				}
+				Rectangle r = new Rectangle(Point.Empty, size);
+				DrawUtility.AdjustHAlign(this.useTextPlacement && !string.IsNullOrEmpty(this.Text) ? HAlign.Left : HAlign.Center, ref r, work);
+				DrawUtility.AdjustVAlign(VAlign.Middle, ref r, work);
+				imageElement.Rect = r;
+				this.ChildElements.Add(imageElement);
+				if (this.useTextPlacement)
+				{
+					work.X = r.Right;
+					work.Width = Math.Max(0, this.RectInsideBorders.Right - r.Right);
+				}
+			}
+			if (!string.IsNullOrEmpty(this.Text))
+			{
+				TextUIElement textElement = ExtractExistingElement(old, typeof(TextUIElement), true) as TextUIElement ?? new TextUIElement(this, this.Text);
+				textElement.Text = this.Text;
+				textElement.Rect = work;
+				this.ChildElements.Add(textElement);
+			}
+		}
 	}
 
 	/// <summary>The plus/minus sign that opens and closes something: a click toggles it.</summary>

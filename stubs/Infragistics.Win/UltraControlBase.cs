@@ -156,8 +156,10 @@ namespace Infragistics.Win
 				UIElement capture = null;
 				bool adjustableArea = element.Adjustable && (element.SupportsLeftRightAdjustmentsFromPoint(e.Location) || element.SupportsUpDownAdjustmentsFromPoint(e.Location));
 				bool handled = element.OnMouseDown(e, adjustableArea, ref capture);
-				this.mouseDownElement = element;
-				this.captureElement = capture;
+				if (this.mouseDownElement == null || handled)
+					this.mouseDownElement = element;
+				if (capture != null)
+					this.captureElement = capture;
 				if (handled)
 					break;
 			}
