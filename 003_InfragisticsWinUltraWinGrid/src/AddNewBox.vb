@@ -1,19 +1,34 @@
+''' <summary>
+''' The area with a button for each band to add a new row to it.
+''' </summary>
 Public Class AddNewBox
 	Inherits SubObjectBase
 
-	Friend Const ADDNEWBTN_BAND_HEIGHT_OFFSET As Integer = 0
+	Friend Const ADDNEWBTN_BAND_HEIGHT_OFFSET As Integer = 6
+	Friend Const ADDNEWBTN_BAND_HEIGHT_OFFSET_COMPACT As Integer = 3
+	Friend Const ADDNEWBTN_MIN_SPACING_VERT As Integer = 2
 
-	Friend Const ADDNEWBTN_BAND_HEIGHT_OFFSET_COMPACT As Integer = 0
+	Private ReadOnly layoutValue As UltraGridLayout
+	Private hiddenValue As Boolean = True
 
-	Friend Const ADDNEWBTN_MIN_SPACING_VERT As Integer = 0
+	Friend Sub New(ByVal layout As UltraGridLayout)
+		Me.layoutValue = layout
+	End Sub
+
+	Public Property Hidden() As Boolean
+		Get
+			Return Me.hiddenValue
+		End Get
+		Set(ByVal value As Boolean)
+			Me.hiddenValue = value
+		End Set
+	End Property
 
 	Friend ReadOnly Property BorderStyle() As Object
 
 	Friend ReadOnly Property ButtonHeight() As Integer
 
 	Friend ReadOnly Property ButtonStyleResolved() As Object
-
-	Friend ReadOnly Property Hidden() As Boolean
 
 	Friend Sub InitializeFrom(ByVal ParamArray args() As Object)
 	End Sub
@@ -28,7 +43,5 @@ Public Class AddNewBox
 	End Function
 
 	Friend ReadOnly Property Style() As Object
-
-	Friend ReadOnly Property SubObjectPropChanged() As Object
 
 End Class

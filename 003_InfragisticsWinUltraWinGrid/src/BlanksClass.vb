@@ -1,5 +1,23 @@
+''' <summary>
+''' The filter operand that stands for blanks (the custom filter dialog offers it by its text).
+''' </summary>
 Public Class BlanksClass
 
-	Friend ReadOnly Property Value() As Object
+	Public Shared ReadOnly Value As New BlanksClass()
+
+	Public Sub New()
+	End Sub
+
+	Public Overrides Function ToString() As String
+		Return "(Blanks)"
+	End Function
+
+	Public Overrides Function Equals(ByVal obj As Object) As Boolean
+		Return TypeOf obj Is BlanksClass
+	End Function
+
+	Public Overrides Function GetHashCode() As Integer
+		Return GetType(BlanksClass).GetHashCode()
+	End Function
 
 End Class

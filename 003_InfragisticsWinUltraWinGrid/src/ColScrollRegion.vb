@@ -1,5 +1,12 @@
+''' <summary>
+''' A column scroll region of the grid.
+''' </summary>
 Public Class ColScrollRegion
 	Inherits ScrollRegionBase
+
+	Friend Sub New(ByVal layout As UltraGridLayout)
+		MyBase.New(layout)
+	End Sub
 
 	Friend ReadOnly Property ClippedExtent() As Integer
 

@@ -1,10 +1,60 @@
+''' <summary>
+''' The column scroll regions of a layout; there is always a first one.
+''' </summary>
 Public Class ColScrollRegionsCollection
 	Inherits KeyedSubObjectsCollectionBase
 
-	Friend Sub Clear(ByVal ParamArray args() As Object)
+	''' <summary>
+	''' Walks the regions; Current is typed as a region.
+	''' </summary>
+	Public Class ColScrollRegionEnumerator
+		Inherits DisposableObjectEnumeratorBase
+
+		Public Sub New(ByVal regions As ColScrollRegionsCollection)
+			MyBase.New(regions)
+		End Sub
+
+		Public Shadows ReadOnly Property Current() As ColScrollRegion
+			Get
+				Return CType(MyBase.Current, ColScrollRegion)
+			End Get
+		End Property
+	End Class
+
+	Private ReadOnly layoutValue As UltraGridLayout
+
+	Friend Sub New(ByVal layout As UltraGridLayout)
+		Me.layoutValue = layout
 	End Sub
 
-	Friend ReadOnly Property Count() As Integer
+	Friend ReadOnly Property Layout() As UltraGridLayout
+		Get
+			Return Me.layoutValue
+		End Get
+	End Property
+
+	Default Public ReadOnly Property Item(ByVal index As Integer) As ColScrollRegion
+		Get
+			Return CType(Me.GetItem(index), ColScrollRegion)
+		End Get
+	End Property
+
+	Public Shadows Function GetEnumerator() As ColScrollRegionEnumerator
+		Return New ColScrollRegionEnumerator(Me)
+	End Function
+
+	''' <summary>
+	''' Makes the first region when there is none.
+	''' </summary>
+	Friend Sub InitFirstRegion()
+		If MyBase.Count = 0 Then
+			Me.InternalAdd(New ColScrollRegion(Me.layoutValue))
+		End If
+	End Sub
+
+	Friend Sub Clear()
+		Me.InternalClear()
+	End Sub
 
 	Friend ReadOnly Property DefaultActiveRegion() As Object
 
@@ -13,16 +63,9 @@ Public Class ColScrollRegionsCollection
 
 	Friend ReadOnly Property FirstVisibleRegion() As Object
 
-	Friend Function GetEnumerator() As ColScrollRegionsCollection.ColScrollRegionEnumerator
-		Return Nothing
-	End Function
-
 	Friend Function GetRegionFromOrigin(ByVal ParamArray args() As Object) As Integer
 		Return Nothing
 	End Function
-
-	Friend Sub InitFirstRegion(ByVal ParamArray args() As Object)
-	End Sub
 
 	Friend Sub InitializeMetrics(ByVal ParamArray args() As Object)
 	End Sub
@@ -38,8 +81,6 @@ Public Class ColScrollRegionsCollection
 	Friend Function ShouldSerialize() As Boolean
 		Return Nothing
 	End Function
-
-	Friend ReadOnly Property SubObjectPropChanged() As Object
 
 	Friend Sub CheckIfSizeChanged(ByVal ParamArray args() As Object)
 	End Sub

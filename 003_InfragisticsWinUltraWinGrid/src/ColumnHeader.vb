@@ -1,18 +1,132 @@
+''' <summary>
+''' The header of a column; it shows the column's key unless given a caption, and carries the
+''' column's sort indicator.
+''' </summary>
+<Serializable()> _
 Public Class ColumnHeader
 	Inherits HeaderBase
+	Implements System.Runtime.Serialization.ISerializable
+
+	<NonSerialized()> Private columnValue As UltraGridColumn
+
+	Friend Sub New(ByVal column As UltraGridColumn)
+		Me.columnValue = column
+	End Sub
+
+	Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+		For Each entry As System.Runtime.Serialization.SerializationEntry In info
+			Select Case entry.Name
+				Case "Caption"
+					Me.Caption = CStr(entry.Value)
+				Case "VisiblePosition"
+					Me.VisiblePosition = CInt(entry.Value)
+			End Select
+		Next
+	End Sub
+
+	Private Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
+		If Me.HasCaption Then
+			info.AddValue("Caption", Me.Caption)
+		End If
+		If Me.VisiblePosition >= 0 Then
+			info.AddValue("VisiblePosition", Me.VisiblePosition)
+		End If
+	End Sub
+
+	Friend Sub InitColumn(ByVal column As UltraGridColumn)
+		Me.columnValue = column
+	End Sub
+
+	Public ReadOnly Property Column() As UltraGridColumn
+		Get
+			Return Me.columnValue
+		End Get
+	End Property
+
+	Public Overrides ReadOnly Property Band() As UltraGridBand
+		Get
+			Return If(Me.columnValue Is Nothing, Nothing, Me.columnValue.Band)
+		End Get
+	End Property
+
+	Protected Overrides ReadOnly Property DefaultCaption() As String
+		Get
+			Return If(Me.columnValue Is Nothing, String.Empty, Me.columnValue.Key)
+		End Get
+	End Property
+
+	Public ReadOnly Property SortIndicator() As SortIndicator
+		Get
+			Return If(Me.columnValue Is Nothing, SortIndicator.None, Me.columnValue.SortIndicator)
+		End Get
+	End Property
+
+	Friend Function Clone() As ColumnHeader
+		Dim header As New ColumnHeader(Me.columnValue)
+		header.CopyHeaderSettings(Me)
+		Return header
+	End Function
+
+	Friend Sub InitializeFrom(ByVal source As ColumnHeader)
+		Me.CopyHeaderSettings(source)
+	End Sub
+
+	''' <summary>
+	''' The accessibility object of the column header.
+	''' </summary>
+	Public Class ColumnHeaderAccessibleObject
+		Inherits AccessibleObjectWrapper
+
+		Private ReadOnly item As ColumnHeader
+
+		Public Sub New(ByVal item As ColumnHeader, ByVal parent As HeadersCollection.HeadersAccessibleObject)
+			Me.item = item
+		End Sub
+
+		Public Overrides ReadOnly Property Role() As AccessibleRole
+			Get
+				Return AccessibleRole.ColumnHeader
+			End Get
+		End Property
+
+		Public Overrides Property Name() As String
+			Get
+				Return Me.item.Caption
+			End Get
+			Set(ByVal value As String)
+			End Set
+		End Property
+	End Class
+
+	''' <summary>
+	''' What shows the column's filter drop-down and custom filter dialog: the header itself.
+	''' </summary>
+	Friend ReadOnly Property RowFilterDropDownOwner() As ColumnHeader
+		Get
+			Return Me
+		End Get
+	End Property
+
+	''' <summary>
+	''' Shows the custom filter dialog for the column; the dialog edits the given filter. Returns
+	''' whether it was closed with OK.
+	''' </summary>
+	Friend Function ShowCustomFilterDialogHelper(ByVal filter As ColumnFilter, ByVal rows As RowsCollection) As Boolean
+		Using dialog As New CustomRowFiltersDialog(Me.Band.Layout.Grid)
+			If Not dialog.InitializeDialog(Me.columnValue, filter, rows) Then
+				Return False
+			End If
+			Return DialogResult.OK = dialog.InternalShowDialog()
+		End Using
+	End Function
 
 	Friend ReadOnly Property Appearance() As AppearanceBase
-
-	Friend ReadOnly Property Column() As UltraGridColumn
 
 	Friend Function GetColumn() As UltraGridColumn
 		Return Nothing
 	End Function
 
 	Friend ReadOnly Property Group() As UltraGridGroup
-
-	Friend Sub InitColumn(ByVal ParamArray args() As Object)
-	End Sub
 
 	Friend ReadOnly Property Origin() As Integer
 
@@ -28,10 +142,6 @@ Public Class ColumnHeader
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property SortIndicator() As SortIndicator
-
-	Friend ReadOnly Property SubObjectPropChanged() As Object
-
 	Friend ReadOnly Property AllowRowSummaries() As AllowRowSummaries
 
 	Friend ReadOnly Property AllowSizing() As Boolean
@@ -39,10 +149,6 @@ Public Class ColumnHeader
 	Friend ReadOnly Property AllowSwapping() As Boolean
 
 	Friend ReadOnly Property Caption() As String
-
-	Friend Function Clone() As Object
-		Return Nothing
-	End Function
 
 	Friend ReadOnly Property ExclusiveColScrollRegion() As Object
 
@@ -62,9 +168,6 @@ Public Class ColumnHeader
 	Friend ReadOnly Property Height() As Integer
 
 	Friend ReadOnly Property HiddenResolved() As Boolean
-
-	Friend Sub InitializeFrom(ByVal ParamArray args() As Object)
-	End Sub
 
 	Friend Sub InternalSetFixed(ByVal ParamArray args() As Object)
 	End Sub

@@ -1,4 +1,19 @@
-Public Class FormulaHolder
+''' <summary>
+''' The formula of a column or a summary and its reference in the calc network.
+''' </summary>
+Friend Class FormulaHolder
+
+	Private ReadOnly ownerValue As Object
+
+	Friend Sub New(ByVal owner As Object)
+		Me.ownerValue = owner
+	End Sub
+
+	Friend ReadOnly Property Owner() As Object
+		Get
+			Return Me.ownerValue
+		End Get
+	End Property
 
 	Friend Sub AddReferenceToCalcNetwork(ByVal ParamArray args() As Object)
 	End Sub

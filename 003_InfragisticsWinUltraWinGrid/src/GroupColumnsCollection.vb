@@ -1,15 +1,34 @@
+''' <summary>
+''' The columns of a column group, in their order.
+''' </summary>
 Public Class GroupColumnsCollection
-	Inherits KeyedSubObjectsCollectionBase
+	Inherits SubObjectsCollectionBase
 
-	Friend ReadOnly Property Count() As Integer
+	Private ReadOnly groupValue As UltraGridGroup
+
+	Friend Sub New(ByVal group As UltraGridGroup)
+		Me.groupValue = group
+	End Sub
+
+	Default Public ReadOnly Property Item(ByVal index As Integer) As UltraGridColumn
+		Get
+			Return CType(Me.GetItem(index), UltraGridColumn)
+		End Get
+	End Property
+
+	Friend Overloads Sub InternalAdd(ByVal column As UltraGridColumn, ByVal visiblePosition As Integer, ByVal level As Integer)
+		If visiblePosition >= 0 AndAlso visiblePosition < Me.List.Count Then
+			Me.List.Insert(visiblePosition, column)
+		Else
+			Me.List.Add(column)
+		End If
+	End Sub
+
+	Friend Overloads Sub InternalRemove(ByVal column As UltraGridColumn)
+		MyBase.InternalRemove(column)
+	End Sub
 
 	Friend Sub GetVisiblePosition(ByVal ParamArray args() As Object)
-	End Sub
-
-	Friend Sub InternalAdd(ByVal ParamArray args() As Object)
-	End Sub
-
-	Friend Sub InternalRemove(ByVal ParamArray args() As Object)
 	End Sub
 
 	Friend Sub SetLevel(ByVal ParamArray args() As Object)

@@ -1,7 +1,63 @@
-Public Class HeaderBase
-	Inherits SubObjectBase
+''' <summary>
+''' A header of the grid (of a column, a group or a band): its caption and position.
+''' </summary>
+<Serializable()> _
+Public MustInherit Class HeaderBase
+	Inherits GridItemBase
 
-	Friend ReadOnly Property Band() As UltraGridBand
+	Private captionValue As String = Nothing
+	Private visiblePositionValue As Integer = -1
+	<NonSerialized()> Friend proportionalResizeOverride As DefaultableBoolean = DefaultableBoolean.Default
+
+	Friend Sub New()
+	End Sub
+
+	''' <summary>
+	''' The band of the header.
+	''' </summary>
+	Public MustOverride ReadOnly Property Band() As UltraGridBand
+
+	''' <summary>
+	''' The text the header shows; without one set, the caption of what it heads.
+	''' </summary>
+	Public Property Caption() As String
+		Get
+			Return If(Me.captionValue, Me.DefaultCaption)
+		End Get
+		Set(ByVal value As String)
+			Me.captionValue = value
+		End Set
+	End Property
+
+	Friend ReadOnly Property HasCaption() As Boolean
+		Get
+			Return Not Me.captionValue Is Nothing
+		End Get
+	End Property
+
+	Protected Overridable ReadOnly Property DefaultCaption() As String
+		Get
+			Return String.Empty
+		End Get
+	End Property
+
+	Public Property VisiblePosition() As Integer
+		Get
+			Return Me.visiblePositionValue
+		End Get
+		Set(ByVal value As Integer)
+			Me.visiblePositionValue = value
+		End Set
+	End Property
+
+	Friend Sub InternalSetVisiblePosValue(ByVal value As Integer)
+		Me.visiblePositionValue = value
+	End Sub
+
+	Friend Sub CopyHeaderSettings(ByVal source As HeaderBase)
+		Me.captionValue = source.captionValue
+		Me.visiblePositionValue = source.visiblePositionValue
+	End Sub
 
 	Friend Sub GetDimensions(ByVal ParamArray args() As Object)
 	End Sub
@@ -31,5 +87,7 @@ Public Class HeaderBase
 
 	Friend Sub InternalSetFixed(ByVal ParamArray args() As Object)
 	End Sub
+
+	Friend ReadOnly Property SizeResolved() As Object
 
 End Class

@@ -4,7 +4,7 @@ Public Class MergedCell
 
 	Friend ReadOnly Property Column() As UltraGridColumn
 
-	Friend Function ContainsCell(ByVal ParamArray args() As Object) As UltraGridCell
+	Friend Function ContainsCell(ByVal ParamArray args() As Object) As Boolean
 		Return Nothing
 	End Function
 

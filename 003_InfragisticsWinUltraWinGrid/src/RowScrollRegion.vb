@@ -1,5 +1,12 @@
+''' <summary>
+''' A row scroll region of the grid.
+''' </summary>
 Public Class RowScrollRegion
 	Inherits ScrollRegionBase
+
+	Friend Sub New(ByVal layout As UltraGridLayout)
+		MyBase.New(layout)
+	End Sub
 
 	Friend Sub DoDragScroll(ByVal ParamArray args() As Object)
 	End Sub
@@ -20,7 +27,7 @@ Public Class RowScrollRegion
 		Return Nothing
 	End Function
 
-	Friend Function GetNearestSameBandRow(ByVal ParamArray args() As Object) As UltraGridRow
+	Friend Function GetNearestSameBandRow(ByVal ParamArray args() As Object) As VisibleRow
 		Return Nothing
 	End Function
 
@@ -59,5 +66,8 @@ Public Class RowScrollRegion
 	End Sub
 
 	Friend ReadOnly Property VisibleRows() As Object
+
+	Friend Sub EnsureScrollRegionFilled(ByVal ParamArray args() As Object)
+	End Sub
 
 End Class

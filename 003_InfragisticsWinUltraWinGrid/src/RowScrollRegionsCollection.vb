@@ -1,10 +1,60 @@
+''' <summary>
+''' The row scroll regions of a layout; there is always a first one.
+''' </summary>
 Public Class RowScrollRegionsCollection
 	Inherits KeyedSubObjectsCollectionBase
 
-	Friend Sub Clear(ByVal ParamArray args() As Object)
+	''' <summary>
+	''' Walks the regions; Current is typed as a region.
+	''' </summary>
+	Public Class RowScrollRegionEnumerator
+		Inherits DisposableObjectEnumeratorBase
+
+		Public Sub New(ByVal regions As RowScrollRegionsCollection)
+			MyBase.New(regions)
+		End Sub
+
+		Public Shadows ReadOnly Property Current() As RowScrollRegion
+			Get
+				Return CType(MyBase.Current, RowScrollRegion)
+			End Get
+		End Property
+	End Class
+
+	Private ReadOnly layoutValue As UltraGridLayout
+
+	Friend Sub New(ByVal layout As UltraGridLayout)
+		Me.layoutValue = layout
 	End Sub
 
-	Friend ReadOnly Property Count() As Integer
+	Friend ReadOnly Property Layout() As UltraGridLayout
+		Get
+			Return Me.layoutValue
+		End Get
+	End Property
+
+	Default Public ReadOnly Property Item(ByVal index As Integer) As RowScrollRegion
+		Get
+			Return CType(Me.GetItem(index), RowScrollRegion)
+		End Get
+	End Property
+
+	Public Shadows Function GetEnumerator() As RowScrollRegionEnumerator
+		Return New RowScrollRegionEnumerator(Me)
+	End Function
+
+	''' <summary>
+	''' Makes the first region when there is none.
+	''' </summary>
+	Friend Sub InitFirstRegion()
+		If MyBase.Count = 0 Then
+			Me.InternalAdd(New RowScrollRegion(Me.layoutValue))
+		End If
+	End Sub
+
+	Friend Sub Clear()
+		Me.InternalClear()
+	End Sub
 
 	Friend ReadOnly Property DefaultActiveRegion() As Object
 
@@ -13,10 +63,6 @@ Public Class RowScrollRegionsCollection
 
 	Friend ReadOnly Property FirstVisibleRegion() As Object
 
-	Friend Function GetEnumerator() As RowScrollRegionsCollection.RowScrollRegionEnumerator
-		Return Nothing
-	End Function
-
 	Friend Function GetNextVisibleRegion(ByVal ParamArray args() As Object) As RowScrollRegion
 		Return Nothing
 	End Function
@@ -24,9 +70,6 @@ Public Class RowScrollRegionsCollection
 	Friend Function GetPreviousVisibleRegion(ByVal ParamArray args() As Object) As RowScrollRegion
 		Return Nothing
 	End Function
-
-	Friend Sub InitFirstRegion(ByVal ParamArray args() As Object)
-	End Sub
 
 	Friend Sub InitLayout(ByVal ParamArray args() As Object)
 	End Sub
@@ -37,8 +80,6 @@ Public Class RowScrollRegionsCollection
 	Friend Function ShouldSerialize() As Boolean
 		Return Nothing
 	End Function
-
-	Friend ReadOnly Property SubObjectPropChanged() As Object
 
 	Friend Sub CheckIfSizeChanged(ByVal ParamArray args() As Object)
 	End Sub

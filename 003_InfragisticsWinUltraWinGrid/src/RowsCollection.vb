@@ -378,6 +378,31 @@ Public Class RowsCollection
 		End If
 	End Sub
 
+	Friend verifiedSpecialRowsCacheVersion As Integer = 0
+
+	Friend ReadOnly Property SupportsFixedRows() As Boolean
+		Get
+			Return False
+		End Get
+	End Property
+
+	Friend Function GetRowAtScrollIndex(ByVal scrollIndex As Integer) As UltraGridRow
+		Return Me.GetRowAtVisibleIndex(scrollIndex)
+	End Function
+
+	Private filterRowValue As UltraGridFilterRow = Nothing
+
+	''' <summary>
+	''' The filter row of these rows: what is typed into its cells filters the rows.
+	''' </summary>
+	Public ReadOnly Property FilterRow() As UltraGridFilterRow
+		Get
+			If Me.filterRowValue Is Nothing Then
+				Me.filterRowValue = New UltraGridFilterRow(Me)
+			End If
+			Return Me.filterRowValue
+		End Get
+	End Property
 	Friend ReadOnly Property ActiveColumnFiltersForceAllocation() As ColumnFiltersCollection
 		Get
 			Return Me.bandValue.ColumnFilters
@@ -527,15 +552,11 @@ Public Class RowsCollection
 	Friend Shared Sub NotifyCalcManager_ValueChanged(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend ReadOnly Property SupportsFixedRows() As RowsCollection
-
 	Friend ReadOnly Property TemplateAddRow() As UltraGridRow
 
 	Friend ReadOnly Property TemplateRowLocationDefault() As Object
 
 	Friend ReadOnly Property verifiedGroupByHierarchyBandsVersion() As Integer
-
-	Friend ReadOnly Property verifiedSpecialRowsCacheVersion() As Integer
 
 	Friend ReadOnly Property VerifyVersion() As Integer
 
@@ -547,10 +568,6 @@ Public Class RowsCollection
 	Friend ReadOnly Property CurrentAddRowModifiedByUser() As Boolean
 
 	Friend Function GetRelatedVisibleCard(ByVal ParamArray args() As Object) As Object
-		Return Nothing
-	End Function
-
-	Friend Function GetRowAtScrollIndex(ByVal ParamArray args() As Object) As Integer
 		Return Nothing
 	End Function
 

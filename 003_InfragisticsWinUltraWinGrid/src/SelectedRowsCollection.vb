@@ -1,9 +1,30 @@
+''' <summary>
+''' The selected rows.
+''' </summary>
 Public Class SelectedRowsCollection
 	Inherits SubObjectsCollectionBase
 
-	Friend ReadOnly Property Count() As Integer
+	Friend Sub New()
+	End Sub
 
-	Friend Sub Clear(ByVal ParamArray args() As Object)
+	Default Public ReadOnly Property Item(ByVal index As Integer) As UltraGridRow
+		Get
+			Return CType(Me.GetItem(index), UltraGridRow)
+		End Get
+	End Property
+
+	Public Sub Add(ByVal item As UltraGridRow)
+		If Not Me.Contains(item) Then
+			Me.InternalAdd(item)
+		End If
+	End Sub
+
+	Public Sub Remove(ByVal item As UltraGridRow)
+		Me.InternalRemove(item)
+	End Sub
+
+	Public Sub Clear()
+		Me.InternalClear()
 	End Sub
 
 End Class

@@ -1,5 +1,165 @@
+''' <summary>
+''' A combo box whose list is a grid: it shows the DisplayMember text of the row whose ValueMember
+''' value is its Value, and drops the rows down to choose from.
+''' </summary>
 Public Class UltraCombo
 	Inherits UltraDropDownBase
+
+	Private inInitializeLayoutValue As Boolean = False
+	Private readOnlyValue As Boolean = False
+	Friend dontGiveFocusToTextBox As Boolean = False
+
+	''' <summary>
+	''' Creates an instance.
+	''' </summary>
+	Public Sub New()
+		' The licence is validated like the drop-down's; a missing licence file is swallowed.
+		Try
+			System.ComponentModel.LicenseManager.Validate(GetType(UltraCombo), Me)
+		Catch ex As System.IO.FileNotFoundException
+		End Try
+	End Sub
+
+#Region "Events"
+
+	Public Event InitializeLayout As InitializeLayoutEventHandler
+	Public Event InitializeRow As InitializeRowEventHandler
+	Public Event ValueChanged As EventHandler
+	Public Event BeforeDropDown As CancelEventHandler
+	Public Event AfterDropDown As EventHandler
+	Public Event AfterCloseUp As EventHandler
+	Public Event RowSelected As RowSelectedEventHandler
+
+	Protected Overrides Function FireBeforeDropDown() As Boolean
+		Dim e As New CancelEventArgs()
+		RaiseEvent BeforeDropDown(Me, e)
+		Return Not e.Cancel
+	End Function
+
+	Protected Overrides Sub FireAfterDropDown()
+		RaiseEvent AfterDropDown(Me, EventArgs.Empty)
+	End Sub
+
+	Protected Overrides Sub FireAfterCloseUp()
+		RaiseEvent AfterCloseUp(Me, EventArgs.Empty)
+	End Sub
+
+	Protected Overrides Sub FireRowSelected(ByVal e As RowSelectedEventArgs)
+		MyBase.FireRowSelected(e)
+		RaiseEvent RowSelected(Me, e)
+	End Sub
+
+#End Region
+
+#Region "UltraGridBase overrides"
+
+	Friend Overrides Function FireCommonEvent(ByVal id As CommonEventIds, ByVal e As EventArgs, ByVal checkInProgress As Boolean) As Boolean
+		' The combo raises none of the common grid events.
+		Return False
+	End Function
+
+	Protected Friend Overrides Function GetCurrentState() As Long
+		Return 0
+	End Function
+
+	Protected Friend Overrides Function GetKeyActionMappings() As KeyActionMappingsBase
+		Return Nothing
+	End Function
+
+	Protected Friend Overrides Function OnActiveRowChange(ByVal newActiveRow As UltraGridRow, ByVal scrollIntoView As Boolean) As Boolean
+		Me.currentActiveRow = newActiveRow
+		Return True
+	End Function
+
+	Protected Friend Overrides Function OnActiveRowCleared(ByVal update As Boolean) As Boolean
+		Me.currentActiveRow = Nothing
+		Return True
+	End Function
+
+	Protected Friend Overrides Function PerformKeyAction(ByVal actionCode As [Enum], ByVal shiftKeyDown As Boolean, ByVal ctlKeyDown As Boolean) As Boolean
+		Return False
+	End Function
+
+	Protected Friend Overrides Sub FireInitializeRow(ByVal e As InitializeRowEventArgs)
+		RaiseEvent InitializeRow(Me, e)
+	End Sub
+
+	Protected Friend Overrides Sub FireInitializeLayout(ByVal e As InitializeLayoutEventArgs)
+		MyBase.FireInitializeLayout(e)
+		Me.inInitializeLayoutValue = True
+		Try
+			RaiseEvent InitializeLayout(Me, e)
+		Finally
+			Me.inInitializeLayoutValue = False
+		End Try
+	End Sub
+
+	Protected Friend Overrides ReadOnly Property InInitializeLayout() As Boolean
+		Get
+			Return Me.inInitializeLayoutValue
+		End Get
+	End Property
+
+	Protected Friend Overrides Function IsEventInProgress(ByVal eventId As [Enum]) As Boolean
+		Return DropDownEventIds.InitializeLayout.Equals(eventId) AndAlso Me.inInitializeLayoutValue
+	End Function
+
+	Protected Overrides ReadOnly Property ControlUIElement() As ControlUIElementBase
+		Get
+			If Not Me.DisplayLayout Is Nothing Then
+				Return Me.DisplayLayout.UIElement
+			End If
+			Return Nothing
+		End Get
+	End Property
+
+#End Region
+
+#Region "Value"
+
+	''' <summary>
+	''' Whether the text can be typed into.
+	''' </summary>
+	Public Property [ReadOnly]() As Boolean
+		Get
+			Return Me.readOnlyValue
+		End Get
+		Set(ByVal value As Boolean)
+			Me.readOnlyValue = value
+		End Set
+	End Property
+
+	''' <summary>
+	''' The ValueMember value of the selected row; setting it selects the row with that value and
+	''' shows its DisplayMember text (an unknown value clears the selection).
+	''' </summary>
+	Public Property Value() As Object
+		Get
+			Dim row As UltraGridRow = Me.SelectedRow
+			If row Is Nothing OrElse Not Me.DisplayLayout.Bands(0).Columns.Exists(Me.ValueMemberResolved) Then
+				Return Nothing
+			End If
+			Return row.GetCellValue(Me.DisplayLayout.Bands(0).Columns(Me.ValueMemberResolved))
+		End Get
+		Set(ByVal value As Object)
+			Dim index As Integer = -1
+			Dim text As String = CType(Me, IValueList).GetText(value, index)
+			Me.SelectedRow = If(index >= 0, Me.Rows(index), Nothing)
+			Me.Text = If(text, String.Empty)
+			RaiseEvent ValueChanged(Me, EventArgs.Empty)
+		End Set
+	End Property
+
+	''' <summary>
+	''' The layout is bound: the selected value's text is shown again.
+	''' </summary>
+	Friend Sub InternalDataSourceInitialized()
+		If Not Me.SelectedRow Is Nothing Then
+			Me.Value = Me.Value
+		End If
+	End Sub
+
+#End Region
 
 	Friend ReadOnly Property Appearance() As AppearanceBase
 
@@ -17,8 +177,6 @@ Public Class UltraCombo
 
 	Friend ReadOnly Property DisplayStyle() As EmbeddableElementDisplayStyle
 
-	Friend Property dontGiveFocusToTextBox() As Boolean
-
 	Friend Property DropDownStyle() As Object
 
 	Friend ReadOnly Property EditorOwner() As Object
@@ -27,39 +185,19 @@ Public Class UltraCombo
 
 	Friend ReadOnly Property HasButtonAppearance() As Boolean
 
-	Friend Sub InternalDataSourceInitialized(ByVal ParamArray args() As Object)
-	End Sub
-
 	Friend ReadOnly Property InternalEditor() As Object
 
 	Friend Function InternalIsInputKey(ByVal ParamArray args() As Object) As String
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property KeyActionMappings() As KeyActionMappings
+	Friend ReadOnly Property KeyActionMappings() As KeyActionMappingsBase
 
 	Friend ReadOnly Property MaxLength() As Object
-
-	Friend ReadOnly Property ReadOnly() As Object
 
 	Friend Sub ResolveAppearance(ByVal ParamArray args() As Object)
 	End Sub
 
 	Friend ReadOnly Property UIElement() As UIElement
-
-	Friend ReadOnly Property Value() As Object
-
-	Friend ReadOnly Property ContainsFocus() As Boolean
-
-	Friend ReadOnly Property ContextMenu() As Object
-
-	Friend ReadOnly Property Enabled() As Boolean
-
-	Friend Sub Focus(ByVal ParamArray args() As Object)
-	End Sub
-
-	Friend ReadOnly Property Focused() As Boolean
-
-	Friend ReadOnly Property Padding() As Integer
 
 End Class

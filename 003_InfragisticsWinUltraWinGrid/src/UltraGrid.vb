@@ -321,7 +321,9 @@ Public Class UltraGrid
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property KeyActionMappings() As KeyActionMappings
+	Friend ReadOnly Property IsUpdating() As Boolean
+
+	Friend ReadOnly Property KeyActionMappings() As KeyActionMappingsBase
 
 	Friend Sub PerformAction(ByVal ParamArray args() As Object)
 	End Sub
@@ -330,7 +332,7 @@ Public Class UltraGrid
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property Printing_DontInitializeRows() As RowsCollection
+	Friend ReadOnly Property Printing_DontInitializeRows() As Boolean
 
 	Friend Sub ResetGridBagLayoutDragStrategy(ByVal ParamArray args() As Object)
 	End Sub

@@ -859,7 +859,7 @@ Public Class UltraGridBand
 	Friend Sub MergeBLOverrideAppearances(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend ReadOnly Property MinRows() As RowsCollection
+	Friend ReadOnly Property MinRows() As Integer
 
 	Friend ReadOnly Property OrderedHeaders() As HeadersCollection
 
@@ -887,5 +887,77 @@ Public Class UltraGridBand
 	Friend ReadOnly Property UseFixedHeaders() As Boolean
 
 	Friend ReadOnly Property WrapHeaderTextResolved() As Boolean
+
+	Friend ReadOnly Property AllowDelete() As Object
+
+	Friend ReadOnly Property BorderStyleFilterCellResolved() As Object
+
+	Friend ReadOnly Property BorderStyleFilterRowResolved() As Object
+
+	Friend ReadOnly Property BorderStyleSummaryFooterCaptionResolved() As String
+
+	Friend ReadOnly Property BorderStyleSummaryValueResolved() As Object
+
+	Friend Sub BuildSynchronizedColLists(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend Function CalcGroupByRowIndent(ByVal ParamArray args() As Object) As Integer
+		Return Nothing
+	End Function
+
+	Friend Function CalcGroupBySummariesIndent(ByVal ParamArray args() As Object) As Object
+		Return Nothing
+	End Function
+
+	Friend Function CreateGridBagLayoutManager() As GridBagLayoutManager
+		Return Nothing
+	End Function
+
+	Friend ReadOnly Property FilterRowPromptResolved() As String
+
+	Friend ReadOnly Property FilterRowSpacingAfterDefault() As Object
+
+	Friend ReadOnly Property FilterRowSpacingBeforeDefault() As Object
+
+	Friend Function GetCachedLayoutContainerCalcSize() As Size
+		Return Nothing
+	End Function
+
+	Friend Function GetFixedHeadersExtent(ByVal ParamArray args() As Object) As Integer
+		Return Nothing
+	End Function
+
+	Friend Function GetMinRowHeight() As Integer
+		Return Nothing
+	End Function
+
+	Friend Function GetSpecialRowSeparatorResolved(ByVal ParamArray args() As Object) As Object
+		Return Nothing
+	End Function
+
+	Friend Function GetSummaryLayoutManager(ByVal ParamArray args() As Object) As LayoutManagerBase
+		Return Nothing
+	End Function
+
+	Friend ReadOnly Property GroupByColumnsHiddenResolved() As Boolean
+
+	Friend Function HasFixedHeaders(ByVal ParamArray args() As Object) As Boolean
+		Return Nothing
+	End Function
+
+	Friend ReadOnly Property RowLayoutCacheVersion() As Integer
+
+	Friend ReadOnly Property RowSpacingAfterDefault() As Object
+
+	Friend ReadOnly Property RowSpacingBeforeDefault() As Object
+
+	Friend ReadOnly Property SummaryFooterCaptionVisibleResolved() As Boolean
+
+	Friend Function UseFixedHeadersResolved(ByVal ParamArray args() As Object) As Object
+		Return Nothing
+	End Function
+
+	Friend Sub VerifyRowLayoutCache(ByVal ParamArray args() As Object)
+	End Sub
 
 End Class

@@ -3,7 +3,7 @@
 ''' through the row's list object); Text is that value formatted by the column.
 ''' </summary>
 Public Class UltraGridCell
-	Inherits SubObjectBase
+	Inherits GridItemBase
 
 	Private ReadOnly cellsValue As CellsCollection
 	Private ReadOnly columnValue As UltraGridColumn
@@ -189,6 +189,39 @@ Public Class UltraGridCell
 		Return Me.Text
 	End Function
 
+	''' <summary>
+	''' The accessibility object of the cell.
+	''' </summary>
+	Public Class CellAccessibleObject
+		Inherits AccessibleObjectWrapper
+
+		Private ReadOnly item As UltraGridCell
+
+		Public Sub New(ByVal item As UltraGridCell)
+			Me.item = item
+		End Sub
+
+		Public Overrides ReadOnly Property Role() As AccessibleRole
+			Get
+				Return AccessibleRole.Cell
+			End Get
+		End Property
+
+		Public Overrides Property Name() As String
+			Get
+				Return Me.item.Text
+			End Get
+			Set(ByVal value As String)
+			End Set
+		End Property
+	End Class
+
+	Friend ReadOnly Property ColumnHeader() As ColumnHeader
+		Get
+			Return Me.columnValue.Header
+		End Get
+	End Property
+
 	Friend ReadOnly Property AccessibilityObject() As Object
 
 	Friend ReadOnly Property CalcReference() As Object
@@ -263,5 +296,7 @@ Public Class UltraGridCell
 	Friend Function HasCell(ByVal ParamArray args() As Object) As Boolean
 		Return Nothing
 	End Function
+
+	Friend ReadOnly Property Size() As Object
 
 End Class

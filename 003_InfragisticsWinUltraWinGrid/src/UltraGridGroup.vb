@@ -1,17 +1,55 @@
+''' <summary>
+''' A group of columns of a band under one group header.
+''' </summary>
 Public Class UltraGridGroup
 	Inherits KeyedSubObjectBase
 
-	Friend ReadOnly Property Band() As UltraGridBand
+	Private bandValue As UltraGridBand
+	Private headerValue As GroupHeader = Nothing
+	Private columnsValue As GroupColumnsCollection = Nothing
+	Private hiddenValue As Boolean = False
+
+	Friend Sub New(ByVal band As UltraGridBand, ByVal key As String)
+		MyBase.New(key)
+		Me.bandValue = band
+	End Sub
+
+	Public ReadOnly Property Band() As UltraGridBand
+		Get
+			Return Me.bandValue
+		End Get
+	End Property
+
+	Public ReadOnly Property Header() As GroupHeader
+		Get
+			If Me.headerValue Is Nothing Then
+				Me.headerValue = New GroupHeader(Me)
+			End If
+			Return Me.headerValue
+		End Get
+	End Property
+
+	Public ReadOnly Property Columns() As GroupColumnsCollection
+		Get
+			If Me.columnsValue Is Nothing Then
+				Me.columnsValue = New GroupColumnsCollection(Me)
+			End If
+			Return Me.columnsValue
+		End Get
+	End Property
+
+	Public Property Hidden() As Boolean
+		Get
+			Return Me.hiddenValue
+		End Get
+		Set(ByVal value As Boolean)
+			Me.hiddenValue = value
+		End Set
+	End Property
 
 	Friend Function Clone(ByVal ParamArray args() As Object) As Object
 		Return Nothing
 	End Function
-
-	Friend ReadOnly Property Columns() As GroupColumnsCollection
-
-	Friend ReadOnly Property Header() As HeaderBase
-
-	Friend ReadOnly Property Hidden() As Boolean
 
 	Friend ReadOnly Property LastItem() As Boolean
 
@@ -36,5 +74,9 @@ Public Class UltraGridGroup
 
 	Friend Sub ResolveAppearance(ByVal ParamArray args() As Object)
 	End Sub
+
+	Friend Function GetClonedFromGroup() As Object
+		Return Nothing
+	End Function
 
 End Class

@@ -1,144 +1,165 @@
+''' <summary>
+''' Settings of the rows, cells and headers that a band takes from its own Override, else from
+''' the layout's Override, else from the grid's defaults.
+''' </summary>
+<Serializable()> _
 Public Class UltraGridOverride
 	Inherits SubObjectBase
 
-	Friend ReadOnly Property AllowAddNew() As AllowAddNew
+	''' <summary>
+	''' The appearances an Override holds.
+	''' </summary>
+	Friend Enum OverrideAppearanceIndex
+		FilterOperatorAppearance
+		FilterRowAppearanceActive
+	End Enum
 
-	Friend ReadOnly Property AllowColMoving() As AllowColMoving
+	<NonSerialized()> Private ReadOnly layoutValue As UltraGridLayout = Nothing
 
-	Friend Property AllowColSizing() As AllowColSizing
+	Public Sub New()
+	End Sub
 
-	Friend ReadOnly Property AllowColSwapping() As AllowColSwapping
+	Friend Sub New(ByVal layout As UltraGridLayout)
+		Me.layoutValue = layout
+	End Sub
 
-	Friend ReadOnly Property AllowDelete() As Object
+	Public Property AllowAddNew() As AllowAddNew
 
-	Friend ReadOnly Property AllowGroupBy() As Object
+	Public Property AllowColMoving() As AllowColMoving
 
-	Friend ReadOnly Property AllowGroupMoving() As AllowGroupMoving
+	Public Property AllowColSizing() As AllowColSizing
 
-	Friend ReadOnly Property AllowGroupSwapping() As AllowGroupSwapping
+	Public Property AllowColSwapping() As AllowColSwapping
 
-	Friend ReadOnly Property AllowRowSummaries() As AllowRowSummaries
+	Public Property AllowDelete() As Object
 
-	Friend ReadOnly Property AllowUpdate() As Object
+	Public Property AllowGroupBy() As Object
 
-	Friend ReadOnly Property BorderStyleCardArea() As Object
+	Public Property AllowGroupMoving() As AllowGroupMoving
 
-	Friend Property BorderStyleCell() As UIElementBorderStyle
+	Public Property AllowGroupSwapping() As AllowGroupSwapping
 
-	Friend Property BorderStyleHeader() As UIElementBorderStyle
+	Public Property AllowRowSummaries() As AllowRowSummaries
 
-	Friend Property BorderStyleRow() As UIElementBorderStyle
+	Public Property AllowUpdate() As Object
 
-	Friend ReadOnly Property BorderStyleSummaryFooter() As Object
+	Public Property BorderStyleCardArea() As Object
 
-	Friend ReadOnly Property BorderStyleSummaryFooterCaption() As String
+	Public Property BorderStyleCell() As UIElementBorderStyle
 
-	Friend ReadOnly Property BorderStyleSummaryValue() As Object
+	Public Property BorderStyleHeader() As UIElementBorderStyle
 
-	Friend ReadOnly Property CardSpacing() As Integer
+	Public Property BorderStyleRow() As UIElementBorderStyle
 
-	Friend ReadOnly Property CellClickAction() As CellClickAction
+	Public Property BorderStyleSummaryFooter() As Object
 
-	Friend ReadOnly Property CellDisplayStyle() As CellDisplayStyle
+	Public Property BorderStyleSummaryFooterCaption() As String
 
-	Friend ReadOnly Property CellMultiLine() As Object
+	Public Property BorderStyleSummaryValue() As Object
 
-	Friend ReadOnly Property CellPadding() As Integer
+	Public Property CardSpacing() As Integer
 
-	Friend ReadOnly Property CellSpacing() As Integer
+	Public Property CellClickAction() As CellClickAction
+
+	Public Property CellDisplayStyle() As CellDisplayStyle
+
+	Public Property CellMultiLine() As Object
+
+	Public Property CellPadding() As Integer
+
+	Public Property CellSpacing() As Integer
 
 	Friend Sub ClearSelectionStrategies(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend ReadOnly Property ColumnAutoSizeMode() As ColumnAutoSizeMode
+	Public Property ColumnAutoSizeMode() As ColumnAutoSizeMode
 
-	Friend ReadOnly Property DefaultColWidth() As Integer
+	Public Property DefaultColWidth() As Integer
 
-	Friend ReadOnly Property DefaultRowHeight() As Integer
+	Public Property DefaultRowHeight() As Integer
 
-	Friend ReadOnly Property ExpansionIndicator() As Object
+	Public Property ExpansionIndicator() As Object
 
-	Friend ReadOnly Property FilterEvaluationTrigger() As FilterEvaluationTrigger
+	Public Property FilterEvaluationTrigger() As FilterEvaluationTrigger
 
-	Friend ReadOnly Property FilterOperandStyle() As FilterOperandStyle
+	Public Property FilterOperandStyle() As FilterOperandStyle
 
-	Friend ReadOnly Property FilterOperatorDefaultValue() As FilterOperatorDefaultValue
+	Public Property FilterOperatorDefaultValue() As FilterOperatorDefaultValue
 
-	Friend ReadOnly Property FilterOperatorDropDownItems() As FilterOperatorDropDownItems
+	Public Property FilterOperatorDropDownItems() As FilterOperatorDropDownItems
 
-	Friend ReadOnly Property FilterOperatorLocation() As FilterOperatorLocation
+	Public Property FilterOperatorLocation() As FilterOperatorLocation
 
-	Friend ReadOnly Property FixedCellSeparatorColor() As Color
+	Public Property FixedCellSeparatorColor() As Color
 
-	Friend ReadOnly Property FormulaRowIndexSource() As FormulaRowIndexSource
+	Public Property FormulaRowIndexSource() As FormulaRowIndexSource
 
 	Friend Function GetAppearanceIfAllocated(ByVal ParamArray args() As Object) As AppearanceBase
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property GroupByColumnsHidden() As Boolean
+	Public Property GroupByColumnsHidden() As Boolean
 
-	Friend ReadOnly Property GroupByRowDescriptionMask() As String
+	Public Property GroupByRowDescriptionMask() As String
 
-	Friend ReadOnly Property GroupByRowPadding() As Integer
+	Public Property GroupByRowPadding() As Integer
 
-	Friend ReadOnly Property GroupByRowSpacingAfter() As Object
+	Public Property GroupByRowSpacingAfter() As Object
 
-	Friend ReadOnly Property GroupByRowSpacingBefore() As Object
+	Public Property GroupByRowSpacingBefore() As Object
 
 	Friend Function HasAppearance(ByVal ParamArray args() As Object) As Boolean
 		Return Nothing
 	End Function
 
-	Friend Property HeaderClickAction() As HeaderClickAction
+	Public Property HeaderClickAction() As HeaderClickAction
 
 	Friend Sub InitializeFrom(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend ReadOnly Property MaxSelectedCells() As Object
+	Public Property MaxSelectedCells() As Object
 
-	Friend ReadOnly Property MaxSelectedRows() As RowsCollection
+	Public Property MaxSelectedRows() As RowsCollection
 
-	Friend ReadOnly Property MergedCellContentArea() As MergedCellContentArea
+	Public Property MergedCellContentArea() As MergedCellContentArea
 
-	Friend ReadOnly Property MergedCellStyle() As MergedCellStyle
+	Public Property MergedCellStyle() As MergedCellStyle
 
-	Friend ReadOnly Property NullText() As String
+	Public Property NullText() As String
 
-	Friend Shared ReadOnly Property OverrideAppearanceIndex() As OverrideAppearanceIndex
 
 	Friend Sub Reset(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend ReadOnly Property RowFilterAction() As RowFilterAction
+	Public Property RowFilterAction() As RowFilterAction
 
-	Friend ReadOnly Property RowFilterMode() As RowFilterMode
+	Public Property RowFilterMode() As RowFilterMode
 
-	Friend ReadOnly Property RowSelectorAppearance() As AppearanceBase
+	Public Property RowSelectorAppearance() As AppearanceBase
 
-	Friend ReadOnly Property RowSelectorHeaderStyle() As RowSelectorHeaderStyle
+	Public Property RowSelectorHeaderStyle() As RowSelectorHeaderStyle
 
-	Friend ReadOnly Property RowSelectors() As Object
+	Public Property RowSelectors() As Object
 
-	Friend ReadOnly Property RowSelectorWidth() As Integer
+	Public Property RowSelectorWidth() As Integer
 
-	Friend Property RowSizing() As RowSizing
+	Public Property RowSizing() As RowSizing
 
-	Friend ReadOnly Property RowSizingArea() As RowSizingArea
+	Public Property RowSizingArea() As RowSizingArea
 
-	Friend ReadOnly Property RowSizingAutoMaxLines() As Object
+	Public Property RowSizingAutoMaxLines() As Object
 
-	Friend Property RowSpacingAfter() As Integer
+	Public Property RowSpacingAfter() As Integer
 
-	Friend ReadOnly Property RowSpacingBefore() As Object
+	Public Property RowSpacingBefore() As Object
 
-	Friend ReadOnly Property SelectTypeCell() As UltraGridCell
+	Public Property SelectTypeCell() As UltraGridCell
 
-	Friend ReadOnly Property SelectTypeCol() As Object
+	Public Property SelectTypeCol() As Object
 
-	Friend ReadOnly Property SelectTypeGroupByRow() As UltraGridRow
+	Public Property SelectTypeGroupByRow() As UltraGridRow
 
-	Friend ReadOnly Property SelectTypeRow() As UltraGridRow
+	Public Property SelectTypeRow() As UltraGridRow
 
 	Friend Function ShouldSerialize() As Boolean
 		Return Nothing
@@ -220,7 +241,7 @@ Public Class UltraGridOverride
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property ShouldSerializeCellDisplayStyle() As Boolean
+	Public Property ShouldSerializeCellDisplayStyle() As Boolean
 
 	Friend Function ShouldSerializeCellMultiLine() As Boolean
 		Return Nothing
@@ -270,7 +291,7 @@ Public Class UltraGridOverride
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property ShouldSerializeFixedCellSeparatorColor() As Boolean
+	Public Property ShouldSerializeFixedCellSeparatorColor() As Boolean
 
 	Friend Function ShouldSerializeFormulaRowIndexSource() As Boolean
 		Return Nothing
@@ -380,28 +401,26 @@ Public Class UltraGridOverride
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property SubObjectPropChanged() As Object
+	Public Property SummaryDisplayArea() As Object
 
-	Friend ReadOnly Property SummaryDisplayArea() As Object
+	Public Property SummaryFooterCaptionVisible() As Boolean
 
-	Friend ReadOnly Property SummaryFooterCaptionVisible() As Boolean
+	Public Property TipStyleCell() As TipStyle
 
-	Friend ReadOnly Property TipStyleCell() As UltraGridCell
+	Public Property TipStyleRowConnector() As Object
 
-	Friend ReadOnly Property TipStyleRowConnector() As Object
+	Public Property TipStyleScroll() As Object
 
-	Friend ReadOnly Property TipStyleScroll() As Object
+	Public Property FilterComparisonType() As FilterComparisonType
 
-	Friend ReadOnly Property FilterComparisonType() As FilterComparisonType
+	Public Property HasMaskLiteralsAppearance() As Boolean
 
-	Friend ReadOnly Property HasMaskLiteralsAppearance() As Boolean
+	Public Property MaskLiteralsAppearance() As AppearanceBase
 
-	Friend ReadOnly Property MaskLiteralsAppearance() As AppearanceBase
+	Public Property ShowCalculatingText() As String
 
-	Friend ReadOnly Property ShowCalculatingText() As String
+	Public Property ShowInkButton() As ShowInkButton
 
-	Friend ReadOnly Property ShowInkButton() As ShowInkButton
-
-	Friend ReadOnly Property SortComparisonType() As SortComparisonType
+	Public Property SortComparisonType() As SortComparisonType
 
 End Class

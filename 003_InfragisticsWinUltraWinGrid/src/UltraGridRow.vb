@@ -4,7 +4,7 @@
 ''' lists of its chaptered columns.
 ''' </summary>
 Public Class UltraGridRow
-	Inherits SubObjectBase
+	Inherits GridItemBase
 
 	Private ReadOnly bandValue As UltraGridBand
 	Private parentCollectionValue As RowsCollection
@@ -263,6 +263,13 @@ Public Class UltraGridRow
 			Me.parentCollectionValue.OnRowValueChanged(Me)
 		End If
 	End Sub
+
+	''' <summary>
+	''' The text of the row's cell of the column (its value formatted by the column).
+	''' </summary>
+	Public Function GetCellText(ByVal column As UltraGridColumn) As String
+		Return Me.Cells(column).Text
+	End Function
 
 	Friend Sub SetCellValue(ByVal column As UltraGridColumn, ByVal val As Object)
 		Me.SetCellValue(column, val, False)
@@ -571,6 +578,33 @@ Public Class UltraGridRow
 		MyBase.OnDispose()
 	End Sub
 
+	''' <summary>
+	''' The accessibility object of the row.
+	''' </summary>
+	Public Class RowAccessibleObject
+		Inherits AccessibleObjectWrapper
+
+		Private ReadOnly item As UltraGridRow
+
+		Public Sub New(ByVal item As UltraGridRow)
+			Me.item = item
+		End Sub
+
+		Public Overrides ReadOnly Property Role() As AccessibleRole
+			Get
+				Return AccessibleRole.Row
+			End Get
+		End Property
+
+		Public Overrides Property Name() As String
+			Get
+				Return Me.item.Index.ToString()
+			End Get
+			Set(ByVal value As String)
+			End Set
+		End Property
+	End Class
+
 	Friend ReadOnly Property AccessibilityObject() As Object
 
 	Friend ReadOnly Property ActivationResolved() As Activation
@@ -673,5 +707,7 @@ Public Class UltraGridRow
 	Friend ReadOnly Property TotalHeight() As Integer
 
 	Friend ReadOnly Property CalcReference() As Object
+
+	Friend ReadOnly Property IsModifiedAddRowFromTemplate() As Boolean
 
 End Class

@@ -1,4 +1,31 @@
+''' <summary>
+''' How the layout shows its bands (one band, bands below one another, side by side, grouped by).
+''' </summary>
 Public MustInherit Class ViewStyleBase
+
+	Private ReadOnly layoutValue As UltraGridLayout
+
+	Friend Sub New(ByVal layout As UltraGridLayout)
+		Me.layoutValue = layout
+	End Sub
+
+	Friend ReadOnly Property Layout() As UltraGridLayout
+		Get
+			Return Me.layoutValue
+		End Get
+	End Property
+
+	Friend Overridable ReadOnly Property IsMultiBandDisplay() As Boolean
+		Get
+			Return False
+		End Get
+	End Property
+
+	Friend Overridable ReadOnly Property SupportsGroupByRows() As Boolean
+		Get
+			Return False
+		End Get
+	End Property
 
 	Friend Function GetLastDescendantRow(ByVal ParamArray args() As Object) As UltraGridRow
 		Return Nothing
@@ -6,11 +33,7 @@ Public MustInherit Class ViewStyleBase
 
 	Friend ReadOnly Property HasMultiRowTiers() As Boolean
 
-	Friend ReadOnly Property IsMultiBandDisplay() As Boolean
-
 	Friend ReadOnly Property LastRow() As UltraGridRow
-
-	Friend ReadOnly Property SupportsGroupByRows() As RowsCollection
 
 	Friend ReadOnly Property HasFixedHeaders() As Boolean
 

@@ -1,6 +1,17 @@
+''' <summary>
+''' All bands, rows grouped by the group-by columns.
+''' </summary>
 Friend Class ViewStyleOutlookGroupBy
 	Inherits ViewStyleVertical
 
+	Friend Sub New(ByVal layout As UltraGridLayout)
+		MyBase.New(layout)
+	End Sub
 
+	Friend Overrides ReadOnly Property SupportsGroupByRows() As Boolean
+		Get
+			Return True
+		End Get
+	End Property
 
 End Class

@@ -1,5 +1,13 @@
+''' <summary>
+''' A row as shown in a row scroll region.
+''' </summary>
 Public Class VisibleRow
 
-	Friend ReadOnly Property Row() As UltraGridRow
+	Private ReadOnly regionValue As RowScrollRegion
+	Friend Row As UltraGridRow = Nothing
+
+	Friend Sub New(ByVal region As RowScrollRegion)
+		Me.regionValue = region
+	End Sub
 
 End Class
