@@ -1,0 +1,8 @@
+''' <summary>
+''' FixedRowIndicator: what the row selectors show to fix or unfix a row.
+''' </summary>
+Public Enum FixedRowIndicator
+	[Default]
+	None
+	Button
+End Enum
