@@ -3,6 +3,5 @@
 ''' </summary>
 Public Enum FixedRowIndicator
 	[Default]
-	None
 	Button
 End Enum
