@@ -76,4 +76,15 @@ Public Class ColumnFiltersCollection
 		Return True
 	End Function
 
+	Friend ReadOnly Property HasFilterConditions() As Boolean
+		Get
+			For Each filter As ColumnFilter In Me.filters.Values
+				If filter.HasFilterConditions Then
+					Return True
+				End If
+			Next
+			Return False
+		End Get
+	End Property
+
 End Class

@@ -120,6 +120,10 @@ Public Class ColumnHeader
 		End Using
 	End Function
 
+	Friend Sub InitializeFrom(ByVal source As ColumnHeader, ByVal categories As PropertyCategories)
+		Me.CopyHeaderSettings(source)
+	End Sub
+
 	Friend ReadOnly Property Appearance() As AppearanceBase
 
 	Friend Function GetColumn() As UltraGridColumn
@@ -147,8 +151,6 @@ Public Class ColumnHeader
 	Friend ReadOnly Property AllowSizing() As Boolean
 
 	Friend ReadOnly Property AllowSwapping() As Boolean
-
-	Friend ReadOnly Property Caption() As String
 
 	Friend ReadOnly Property ExclusiveColScrollRegion() As Object
 
@@ -191,7 +193,5 @@ Public Class ColumnHeader
 
 	Friend Sub SetInBeforePosChanged(ByVal ParamArray args() As Object)
 	End Sub
-
-	Friend ReadOnly Property VisiblePosition() As Integer
 
 End Class

@@ -11,7 +11,7 @@ Public Class ColumnValueListDataValue
 	End Sub
 
 	Public Overrides Function ToString() As String
-		Return "[" & Me.column.Header.Caption & "]"
+		Return ColumnValueListDataValue.ToString(Me.column)
 	End Function
 
 	Public Overrides Function Equals(ByVal obj As Object) As Boolean
@@ -23,8 +23,16 @@ Public Class ColumnValueListDataValue
 		Return Me.column.GetHashCode()
 	End Function
 
-	Friend Function GetCaptionAsSingleLine(ByVal ParamArray args() As Object) As String
-		Return Nothing
+	''' <summary>
+	''' The column's caption on one line, as the dialog shows it.
+	''' </summary>
+	Friend Shared Function GetCaptionAsSingleLine(ByVal column As UltraGridColumn) As String
+		Dim caption As String = If(column.Header.Caption, String.Empty)
+		Return caption.Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbCr, " ")
+	End Function
+
+	Friend Overloads Shared Function ToString(ByVal column As UltraGridColumn) As String
+		Return "[" & ColumnValueListDataValue.GetCaptionAsSingleLine(column) & "]"
 	End Function
 
 End Class

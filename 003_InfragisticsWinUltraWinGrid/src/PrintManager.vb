@@ -3,7 +3,7 @@ Public Class PrintManager
 	Friend Sub BeginPrint(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend ReadOnly Property HasMorePages() As Boolean
+	Friend Property HasMorePages() As Boolean
 
 	Friend ReadOnly Property PrinterMetricsGraphics() As Object
 

@@ -8,6 +8,17 @@ Public Class RowScrollRegion
 		MyBase.New(layout)
 	End Sub
 
+	Private visibleRowsValue As VisibleRowsCollection = Nothing
+
+	Friend ReadOnly Property VisibleRows() As VisibleRowsCollection
+		Get
+			If Me.visibleRowsValue Is Nothing Then
+				Me.visibleRowsValue = New VisibleRowsCollection()
+			End If
+			Return Me.visibleRowsValue
+		End Get
+	End Property
+
 	Friend Sub DoDragScroll(ByVal ParamArray args() As Object)
 	End Sub
 
@@ -64,8 +75,6 @@ Public Class RowScrollRegion
 
 	Friend Sub SetPivotItem(ByVal ParamArray args() As Object)
 	End Sub
-
-	Friend ReadOnly Property VisibleRows() As Object
 
 	Friend Sub EnsureScrollRegionFilled(ByVal ParamArray args() As Object)
 	End Sub

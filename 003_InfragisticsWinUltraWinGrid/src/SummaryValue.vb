@@ -137,7 +137,7 @@ Public Class SummaryValue
 		Return Me.SummaryText
 	End Function
 
-	Friend ReadOnly Property BorderStyleResolved() As Object
+	Friend ReadOnly Property BorderStyleResolved() As UIElementBorderStyle
 
 	Friend Sub InvalidateItemAllRegions(ByVal ParamArray args() As Object)
 	End Sub

@@ -832,7 +832,7 @@ Public Class UltraGridBand
 		Return Nothing
 	End Function
 
-	Friend Function GetTotalHeaderHeight() As Integer
+	Friend Function GetTotalHeaderHeight(ByVal ParamArray args() As Object) As Integer
 		Return Nothing
 	End Function
 
@@ -894,9 +894,9 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property BorderStyleFilterRowResolved() As Object
 
-	Friend ReadOnly Property BorderStyleSummaryFooterCaptionResolved() As String
+	Friend ReadOnly Property BorderStyleSummaryFooterCaptionResolved() As UIElementBorderStyle
 
-	Friend ReadOnly Property BorderStyleSummaryValueResolved() As Object
+	Friend ReadOnly Property BorderStyleSummaryValueResolved() As UIElementBorderStyle
 
 	Friend Sub BuildSynchronizedColLists(ByVal ParamArray args() As Object)
 	End Sub
@@ -905,7 +905,7 @@ Public Class UltraGridBand
 		Return Nothing
 	End Function
 
-	Friend Function CalcGroupBySummariesIndent(ByVal ParamArray args() As Object) As Object
+	Friend Function CalcGroupBySummariesIndent(ByVal ParamArray args() As Object) As Integer
 		Return Nothing
 	End Function
 
@@ -953,7 +953,7 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property SummaryFooterCaptionVisibleResolved() As Boolean
 
-	Friend Function UseFixedHeadersResolved(ByVal ParamArray args() As Object) As Object
+	Friend Function UseFixedHeadersResolved(ByVal ParamArray args() As Object) As Boolean
 		Return Nothing
 	End Function
 

@@ -222,6 +222,16 @@ Public Class UltraGridCell
 		End Get
 	End Property
 
+	''' <summary>
+	''' The element that shows the cell, if it is shown.
+	''' </summary>
+	Friend Function GetUIElement(ByVal verifyElements As Boolean) As UIElement
+		If Me.Layout Is Nothing OrElse Me.Layout.UIElement Is Nothing Then
+			Return Nothing
+		End If
+		Return Me.Layout.UIElement.GetDescendant(GetType(CellUIElementBase), Me)
+	End Function
+
 	Friend ReadOnly Property AccessibilityObject() As Object
 
 	Friend ReadOnly Property CalcReference() As Object

@@ -307,6 +307,55 @@ Public Class UltraGridRow
 
 #End Region
 
+
+	Friend Sub SetDataChanged(ByVal value As Boolean)
+		Me.dataChangedValue = value
+	End Sub
+
+	''' <summary>
+	''' Redraws the row's cell of the column in every scroll region.
+	''' </summary>
+	Friend Sub InvalidateCellAllRegions(ByVal column As UltraGridColumn, ByVal recalcRects As Boolean, ByVal invalidateAll As Boolean)
+		If Not Me.Layout Is Nothing Then
+			Me.Layout.DirtyGridElement()
+		End If
+	End Sub
+
+	Private rowSpacingBeforeValue As Integer = -1
+	Private rowSpacingAfterValue As Integer = -1
+
+	''' <summary>
+	''' Space above the row; negative takes the band's default.
+	''' </summary>
+	Public Property RowSpacingBefore() As Integer
+		Get
+			Return Me.rowSpacingBeforeValue
+		End Get
+		Set(ByVal value As Integer)
+			Me.rowSpacingBeforeValue = value
+		End Set
+	End Property
+
+	''' <summary>
+	''' Space below the row; negative takes the band's default.
+	''' </summary>
+	Public Property RowSpacingAfter() As Integer
+		Get
+			Return Me.rowSpacingAfterValue
+		End Get
+		Set(ByVal value As Integer)
+			Me.rowSpacingAfterValue = value
+		End Set
+	End Property
+
+	''' <summary>
+	''' Whether any column of the band has a filter condition.
+	''' </summary>
+	Friend ReadOnly Property HasFilters() As Boolean
+		Get
+			Return Not Me.bandValue Is Nothing AndAlso Me.bandValue.HasColumnFilters AndAlso Me.bandValue.ColumnFilters.HasFilterConditions
+		End Get
+	End Property
 #Region "Shown or not"
 
 	Public Overridable ReadOnly Property Hidden() As Boolean
