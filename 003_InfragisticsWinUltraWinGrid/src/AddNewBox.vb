@@ -42,6 +42,6 @@ Public Class AddNewBox
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property Style() As Object
+	Friend ReadOnly Property Style() As AddNewBoxStyle
 
 End Class

@@ -8,6 +8,33 @@ Public Class ColScrollRegion
 		MyBase.New(layout)
 	End Sub
 
+	Private originValue As Integer = 0
+	Private extentValue As Integer = 0
+
+	''' <summary>
+	''' Where the region starts in the grid (client x).
+	''' </summary>
+	Friend Property Origin() As Integer
+		Get
+			Return Me.originValue
+		End Get
+		Set(ByVal value As Integer)
+			Me.originValue = value
+		End Set
+	End Property
+
+	''' <summary>
+	''' How wide the region is.
+	''' </summary>
+	Friend Property Extent() As Integer
+		Get
+			Return Me.extentValue
+		End Get
+		Set(ByVal value As Integer)
+			Me.extentValue = value
+		End Set
+	End Property
+
 	Friend ReadOnly Property ClippedExtent() As Integer
 
 	Friend Sub DoDragScroll(ByVal ParamArray args() As Object)
@@ -16,8 +43,6 @@ Public Class ColScrollRegion
 	Friend Function DoesDragNeedScroll(ByVal ParamArray args() As Object) As Object
 		Return Nothing
 	End Function
-
-	Friend ReadOnly Property Extent() As Integer
 
 	Friend Const HORIZONTAL_SCROLLBAR_SMALL_CHANGE As Integer = 0
 

@@ -56,16 +56,26 @@ Public Class ColScrollRegionsCollection
 		Me.InternalClear()
 	End Sub
 
+	''' <summary>
+	''' The region that shows the given x (client coordinates); the last region takes whatever
+	''' lies beyond the others.
+	''' </summary>
+	Friend Function GetRegionFromOrigin(ByVal x As Integer) As ColScrollRegion
+		For i As Integer = 0 To MyBase.Count - 1
+			Dim region As ColScrollRegion = Me(i)
+			If x >= region.Origin AndAlso (x < region.Origin + region.Extent OrElse i = MyBase.Count - 1) Then
+				Return region
+			End If
+		Next
+		Return Nothing
+	End Function
+
 	Friend ReadOnly Property DefaultActiveRegion() As Object
 
 	Friend Sub DirtyMetrics(ByVal ParamArray args() As Object)
 	End Sub
 
 	Friend ReadOnly Property FirstVisibleRegion() As Object
-
-	Friend Function GetRegionFromOrigin(ByVal ParamArray args() As Object) As Integer
-		Return Nothing
-	End Function
 
 	Friend Sub InitializeMetrics(ByVal ParamArray args() As Object)
 	End Sub

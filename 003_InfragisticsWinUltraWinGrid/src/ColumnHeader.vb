@@ -191,7 +191,4 @@ Public Class ColumnHeader
 
 	Friend ReadOnly Property RowSelectorExtent() As Integer
 
-	Friend Sub SetInBeforePosChanged(ByVal ParamArray args() As Object)
-	End Sub
-
 End Class

@@ -15,20 +15,40 @@ Friend Class FormulaHolder
 		End Get
 	End Property
 
+	Private calcReferenceValue As UltraGridRefBase = Nothing
+
+	''' <summary>
+	''' The reference of the column or summary in the calc network.
+	''' </summary>
+	Friend ReadOnly Property CalcReference() As UltraGridRefBase
+		Get
+			If Me.calcReferenceValue Is Nothing Then
+				If TypeOf Me.ownerValue Is UltraGridColumn Then
+					Me.calcReferenceValue = New ColumnReference(CType(Me.ownerValue, UltraGridColumn))
+				ElseIf TypeOf Me.ownerValue Is SummarySettings Then
+					Me.calcReferenceValue = New SummarySettingsReference(CType(Me.ownerValue, SummarySettings))
+				End If
+			End If
+			Return Me.calcReferenceValue
+		End Get
+	End Property
+
+	Friend ReadOnly Property HasCalcReference() As Boolean
+		Get
+			Return Not Me.calcReferenceValue Is Nothing
+		End Get
+	End Property
+
 	Friend Sub AddReferenceToCalcNetwork(ByVal ParamArray args() As Object)
 	End Sub
 
 	Friend ReadOnly Property CalcManager() As Object
-
-	Friend ReadOnly Property CalcReference() As Object
 
 	Friend Property Formula() As Object
 
 	Friend Property FormulaValueConverter() As Object
 
 	Friend ReadOnly Property HasActiveFormula() As Boolean
-
-	Friend ReadOnly Property HasCalcReference() As Boolean
 
 	Friend ReadOnly Property NormalizedCalcReferenceName() As String
 

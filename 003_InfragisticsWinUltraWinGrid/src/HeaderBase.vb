@@ -59,6 +59,21 @@ Public MustInherit Class HeaderBase
 		Me.visiblePositionValue = source.visiblePositionValue
 	End Sub
 
+	<NonSerialized()> Private inBeforePosChanged As Boolean = False
+
+	''' <summary>
+	''' Marks the header as being inside a before-position-changed event.
+	''' </summary>
+	Friend Sub SetInBeforePosChanged(ByVal value As Boolean)
+		Me.inBeforePosChanged = value
+	End Sub
+
+	Friend ReadOnly Property InBeforePosChangedEvent() As Boolean
+		Get
+			Return Me.inBeforePosChanged
+		End Get
+	End Property
+
 	Friend Sub GetDimensions(ByVal ParamArray args() As Object)
 	End Sub
 

@@ -527,9 +527,27 @@ Public Class RowsCollection
 
 #End Region
 
-	Friend ReadOnly Property All() As Object
+	Private calcReferenceValue As RowsCollectionReference = Nothing
 
-	Friend ReadOnly Property CalcReference() As Object
+	''' <summary>
+	''' The reference formulas use for this object (made when first asked for).
+	''' </summary>
+	Friend ReadOnly Property CalcReference() As RowsCollectionReference
+		Get
+			If Me.calcReferenceValue Is Nothing Then
+				Me.calcReferenceValue = New RowsCollectionReference(Me)
+			End If
+			Return Me.calcReferenceValue
+		End Get
+	End Property
+
+	Friend ReadOnly Property HasCalcReference() As Boolean
+		Get
+			Return Not Me.calcReferenceValue Is Nothing
+		End Get
+	End Property
+
+	Friend ReadOnly Property All() As Object
 
 	Friend Function Contains(ByVal ParamArray args() As Object) As Object
 		Return Nothing

@@ -161,13 +161,27 @@ Public Class UltraCombo
 
 #End Region
 
+	Private paddingValue As Size = New Size(1, 1)
+
+	''' <summary>
+	''' The space between the combo's border and its text.
+	''' </summary>
+	Public Shadows Property Padding() As Size
+		Get
+			Return Me.paddingValue
+		End Get
+		Set(ByVal value As Size)
+			Me.paddingValue = value
+		End Set
+	End Property
+
 	Friend ReadOnly Property Appearance() As AppearanceBase
 
 	Friend ReadOnly Property AutoEdit() As Object
 
 	Friend ReadOnly Property BaseText() As String
 
-	Friend ReadOnly Property BorderStyleResolved() As Object
+	Friend ReadOnly Property BorderStyleResolved() As UIElementBorderStyle
 
 	Friend ReadOnly Property ButtonAppearance() As AppearanceBase
 

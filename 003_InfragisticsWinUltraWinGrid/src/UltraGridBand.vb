@@ -635,6 +635,26 @@ Public Class UltraGridBand
 		MyBase.OnDispose()
 	End Sub
 
+	Private calcReferenceValue As BandReference = Nothing
+
+	''' <summary>
+	''' The reference formulas use for this object (made when first asked for).
+	''' </summary>
+	Friend ReadOnly Property CalcReference() As BandReference
+		Get
+			If Me.calcReferenceValue Is Nothing Then
+				Me.calcReferenceValue = New BandReference(Me)
+			End If
+			Return Me.calcReferenceValue
+		End Get
+	End Property
+
+	Friend ReadOnly Property HasCalcReference() As Boolean
+		Get
+			Return Not Me.calcReferenceValue Is Nothing
+		End Get
+	End Property
+
 	Friend ReadOnly Property ActualColDisplayLevels() As Integer
 
 	Friend ReadOnly Property AllowColSizingResolved() As AllowColSizing
@@ -655,8 +675,6 @@ Public Class UltraGridBand
 	End Sub
 
 	Friend ReadOnly Property ButtonStyleResolved() As Object
-
-	Friend ReadOnly Property CalcReference() As Object
 
 	Friend ReadOnly Property CalcReferenceName() As String
 
@@ -695,7 +713,7 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property FixedCellSeparatorColorResolved() As Color
 
-	Friend ReadOnly Property FixedRowIndicatorResolved() As Object
+	Friend ReadOnly Property FixedRowIndicatorResolved() As FixedRowIndicator
 
 	Friend ReadOnly Property FixedRowsLimitResolved() As Integer
 
@@ -725,8 +743,6 @@ Public Class UltraGridBand
 	End Function
 
 	Friend ReadOnly Property GroupsDisplayed() As Boolean
-
-	Friend ReadOnly Property HasCalcReference() As Boolean
 
 	Friend ReadOnly Property HeaderLayoutManager() As Object
 
@@ -958,6 +974,15 @@ Public Class UltraGridBand
 	End Function
 
 	Friend Sub VerifyRowLayoutCache(ByVal ParamArray args() As Object)
+	End Sub
+
+	Friend ReadOnly Property AllowGroupMovingResolved() As AllowGroupMoving
+
+	Friend Function GetOrderedGroupHeadersClone() As ArrayList
+		Return Nothing
+	End Function
+
+	Friend Sub SetOrderedGroups(ByVal ParamArray args() As Object)
 	End Sub
 
 End Class

@@ -946,7 +946,7 @@ Public MustInherit Class UltraGridBase
 	''' While preventPropChangeNotification is set, PropertyChanged is not raised at all, which
 	''' covers the reset in BeginInit and the design-time rebind.
 	''' </summary>
-	Protected Overrides Sub OnPropertyChanged(ByVal e As PropertyChangedEventArgs)
+	Protected Overrides Sub OnPropertyChanged(ByVal e As Infragistics.Shared.PropertyChangedEventArgs)
 		If Me.preventPropChangeNotification Then
 			Return
 		End If

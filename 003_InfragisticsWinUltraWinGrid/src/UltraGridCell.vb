@@ -232,9 +232,27 @@ Public Class UltraGridCell
 		Return Me.Layout.UIElement.GetDescendant(GetType(CellUIElementBase), Me)
 	End Function
 
-	Friend ReadOnly Property AccessibilityObject() As Object
+	Private calcReferenceValue As CellReference = Nothing
 
-	Friend ReadOnly Property CalcReference() As Object
+	''' <summary>
+	''' The reference formulas use for this object (made when first asked for).
+	''' </summary>
+	Friend ReadOnly Property CalcReference() As CellReference
+		Get
+			If Me.calcReferenceValue Is Nothing Then
+				Me.calcReferenceValue = New CellReference(Me)
+			End If
+			Return Me.calcReferenceValue
+		End Get
+	End Property
+
+	Friend ReadOnly Property HasCalcReference() As Boolean
+		Get
+			Return Not Me.calcReferenceValue Is Nothing
+		End Get
+	End Property
+
+	Friend ReadOnly Property AccessibilityObject() As Object
 
 	Friend Sub CancelUpdate(ByVal ParamArray args() As Object)
 	End Sub

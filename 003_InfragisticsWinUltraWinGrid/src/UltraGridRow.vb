@@ -654,6 +654,26 @@ Public Class UltraGridRow
 		End Property
 	End Class
 
+	Private calcReferenceValue As RowReference = Nothing
+
+	''' <summary>
+	''' The reference formulas use for this object (made when first asked for).
+	''' </summary>
+	Friend ReadOnly Property CalcReference() As RowReference
+		Get
+			If Me.calcReferenceValue Is Nothing Then
+				Me.calcReferenceValue = New RowReference(Me)
+			End If
+			Return Me.calcReferenceValue
+		End Get
+	End Property
+
+	Friend ReadOnly Property HasCalcReference() As Boolean
+		Get
+			Return Not Me.calcReferenceValue Is Nothing
+		End Get
+	End Property
+
 	Friend ReadOnly Property AccessibilityObject() As Object
 
 	Friend ReadOnly Property ActivationResolved() As Activation
@@ -754,8 +774,6 @@ Public Class UltraGridRow
 	Friend ReadOnly Property ScrollCountInternal() As Integer
 
 	Friend ReadOnly Property TotalHeight() As Integer
-
-	Friend ReadOnly Property CalcReference() As Object
 
 	Friend ReadOnly Property IsModifiedAddRowFromTemplate() As Boolean
 
