@@ -50,10 +50,10 @@ Public Class SummaryValue
 	''' </summary>
 	Public ReadOnly Property Value() As Object
 		Get
-			If Not Me.calculated Then
-				Me.cachedValue = Me.Calculate()
-				Me.calculated = True
-			End If
+			' Computed on each read, so filters and values changed since are taken in; the
+			' value is kept to tell a change from the last one read.
+			Me.cachedValue = Me.Calculate()
+			Me.calculated = True
 			Return Me.cachedValue
 		End Get
 	End Property

@@ -1,0 +1,56 @@
+''' <summary>
+''' Builds the small tables and bound grids the tests use.
+''' </summary>
+Friend Module GridFixture
+
+	''' <summary>
+	''' Items: Name, Qty, Price; four rows (Qty 3, 1, 4, 2).
+	''' </summary>
+	Friend Function NewItemsTable() As DataTable
+		Dim table As New DataTable("Items")
+		table.Columns.Add("Name", GetType(String))
+		table.Columns.Add("Qty", GetType(Integer))
+		table.Columns.Add("Price", GetType(Decimal))
+		table.Rows.Add("Pear", 3, 1.5D)
+		table.Rows.Add("Apple", 1, 0.5D)
+		table.Rows.Add("Plum", 4, 2.25D)
+		table.Rows.Add("Fig", 2, 3D)
+		Return table
+	End Function
+
+	''' <summary>
+	''' A grid bound to the data source (the grid gets a binding context of its own, as a form
+	''' would give it).
+	''' </summary>
+	Friend Function BindGrid(ByVal dataSource As Object) As UltraGrid
+		Dim grid As New UltraGrid()
+		grid.BindingContext = New BindingContext()
+		grid.DataSource = dataSource
+		Return grid
+	End Function
+
+	''' <summary>
+	''' The values of the column, row by row, as the grid's rows give them.
+	''' </summary>
+	Friend Function ColumnValues(ByVal grid As UltraGrid, ByVal key As String) As Object()
+		Dim values As New List(Of Object)
+		For i As Integer = 0 To grid.Rows.Count - 1
+			values.Add(grid.Rows(i).Cells(key).Value)
+		Next
+		Return values.ToArray()
+	End Function
+
+	''' <summary>
+	''' The values of the column in the rows the filters let through.
+	''' </summary>
+	Friend Function FilteredInValues(ByVal grid As UltraGrid, ByVal key As String) As Object()
+		Dim values As New List(Of Object)
+		For i As Integer = 0 To grid.Rows.Count - 1
+			If Not grid.Rows(i).IsFilteredOut Then
+				values.Add(grid.Rows(i).Cells(key).Value)
+			End If
+		Next
+		Return values.ToArray()
+	End Function
+
+End Module

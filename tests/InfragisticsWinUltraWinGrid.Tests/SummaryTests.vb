@@ -1,0 +1,107 @@
+Public Class SummaryTests
+
+	<Fact>
+	Public Sub TheBuiltInCalculatorsSummarizeTheRows()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+		Dim qty As UltraGridColumn = band.Columns("Qty")
+		Dim price As UltraGridColumn = band.Columns("Price")
+
+		band.Summaries.Add("sum", SummaryType.Sum, qty)
+		band.Summaries.Add("avg", SummaryType.Average, price)
+		band.Summaries.Add("min", SummaryType.Minimum, price)
+		band.Summaries.Add("max", SummaryType.Maximum, qty)
+		band.Summaries.Add("count", SummaryType.Count, qty)
+
+		Dim values As SummaryValuesCollection = grid.Rows.SummaryValues
+		Assert.Equal(10D, Convert.ToDecimal(values("sum").Value))
+		Assert.Equal(1.8125D, Convert.ToDecimal(values("avg").Value))
+		Assert.Equal(0.5D, Convert.ToDecimal(values("min").Value))
+		Assert.Equal(4, Convert.ToInt32(values("max").Value))
+		Assert.Equal(4, Convert.ToInt32(values("count").Value))
+	End Sub
+
+	<Fact>
+	Public Sub NullCellsAddNothingToTheSummaries()
+		Dim table As DataTable = GridFixture.NewItemsTable()
+		table.Rows(0)("Qty") = DBNull.Value
+		Dim grid As UltraGrid = GridFixture.BindGrid(table)
+		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+		Dim qty As UltraGridColumn = band.Columns("Qty")
+
+		band.Summaries.Add("sum", SummaryType.Sum, qty)
+		band.Summaries.Add("avg", SummaryType.Average, qty)
+		band.Summaries.Add("min", SummaryType.Minimum, qty)
+
+		Dim values As SummaryValuesCollection = grid.Rows.SummaryValues
+		Assert.Equal(7D, Convert.ToDecimal(values("sum").Value))
+		Assert.Equal(7D / 3D, Convert.ToDecimal(values("avg").Value), 10)
+		Assert.Equal(1, Convert.ToInt32(values("min").Value))
+	End Sub
+
+	''' <summary>
+	''' Multiplies the values: a calculator of the test's own.
+	''' </summary>
+	Private Class ProductCalculator
+		Implements ICustomSummaryCalculator
+
+		Private product As Decimal
+
+		Public Sub BeginCustomSummary(ByVal summarySettings As SummarySettings, ByVal rows As RowsCollection) Implements ICustomSummaryCalculator.BeginCustomSummary
+			Me.product = 1D
+		End Sub
+
+		Public Sub AggregateCustomSummary(ByVal summarySettings As SummarySettings, ByVal row As UltraGridRow) Implements ICustomSummaryCalculator.AggregateCustomSummary
+			Me.product *= Convert.ToDecimal(row.GetCellValue(summarySettings.SourceColumn))
+		End Sub
+
+		Public Function EndCustomSummary(ByVal summarySettings As SummarySettings, ByVal rows As RowsCollection) As Object Implements ICustomSummaryCalculator.EndCustomSummary
+			Return Me.product
+		End Function
+	End Class
+
+	<Fact>
+	Public Sub ACustomCalculatorComputesItsSummary()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+
+		band.Summaries.Add("product", SummaryType.Custom, New ProductCalculator(), band.Columns("Qty"), SummaryPosition.UseSummaryPositionColumn, Nothing)
+
+		Assert.Equal(24D, grid.Rows.SummaryValues("product").Value)
+	End Sub
+
+	<Fact>
+	Public Sub ACustomSummaryWithoutCalculatorIsRefused()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+
+		Assert.Throws(Of ArgumentException)(Function() band.Summaries.Add("none", SummaryType.Custom, band.Columns("Qty")))
+	End Sub
+
+	<Fact>
+	Public Sub ChangingACellRaisesSummaryValueChanged()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+		band.Summaries.Add("sum", SummaryType.Sum, band.Columns("Qty"))
+		Dim sum As SummaryValue = grid.Rows.SummaryValues("sum")
+		Assert.Equal(10D, sum.Value)
+		Dim changed As New List(Of Object)
+		AddHandler grid.SummaryValueChanged, Sub(sender As Object, e As SummaryValueChangedEventArgs) changed.Add(e.SummaryValue.Value)
+
+		grid.Rows(0).Cells("Qty").Value = 13
+
+		Assert.Equal(New Object() {20D}, changed.ToArray())
+	End Sub
+
+	<Fact>
+	Public Sub RowsThatFiltersHideAreNotSummarized()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+		band.Summaries.Add("sum", SummaryType.Sum, band.Columns("Qty"))
+
+		band.ColumnFilters("Qty").FilterConditions.Add(FilterComparisionOperator.GreaterThan, 2)
+
+		Assert.Equal(7D, grid.Rows.SummaryValues("sum").Value)
+	End Sub
+
+End Class
