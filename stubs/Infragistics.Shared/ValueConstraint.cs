@@ -69,6 +69,11 @@ namespace Infragistics.Shared
 			if ((flags & ValueConstraintFlags.Nullable) != 0 && !source.allowNull) this.allowNull = false;
 		}
 
+		public void Merge(ValueConstraint source)
+		{
+			this.Merge(source, ValueConstraintFlags.All);
+		}
+
 		public void InitializeFrom(ValueConstraint source, bool includeValidateAsType)
 		{
 			Type type = this.validateAsType;

@@ -17,7 +17,7 @@ namespace Infragistics.Win.Printing
 	public partial class PagePrintedEventArgs : EventArgs
 	{
 		private readonly int pageNumber;
-		private readonly bool hasMorePages;
+		private bool hasMorePages;
 
 		public PagePrintedEventArgs(int pageNumber, bool hasMorePages)
 		{
@@ -26,7 +26,8 @@ namespace Infragistics.Win.Printing
 		}
 
 		public int PageNumber { get { return this.pageNumber; } }
-		public bool HasMorePages { get { return this.hasMorePages; } }
+		/// <summary>True when another page follows; a handler may say so.</summary>
+		public bool HasMorePages { get { return this.hasMorePages; } set { this.hasMorePages = value; } }
 	}
 
 	public enum UltraPrintDocumentPropertyIds { Reset = 1, Page, Header, Footer }
@@ -87,10 +88,11 @@ namespace Infragistics.Win.Printing
 				this.DocumentName = (string)Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, typeof(string), this.DocumentName);
 		}
 
-		/// <summary>The area of the page the body is printed in.</summary>
-		protected Rectangle CalculatePageBodyArea(PrintPageEventArgs e)
+		/// <summary>The size of the page body: the page less the margins.</summary>
+		protected Size CalculatePageBodyArea(Size pageSize)
 		{
-			return e.MarginBounds;
+			Margins margins = this.DefaultPageSettings.Margins;
+			return new Size(Math.Max(0, pageSize.Width - margins.Left - margins.Right), Math.Max(0, pageSize.Height - margins.Top - margins.Bottom));
 		}
 
 		protected override void OnBeginPrint(PrintEventArgs e)
@@ -103,7 +105,9 @@ namespace Infragistics.Win.Printing
 		{
 			this.pageNumber++;
 			base.OnPrintPage(e);
-			this.OnPagePrinted(new PagePrintedEventArgs(this.pageNumber, e.HasMorePages));
+			PagePrintedEventArgs printed = new PagePrintedEventArgs(this.pageNumber, e.HasMorePages);
+			this.OnPagePrinted(printed);
+			e.HasMorePages = printed.HasMorePages;
 		}
 
 		protected virtual void OnPagePrinted(PagePrintedEventArgs e)

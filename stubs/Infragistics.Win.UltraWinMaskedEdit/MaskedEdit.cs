@@ -138,3 +138,25 @@ namespace Infragistics.Win.UltraWinMaskedEdit
 		public bool Beep { get; set; }
 	}
 }
+
+namespace Infragistics.Win
+{
+	/// <summary>What was wrong with a masked input: the text the mask refused and where it starts.</summary>
+	public partial class MaskErrorInfo
+	{
+		private readonly string invalidText;
+		private readonly int startPosition;
+
+		public MaskErrorInfo(string invalidText, int startPosition)
+		{
+			this.invalidText = invalidText;
+			this.startPosition = startPosition;
+		}
+
+		public string InvalidText { get { return this.invalidText; } }
+		public int StartPosition { get { return this.startPosition; } }
+
+		/// <summary>Set to True to keep the error from beeping.</summary>
+		public bool CancelBeep { get; set; }
+	}
+}

@@ -386,7 +386,15 @@ namespace Infragistics.Win
 		[NonSerialized]
 		private IComponent component;
 
+		[NonSerialized]
+		private object owner;
+
 		public AppearancesCollection() { }
+
+		/// <summary>A collection belonging to the given owner (a layout).</summary>
+		public AppearancesCollection(object owner) { this.owner = owner; }
+
+		public object Owner { get { return this.owner; } }
 
 		/// <summary>Ties the collection to the component that owns it.</summary>
 		public void Initialize(IComponent component)

@@ -62,6 +62,58 @@ namespace Infragistics.Win
 				handler(this, e);
 		}
 
+		private bool flatMode;
+		private bool supportThemes = true;
+
+		/// <summary>True to draw flat (no 3D borders).</summary>
+		[DefaultValue(false)]
+		public bool FlatMode
+		{
+			get { return this.flatMode; }
+			set
+			{
+				if (this.flatMode != value)
+				{
+					this.flatMode = value;
+					this.Invalidate();
+				}
+			}
+		}
+
+		/// <summary>True to draw with the system's visual styles where they are on.</summary>
+		[DefaultValue(true)]
+		public bool SupportThemes
+		{
+			get { return this.supportThemes; }
+			set
+			{
+				if (this.supportThemes != value)
+				{
+					this.supportThemes = value;
+					this.Invalidate();
+				}
+			}
+		}
+
+		/// <summary>Scrolls a part of the control by redrawing it: the scrolled rectangle (within the clip
+		/// rectangle) is invalidated and returned in updateRect. Returns the region type code (1, simple).</summary>
+		protected int ScrollControl(int xAmount, int yAmount, Rectangle scrollRect, Rectangle clipRect, ref Rectangle updateRect, bool erase, bool invalidate, bool scrollChildren, short smoothScrollAmount)
+		{
+			Rectangle area = clipRect.IsEmpty ? scrollRect : Rectangle.Intersect(scrollRect, clipRect);
+			updateRect = area;
+			if (scrollChildren)
+			{
+				foreach (Control child in this.Controls)
+				{
+					if (area.IntersectsWith(child.Bounds))
+						child.Location = new Point(child.Left + xAmount, child.Top + yAmount);
+				}
+			}
+			if (invalidate && this.IsHandleCreated)
+				this.Invalidate(area, true);
+			return 1;
+		}
+
 		/// <summary>True while change notifications to the designer are off.</summary>
 		protected bool DesignerChangeNotificationsDisabled
 		{
@@ -272,6 +324,9 @@ namespace Infragistics.Win
 	public abstract partial class AccessibleObjectWrapper : AccessibleObject
 	{
 		protected AccessibleObjectWrapper() { }
+
+		/// <summary>The accessible object handed to accessibility clients: the wrapper itself.</summary>
+		public AccessibleObject AccessibleObject { get { return this; } }
 
 		/// <summary>The control whose thread the object's calls run on.</summary>
 		protected virtual Control GetMarshallingControl()

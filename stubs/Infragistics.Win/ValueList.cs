@@ -62,6 +62,8 @@ namespace Infragistics.Win
 		private readonly ValueListChangeType changeType;
 		private readonly int index;
 
+		public ValueListChangedEventArgs() : this(ValueListChangeType.Reset, -1) { }
+
 		public ValueListChangedEventArgs(ValueListChangeType changeType, int index)
 		{
 			this.changeType = changeType;
