@@ -21,11 +21,11 @@ class ColumnIndex : IRecordIndex {
             return false;
         }
 
-        ArrayList filters = sc.v();
+        ArrayList filters = sc.GetFilters();
 
-        if (filters.Count == 1 && sc.x().Count == 0 && sc.w().Count == 0) {
+        if (filters.Count == 1 && sc.GetSorts().Count == 0 && sc.GetRelations().Count == 0) {
             RecordSelectFilter filt = (RecordSelectFilter) filters[0];
-            if (filt.a() == indexName && filt.c() == StringTable.a("g")) {
+            if (filt.ColumnName == indexName && filt.Operator == StringTable.a("g")) {
                 return true;
             }
         }
@@ -38,7 +38,7 @@ class ColumnIndex : IRecordIndex {
             return null;
         }
 
-        ICollection rows = GetRowsForValue(sc.m(0).e());
+        ICollection rows = GetRowsForValue(sc.GetFilter(0).Value);
         if (rows != null) {
             bool all = true;
             foreach (DataRow row in rows) {

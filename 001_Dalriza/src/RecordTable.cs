@@ -83,7 +83,7 @@ class RecordTable : IDataTable {
 
     // Method GetRecordWithId - Retrieves the row with the specified ID.
     public DataRecord3 GetBaseRecordWithId(object recordId) {
-        if (!DataRecord3.a(recordId)) {
+        if (!DataRecord3.IsValidRecordId(recordId)) {
             return null;
         }
 
@@ -211,7 +211,7 @@ class RecordTable : IDataTable {
         }
 
         if (rec != null && action == DataRowAction.Change) {
-            rec.clt();
+            rec.NotifyChanged();
         }
     }
 
@@ -286,7 +286,7 @@ class RecordTable : IDataTable {
         if (change == DataRowAction.Change) {
             DataRecord3 masterRow = GetBaseRecordWithId(masterId);
             if (masterRow != null) {
-                masterRow.clt();
+                masterRow.NotifyChanged();
             }
         }
     }
@@ -585,7 +585,7 @@ class RecordTable : IDataTable {
     // Method: InitPropertyCache - This method fills the map of column names to
     // property infos held in the propertyCache variable.
     protected void InitPropertyCache() {
-        DataRecord3.a(propertyCache, recordClass);
+        DataRecord3.FillPropertyCache(propertyCache, recordClass);
     }
 
     protected void SetParentColumnName(string columnName) {

@@ -1,0 +1,44 @@
+using System;
+using System.Globalization;
+
+/// <summary>
+/// A condition on one column of a record table: the column, an operator and a value.
+/// </summary>
+public class RecordSelectFilter
+{
+	/// <summary>The operator of equality (a column index can select by it).</summary>
+	public static readonly string EqualOperator = StringTable.a("g");
+
+	private string columnName;
+	private string op;
+	private object value;
+
+	public RecordSelectFilter(string columnName, string op, object value)
+	{
+		this.columnName = columnName;
+		this.op = op;
+		this.value = value;
+	}
+
+	public string ColumnName
+	{
+		get { return columnName; }
+	}
+
+	public string Operator
+	{
+		get { return op; }
+	}
+
+	public object Value
+	{
+		get { return value; }
+	}
+
+	/// <summary>Writes the condition as a data table filter expression.</summary>
+	public string ToFilterExpression()
+	{
+		string text = value is string ? "'" + ((string)value).Replace("'", "''") + "'" : Convert.ToString(value, CultureInfo.InvariantCulture);
+		return "[" + columnName + "] " + (op == EqualOperator ? "=" : op) + " " + text;
+	}
+}
