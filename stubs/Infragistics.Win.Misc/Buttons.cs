@@ -22,6 +22,13 @@ namespace Infragistics.Win.Misc
 		}
 
 		public bool WrapText { get; set; } = true;
+
+		/// <summary>The size the text needs, with room for the button's border.</summary>
+		public override Size GetPreferredSize(Size proposedSize)
+		{
+			Size text = TextRenderer.MeasureText(Text ?? string.Empty, Font);
+			return new Size(text.Width + Padding.Horizontal + 16, Math.Max(23, text.Height + Padding.Vertical + 8));
+		}
 	}
 
 	public partial class UltraButton : UltraButtonBase

@@ -13,9 +13,21 @@ namespace Infragistics.Win
 		DropDownList,
 	}
 
+	public enum TextTrimming
+	{
+		Default,
+		None,
+		Character,
+		Word,
+		EllipsisCharacter,
+		EllipsisWord,
+		EllipsisPath,
+	}
+
 	public partial class Appearance
 	{
 		public object Image { get; set; }
+		public TextTrimming TextTrimming { get; set; }
 	}
 
 	public partial class ValueListItem
