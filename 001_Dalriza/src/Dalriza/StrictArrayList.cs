@@ -46,5 +46,31 @@ namespace Dalriza
 			get { return mElementType; }
 			set { mElementType = value; }
 		}
+
+		/// <summary>Adds an element of the element type; with unique elements, one already held is not added again
+		/// (its index is returned).</summary>
+		public override int Add(object value)
+		{
+			CheckElementType(value);
+			if (mCheckUniqueElements && this.Contains(value))
+				return this.IndexOf(value);
+			return base.Add(value);
+		}
+
+		/// <summary>Inserts an element of the element type; with unique elements, one already held is not inserted
+		/// again.</summary>
+		public override void Insert(int index, object value)
+		{
+			CheckElementType(value);
+			if (mCheckUniqueElements && this.Contains(value))
+				return;
+			base.Insert(index, value);
+		}
+
+		private void CheckElementType(object value)
+		{
+			if (value != null && mElementType != null && !mElementType.IsInstanceOfType(value))
+				throw new ArgumentException(value.GetType().FullName, "value");
+		}
 	}
 }
