@@ -19,7 +19,7 @@ namespace Dalriza.Tests.Library
 			public bool IsSelectable { get { return false; } }
 		}
 
-		private class Host : ControllerHost, IItemDragHost, cR
+		private class Host : ControllerHost, IItemDragHost, cR, IScrollHandler, IDataTipHandler
 		{
 			public Control Control = new Control();
 			public ArrayList Items = new ArrayList();
@@ -52,6 +52,16 @@ namespace Dalriza.Tests.Library
 			public void MouseEnterItem(IControllerItem item) { Calls.Add("enter"); }
 			public void MouseOverItem(IControllerItem item, Point p) { Calls.Add("over"); }
 			public void MouseLeaveItem(IControllerItem item) { Calls.Add("leave"); }
+
+			public TextBox Editor = new TextBox();
+			public bool ShouldEditItem(IControllerItem item, EnterEditModeReason reason) { Calls.Add("should " + reason); return true; }
+			public Control EditItem(IControllerItem item) { Calls.Add("edit"); return Editor; }
+			public void ExitEditMode(IControllerItem item, Control editor) { Calls.Add("exit"); }
+			public void CancelEdit(IControllerItem item, Control editor) { Calls.Add("cancel"); }
+			public void ClearEdit(IControllerItem item, Control editor) { Calls.Add("clear"); }
+
+			public void ItemClicked(IControllerItem item, Point p, bool controlPressed) { Calls.Add("click " + p.X + "," + p.Y); }
+			public void ItemDoubleClicked(IControllerItem item, Point p, bool controlPressed) { Calls.Add("double " + p.X + "," + p.Y); }
 		}
 
 		private static void Send(CompositeController controller, MouseAction action, int x, int y)
@@ -87,6 +97,63 @@ namespace Dalriza.Tests.Library
 			Send(controller, MouseAction.Move, 45, 42);
 			Send(controller, MouseAction.Up, 45, 42);
 			Assert.Equal(new object[] { "prepare", "start 10,10", "move 45,42", "end 45,42" }, Filter(host.Calls));
+		}
+
+		[Fact]
+		public void InlineEditingStartsOnF2OrAMouseUpAndEndsOnReturnOrEscape()
+		{
+			Host host = new Host();
+			Item item = new Item(new Rectangle(0, 0, 50, 50));
+			InlineEditController controller = new InlineEditController(host);
+
+			controller.OnKeyDown(new KeyEventArgs(Keys.F2));
+			Assert.Empty(host.Calls);
+
+			controller.SetEditItem(item);
+			controller.OnKeyDown(new KeyEventArgs(Keys.F2));
+			Assert.True(controller.IsEditorActive);
+			controller.OnKeyDown(new KeyEventArgs(Keys.Return));
+			Assert.False(controller.IsEditorActive);
+
+			ControllerMouseEvent up = new ControllerMouseEvent(MouseButtons.Left, MouseAction.Up, new Point(5, 5));
+			controller.OnMouseUp(ref up);
+			Assert.True(controller.IsEditorActive);
+			controller.OnKeyDown(new KeyEventArgs(Keys.Escape));
+
+			Assert.Equal(new object[] { "should Keyboard", "edit", "exit", "should Mouse", "edit", "cancel" }, host.Calls.ToArray());
+		}
+
+		[Fact]
+		public void AnExternalDropStartsMovesAndEndsADragOnTheHost()
+		{
+			Host host = new Host();
+			Item item = new Item(new Rectangle(0, 0, 50, 50));
+			ExternalDropController controller = new ExternalDropController(host);
+			Point origin = host.Control.PointToScreen(Point.Empty);
+
+			controller.OnDragEnter(item, new Point(origin.X + 5, origin.Y + 5));
+			controller.OnDragOver(new Point(origin.X + 20, origin.Y + 30));
+			controller.OnDragDrop(new Point(origin.X + 20, origin.Y + 30));
+			Assert.Equal(new object[] { "prepare", "start 5,5", "move 20,30", "end 20,30" }, host.Calls.ToArray());
+
+			host.Calls.Clear();
+			controller.OnDragEnter(item, new Point(origin.X + 1, origin.Y + 1));
+			controller.OnDragLeave();
+			Assert.Equal(new object[] { "prepare", "start 1,1", "cancel 0,0" }, host.Calls.ToArray());
+		}
+
+		[Fact]
+		public void ClicksOnAnItemReportAClickThenADoubleClick()
+		{
+			Host host = new Host();
+			host.Items.Add(new Item(new Rectangle(0, 0, 50, 50)));
+			ItemClickController controller = new ItemClickController(host);
+
+			controller.ReportClick(new Point(5, 5), false);
+			controller.ReportClick(new Point(6, 6), false);
+			controller.ReportClick(new Point(80, 80), false);
+			controller.ReportClick(new Point(7, 7), false);
+			Assert.Equal(new object[] { "click 5,5", "double 6,6", "click 7,7" }, host.Calls.ToArray());
 		}
 
 		private static object[] Filter(ArrayList calls)
