@@ -40,5 +40,25 @@ namespace Dalriza.Tests.Library
 				Assert.Contains("Sign: ", rtf);
 			}
 		}
+
+		[Fact]
+		public void SelectionFormatterCopiesTheFormattingOfOneSelectionToAnother()
+		{
+			using (TextControl control = new TextControl())
+			{
+				control.CreateControl();
+				control.Text = "plain bold";
+				control.Select(6, 4);
+				control.Selection.Bold = true;
+				control.Selection.ForeColor = System.Drawing.Color.Red;
+				object snapshot = SelectionFormatter.Snapshot(control.Selection);
+
+				control.Select(0, 5);
+				Assert.False(control.Selection.Bold);
+				SelectionFormatter.ApplyFormatting(control.Selection, snapshot);
+				Assert.True(control.Selection.Bold);
+				Assert.Equal(System.Drawing.Color.Red.ToArgb(), control.Selection.ForeColor.ToArgb());
+			}
+		}
 	}
 }
