@@ -2,13 +2,32 @@
 ''' The bands of a layout: band 0 holds the root rows, each further band the rows of a child list
 ''' (a relation of a DataTable or a list property of the items) under its ParentColumn.
 ''' </summary>
+<Serializable()> _
 Public Class BandsCollection
 	Inherits KeyedSubObjectsCollectionBase
+	Implements System.Runtime.Serialization.ISerializable
 
-	Private ReadOnly layoutValue As UltraGridLayout
+	<NonSerialized()> Private layoutValue As UltraGridLayout
 
 	Friend Sub New(ByVal layout As UltraGridLayout)
 		Me.layoutValue = layout
+	End Sub
+
+	''' <summary>
+	''' Deserialization constructor: the saved bands, in their order.
+	''' </summary>
+	Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+		For Each entry As System.Runtime.Serialization.SerializationEntry In info
+			If TypeOf entry.Value Is UltraGridBand Then
+				MyBase.InternalAdd(entry.Value)
+			End If
+		Next
+	End Sub
+
+	Private Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
+		For i As Integer = 0 To Me.Count - 1
+			info.AddValue(i.ToString(), Me(i))
+		Next
 	End Sub
 
 	''' <summary>
@@ -137,6 +156,13 @@ Public Class BandsCollection
 	End Sub
 
 	Friend Sub InitLayout(ByVal layout As UltraGridLayout, ByVal calledFromEndInit As Boolean)
+		If Me.layoutValue Is Nothing Then
+			Me.layoutValue = layout
+		End If
+		For i As Integer = 0 To Me.Count - 1
+			Me(i).InternalSetBands(Me)
+		Next
+		Me.InitializeParentBandPointers(Me)
 		For i As Integer = 0 To Me.Count - 1
 			Me(i).InitLayout(layout)
 		Next

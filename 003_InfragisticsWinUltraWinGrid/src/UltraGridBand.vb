@@ -110,9 +110,6 @@ Public Class UltraGridBand
 	End Sub
 
 	Friend Sub InitLayout(ByVal layout As UltraGridLayout)
-		If Me.bandsValue Is Nothing AndAlso Not layout Is Nothing Then
-			Me.bandsValue = layout.Bands
-		End If
 		If Not Me.columnsValue Is Nothing Then
 			Me.columnsValue.InitBand(Me)
 		End If
@@ -628,6 +625,23 @@ Public Class UltraGridBand
 
 #End Region
 
+	''' <summary>
+	''' Whether a saved layout needs the band: it is hidden, has summaries or a column with
+	''' settings of its own.
+	''' </summary>
+	Friend Function ShouldSerialize() As Boolean
+		If Me.hiddenValue OrElse Me.HasSummaries Then
+			Return True
+		End If
+		If Not Me.columnsValue Is Nothing Then
+			For i As Integer = 0 To Me.columnsValue.Count - 1
+				If Me.columnsValue(i).ShouldSerialize() Then
+					Return True
+				End If
+			Next
+		End If
+		Return False
+	End Function
 	Protected Overrides Sub OnDispose()
 		If Not Me.columnsValue Is Nothing Then
 			Me.columnsValue.Dispose()
@@ -770,10 +784,6 @@ Public Class UltraGridBand
 	Friend ReadOnly Property RowLayoutManager() As Object
 
 	Friend ReadOnly Property RowSelectorExtent() As Integer
-
-	Friend Function ShouldSerialize() As Boolean
-		Return Nothing
-	End Function
 
 	Friend ReadOnly Property SummaryLayoutManager() As Object
 

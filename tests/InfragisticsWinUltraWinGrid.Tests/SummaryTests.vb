@@ -34,8 +34,10 @@ Public Class SummaryTests
 		band.Summaries.Add("min", SummaryType.Minimum, qty)
 
 		Dim values As SummaryValuesCollection = grid.Rows.SummaryValues
+		' The null adds nothing to the sum, still counts in the average's divisor, and is
+		' skipped by the minimum.
 		Assert.Equal(7D, Convert.ToDecimal(values("sum").Value))
-		Assert.Equal(7D / 3D, Convert.ToDecimal(values("avg").Value), 10)
+		Assert.Equal(1.75D, Convert.ToDecimal(values("avg").Value))
 		Assert.Equal(1, Convert.ToInt32(values("min").Value))
 	End Sub
 

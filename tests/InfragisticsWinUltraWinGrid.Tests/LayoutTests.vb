@@ -1,0 +1,44 @@
+Imports System.IO
+
+Public Class LayoutTests
+
+	Private Shared Function SaveAndLoad(ByVal xml As Boolean) As UltraGrid
+		Dim source As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim band As UltraGridBand = source.DisplayLayout.Bands(0)
+		band.Columns("Name").Hidden = True
+		band.Columns("Price").Width = 123
+		band.Columns("Price").Header.Caption = "Unit price"
+		band.Summaries.Add("total", SummaryType.Sum, band.Columns("Qty"))
+
+		Dim stream As New MemoryStream()
+		If xml Then
+			source.DisplayLayout.SaveAsXml(stream)
+		Else
+			source.DisplayLayout.Save(stream)
+		End If
+		stream.Position = 0
+
+		Dim target As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		If xml Then
+			target.DisplayLayout.LoadFromXml(stream)
+		Else
+			target.DisplayLayout.Load(stream)
+		End If
+		Return target
+	End Function
+
+	<Theory>
+	<InlineData(False)>
+	<InlineData(True)>
+	Public Sub SavingAndLoadingTheLayoutKeepsColumnsAndSummaries(ByVal xml As Boolean)
+		Dim grid As UltraGrid = SaveAndLoad(xml)
+		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+
+		Assert.True(band.Columns("Name").Hidden)
+		Assert.False(band.Columns("Qty").Hidden)
+		Assert.Equal(123, band.Columns("Price").Width)
+		Assert.Equal("Unit price", band.Columns("Price").Header.Caption)
+		Assert.Equal(10D, grid.Rows.SummaryValues("total").Value)
+	End Sub
+
+End Class
