@@ -98,3 +98,43 @@ namespace Infragistics.Win.UltraWinScrollBar
 		object ICloneable.Clone() { return this.Clone(); }
 	}
 }
+
+namespace Infragistics.Win.UltraWinScrollBar
+{
+	/// <summary>The state of one scroll bar (a scroll region's): its range and position, whether it
+	/// shows and is enabled, and the look it draws with.</summary>
+	public partial class ScrollBarInfo
+	{
+		private ScrollBarLook scrollBarLook;
+		private int minimum;
+		private int maximum = 100;
+		private int value;
+		private int smallChange = 1;
+		private int largeChange = 10;
+
+		public ScrollBarInfo() { }
+
+		public ScrollBarInfo(ScrollBarLook scrollBarLook) { this.scrollBarLook = scrollBarLook; }
+
+		public ScrollBarLook ScrollBarLook { get { return this.scrollBarLook; } set { this.scrollBarLook = value; } }
+
+		public bool Visible { get; set; }
+		public bool Enabled { get; set; }
+		public bool PriorityScrolling { get; set; }
+
+		/// <summary>Enabled, and there is something to scroll.</summary>
+		public bool EnabledResolved { get { return this.Enabled && this.maximum > this.minimum; } }
+
+		public int Minimum { get { return this.minimum; } set { this.minimum = value; this.Value = this.value; } }
+		public int Maximum { get { return this.maximum; } set { this.maximum = value; this.Value = this.value; } }
+		public int SmallChange { get { return this.smallChange; } set { this.smallChange = value; } }
+		public int LargeChange { get { return this.largeChange; } set { this.largeChange = value; } }
+
+		/// <summary>The position, kept between Minimum and Maximum.</summary>
+		public int Value
+		{
+			get { return this.value; }
+			set { this.value = Math.Max(this.minimum, Math.Min(this.maximum, value)); }
+		}
+	}
+}
