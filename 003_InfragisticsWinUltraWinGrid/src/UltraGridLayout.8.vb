@@ -99,8 +99,8 @@ Partial Public Class UltraGridLayout
 
     Private _captionVisible As DefaultableBoolean = DefaultableBoolean.Default
 
-    Private newColumnLoadStyleOverride As NewColumnLoadStyle? = Nothing
-    Private newBandLoadStyleOverride As NewBandLoadStyle? = Nothing
+    Friend newColumnLoadStyleOverride As NewColumnLoadStyle? = Nothing
+    Friend newBandLoadStyleOverride As NewBandLoadStyle? = Nothing
 
     ' Keep track of rows whose initialization has been suspended.
     '
