@@ -258,12 +258,6 @@ namespace Infragistics.Shared
 				string newKey = value ?? string.Empty;
 				if (newKey == this.key)
 					return;
-				if (newKey.Length > 0 && this.primaryCollection != null)
-				{
-					int index = this.primaryCollection.IndexOf(newKey);
-					if (index >= 0 && this.primaryCollection.GetItem(index) != this)
-						throw new ArgumentException("Key already exists: " + newKey);
-				}
 				this.key = newKey;
 				this.NotifyPropChange(SubObjectPropIds.Key);
 			}

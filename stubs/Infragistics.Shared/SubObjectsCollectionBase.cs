@@ -201,10 +201,7 @@ namespace Infragistics.Shared
 		{
 			KeyedSubObjectBase item = obj as KeyedSubObjectBase;
 			if (item != null)
-			{
-				this.ValidateKeyDoesNotExist(item.Key);
 				item.SetPrimaryCollection(this);
-			}
 			return base.InternalAdd(obj);
 		}
 
@@ -212,10 +209,7 @@ namespace Infragistics.Shared
 		{
 			KeyedSubObjectBase item = obj as KeyedSubObjectBase;
 			if (item != null)
-			{
-				this.ValidateKeyDoesNotExist(item.Key);
 				item.SetPrimaryCollection(this);
-			}
 			base.InternalInsert(index, obj);
 		}
 

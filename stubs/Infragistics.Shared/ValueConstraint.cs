@@ -24,7 +24,7 @@ namespace Infragistics.Shared
 	[Serializable]
 	public partial class ValueConstraint : ICloneable
 	{
-		private IList enumeration;
+		private Infragistics.Win.IValueList enumeration;
 		private object fixedValue, maxExclusive, maxInclusive, minExclusive, minInclusive;
 		private int maxLength, minLength;
 		private string regexPattern;
@@ -33,7 +33,8 @@ namespace Infragistics.Shared
 
 		public ValueConstraint() { }
 
-		public IList Enumeration { get { return this.enumeration; } set { this.enumeration = value; } }
+		/// <summary>The values allowed (a value list), or Nothing for any.</summary>
+		public Infragistics.Win.IValueList Enumeration { get { return this.enumeration; } set { this.enumeration = value; } }
 		public object FixedValue { get { return this.fixedValue; } set { this.fixedValue = value; } }
 		public object MaxExclusive { get { return this.maxExclusive; } set { this.maxExclusive = value; } }
 		public object MaxInclusive { get { return this.maxInclusive; } set { this.maxInclusive = value; } }
@@ -45,7 +46,7 @@ namespace Infragistics.Shared
 		public Type ValidateAsType { get { return this.validateAsType; } set { this.validateAsType = value ?? typeof(object); } }
 		public bool AllowNull { get { return this.allowNull; } set { this.allowNull = value; } }
 
-		public bool HasEnumeration { get { return this.enumeration != null && this.enumeration.Count > 0; } }
+		public bool HasEnumeration { get { return this.enumeration != null && this.enumeration.ItemCount > 0; } }
 		public bool HasMaxLength { get { return this.maxLength > 0; } }
 		public bool HasMinLength { get { return this.minLength > 0; } }
 		public bool HasRegexPattern { get { return !string.IsNullOrEmpty(this.regexPattern); } }
@@ -117,7 +118,12 @@ namespace Infragistics.Shared
 			if (this.HasMaxLength && text.Length > this.maxLength) { errorMessage = "MaxLength"; return false; }
 			if (this.HasMinLength && text.Length < this.minLength) { errorMessage = "MinLength"; return false; }
 			if (this.HasRegexPattern && !Regex.IsMatch(text, "^(?:" + this.regexPattern + ")$")) { errorMessage = "RegexPattern"; return false; }
-			if (this.HasEnumeration && !this.enumeration.Contains(value)) { errorMessage = "Enumeration"; return false; }
+			if (this.HasEnumeration)
+			{
+				int index = -1;
+				this.enumeration.GetText(value, ref index);
+				if (index < 0) { errorMessage = "Enumeration"; return false; }
+			}
 			IComparable comparable = value as IComparable;
 			if (comparable != null)
 			{

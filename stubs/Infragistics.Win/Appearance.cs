@@ -410,6 +410,7 @@ namespace Infragistics.Win
 
 		public Appearance Add(string key)
 		{
+			this.ValidateKeyDoesNotExist(key);
 			Appearance appearance = new Appearance(key);
 			this.Add(appearance);
 			return appearance;

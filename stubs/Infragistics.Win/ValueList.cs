@@ -788,6 +788,7 @@ namespace Infragistics.Win
 
 		public ValueList Add(string key)
 		{
+			this.ValidateKeyDoesNotExist(key);
 			ValueList list = new ValueList(key);
 			this.Add(list);
 			return list;
