@@ -329,6 +329,7 @@ namespace Infragistics.Win
 		{
 			if (!this.Contains(point, ignoreClipping))
 				return null;
+			this.VerifyChildElements(this.ControlElement, false);
 			if (this.childElementsCollection != null)
 			{
 				for (int i = this.childElementsCollection.Count - 1; i >= 0; i--)
