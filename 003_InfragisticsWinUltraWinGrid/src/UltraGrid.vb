@@ -275,6 +275,39 @@ Public Class UltraGrid
 
 #End Region
 
+#Region "Printing"
+
+	''' <summary>
+	''' Prints the grid's rows through the given print document (its print controller decides
+	''' where the pages go: a printer or a preview).
+	''' </summary>
+	Public Sub Print(ByVal document As UltraGridPrintDocument)
+		document.Grid = Me
+		document.Print()
+	End Sub
+
+	''' <summary>
+	''' The document starts printing this grid: the print manager that lays the rows out on its
+	''' pages is made.
+	''' </summary>
+	Friend Function PrintDocumentHelper(ByVal document As UltraGridPrintDocument) As Boolean
+		Me.DisposePrintHelper()
+		Me.printManagerValue = New PrintManager(Me)
+		Return True
+	End Function
+
+	''' <summary>
+	''' Printing ended: the print manager goes.
+	''' </summary>
+	Friend Sub DisposePrintHelper()
+		If Not Me.printManagerValue Is Nothing Then
+			Me.printManagerValue.EndPrint()
+			Me.printManagerValue = Nothing
+		End If
+	End Sub
+
+#End Region
+
 	Friend ReadOnly Property ActiveCellInternal() As Object
 
 	Friend Function ClearAllSelected() As Object
@@ -288,9 +321,6 @@ Public Class UltraGrid
 	End Sub
 
 	Friend Sub DeleteSelectedRows(ByVal ParamArray args() As Object)
-	End Sub
-
-	Friend Sub DisposePrintHelper(ByVal ParamArray args() As Object)
 	End Sub
 
 	Friend Sub DragSpanEnd(ByVal ParamArray args() As Object)
@@ -327,10 +357,6 @@ Public Class UltraGrid
 
 	Friend Sub PerformAction(ByVal ParamArray args() As Object)
 	End Sub
-
-	Friend Function PrintDocumentHelper(ByVal ParamArray args() As Object) As Object
-		Return Nothing
-	End Function
 
 	Friend ReadOnly Property Printing_DontInitializeRows() As Boolean
 

@@ -94,6 +94,14 @@ Public Class UltraGridPrintDocument
 				Return
 			End If
 
+			If Me.printedGrid IsNot Nothing Then
+				RemoveHandler Me.printedGrid.Disposed, AddressOf Me.OnGridDisposed
+			End If
+			Me.printedGrid = value
+			If Me.printedGrid IsNot Nothing Then
+				AddHandler Me.printedGrid.Disposed, AddressOf Me.OnGridDisposed
+			End If
+
 			Me.NotifyPropChange(PropertyIds.Grid)
 		End Set
 	End Property
