@@ -29,7 +29,7 @@ namespace Infragistics.Win
 		public virtual bool EnsureValueIsInList(object ownerContext) { return false; }
 		public virtual bool EnterEditModeOnClick(object ownerContext) { return true; }
 		public virtual bool GetAutoEdit(object ownerContext) { return true; }
-		public virtual bool GetBorderStyle(object ownerContext, ref UIElementBorderStyle borderStyle) { return false; }
+		public virtual bool GetBorderStyle(object ownerContext, out UIElementBorderStyle borderStyle) { borderStyle = UIElementBorderStyle.Default; return false; }
 		public virtual Graphics GetCachedGraphics(object ownerContext) { return DrawUtility.GetCachedGraphics(this.GetControl(ownerContext)); }
 		public virtual CharacterCasing GetCharacterCasing(object ownerContext) { return CharacterCasing.Normal; }
 		public virtual Infragistics.Shared.ValueConstraint GetConstraints(object ownerContext) { return null; }
@@ -44,16 +44,16 @@ namespace Infragistics.Win
 		public virtual object GetExternalContext(object ownerContext) { return ownerContext; }
 		public virtual void GetFormatInfo(object ownerContext, ref string format, ref IFormatProvider provider) { }
 		public virtual ImageList GetImageList(object ownerContext) { return null; }
-		public virtual bool GetMaskInfo(object ownerContext, ref string mask, ref UltraWinMaskedEdit.MaskMode dataMode, ref UltraWinMaskedEdit.MaskMode displayMode, ref UltraWinMaskedEdit.MaskMode clipMode) { return false; }
-		public virtual bool GetMaxLength(object ownerContext, ref int maxLength) { return false; }
+		public virtual bool GetMaskInfo(object ownerContext, out string mask, out UltraWinMaskedEdit.MaskMode dataMode, out UltraWinMaskedEdit.MaskMode displayMode, out UltraWinMaskedEdit.MaskMode clipMode) { mask = null; dataMode = displayMode = clipMode = UltraWinMaskedEdit.MaskMode.Raw; return false; }
+		public virtual bool GetMaxLength(object ownerContext, out int maxLength) { maxLength = 0; return false; }
 		public virtual object GetMaxValue(object ownerContext) { return null; }
 		public virtual object GetMinValue(object ownerContext) { return null; }
-		public virtual bool GetNullText(object ownerContext, ref string nullText) { return false; }
-		public virtual bool GetPadChar(object ownerContext, ref char padChar) { return false; }
-		public virtual bool GetPadding(object ownerContext, ref Size size) { return false; }
-		public virtual bool GetPromptChar(object ownerContext, ref char promptChar) { return false; }
+		public virtual bool GetNullText(object ownerContext, out string nullText) { nullText = null; return false; }
+		public virtual bool GetPadChar(object ownerContext, out char padChar) { padChar = ' '; return false; }
+		public virtual bool GetPadding(object ownerContext, out Size size) { size = Size.Empty; return false; }
+		public virtual bool GetPromptChar(object ownerContext, out char promptChar) { promptChar = '_'; return false; }
 		public virtual ShowInkButton GetShowInkButton(object ownerContext) { return ShowInkButton.Default; }
-		public virtual bool GetSizeOfImages(object ownerContext, ref Size sizeOfImages) { return false; }
+		public virtual bool GetSizeOfImages(object ownerContext, out Size sizeOfImages) { sizeOfImages = Size.Empty; return false; }
 		public virtual ScrollBars GetTextBoxScrollBars(object ownerContext) { return ScrollBars.None; }
 		public virtual IValueList GetValueList(object ownerContext) { return null; }
 		public virtual bool IsEnabled(object ownerContext) { return true; }
@@ -77,6 +77,17 @@ namespace Infragistics.Win
 		public virtual void ShouldShowOverflowIndicator(object ownerContext, ref bool showOverflowIndicator, ref bool showToolTip, ref Image indicatorImage) { showOverflowIndicator = false; showToolTip = false; }
 		public virtual bool UseDefaultEditorCursor(object ownerContext) { return true; }
 		public virtual bool WrapText(object ownerContext) { return false; }
+		public virtual bool GetPasswordChar(object ownerContext, out char passwordChar) { passwordChar = '\0'; return false; }
+		public virtual int GetDropDownListAdditionalWidth(object ownerContext) { return 0; }
+		public virtual ValueListsCollection GetValueListsCollection(object ownerContext) { return null; }
+		public virtual bool GetButtonStyle(object ownerContext, out UIElementButtonStyle buttonStyle) { buttonStyle = UIElementButtonStyle.Default; return false; }
+		public virtual void OnEditorGotFocus(EmbeddableEditorBase editor) { }
+		public virtual void OnEditorLostFocus(EmbeddableEditorBase editor) { }
+		public virtual void OnEditorMouseUp(EmbeddableUIElementBase embeddableElem, EmbeddableMouseEventArgs e) { }
+		public virtual Color GetImageTransparentColor(object ownerContext) { return Color.Empty; }
+		public virtual bool GetAutoSizeEditInfo(object ownerContext, out bool autoSizeEdit, out Size startSize, out Size maximumSize) { autoSizeEdit = false; startSize = maximumSize = Size.Empty; return false; }
+		public virtual bool GetExtendedInfo(object ownerContext, ref object extendedInfo) { return false; }
+		public virtual bool ShowHotkeyPrefix(object ownerContext) { return false; }
 	}
 
 	/// <summary>An editor that shows and edits a value inside a host element.</summary>
@@ -204,8 +215,8 @@ namespace Infragistics.Win
 		{
 			if (valueToConvert == null || valueToConvert is DBNull)
 			{
-				string nullText = string.Empty;
-				if (owner != null && owner.GetNullText(ownerContext, ref nullText))
+				string nullText;
+				if (owner != null && owner.GetNullText(ownerContext, out nullText))
 					return nullText;
 				return string.Empty;
 			}
@@ -293,7 +304,7 @@ namespace Infragistics.Win
 		{
 			EmbeddableUIElementBase element = previousElement != null && previousElement.Editor == this ? previousElement : this.CreateEmbeddableElement(parent, owner, ownerContext);
 			element.Parent = parent;
-			element.Initialize(this, owner, ownerContext, includeEditElements);
+			element.Initialize(owner, this, ownerContext, includeEditElements, reserveSpaceForEditElements, drawOuterBorders, isToolTip);
 			return element;
 		}
 
@@ -305,6 +316,27 @@ namespace Infragistics.Win
 		protected virtual EmbeddableUIElementBase CreateEmbeddableElement(UIElement parent, EmbeddableEditorOwnerBase owner, object ownerContext)
 		{
 			return new EmbeddableUIElementBase(parent, owner, this, ownerContext);
+		}
+
+		/// <summary>Lets the editor put the value's own appearance (e.g. a value list item's) into appData.</summary>
+		public virtual void ApplyValueAppearance(ref AppearanceData appData, ref AppearancePropFlags flags, object value, EmbeddableEditorOwnerBase owner, object ownerContext)
+		{
+			IValueList valueList = owner != null ? owner.GetValueList(ownerContext) : null;
+			if (valueList == null)
+				return;
+			int index = -1;
+			valueList.GetText(value, ref index);
+			if (index >= 0)
+				valueList.ResolveItemAppearance(index, ref appData, ref flags);
+		}
+
+		/// <summary>The size the value needs, at least minWidth wide.</summary>
+		public virtual Size GetSize(EmbeddableEditorOwnerBase owner, object ownerContext, bool includeEditElements, bool reserveSpaceForEditElements, bool drawOuterBorders, int minWidth)
+		{
+			Size size = this.GetSize(owner, ownerContext, false, includeEditElements, drawOuterBorders, 0, 0);
+			if (size.Width < minWidth)
+				size.Width = minWidth;
+			return size;
 		}
 
 		/// <summary>The size the value needs: its text measured in the control's font.</summary>
@@ -341,10 +373,25 @@ namespace Infragistics.Win
 			this.isInEditMode = true;
 			if (embeddableElement.Owner != null)
 				embeddableElement.Owner.OnEnterEditor(this);
+			this.OnAfterEnterEditMode();
+			return true;
+		}
+
+		/// <summary>Called once the editor is in edit mode; raises AfterEnterEditMode.</summary>
+		protected virtual void OnAfterEnterEditMode()
+		{
 			EventHandler after = this.AfterEnterEditMode;
 			if (after != null)
 				after(this, EventArgs.Empty);
-			return true;
+		}
+
+		/// <summary>Called as the editor leaves edit mode, before it lets go of the element.</summary>
+		protected virtual void OnBeforeExitEditMode(ref bool exitedEditorElement, bool saveChanges, bool undoChanges) { }
+
+		/// <summary>Raises ValueChanged.</summary>
+		protected void RaiseValueChangedEvent()
+		{
+			this.OnValueChanged();
 		}
 
 		/// <summary>Stops editing; False when a handler kept the editor in edit mode.</summary>
@@ -359,6 +406,8 @@ namespace Infragistics.Win
 			if (args.Cancel && !forceExit)
 				return false;
 			this.CloseUp();
+			bool exitedEditorElement = false;
+			this.OnBeforeExitEditMode(ref exitedEditorElement, applyChanges, !applyChanges);
 			EmbeddableUIElementBase element = this.elementBeingEdited;
 			this.isInEditMode = false;
 			this.elementBeingEdited = null;
@@ -419,22 +468,177 @@ namespace Infragistics.Win
 		}
 	}
 
-	/// <summary>An editor that edits its value as text.</summary>
+	/// <summary>Told when the text in an editor's text box changes.</summary>
+	public partial interface IEmbeddableTextBoxListener
+	{
+		void OnTextChanged();
+	}
+
+	/// <summary>An editor that edits its value as text, in a text box laid over the element being edited.</summary>
 	public partial class EditorWithText : EmbeddableEditorBase
 	{
+		private TextBox textBox;
+
 		public EditorWithText() { }
 
 		public EditorWithText(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
 
-		public virtual string SelectedText { get; set; }
-		public virtual int SelectionStart { get; set; }
-		public virtual int SelectionLength { get; set; }
+		/// <summary>The text box edits happen in (made on first use).</summary>
+		protected TextBox TextBox
+		{
+			get
+			{
+				if (this.textBox == null)
+				{
+					this.textBox = new TextBox();
+					this.textBox.BorderStyle = BorderStyle.None;
+					this.textBox.Visible = false;
+					this.textBox.TextChanged += this.OnTextBoxTextChanged;
+					this.textBox.KeyDown += delegate(object sender, KeyEventArgs e) { this.RaiseKeyDown(e); };
+					this.textBox.KeyUp += delegate(object sender, KeyEventArgs e) { this.RaiseKeyUp(e); };
+					this.textBox.KeyPress += delegate(object sender, KeyPressEventArgs e) { this.RaiseKeyPress(e); };
+				}
+				return this.textBox;
+			}
+		}
+
+		private void OnTextBoxTextChanged(object sender, EventArgs e)
+		{
+			if (!this.IsInEditMode)
+				return;
+			IEmbeddableTextBoxListener listener = this as IEmbeddableTextBoxListener;
+			if (listener != null)
+				listener.OnTextChanged();
+			else
+				this.RaiseValueChangedEvent();
+		}
+
+		/// <summary>The text in the text box while editing.</summary>
+		protected object EditorValue
+		{
+			get { return this.IsInEditMode ? this.TextBox.Text : null; }
+			set { this.TextBox.Text = value == null || value is DBNull ? string.Empty : value.ToString(); }
+		}
+
+		public override string CurrentEditText
+		{
+			get { return this.IsInEditMode ? this.TextBox.Text : null; }
+		}
+
+		/// <summary>The value the edited text stands for (through the owner's value list and data type).</summary>
+		public override object Value
+		{
+			get
+			{
+				if (!this.IsInEditMode)
+					return base.Value;
+				EmbeddableUIElementBase element = this.ElementBeingEdited;
+				return this.GetDataFilteredDestinationValue(this.TextBox.Text, ConversionDirection.EditorToOwner, element.Owner, element.OwnerContext);
+			}
+			set
+			{
+				base.Value = value;
+				if (this.IsInEditMode)
+				{
+					EmbeddableUIElementBase element = this.ElementBeingEdited;
+					this.EditorValue = this.DataValueToText(value, element.Owner, element.OwnerContext);
+				}
+			}
+		}
+
+		public override bool CanFocus { get { return this.IsInEditMode && this.TextBox.CanFocus; } }
+
+		public override bool Focus()
+		{
+			return this.IsInEditMode && this.TextBox.Focus();
+		}
+
+		protected override void OnAfterEnterEditMode()
+		{
+			EmbeddableUIElementBase element = this.ElementBeingEdited;
+			this.EditorValue = this.DataValueToText(base.Value, element.Owner, element.OwnerContext);
+			this.DisplayTextBox();
+			base.OnAfterEnterEditMode();
+		}
+
+		protected override void OnBeforeExitEditMode(ref bool exitedEditorElement, bool saveChanges, bool undoChanges)
+		{
+			if (this.textBox != null)
+			{
+				this.textBox.Visible = false;
+				this.textBox.Parent = null;
+			}
+			exitedEditorElement = true;
+		}
+
+		/// <summary>Shows the text box over the element being edited, in the owner's control.</summary>
+		protected virtual void DisplayTextBox()
+		{
+			EmbeddableUIElementBase element = this.ElementBeingEdited;
+			Control control = element != null ? element.Control : null;
+			if (control == null)
+				return;
+			TextBox box = this.TextBox;
+			if (box.Parent != control)
+				control.Controls.Add(box);
+			int maxLength;
+			box.MaxLength = element.Owner != null && element.Owner.GetMaxLength(element.OwnerContext, out maxLength) && maxLength > 0 ? maxLength : 32767;
+			box.ReadOnly = element.Owner != null && element.Owner.IsReadOnly(element.OwnerContext);
+			box.Font = control.Font;
+			this.RepositionTextBox();
+			box.Visible = true;
+			box.BringToFront();
+			box.Focus();
+			box.SelectAll();
+		}
+
+		/// <summary>Lays the text box over the element's area inside its borders.</summary>
+		protected virtual void RepositionTextBox()
+		{
+			EmbeddableUIElementBase element = this.ElementBeingEdited;
+			if (element != null && this.textBox != null)
+				this.textBox.Bounds = element.RectInsideBorders;
+		}
+
+		public virtual string SelectedText
+		{
+			get { return this.IsInEditMode ? this.TextBox.SelectedText : null; }
+			set { if (this.IsInEditMode) this.TextBox.SelectedText = value; }
+		}
+
+		public virtual int SelectionStart
+		{
+			get { return this.IsInEditMode ? this.TextBox.SelectionStart : 0; }
+			set { if (this.IsInEditMode) this.TextBox.SelectionStart = value; }
+		}
+
+		public virtual int SelectionLength
+		{
+			get { return this.IsInEditMode ? this.TextBox.SelectionLength : 0; }
+			set { if (this.IsInEditMode) this.TextBox.SelectionLength = value; }
+		}
 
 		public void SelectAll()
 		{
-			string text = this.CurrentEditText;
-			this.SelectionStart = 0;
-			this.SelectionLength = text != null ? text.Length : 0;
+			if (this.IsInEditMode)
+				this.TextBox.SelectAll();
+		}
+
+		public override EmbeddableEditorBase Clone(EmbeddableEditorOwnerBase defaultOwner)
+		{
+			EditorWithText copy = (EditorWithText)base.Clone(defaultOwner);
+			copy.textBox = null;
+			return copy;
+		}
+
+		public override void Dispose()
+		{
+			base.Dispose();
+			if (this.textBox != null)
+			{
+				this.textBox.Dispose();
+				this.textBox = null;
+			}
 		}
 	}
 
@@ -592,6 +796,9 @@ namespace Infragistics.Win
 		private EmbeddableEditorBase editor;
 		private object ownerContext;
 		private bool includeEditElements;
+		private bool reserveSpaceForEditElements;
+		private bool drawOuterBorders;
+		private bool isToolTip;
 
 		public EmbeddableUIElementBase(UIElement parent, EmbeddableEditorOwnerBase owner, EmbeddableEditorBase editor, object ownerContext) : base(parent)
 		{
@@ -600,13 +807,31 @@ namespace Infragistics.Win
 			this.ownerContext = ownerContext;
 		}
 
-		internal void Initialize(EmbeddableEditorBase editor, EmbeddableEditorOwnerBase owner, object ownerContext, bool includeEditElements)
+		public EmbeddableUIElementBase(UIElement parent, EmbeddableEditorOwnerBase owner, EmbeddableEditorBase editor, object ownerContext, bool includeEditElements, bool reserveSpaceForEditElements, bool drawOuterBorders, bool isToolTip)
+			: this(parent, owner, editor, ownerContext)
 		{
-			this.editor = editor;
+			this.includeEditElements = includeEditElements;
+			this.reserveSpaceForEditElements = reserveSpaceForEditElements;
+			this.drawOuterBorders = drawOuterBorders;
+			this.isToolTip = isToolTip;
+		}
+
+		/// <summary>Points a reused element at the value it shows now.</summary>
+		public virtual void Initialize(EmbeddableEditorOwnerBase owner, EmbeddableEditorBase editor, object ownerContext, bool includeEditElements, bool reserveSpaceForEditElements, bool drawOuterBorders, bool isToolTip)
+		{
 			this.owner = owner;
+			this.editor = editor;
 			this.ownerContext = ownerContext;
 			this.includeEditElements = includeEditElements;
+			this.reserveSpaceForEditElements = reserveSpaceForEditElements;
+			this.drawOuterBorders = drawOuterBorders;
+			this.isToolTip = isToolTip;
+			this.DirtyChildElements(false);
 		}
+
+		public bool ReserveSpaceForEditElements { get { return this.reserveSpaceForEditElements; } }
+		public bool DrawOuterBorders { get { return this.drawOuterBorders; } }
+		public bool IsToolTip { get { return this.isToolTip; } }
 
 		public EmbeddableEditorOwnerBase Owner { get { return this.owner; } }
 		public EmbeddableEditorBase Editor { get { return this.editor; } }
@@ -657,6 +882,24 @@ namespace Infragistics.Win
 		public bool EatMessage { get; set; }
 		public bool NotifyParentElement { get; set; }
 		public bool StayInEditMode { get; set; }
+	}
+
+	public partial class EmbeddableMouseEventArgs : EventArgs
+	{
+		private readonly EmbeddableUIElementBase element;
+		private readonly bool isButton;
+		private readonly MouseEventArgs mouseArgs;
+
+		public EmbeddableMouseEventArgs(EmbeddableUIElementBase element, bool isButton, MouseEventArgs mouseArgs)
+		{
+			this.element = element;
+			this.isButton = isButton;
+			this.mouseArgs = mouseArgs;
+		}
+
+		public EmbeddableUIElementBase Element { get { return this.element; } }
+		public bool IsButton { get { return this.isButton; } }
+		public MouseEventArgs MouseArgs { get { return this.mouseArgs; } }
 	}
 
 	public partial class EmbeddableClickEventArgs : EventArgs

@@ -114,7 +114,7 @@ namespace Infragistics.Win
 			set { this.primaryContext = value; }
 		}
 
-		public bool Enabled
+		public virtual bool Enabled
 		{
 			get { return this.enabled && (this.parentElement == null || this.parentElement.Enabled); }
 			set { this.enabled = value; }
