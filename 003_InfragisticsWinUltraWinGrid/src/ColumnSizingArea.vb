@@ -3,7 +3,6 @@
 ''' </summary>
 Public Enum ColumnSizingArea
 	[Default]
-	HeadersOnly
 	CellsOnly
 	EntireColumn
 End Enum

@@ -3,5 +3,4 @@
 ''' </summary>
 Public Enum RowArea
 	Cell
-	RowSelector
 End Enum
