@@ -223,10 +223,6 @@ Public Class BandsCollection
 		MyBase.OnDispose()
 	End Sub
 
-	Friend Function Exists(ByVal ParamArray args() As Object) As Object
-		Return Nothing
-	End Function
-
 	Friend Sub ClearDrawCache(ByVal ParamArray args() As Object)
 	End Sub
 

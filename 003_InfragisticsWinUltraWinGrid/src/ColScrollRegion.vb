@@ -50,8 +50,6 @@ Public Class ColScrollRegion
 
 	Friend ReadOnly Property Position() As Integer
 
-	Friend ReadOnly Property ScrollBarInfo() As Object
-
 	Friend Sub ScrollHeaderIntoView(ByVal ParamArray args() As Object)
 	End Sub
 

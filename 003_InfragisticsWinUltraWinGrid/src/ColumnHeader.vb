@@ -124,6 +124,21 @@ Public Class ColumnHeader
 		Me.CopyHeaderSettings(source)
 	End Sub
 
+	''' <summary>
+	''' Whether a saved layout needs the header: it has a caption or position of its own.
+	''' </summary>
+	Friend Function ShouldSerialize() As Boolean
+		Return Me.HasCaption OrElse Me.VisiblePosition >= 0
+	End Function
+
+	''' <summary>
+	''' Back to the column's own caption and position.
+	''' </summary>
+	Friend Sub Reset()
+		Me.Caption = Nothing
+		Me.VisiblePosition = -1
+	End Sub
+
 	Friend ReadOnly Property Appearance() As AppearanceBase
 
 	Friend Function GetColumn() As UltraGridColumn
@@ -136,15 +151,8 @@ Public Class ColumnHeader
 
 	Friend ReadOnly Property proportionalResizeOverride() As DefaultableBoolean
 
-	Friend Sub Reset(ByVal ParamArray args() As Object)
-	End Sub
-
 	Friend Sub SetOrigin(ByVal ParamArray args() As Object)
 	End Sub
-
-	Friend Function ShouldSerialize() As Boolean
-		Return Nothing
-	End Function
 
 	Friend ReadOnly Property AllowRowSummaries() As AllowRowSummaries
 

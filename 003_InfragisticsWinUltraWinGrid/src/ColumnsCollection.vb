@@ -120,7 +120,13 @@ Public Class ColumnsCollection
 	''' Moves a column to the given position.
 	''' </summary>
 	Friend Sub MoveTo(ByVal column As UltraGridColumn, ByVal position As Integer)
-		Dim index As Integer = Me.IndexOf(column)
+		Dim index As Integer = -1
+		For i As Integer = 0 To Me.List.Count - 1
+			If Me.List(i) Is column Then
+				index = i
+				Exit For
+			End If
+		Next
 		If index < 0 OrElse index = position Then
 			Return
 		End If
@@ -170,13 +176,5 @@ Public Class ColumnsCollection
 		Next
 		MyBase.OnDispose()
 	End Sub
-
-	Friend Function Contains(ByVal ParamArray args() As Object) As Object
-		Return Nothing
-	End Function
-
-	Friend Function IndexOf(ByVal ParamArray args() As Object) As Object
-		Return Nothing
-	End Function
 
 End Class

@@ -40,8 +40,4 @@ Public Class GroupColumnsCollection
 	Friend Sub Swap(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend Function IndexOf(ByVal ParamArray args() As Object) As Object
-		Return Nothing
-	End Function
-
 End Class

@@ -47,6 +47,4 @@ Public Class GroupsCollection
 	Friend Sub ClearClonedGroups(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend ReadOnly Property All() As Object
-
 End Class

@@ -65,8 +65,6 @@ Public Class RowScrollRegion
 	Friend Sub Scroll(ByVal ParamArray args() As Object)
 	End Sub
 
-	Friend ReadOnly Property ScrollBarInfo() As Object
-
 	Friend Sub ScrollRowIntoView(ByVal ParamArray args() As Object)
 	End Sub
 

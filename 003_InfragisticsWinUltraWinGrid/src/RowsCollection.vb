@@ -547,12 +547,6 @@ Public Class RowsCollection
 		End Get
 	End Property
 
-	Friend ReadOnly Property All() As Object
-
-	Friend Function Contains(ByVal ParamArray args() As Object) As Object
-		Return Nothing
-	End Function
-
 	Friend Function HasFixedRows(ByVal ParamArray args() As Object) As Boolean
 		Return Nothing
 	End Function

@@ -16,8 +16,24 @@ Public MustInherit Class ScrollRegionBase
 		End Get
 	End Property
 
-	Friend ReadOnly Property HasScrollBarInfo() As Boolean
+	Private scrollBarInfoValue As Infragistics.Win.UltraWinScrollBar.ScrollBarInfo = Nothing
 
-	Friend ReadOnly Property ScrollBarInfo() As Object
+	''' <summary>
+	''' The scroll bar of the region (made when first asked for).
+	''' </summary>
+	Friend ReadOnly Property ScrollBarInfo() As Infragistics.Win.UltraWinScrollBar.ScrollBarInfo
+		Get
+			If Me.scrollBarInfoValue Is Nothing Then
+				Me.scrollBarInfoValue = New Infragistics.Win.UltraWinScrollBar.ScrollBarInfo()
+			End If
+			Return Me.scrollBarInfoValue
+		End Get
+	End Property
+
+	Friend ReadOnly Property HasScrollBarInfo() As Boolean
+		Get
+			Return Not Me.scrollBarInfoValue Is Nothing
+		End Get
+	End Property
 
 End Class

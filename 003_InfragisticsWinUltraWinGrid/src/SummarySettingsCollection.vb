@@ -148,8 +148,4 @@ Public Class SummarySettingsCollection
 		Next
 	End Sub
 
-	Friend Function IndexOf(ByVal ParamArray args() As Object) As Object
-		Return Nothing
-	End Function
-
 End Class

@@ -16,7 +16,8 @@ Public Class LayoutTests
 		Else
 			source.DisplayLayout.Save(stream)
 		End If
-		stream.Position = 0
+		' A new stream: the saving may close the one it writes to.
+		stream = New MemoryStream(stream.ToArray())
 
 		Dim target As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
 		If xml Then
