@@ -3,12 +3,7 @@
 ''' </summary>
 Public Enum AllowAddNew
 	[Default]
-	No
 	Yes
 	TabRepeat
-	FixedAddRowOnTop
-	FixedAddRowOnBottom
-	TemplateOnTop
-	TemplateOnBottom
 	TemplateOnTopWithTabRepeat
 End Enum

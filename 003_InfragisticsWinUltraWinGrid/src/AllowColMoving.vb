@@ -3,7 +3,5 @@
 ''' </summary>
 Public Enum AllowColMoving
 	[Default]
-	NotAllowed
 	WithinBand
-	WithinGroup
 End Enum

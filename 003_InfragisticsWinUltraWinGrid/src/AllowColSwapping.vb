@@ -4,6 +4,5 @@
 Public Enum AllowColSwapping
 	[Default]
 	NotAllowed
-	WithinBand
 	WithinGroup
 End Enum

@@ -4,5 +4,4 @@
 Public Enum AllowGroupSwapping
 	[Default]
 	NotAllowed
-	WithinBand
 End Enum

@@ -5,6 +5,5 @@ Public Enum CellClickAction
 	[Default]
 	Edit
 	RowSelect
-	CellSelect
 	EditAndSelectText
 End Enum

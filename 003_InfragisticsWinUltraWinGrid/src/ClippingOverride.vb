@@ -3,6 +3,4 @@
 ''' </summary>
 Public Enum ClippingOverride
 	[Auto]
-	Yes
-	No
 End Enum

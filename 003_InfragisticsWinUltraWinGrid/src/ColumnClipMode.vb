@@ -3,6 +3,4 @@
 ''' </summary>
 Public Enum ColumnClipMode
 	[Default]
-	RepeatClippedColumns
-	ExcludeClippedColumns
 End Enum

@@ -3,5 +3,4 @@
 ''' </summary>
 Public Enum DragType
 	Bitmap
-	Window
 End Enum

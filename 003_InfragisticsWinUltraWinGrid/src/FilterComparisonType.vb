@@ -3,6 +3,5 @@
 ''' </summary>
 Public Enum FilterComparisonType
 	[Default]
-	CaseSensitive
 	CaseInsensitive
 End Enum

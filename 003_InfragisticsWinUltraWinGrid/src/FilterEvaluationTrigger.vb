@@ -4,7 +4,6 @@
 Public Enum FilterEvaluationTrigger
 	[Default]
 	OnCellValueChange
-	OnEnterKey
 	OnEnterKeyOrLeaveCell
 	OnEnterKeyOrLeaveRow
 	OnLeaveCell

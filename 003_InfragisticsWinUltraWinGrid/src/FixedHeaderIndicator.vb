@@ -3,6 +3,5 @@
 ''' </summary>
 Public Enum FixedHeaderIndicator
 	[Default]
-	Button
 	None
 End Enum

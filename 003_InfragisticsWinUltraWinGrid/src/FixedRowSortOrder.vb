@@ -4,5 +4,4 @@
 Public Enum FixedRowSortOrder
 	[Default]
 	Sorted
-	FixOrder
 End Enum

@@ -3,7 +3,6 @@
 ''' </summary>
 Public Enum LabelPosition
 	[Default]
-	None
 	Top
 	Bottom
 	Left

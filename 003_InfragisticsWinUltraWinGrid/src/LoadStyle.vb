@@ -3,5 +3,4 @@
 ''' </summary>
 Public Enum LoadStyle
 	PreloadRows
-	LoadOnDemand
 End Enum

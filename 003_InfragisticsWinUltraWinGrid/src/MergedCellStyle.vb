@@ -5,5 +5,4 @@ Public Enum MergedCellStyle
 	[Default]
 	Never
 	OnlyWhenSorted
-	Always
 End Enum

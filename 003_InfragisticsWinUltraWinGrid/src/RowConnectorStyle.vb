@@ -3,8 +3,4 @@
 ''' </summary>
 Public Enum RowConnectorStyle
 	[Default]
-	None
-	Dotted
-	Dashed
-	Solid
 End Enum

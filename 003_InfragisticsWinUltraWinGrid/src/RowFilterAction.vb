@@ -4,6 +4,4 @@
 Public Enum RowFilterAction
 	[Default]
 	HideFilteredOutRows
-	DisableFilteredOutRows
-	AppearancesOnly
 End Enum

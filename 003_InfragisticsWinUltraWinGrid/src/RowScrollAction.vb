@@ -4,8 +4,5 @@
 Public Enum RowScrollAction
 	LineUp
 	LineDown
-	PageUp
-	PageDown
 	Top
-	Bottom
 End Enum

@@ -3,7 +3,5 @@
 ''' </summary>
 Public Enum RowSelectorHeaderStyle
 	[Default]
-	None
-	SeparateElement
 	ExtendFirstColumn
 End Enum

@@ -4,6 +4,5 @@
 Public Enum RowSizing
 	[Default]
 	Fixed
-	Free
 	Sychronized
 End Enum

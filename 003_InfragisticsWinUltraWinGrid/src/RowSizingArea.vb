@@ -4,6 +4,4 @@
 Public Enum RowSizingArea
 	[Default]
 	RowSelectorsOnly
-	RowBordersOnly
-	EntireRow
 End Enum

@@ -2,8 +2,6 @@
 ''' SelectChange: what kind of item's selection changes.
 ''' </summary>
 Public Enum SelectChange
-	Row
-	Cell
 	Col
 	Group
 End Enum

@@ -3,7 +3,5 @@
 ''' </summary>
 Public Enum SelectType
 	[Default]
-	None
-	[Single]
 	Extended
 End Enum

@@ -3,6 +3,4 @@
 ''' </summary>
 Public Enum ShowExpansionIndicator
 	[Default]
-	Always
-	Never
 End Enum

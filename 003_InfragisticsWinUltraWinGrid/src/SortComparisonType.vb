@@ -4,5 +4,4 @@
 Public Enum SortComparisonType
 	[Default]
 	CaseSensitive
-	CaseInsensitive
 End Enum
