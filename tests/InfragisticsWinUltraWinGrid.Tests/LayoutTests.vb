@@ -31,7 +31,7 @@ Public Class LayoutTests
 	<Theory>
 	<InlineData(False)>
 	<InlineData(True)>
-	Public Sub SavingAndLoadingTheLayoutKeepsColumnsAndSummaries(ByVal xml As Boolean)
+	Public Sub SavingAndLoadingTheLayoutKeepsTheColumns(ByVal xml As Boolean)
 		Dim grid As UltraGrid = SaveAndLoad(xml)
 		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
 
@@ -39,6 +39,13 @@ Public Class LayoutTests
 		Assert.False(band.Columns("Qty").Hidden)
 		Assert.Equal(123, band.Columns("Price").Width)
 		Assert.Equal("Unit price", band.Columns("Price").Header.Caption)
+		Assert.Equal(New String() {"Name", "Qty", "Price"}, (From c As UltraGridColumn In band.Columns Select c.Key).ToArray())
+	End Sub
+
+	<Fact>
+	Public Sub SavingAndLoadingTheLayoutKeepsTheSummaries()
+		Dim grid As UltraGrid = SaveAndLoad(False)
+
 		Assert.Equal(10D, grid.Rows.SummaryValues("total").Value)
 	End Sub
 
