@@ -78,6 +78,16 @@ Public Class UltraGridCell
 			If v Is Nothing OrElse TypeOf v Is DBNull Then
 				Return If(Me.columnValue.NullText, String.Empty)
 			End If
+			' A value list of the column (a drop-down, a value list) shows its display text for
+			' the value.
+			Dim valueList As IValueList = Me.Row.GetValueListResolved(Me.columnValue)
+			If Not valueList Is Nothing Then
+				Dim index As Integer = -1
+				Dim displayText As String = valueList.GetText(v, index)
+				If Not displayText Is Nothing Then
+					Return displayText
+				End If
+			End If
 			Dim format As String = Me.columnValue.Format
 			Dim formattable As IFormattable = TryCast(v, IFormattable)
 			If Not format Is Nothing AndAlso format.Length > 0 AndAlso Not formattable Is Nothing Then

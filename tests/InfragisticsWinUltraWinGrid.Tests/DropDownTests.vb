@@ -41,4 +41,21 @@ Public Class DropDownTests
 		Assert.Equal("Three", combo.SelectedRow.Cells("Text").Value)
 	End Sub
 
+	<Fact>
+	Public Sub AColumnShowsTheDropDownsTextForItsValues()
+		Dim dropDown As New UltraDropDown()
+		dropDown.BindingContext = New BindingContext()
+		dropDown.DataSource = NewCodes()
+		dropDown.ValueMember = "Id"
+		dropDown.DisplayMember = "Text"
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim qty As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Qty")
+
+		qty.ValueList = dropDown
+
+		Assert.Equal("Three", grid.Rows(0).Cells("Qty").Text)
+		Assert.Equal(3, grid.Rows(0).Cells("Qty").Value)
+		Assert.Equal("4", grid.Rows(2).Cells("Qty").Text)
+	End Sub
+
 End Class
