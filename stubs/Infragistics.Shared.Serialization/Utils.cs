@@ -10,9 +10,14 @@ namespace Infragistics.Shared.Serialization
 {
 	public static partial class Utils
 	{
-		/// <summary>Adds the value under the name.</summary>
+		/// <summary>Adds the value under the name. An enumeration value is written as its number (the
+		/// SOAP formatter under Mono reads enumeration values back as their first member; numbers it
+		/// keeps), which DeserializeProperty turns back into the enumeration.</summary>
 		public static void SerializeProperty(SerializationInfo info, string name, object value)
 		{
+			Enum e = value as Enum;
+			if (e != null)
+				value = Convert.ChangeType(e, Enum.GetUnderlyingType(e.GetType()), CultureInfo.InvariantCulture);
 			info.AddValue(name, value);
 		}
 
@@ -21,7 +26,7 @@ namespace Infragistics.Shared.Serialization
 		public static void SerializeObjectProperty(SerializationInfo info, string name, object value)
 		{
 			if (IsSafelySerializable(value))
-				info.AddValue(name, value);
+				SerializeProperty(info, name, value);
 		}
 
 		/// <summary>The entry's value as the given type; the default when it is missing or can't be converted.</summary>

@@ -297,11 +297,11 @@ namespace Infragistics.Win
 			if (this.data.HasPropertyBeenSet(AppearancePropFlags.ForeColor)) info.AddValue("ForeColor", this.data.ForeColor);
 			if (this.data.HasPropertyBeenSet(AppearancePropFlags.ForeColorDisabled)) info.AddValue("ForeColorDisabled", this.data.ForeColorDisabled);
 			if (this.data.Image != null && Infragistics.Shared.Serialization.Utils.IsSafelySerializable(this.data.Image)) info.AddValue("Image", this.data.Image);
-			if (this.data.ImageHAlign != HAlign.Default) info.AddValue("ImageHAlign", this.data.ImageHAlign);
-			if (this.data.ImageVAlign != VAlign.Default) info.AddValue("ImageVAlign", this.data.ImageVAlign);
-			if (this.data.TextHAlign != HAlign.Default) info.AddValue("TextHAlign", this.data.TextHAlign);
-			if (this.data.TextVAlign != VAlign.Default) info.AddValue("TextVAlign", this.data.TextVAlign);
-			if (this.data.BackGradientStyle != GradientStyle.Default) info.AddValue("BackGradientStyle", this.data.BackGradientStyle);
+			if (this.data.ImageHAlign != HAlign.Default) Infragistics.Shared.Serialization.Utils.SerializeProperty(info, "ImageHAlign", this.data.ImageHAlign);
+			if (this.data.ImageVAlign != VAlign.Default) Infragistics.Shared.Serialization.Utils.SerializeProperty(info, "ImageVAlign", this.data.ImageVAlign);
+			if (this.data.TextHAlign != HAlign.Default) Infragistics.Shared.Serialization.Utils.SerializeProperty(info, "TextHAlign", this.data.TextHAlign);
+			if (this.data.TextVAlign != VAlign.Default) Infragistics.Shared.Serialization.Utils.SerializeProperty(info, "TextVAlign", this.data.TextVAlign);
+			if (this.data.BackGradientStyle != GradientStyle.Default) Infragistics.Shared.Serialization.Utils.SerializeProperty(info, "BackGradientStyle", this.data.BackGradientStyle);
 			if (this.fontData != null && this.fontData.ShouldSerialize()) info.AddValue("FontData", this.fontData);
 			this.SerializeTag(info);
 		}

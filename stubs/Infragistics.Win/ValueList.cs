@@ -375,8 +375,8 @@ namespace Infragistics.Win
 		{
 			if (this.ShouldSerializeKey()) info.AddValue("Key", this.Key);
 			info.AddValue("InternalID", this.internalID);
-			if (this.displayStyle != ValueListDisplayStyle.Default) info.AddValue("DisplayStyle", this.displayStyle);
-			if (this.sortStyle != ValueListSortStyle.None) info.AddValue("SortStyle", this.sortStyle);
+			if (this.displayStyle != ValueListDisplayStyle.Default) Infragistics.Shared.Serialization.Utils.SerializeProperty(info, "DisplayStyle", this.displayStyle);
+			if (this.sortStyle != ValueListSortStyle.None) Infragistics.Shared.Serialization.Utils.SerializeProperty(info, "SortStyle", this.sortStyle);
 			if (this.items != null && this.items.Count > 0) info.AddValue("Items", this.items.ToArray());
 			this.SerializeTag(info);
 		}
