@@ -19,6 +19,9 @@ public class ApplicationHost
 	/// <summary>The line break of reports.</summary>
 	public static readonly string NewLine = Environment.NewLine;
 
+	/// <summary>What a combo editor puts in for a space that must not break (Ctrl+Alt+Enter): a no-break space.</summary>
+	public static readonly string spaceReplacer = "\u00A0";
+
 	/// <summary>The line break a report field's text may hold; a text control keeps it as one character.</summary>
 	public static readonly string SubstituteFieldMarker = "\r\n";
 

@@ -16,6 +16,12 @@ public class ChordState
 		set { waiting = value; }
 	}
 
+	/// <summary>Plays the system sound that answers a key (a type-ahead search found nothing).</summary>
+	public static void PlaySuccessSound()
+	{
+		System.Media.SystemSounds.Beep.Play();
+	}
+
 	/// <summary>Ends a chord, whether it completed or not.</summary>
 	public static void Reset()
 	{
