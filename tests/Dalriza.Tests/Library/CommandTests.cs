@@ -114,5 +114,27 @@ namespace Dalriza.Tests.Library
 			Assert.False(undo.HasUndo);
 			Assert.False(undo.HasRedo);
 		}
+
+		[Fact]
+		public void KeyboardSchemesAreStoredAndLoadedBack()
+		{
+			CommandRouter router = CommandRouter.GetInstance();
+			router.AddCommand("Saved", 9003, "");
+			KeyboardMappingScheme scheme = new KeyboardMappingScheme("mine");
+			scheme.AddShortcut(9003, new ShortcutKey(Keys.F9));
+			router.AddScheme(scheme, true);
+			router.ActivateScheme("mine");
+
+			byte[] data = router.Serialize();
+			router.RemoveScheme("mine");
+			router.ActivateScheme(router.BaseScheme.GetName());
+			Assert.Null(router.ActiveScheme.GetShortcuts(9003));
+
+			router.Deserialize(data);
+			Assert.Equal("mine", router.ActiveScheme.GetName());
+			ShortcutKey loaded = (ShortcutKey)router.ActiveScheme.GetShortcuts(9003)[0];
+			Assert.Equal(Keys.F9, loaded.KeyShortcut);
+			router.ActivateScheme(router.BaseScheme.GetName());
+		}
 	}
 }
