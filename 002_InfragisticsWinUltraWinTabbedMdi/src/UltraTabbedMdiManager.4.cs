@@ -1183,17 +1183,18 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 		internal void OnMdiChildRemoved( Form form )
 		{
 			this.UnhookForm( form );
-			this.RemoveTabOfForm( form );
+			this.RemoveTabOfForm( form, true );
 		}
 
 		private void OnMdiChildDisposed( object sender, EventArgs e )
 		{
 			Form form = (Form)sender;
 			this.UnhookForm( form );
-			this.RemoveTabOfForm( form );
+			this.RemoveTabOfForm( form, false );
 		}
 
-		private void RemoveTabOfForm( Form form )
+		/// <summary>Takes the tab of a form out of its group; a form that left the MDI client or is gone keeps no tab at all.</summary>
+		private void RemoveTabOfForm( Form form, bool leftMdiClient )
 		{
 			MdiTab tab = this.GetTabFromForm( form );
 			if ( null == tab )
@@ -1204,11 +1205,10 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 			{
 				this.RemoveTabFromTabGroup( tab );
 
-				// A form that is gone keeps no tab at all, not even a hidden one.
-				if ( this.HiddenTabs.Contains( tab ) && ( form.IsDisposed || form.Disposing || form.MdiParent != this.mdiParent ) )
+				if ( this.HiddenTabs.Contains( tab ) && ( leftMdiClient || form.IsDisposed || form.Disposing ) )
 				{
 					this.HiddenTabs.Remove( tab );
-					tab.InitializeOwner( null );
+					this.ReleaseTab( tab );
 				}
 			}
 			finally
