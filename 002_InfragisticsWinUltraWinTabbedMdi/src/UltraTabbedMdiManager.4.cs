@@ -1290,7 +1290,8 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 
 		internal void OnMdiClientResized()
 		{
-			if ( this.MdiClientSize == this.lastMdiClientSize )
+			// A size change while the controls are being placed is taken up once they are.
+			if ( this.MdiClientSize == this.lastMdiClientSize || this.positioningControls )
 				return;
 
 			this.CachedMdiClientSize();
@@ -1438,12 +1439,13 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 			if ( null == tabGroup || !tabGroup.HasTabs )
 				return;
 
+			// The active tab is always the selected tab of its group.
 			MdiTab selectedTab = tabGroup.SelectedTab;
-			if ( null == selectedTab || !tabGroup.Tabs.Contains( selectedTab ) )
-			{
-				MdiTab activeTab = this.ActiveTab;
-				tabGroup.SelectedTab = null != activeTab && activeTab.TabGroup == tabGroup ? activeTab : tabGroup.Tabs[ tabGroup.Tabs.Count - 1 ];
-			}
+			MdiTab activeTab = this.ActiveTab;
+			if ( null != activeTab && activeTab.TabGroup == tabGroup )
+				tabGroup.SelectedTab = activeTab;
+			else if ( null == selectedTab || !tabGroup.Tabs.Contains( selectedTab ) )
+				tabGroup.SelectedTab = tabGroup.Tabs[ tabGroup.Tabs.Count - 1 ];
 
 			if ( null == tabGroup.FirstDisplayedTab || !tabGroup.Tabs.Contains( tabGroup.FirstDisplayedTab ) )
 				tabGroup.FirstDisplayedTab = tabGroup.Tabs[ 0 ];
@@ -1469,8 +1471,20 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 		private void ShowSelectedForm( MdiTabGroup tabGroup )
 		{
 			MdiTab selectedTab = tabGroup.SelectedTab;
-			if ( null != selectedTab && selectedTab.IsFormVisible )
-				selectedTab.Form.BringToFront();
+			if ( null == selectedTab || !selectedTab.IsFormVisible )
+				return;
+
+			// The active form of another group stays the front MDI child (where the front child is the active one,
+			// bringing another forward would activate it).
+			Form activeForm = null != this.mdiParent ? this.mdiParent.ActiveMdiChild : null;
+			selectedTab.Form.BringToFront();
+
+			if ( null != activeForm && activeForm != selectedTab.Form )
+			{
+				MdiTab activeTab = this.GetTabFromForm( activeForm );
+				if ( null != activeTab && null != activeTab.TabGroup && activeTab.TabGroup != tabGroup )
+					activeForm.BringToFront();
+			}
 		}
 
 		/// <summary>The index, in the collection of parent (null: the top groups), of the group that holds the tab; -1 when none does.</summary>
@@ -1911,6 +1925,9 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 				this.suspendExtentInitialization = false;
 				this.positioningControls = false;
 			}
+
+			if ( this.MdiClientSize != this.lastMdiClientSize )
+				this.OnMdiClientResized();
 		}
 
 		/// <summary>Draws the image of a "new group" menu item: a window split in two.</summary>
