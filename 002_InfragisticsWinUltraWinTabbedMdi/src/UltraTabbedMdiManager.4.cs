@@ -134,9 +134,6 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 				if ( this.mdiParent == value )
 					return;
 
-				if ( null != value && !value.IsMdiContainer )
-					throw new ArgumentException( SR.GetString( "LE_V2_Exception_1" ) );
-
 				this.UnhookMdiParent();
 				this.mdiParent = value;
 				this.HookMdiParent();
@@ -890,7 +887,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 				throw new ArgumentNullException( "tabGroup" );
 
 			if ( tabGroup.Manager != this || tabGroup.HasTabGroups )
-				throw new ArgumentException( SR.GetString( "LE_V2_Exception_2" ), "tabGroup" );
+				throw new ArgumentException( null, "tabGroup" );
 
 			return this.MoveTab( tab, tabGroup, index, true, true );
 		}
@@ -1115,9 +1112,15 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 				}
 			}
 
+			// The form may become an MDI container later: its MDI client is then added to it.
 			if ( null == this.mdiClient )
+			{
+				this.mdiParent.ControlAdded -= new ControlEventHandler( this.OnMdiParentControlAdded );
+				this.mdiParent.ControlAdded += new ControlEventHandler( this.OnMdiParentControlAdded );
 				return;
+			}
 
+			this.mdiParent.ControlAdded -= new ControlEventHandler( this.OnMdiParentControlAdded );
 			this.mdiParent.MdiChildActivate += new EventHandler( this.OnMdiChildActivate );
 			this.mdiClientSubclasser = new MdiClientSubclasser( this, this.mdiClient );
 			this.CachedMdiClientSize();
@@ -1139,6 +1142,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 			if ( null == this.mdiParent )
 				return;
 
+			this.mdiParent.ControlAdded -= new ControlEventHandler( this.OnMdiParentControlAdded );
 			this.mdiParent.MdiChildActivate -= new EventHandler( this.OnMdiChildActivate );
 
 			foreach ( Form form in this.mdiParent.MdiChildren )
@@ -1153,6 +1157,12 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 			}
 
 			this.mdiClient = null;
+		}
+
+		private void OnMdiParentControlAdded( object sender, ControlEventArgs e )
+		{
+			if ( e.Control is MdiClient )
+				this.HookMdiParent();
 		}
 
 		private void HookForm( Form form )

@@ -1,4 +1,5 @@
 using System;
+using System.ComponentModel;
 using System.Drawing;
 using System.IO;
 using System.Linq;
@@ -17,9 +18,13 @@ namespace Dalriza.Tests.TabbedMdi
 
 		public UltraTabbedMdiManagerTests()
 		{
-			parent = new Form { IsMdiContainer = true, Size = new Size(800, 600), StartPosition = FormStartPosition.Manual, Location = new Point(0, 0) };
+			// As a form's designer half sets it up: the form becomes an MDI container after the manager is given it.
+			parent = new Form { Size = new Size(800, 600), StartPosition = FormStartPosition.Manual, Location = new Point(0, 0) };
 			manager = new UltraTabbedMdiManager();
+			((ISupportInitialize)manager).BeginInit();
 			manager.MdiParent = parent;
+			parent.IsMdiContainer = true;
+			((ISupportInitialize)manager).EndInit();
 			parent.Show();
 		}
 
@@ -204,6 +209,23 @@ namespace Dalriza.Tests.TabbedMdi
 			Assert.Equal(1, manager.TabGroups.Count);
 			Assert.Equal(a.Parent.ClientSize.Width, a.Width);
 			Assert.False(manager.HasHiddenTabs);
+		}
+
+		[Fact]
+		public void ResizingTheMdiFormKeepsTheGroupsInProportion()
+		{
+			Form a = AddChild("a");
+			Form b = AddChild("b");
+			manager.MoveToNewGroup(TabOf(b));
+			manager.TabGroups[0].Tabs[0].Activate();
+			Assert.InRange(a.Width - b.Width, -4, 4);
+
+			parent.Width += 200;
+			Application.DoEvents();
+
+			Assert.InRange(a.Width - b.Width, -4, 4);
+			Assert.Equal(a.Parent.ClientSize.Width, b.Right);
+			Assert.Equal(manager.TabGroups[0].Extent + manager.TabGroups[1].Extent, a.Parent.ClientSize.Width);
 		}
 	}
 }
