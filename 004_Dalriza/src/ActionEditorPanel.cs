@@ -50,7 +50,7 @@ public partial class ActionEditorPanel : ElementEditorBase
             sourceEdit.Items.Clear();
             sourceEdit.ResetSelection();
 
-            ElementUIList headerUIs = diagramUI.HeaderUI.GetElementUIs();
+            ElementUIList headerUIs = diagramUI.HeaderUI.GetAllLifelinedElements();
             int index = 0;
 
             ElementUIList.ElementUIListEnumerator enumerator = headerUIs.GetElementUIEnumerator();
@@ -59,7 +59,7 @@ public partial class ActionEditorPanel : ElementEditorBase
             {
                 while (enumerator.MoveNext())
                 {
-                    string headerName = enumerator.CurrentElementUI().GetElementName();
+                    string headerName = enumerator.CurrentElementUI.GetElementName();
 
                     if (headerName != null && headerName != string.Empty)
                     {
@@ -85,7 +85,7 @@ public partial class ActionEditorPanel : ElementEditorBase
 
         if (diagramUI != null)
         {
-            IClassifier classifier = diagramUI.ClassifierFromName(sourceEdit.Text);
+            IClassifier classifier = diagramUI.FindClassifier(sourceEdit.Text);
 
             if (classifier != null)
             {
@@ -140,9 +140,9 @@ public partial class ActionEditorPanel : ElementEditorBase
         hRouteUI.AlignWithGuideline = this.alignCheckBox.Checked;
         hRouteUI.SecondaryOption    = this.secondaryOptionCheckBox.Checked;
 
-        if (model.Source != null)
+        if (model.Header != null)
         {
-            hRouteUI.Source = model.Source.TriggerFromName(this.sourceEdit.Text);
+            hRouteUI.Source = model.FindElementData(this.sourceEdit.Text);
         }
         else
         {
@@ -189,7 +189,7 @@ public partial class ActionEditorPanel : ElementEditorBase
     {
         ActionElement hRouteUI = (ActionElement) element;
 
-        model.AddElement((DiagramElement) element, requestInfo.TargetElement, true);
+        model.InsertElement((DiagramElement) element, requestInfo.Location, true);
 
         if (hRouteUI.Source.Classifier != null && hRouteUI.Name != null && hRouteUI.Name.Length > 0)
         {

@@ -49,7 +49,7 @@ public partial class AttributeEditPage : ElementEditorBase
         {
             sourceEditorBox.Items.Clear();
             sourceEditorBox.ResetItems();
-            ElementUIList elementUIs = diagram.HeaderUI.GetElementUIs();
+            ElementUIList elementUIs = diagram.HeaderUI.GetAllLifelinedElements();
             int index = 0;
             ElementUIList.ElementUIListEnumerator enumerator = elementUIs.GetElementUIEnumerator();
             try
@@ -149,7 +149,7 @@ public partial class AttributeEditPage : ElementEditorBase
 
     protected override void CompleteElementCreate(Element2 element, DropTarget dropTarget, EditContext context)
     {
-        context.InsertElement((DiagramElement)element, dropTarget.Position, true);
+        context.InsertElement((DiagramElement)element, dropTarget.Location, true);
         sourceEditorBox.ClearSelection();
         nameEditor.Clear();
         textBox.Clear();

@@ -32,8 +32,8 @@ public class BodyElementUI : DiagramElementUI
 	#region Building
 	public override void Update(ModelUpdateEventType updateType)
 	{
-		base.Update(updateType);
 		BuildLifelines(updateType);
+		base.Update(updateType);
 		BuildGuidelines();
 	}
 
@@ -258,6 +258,144 @@ public class BodyElementUI : DiagramElementUI
 			previous = flow;
 		}
 		return bottom + margin - area.Top;
+	}
+	#endregion
+
+	#region Segments of the body
+	private ElementStripLayout m_scenarios;
+	private ElementStripLayout m_bodyLayout;
+	private object m_guidelineSegment;
+
+	/// <summary>
+	/// The strip beside the body where scenario braces stand.
+	/// </summary>
+	public ElementStripLayout ScenariosLayer
+	{
+		get
+		{
+			if (m_scenarios == null)
+				m_scenarios = CreateStrip();
+			return m_scenarios;
+		}
+	}
+
+	/// <summary>
+	/// The strip of the body itself where braces over the body stand.
+	/// </summary>
+	public ElementStripLayout BodyLayout
+	{
+		get
+		{
+			if (m_bodyLayout == null)
+				m_bodyLayout = CreateStrip();
+			return m_bodyLayout;
+		}
+	}
+
+	private ElementStripLayout CreateStrip()
+	{
+		ElementStripLayout strip = CreateElementUI(StringDecoder.DecodeString("\u001D/..?(\t?=7?4."), this) as ElementStripLayout;
+		if (strip == null)
+		{
+			strip = new ElementStripLayout();
+			strip.SetContext(Diagram);
+			strip.Parent = this;
+		}
+		strip.Bounds = Bounds;
+		return strip;
+	}
+
+	/// <summary>
+	/// The key of the segment the last brace took.
+	/// </summary>
+	public object GuidelineSegment
+	{
+		get {return m_guidelineSegment;}
+	}
+
+	/// <summary>
+	/// Takes a segment of the scenario strip for a brace, under its id.
+	/// </summary>
+	public void AllocateBodyFlowSegment(object id, int width)
+	{
+		ScenariosLayer.UpsertElement(false, id, null, Math.Max(1, width));
+		m_guidelineSegment = id;
+	}
+
+	/// <summary>
+	/// Takes a segment of the body strip (a double bar across the body).
+	/// </summary>
+	public void AllocateSegment()
+	{
+		m_guidelineSegment = new object();
+		BodyLayout.AddElement(false, m_guidelineSegment, null, 1);
+	}
+
+	/// <summary>
+	/// How far below the body's top a view stands.
+	/// </summary>
+	public int GetComponentOffsetFromTop(LayoutElement element)
+	{
+		return element.Bounds.Top - Bounds.Top;
+	}
+
+	/// <summary>
+	/// The width of the body's border.
+	/// </summary>
+	public int GetBorderWidth()
+	{
+		return 1;
+	}
+
+	/// <summary>
+	/// Reserves a segment of the body (not of a lifeline) for an asynchronous block.
+	/// </summary>
+	public void Reserve(bool outer, bool left, object key, object owner, int length)
+	{
+		if (key != null)
+			m_reserved[key] = length;
+	}
+
+	private Hashtable m_reserved = new Hashtable();
+
+	/// <summary>
+	/// A second view of a block for the other lifeline it reserves a segment on.
+	/// </summary>
+	public OperationShape Duplicate(OperationShape shape)
+	{
+		OperationShape copy = CreateElementUI(shape.Element) as OperationShape;
+		if (copy != null)
+			copy.Update(ModelUpdateEventType.ContentChange);
+		return copy;
+	}
+
+	private LayoutElement CreateElementUI(Element2 element)
+	{
+		return Diagram == null ? null : Diagram.CreateElementUI(element, this);
+	}
+
+	/// <summary>
+	/// Where on its lifeline an element stands in time: the lifeline's x and the element's top.
+	/// </summary>
+	public void FindTimePoint(FlowElementUI element, Lifeline2 lifeline, Rectangle box, out int x, out int y, bool flow)
+	{
+		x = lifeline == null ? box.Left : lifeline.Location.X;
+		y = flow ? element.DiagramRectangle.Top : box.Top;
+	}
+
+	/// <summary>
+	/// The documentation notes of the body's scenarios (its braces), in order.
+	/// </summary>
+	public ArrayList GetBodies()
+	{
+		ArrayList notes = new ArrayList();
+		foreach (DiagramElementUI child in subElementUIList)
+		{
+			DocumentedElement scenario = child.Element as DocumentedElement;
+			if (scenario != null)
+				notes.Add(new BodyDocumentationNote(scenario.Name, scenario.Documentation));
+		}
+		return notes;
 	}
 	#endregion
 

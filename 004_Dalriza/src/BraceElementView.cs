@@ -51,19 +51,19 @@ public class BraceElementView : GuidelinedElementUI, IScenarioBraceLocator
             m_guideContent.Paint(Graph, Look.TextAppearance);
         }
 
-        if(m_guidelineSegment != null && ((FlowElementUI) this).ElementModel != null && ElementModel != null)
+        if(m_guidelineSegment != null && ((FlowElementUI) this).ElementModel() != null && ElementModel != null)
         {
             Rectangle CheckRect = Rectangle.Empty;
             bool left = ElementModel.ToProceed;
 
             if (left)
-               CheckRect = ((FlowElementUI) this).ElementModel.ScenariosLayer.GetComponentRectangle(m_guidelineSegment);
+               CheckRect = ((FlowElementUI) this).ElementModel().ScenariosLayer.GetElementBounds(m_guidelineSegment);
             else
-               CheckRect = ((FlowElementUI) this).ElementModel.BodyLayout.GetComponentRectangle(m_guidelineSegment);
+               CheckRect = ((FlowElementUI) this).ElementModel().BodyLayout.GetElementBounds(m_guidelineSegment);
 
             if (CheckRect != Rectangle.Empty)
             {
-                int guidelineDistance = ((FlowElementUI) this).ElementModel.GetComponentOffsetFromTop(this);
+                int guidelineDistance = ((FlowElementUI) this).ElementModel().GetComponentOffsetFromTop(this);
 
                 Rectangle BraceRect =
                     new Rectangle(CheckRect.Left, Location.Top + brace_edge,
@@ -88,7 +88,7 @@ public class BraceElementView : GuidelinedElementUI, IScenarioBraceLocator
 
 	public override Rectangle ComputeContentRectangle(Rectangle r)
 	{
-		if(((FlowElementUI) this).ElementModel != null && Column != null && m_guideContent != null)
+		if(((FlowElementUI) this).ElementModel() != null && Column != null && m_guideContent != null)
 		{
 			ElementBase.Appearance2 Look = ResolvedAppearance;
 
@@ -197,11 +197,11 @@ public class BraceElementView : GuidelinedElementUI, IScenarioBraceLocator
                 bottomOffset = Column.PerformDUScaling(Look.BorderGeometry.Value.BorderWidth, false);
             }
 
-            if (((FlowElementUI) this).ElementModel != null)
+            if (((FlowElementUI) this).ElementModel() != null)
             {
-                ((FlowElementUI) this).ElementModel.AllocateBodyFlowSegment(scen.ID, bottomOffset);
+                ((FlowElementUI) this).ElementModel().AllocateBodyFlowSegment(scen.ID, bottomOffset);
 
-                m_guidelineSegment = ((FlowElementUI) this).ElementModel.GuidelineSegment;
+                m_guidelineSegment = ((FlowElementUI) this).ElementModel().GuidelineSegment;
             }
         }
 
@@ -215,6 +215,14 @@ public class BraceElementView : GuidelinedElementUI, IScenarioBraceLocator
     }
 
     // Line up the braces on the side.
+    /// <summary>
+    /// Paints the brace's end beside the scenario: a brace from the tip to the box.
+    /// </summary>
+    protected void PaintBraceEnding(Graphics graph, BraceOrientation orientation, DiagramColor color, ContentLayout text, Point tip, Rectangle box, bool secondary)
+    {
+        LayoutElement.DrawBrace(graph, orientation, color == null ? Color.Black : color.GetColor(), null, tip, box, secondary);
+    }
+
     protected void DrawGuidelines(Graphics Graph, ElementBase.Appearance2 Look)
     {
         //  Paint the lines that go across in order to mask the lines of other component faces.

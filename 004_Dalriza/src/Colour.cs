@@ -58,6 +58,11 @@ public struct Colour
 		get {return m_value;}
 	}
 
+	public double ToDouble()
+	{
+		return m_value;
+	}
+
 	public DMUnit Unit
 	{
 		get {return m_unit == DMUnit.Default ? DMUnit.Inches : m_unit;}
@@ -74,6 +79,14 @@ public struct Colour
 			case DMUnit.Milimiters: return m_value / 25.4;
 			default: return m_value;
 		}
+	}
+
+	/// <summary>
+	/// The measure in hundredths of an inch.
+	/// </summary>
+	public static explicit operator int(Colour value)
+	{
+		return (int)Math.Round(value.GetBase100Value() * 100);
 	}
 
 	public static bool AreDifferent(Colour a, Colour b)

@@ -1,24 +1,46 @@
 using System.Drawing;
+using Dalriza.SDB;
 
 /// <summary>
-/// Forgetting the size measured for the text.
+/// Forgetting the size measured for the text, and placing the text's box.
 /// </summary>
 public partial class ContentRenderer
 {
+	private HAlign m_alignment = HAlign.Default;
+
 	/// <summary>
 	/// Makes the next layout measure the text again.
 	/// </summary>
-	protected void ResetText()
+	public void ResetText()
 	{
 		m_minimumRequiredSize = new Size(-1, -1);
 	}
 
-	/// <summary>
-	/// The view this text belongs to.
-	/// </summary>
-	public LayoutElement ParentItem
+	public void SetBounds(Rectangle bounds)
 	{
-		get {return Parent;}
-		set {Parent = value;}
+		SetSize(bounds);
+		PositionElements();
+	}
+
+	public void SetRectangle(Rectangle bounds)
+	{
+		SetBounds(bounds);
+	}
+
+	/// <summary>
+	/// Whether the text has a format label (a text of its own is shown).
+	/// </summary>
+	public bool HasFormatLabel
+	{
+		get {return m_text != null && m_text.Length > 0;}
+	}
+
+	/// <summary>
+	/// How the text aligns in a table cell.
+	/// </summary>
+	public HAlign Alignment
+	{
+		get {return m_alignment;}
+		set {m_alignment = value;}
 	}
 }

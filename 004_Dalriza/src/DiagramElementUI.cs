@@ -3,6 +3,7 @@ using System.Collections;
 using System.Drawing;
 using Dalriza.SDB;
 using Dalriza.SDB.Sequence;
+using SequenceDiagramEditor;
 
 public class DiagramElementUI : LayoutElement, IElementUIHost
 {

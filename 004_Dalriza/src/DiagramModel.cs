@@ -12,7 +12,14 @@ public class DiagramModel : ModelNode
 	private UndoManager2 m_undo = new UndoManager2();
 	private bool m_modified;
 
+	private Hashtable m_views = new Hashtable();
+
 	public event EventHandler ModelUpdated;
+
+	/// <summary>
+	/// The node selected or changed (the model tree and the windows follow it).
+	/// </summary>
+	public event ElementLinkEventHandler UpdateClients;
 
 	public DiagramModel()
 	{
@@ -47,6 +54,48 @@ public class DiagramModel : ModelNode
 			if (ModelUpdated != null)
 				ModelUpdated(this, EventArgs.Empty);
 		}
+	}
+
+	/// <summary>
+	/// Tells the model tree and the windows that a node (null: the model) changed.
+	/// </summary>
+	public void FireUpdateEvent(ModelNode node, ModelUpdateEventType eventType, int detail)
+	{
+		SetDirty(eventType);
+		if (UpdateClients != null)
+			UpdateClients(this, new ElementEventArgs(node));
+	}
+
+	public void AddUpdateClient(ElementLinkEventHandler handler)
+	{
+		UpdateClients += handler;
+	}
+
+	public void RemoveUpdateClient(ElementLinkEventHandler handler)
+	{
+		UpdateClients -= handler;
+	}
+
+	/// <summary>
+	/// The window open on a node, or null.
+	/// </summary>
+	public System.Windows.Forms.Form GetViewForNode(ModelNode node)
+	{
+		System.Windows.Forms.Form view = node == null ? null : m_views[node] as System.Windows.Forms.Form;
+		if (view != null && view.IsDisposed)
+		{
+			m_views.Remove(node);
+			return null;
+		}
+		return view;
+	}
+
+	public void SetViewForNode(ModelNode node, System.Windows.Forms.Form view)
+	{
+		if (view == null)
+			m_views.Remove(node);
+		else
+			m_views[node] = view;
 	}
 
 	/// <summary>

@@ -24,6 +24,26 @@ public class DiagramPrinter : SequenceDiagramPrinter
         Initialize(new Size(2 * LabelWidth + 10, 0));
     }
 
+    private Point m_origin;
+
+    /// <summary>
+    /// Where the printed table starts: beside the label column.
+    /// </summary>
+    protected Point Origin
+    {
+        get { return m_origin; }
+    }
+
+    protected void Initialize(Size origin)
+    {
+        m_origin = new Point(origin.Width, origin.Height);
+    }
+
+    protected void Initialize(SizeF scale)
+    {
+        ScaleFactor = scale;
+    }
+
     private ArrayList m_scenarios;
     private Hashtable m_bodyPages;
     private Hashtable m_guidelineBottom;
@@ -64,7 +84,7 @@ public class DiagramPrinter : SequenceDiagramPrinter
     {
         base.PositionElements(doc);
 
-        base.ApplyMinimumMargins(doc.DefaultPageSettings);
+        this.ApplyMinimumMargins(doc.DefaultPageSettings);
 
         Size pageSize = GetPageSize(doc.DefaultPageSettings);
         Graphics Graph = GetGraphics();
@@ -93,7 +113,7 @@ public class DiagramPrinter : SequenceDiagramPrinter
 
     protected override int ComputeTotalPageCount(PrintDocument doc)
     {
-        base.ApplyMinimumMargins(doc.DefaultPageSettings);
+        this.ApplyMinimumMargins(doc.DefaultPageSettings);
 
         Size pageSize = GetPageSize(doc.DefaultPageSettings);
         int YPosition = 0;

@@ -173,7 +173,7 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 		Size bodySize = m_bodyUI.MinimumRequiredSize();
 		m_bodyUI.Bounds = new Rectangle(margin, m_headerUI.Bounds.Bottom + 1, width, bodySize.Height);
 		m_bodyUI.PositionElements();
-		m_extent = Rectangle.Union(m_headerUI.GetBounds(), m_bodyUI.GetBounds());
+		m_extent = Rectangle.Union(m_headerUI.Bounds, m_bodyUI.GetBounds());
 		m_extent = Rectangle.FromLTRB(0, 0, m_extent.Right + margin, m_extent.Bottom + margin);
 		m_bounds = m_extent;
 		UpdateScrollSize();
@@ -481,6 +481,18 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 		get {return false;}
 	}
 	#endregion
+
+	/// <summary>
+	/// The classifier of the header element named by the text, or null.
+	/// </summary>
+	public IClassifier FindClassifier(string name)
+	{
+		EditContext diagram = SequenceDiagram;
+		if (diagram == null)
+			return null;
+		ElementData element = diagram.FindElementData(name);
+		return element == null ? null : element.Classifier;
+	}
 
 	#region IDiagramElementUI
 	public void LinkStatusChanged(DiagramElementUI elementUI, DiagramLinkAction action)

@@ -108,7 +108,7 @@ public class DocumentedElementEditor : ElementEditorBase
     protected override void CompleteElementCreate(Element2 anElement, DropTarget aDiagramElement,
                                             EditContext actions)
     {
-        actions.AddCommand((DiagramElement)anElement, aDiagramElement.Column, true);
+        actions.InsertElement((DiagramElement)anElement, aDiagramElement.Location, true);
 
         TitleEdit.Clear();
         DocumentationEdit.Clear();

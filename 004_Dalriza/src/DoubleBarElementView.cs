@@ -30,9 +30,9 @@ public class DoubleBarElementView : FlowElementUI, IBarElement
 
     public override void PerformSegmentReservation()
     {
-        if (((FlowElementUI) this).ElementModel != null)
+        if (((FlowElementUI) this).ElementModel() != null)
         {
-            ((FlowElementUI) this).ElementModel.AllocateSegment();
+            ((FlowElementUI) this).ElementModel().AllocateSegment();
         }
     }
 
@@ -111,7 +111,7 @@ public class DoubleBarElementView : FlowElementUI, IBarElement
 
     public override Rectangle ComputeContentRectangle(Rectangle r)
     {
-        if (((FlowElementUI) this).ElementModel != null && Column != null && m_guideContent != null)
+        if (((FlowElementUI) this).ElementModel() != null && Column != null && m_guideContent != null)
         {
             ElementBase.Appearance2 Look = ResolvedAppearance;
 

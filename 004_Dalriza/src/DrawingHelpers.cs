@@ -34,6 +34,11 @@ public static class DrawingHelpers
 			graphics.SmoothingMode = mode;
 		}
 
+		public static void DrawLine(Graphics graphics, Pen pen, int x1, int y1, int x2, int y2)
+		{
+			DrawLine(graphics, pen, new Point(x1, y1), new Point(x2, y2));
+		}
+
 		public static void PaintHorizontalLine(Graphics graphics, Pen pen, int x1, int y1, int x2, int y2)
 		{
 			DrawLine(graphics, pen, new Point(x1, y1), new Point(x2, y2));

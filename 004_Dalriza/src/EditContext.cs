@@ -1,7 +1,9 @@
 using System;
 using System.Collections;
+using Dalriza.SDB.Sequence;
 using Dalriza.SDB;
 using Dalriza.SDB.Diagram;
+using Dalriza.SDB;
 
 /// <summary>
 /// A sequence diagram: its header (the lifelines, left to right) and its body (the ordered
@@ -18,6 +20,15 @@ public class EditContext : DocumentInfoBase
 	private bool m_showDescription = true;
 	private NoteDisplayLevel m_noteLevel = NoteDisplayLevel.Detailed;
 	private bool m_showDocumentationTips;
+	private ContentLayout m_titleLayout = CreateTitleLayout();
+
+	private static ContentLayout CreateTitleLayout()
+	{
+		ContentLayout layout = new ContentLayout();
+		layout.TextFormat.Bold = System.Windows.Forms.CheckState.Checked;
+		layout.HorizontalAlignment = HAlign.Center;
+		return layout;
+	}
 
 	public EditContext(ModelNode owner) : base(owner)
 	{
@@ -107,6 +118,58 @@ public class EditContext : DocumentInfoBase
 			LinkStatus(this, new DiagramLinkEventArgs(action, element.ElementId));
 	}
 
+	/// <summary>
+	/// Whether the title is the diagram's own (else the first title node of the model).
+	/// </summary>
+	public bool TitleInLayout()
+	{
+		return m_title.Length > 0;
+	}
+
+	/// <summary>
+	/// The node whose name stands for the diagram's title: the diagram's node.
+	/// </summary>
+	public ModelNode GetFirstTitle()
+	{
+		return GetOwner();
+	}
+
+	/// <summary>
+	/// The format of the title and description.
+	/// </summary>
+	public ContentLayout TitleLayout
+	{
+		get {return m_titleLayout;}
+	}
+
+	/// <summary>
+	/// Gives a title's format the diagram's title settings.
+	/// </summary>
+	public void ApplyTitleLayout(ContentLayout layout)
+	{
+		layout.TextFormat.SetSettings(m_titleLayout.TextFormat);
+		layout.HorizontalAlignment = m_titleLayout.HorizontalAlignment;
+		layout.AutoWidth = m_titleLayout.AutoWidth;
+		layout.MaxWidth = m_titleLayout.MaxWidth;
+	}
+
+	/// <summary>
+	/// Gives a description's format the diagram's settings.
+	/// </summary>
+	public void SetProperties(ContentLayout layout)
+	{
+		ApplyTitleLayout(layout);
+		layout.TextFormat.Bold = System.Windows.Forms.CheckState.Unchecked;
+	}
+
+	/// <summary>
+	/// Whether the description is shown.
+	/// </summary>
+	public bool IsVisible
+	{
+		get {return ShouldDisplayDescription();}
+	}
+
 	public NoteDisplayLevel NoteLevel
 	{
 		get {return m_noteLevel;}
@@ -128,6 +191,41 @@ public class EditContext : DocumentInfoBase
 	public void AddBodyElement(ElementBase element)
 	{
 		m_body.InsertElementAtLocation(m_body.GetInsertionPositions(), element);
+	}
+
+	/// <summary>
+	/// Puts an element into the diagram: a header element at a place of the header, a body
+	/// element at an insertion position of the body; with record, an undoable insertion.
+	/// </summary>
+	public void InsertElement(DiagramElement element, int location, bool record)
+	{
+		if (element is ElementData)
+		{
+			Element2 header = m_header;
+			int index = Math.Max(0, Math.Min(location < 0 ? m_header.SubElementCount : location, m_header.SubElementCount));
+			m_header.OModelElements.Insert(index, element);
+			element.Parent = header;
+			SetDirty(ModelUpdateEventType.StructuralChange);
+			return;
+		}
+		if (location < 0)
+			location = m_body.GetInsertionPositions();
+		if (record)
+		{
+			SequenceElementList list = new SequenceElementList(this);
+			list.AddElement(element);
+			AddCommandAction(new InsertCommand(this, GetOwner(), list, new DropTarget(location, InsertionPositionArea.Body), 10, string.Empty), true);
+		}
+		m_body.InsertElementAtLocation(location, element);
+	}
+
+	/// <summary>
+	/// Puts an element in the place of another (an edit that changes the element's kind).
+	/// </summary>
+	public void ReplaceElement(DiagramElement oldElement, DiagramElement newElement, bool record)
+	{
+		DiagramElement container = oldElement.IsHeaderElement ? (DiagramElement)m_header : m_body;
+		container.ReplaceElement(oldElement, newElement);
 	}
 
 	/// <summary>

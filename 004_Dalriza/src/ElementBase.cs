@@ -41,6 +41,125 @@ public abstract class ElementBase : DiagramElement
 		get {return GetType().Name;}
 	}
 
+	#region Place and name
+	private string m_name = string.Empty;
+	private ElementData m_source;
+	private ElementData m_destination;
+	private bool m_captionVisible = true;
+
+	/// <summary>
+	/// The element's name (a message's, an action's, a timer's...).
+	/// </summary>
+	public virtual string Name
+	{
+		get {return m_name;}
+		set
+		{
+			string name = value == null ? string.Empty : value;
+			if (name != m_name)
+			{
+				m_name = name;
+				SetDirty(ModelUpdateEventType.ContentChange);
+			}
+		}
+	}
+
+	/// <summary>
+	/// The lifeline the element stands on or starts at.
+	/// </summary>
+	public ElementData Source
+	{
+		get {return m_source;}
+		set
+		{
+			if (value != m_source)
+			{
+				m_source = value;
+				SetDirty(ModelUpdateEventType.StructuralChange);
+			}
+		}
+	}
+
+	/// <summary>
+	/// The lifeline the element goes to, for one that runs between two.
+	/// </summary>
+	public ElementData Destination
+	{
+		get {return m_destination;}
+		set
+		{
+			if (value != m_destination)
+			{
+				m_destination = value;
+				SetDirty(ModelUpdateEventType.StructuralChange);
+			}
+		}
+	}
+
+	/// <summary>
+	/// Whether the element's caption may be shown.
+	/// </summary>
+	public bool CaptionCanBeVisible
+	{
+		get {return m_captionVisible;}
+		set
+		{
+			if (value != m_captionVisible)
+			{
+				m_captionVisible = value;
+				SetDirty(ModelUpdateEventType.ContentChange);
+			}
+		}
+	}
+
+	public override string ElementName
+	{
+		get {return m_name;}
+	}
+
+	public override void Save(Element2 other)
+	{
+		base.Save(other);
+		ElementBase element = other as ElementBase;
+		if (element != null)
+		{
+			element.m_name = m_name;
+			element.m_source = m_source;
+			element.m_destination = m_destination;
+			element.m_captionVisible = m_captionVisible;
+		}
+	}
+
+	public override void Restore(Element2 other)
+	{
+		base.Restore(other);
+		ElementBase element = other as ElementBase;
+		if (element != null)
+		{
+			m_name = element.m_name;
+			m_source = element.m_source;
+			m_destination = element.m_destination;
+			m_captionVisible = element.m_captionVisible;
+		}
+	}
+
+	/// <summary>
+	/// A copy refers to the copies of the lifelines copied with it (or the same ones).
+	/// </summary>
+	public override void InitializeFromTemplate(DiagramElement template, ElementMapper context)
+	{
+		base.InitializeFromTemplate(template, context);
+		ElementBase element = template as ElementBase;
+		if (element != null)
+		{
+			if (element.m_source != null)
+				m_source = context.GetMatchingElement(element.m_source) as ElementData;
+			if (element.m_destination != null)
+				m_destination = context.GetMatchingElement(element.m_destination) as ElementData;
+		}
+	}
+	#endregion
+
 	public virtual ElementLayout Layout
 	{
 		get {return ElementLayout.Flow;}
@@ -64,7 +183,7 @@ public abstract class ElementBase : DiagramElement
 	/// </summary>
 	public virtual bool IsRelated(ElementData data)
 	{
-		return false;
+		return data != null && (data == m_source || data == m_destination);
 	}
 
 	/// <summary>
@@ -124,7 +243,9 @@ public abstract class ElementBase : DiagramElement
 	/// </summary>
 	public Appearance2 GetResolvedAppearance()
 	{
-		Appearance2 values = new Appearance2();
+		Appearance2 values = CreateAppearance() as Appearance2;
+		if (values == null)
+			values = new Appearance2();
 		if (HasAppearance)
 			values.CopyFrom((AppearanceValues)Appearance);
 		ResolveAppearance(values);

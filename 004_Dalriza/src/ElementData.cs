@@ -47,6 +47,40 @@ public abstract class ElementData : DiagramElement
 		get {return GetType().Name;}
 	}
 
+	/// <summary>
+	/// The classifier the lifeline is an instance of (it keeps the names used with it), or null.
+	/// </summary>
+	public IClassifier Classifier
+	{
+		get {return m_classifier;}
+		set
+		{
+			if (value != m_classifier)
+			{
+				m_classifier = value;
+				SetDirty(ModelUpdateEventType.ContentChange);
+			}
+		}
+	}
+
+	private IClassifier m_classifier;
+
+	public override void Save(Element2 other)
+	{
+		base.Save(other);
+		ElementData data = other as ElementData;
+		if (data != null)
+			data.m_classifier = m_classifier;
+	}
+
+	public override void Restore(Element2 other)
+	{
+		base.Restore(other);
+		ElementData data = other as ElementData;
+		if (data != null)
+			m_classifier = data.m_classifier;
+	}
+
 	public override string ElementName
 	{
 		get {return Text;}

@@ -71,9 +71,9 @@ public class ElementEditorBase : ControlPage
     {
         ResetPage();
 
-        if(activeElement != null && (activeElement.ElementModel() is EndpointElement2))
+        if(activeElement != null && (activeElement.ElementModel is EndpointElement2))
         {
-            EndpointElement2 uiTrigger = (EndpointElement2) activeElement.ElementModel();
+            EndpointElement2 uiTrigger = (EndpointElement2) activeElement.ElementModel;
 
             string headerName = string.Empty;
 

@@ -171,7 +171,7 @@ public class ElementStripLayout : DiagramElementUI
 		// Look for existing one.
 		foreach (Binding dataElement in mDataElements)
 		{
-			if (dataElement.IsReady && dataElement.Element == type)
+			if (dataElement.IsReady && dataElement.Source == type)
 			{
 				dataElement.RaiseCount(width);
 
@@ -216,7 +216,7 @@ public class ElementStripLayout : DiagramElementUI
 	{
 		foreach (Binding dataElement in mDataElements)
 		{
-			if (dataElement.Element == type)
+			if (dataElement.Source == type)
 				return dataElement.State.Bounds;
 		}
 
@@ -227,7 +227,7 @@ public class ElementStripLayout : DiagramElementUI
 	{
 		foreach (Binding dataElement in mDataElements)
 		{
-			if (dataElement.Element == sDataType)
+			if (dataElement.Source == sDataType)
 			{
 				mDistanceElementsForDrawing.Insert(0, dataElement);
 				break;
@@ -291,7 +291,7 @@ public class ElementStripLayout : DiagramElementUI
 	{
 		foreach (Binding dataElement in mDataElements)
 		{
-			if (dataElement.Element == type)
+			if (dataElement.Source == type)
 				return true;
 		}
 

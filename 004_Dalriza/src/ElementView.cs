@@ -73,6 +73,22 @@ public class ElementView : LayoutElement
 		}
 	}
 
+	/// <summary>
+	/// Paints the text in the format's font and colour.
+	/// </summary>
+	public void Paint(Graphics graphics, ContentLayout format)
+	{
+		if (format == null)
+		{
+			Render(graphics, null);
+			return;
+		}
+		FontInfo font = format.TextFormat.Clone();
+		if (font.Color.IsEmpty && !format.Appearance.IsForeColorDefault)
+			font.Color = format.TextColor;
+		Render(graphics, font);
+	}
+
 	public override void Draw(Graphics graphics, Rectangle clippingRect)
 	{
 		Render(graphics, null);

@@ -8,7 +8,7 @@ using System.Windows.Forms;
 /// The window (an MDI child tab of the main window) that shows a diagram node: its diagram in a
 /// DiagramView2.
 /// </summary>
-public class ElementView2 : Form
+public class ElementView2 : Form, IViewContainerHost
 {
 	private ActionItem m_node;
 	private DiagramView2 m_view;
@@ -52,6 +52,14 @@ public class ElementView2 : Form
 	public DiagramView2 DiagramView
 	{
 		get {return m_view;}
+	}
+
+	/// <summary>
+	/// Follows the links the diagram's elements show (clicks and pointer passing).
+	/// </summary>
+	public void RegisterDiagramLinkActionClientHandler(ElementEventHandler handler)
+	{
+		m_view.LinkStatus += handler;
 	}
 
 	/// <summary>

@@ -56,14 +56,6 @@ public class EndpointElement : GuidelinedElementUI
 		}
 	}
 
-	/// <summary>
-	/// The view the end point is aligned with: the message itself.
-	/// </summary>
-	public LayoutElement ParentItem
-	{
-		get {return this;}
-	}
-
 	#region Update and layout
 	public override void Update(ModelUpdateEventType updateType)
 	{
@@ -75,7 +67,7 @@ public class EndpointElement : GuidelinedElementUI
 		if (message == null || body == null || Diagram == null)
 			return;
 		m_source = body.FindLifeline(message.Source);
-		m_target = body.FindLifeline(message.Target);
+		m_target = body.FindLifeline(message.Destination);
 		if (m_label == null || updateType >= ModelUpdateEventType.ModelChange)
 			m_label = Diagram.CreateElementUI(string.Empty, this) as ContentRenderer;
 		if (m_label != null)

@@ -110,6 +110,22 @@ public class FontInfo
 		}
 	}
 
+	/// <summary>
+	/// Takes over another font's settings.
+	/// </summary>
+	public void SetSettings(FontInfo other)
+	{
+		if (other == null)
+			return;
+		m_name = other.m_name;
+		m_size = other.m_size;
+		m_bold = other.m_bold;
+		m_italic = other.m_italic;
+		m_underline = other.m_underline;
+		m_strikeout = other.m_strikeout;
+		m_color = other.m_color;
+	}
+
 	public FontInfo Clone()
 	{
 		return (FontInfo)MemberwiseClone();

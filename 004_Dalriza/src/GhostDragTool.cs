@@ -30,6 +30,33 @@ public class GhostDragTool : EffectDragHandler
 	/// <summary>
 	/// A new drag starts with no frames, so the first move draws without erasing.
 	/// </summary>
+	/// <summary>
+	/// Takes the freely placed items of the selection along with the target, each keeping its
+	/// offset from the target; false when there is nothing to move.
+	/// </summary>
+	public virtual bool PrepareForDrag(SelectionHistory selection, DiagramElementUI target, Point pt)
+	{
+		m_elements.Clear();
+		m_offsets.Clear();
+		if (target == null || !target.IsFreeElementUI)
+			return false;
+		m_primary = target;
+		Rectangle primaryBounds = ((LayoutElement)target).Bounds;
+		m_grab_offset = new Point(primaryBounds.X - pt.X, primaryBounds.Y - pt.Y);
+		m_elements.Add(target);
+		m_offsets[target] = Point.Empty;
+		foreach (DiagramElementUI ui in selection.Items)
+		{
+			if (ui != target && ui.IsFreeElementUI && !m_elements.Contains(ui))
+			{
+				Rectangle bounds = ((LayoutElement)ui).Bounds;
+				m_elements.Add(ui);
+				m_offsets[ui] = new Point(bounds.X - primaryBounds.X, bounds.Y - primaryBounds.Y);
+			}
+		}
+		return true;
+	}
+
 	public override bool StartDrag(Point pt, bool copy)
 	{
 		base.StartDrag(pt, copy);
@@ -44,7 +71,7 @@ public class GhostDragTool : EffectDragHandler
 		Point logical = View.ConvertClientToLogical(pt);
 		// Erase the old reversible frames before drawing the new ones; drawing twice in one spot
 		// would invert it back.
-		ApplyCursor();
+		CurrentEffect();
 		DrawFrames(logical);
 		m_last_point = logical;
 

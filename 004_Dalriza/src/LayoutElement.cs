@@ -59,6 +59,11 @@ public class LayoutElement
 		get {return Diagram;}
 	}
 
+	public IDiagramView Column
+	{
+		get {return Diagram;}
+	}
+
 	public void SetContext(IDiagramView view)
 	{
 		m_view = view;
@@ -81,6 +86,39 @@ public class LayoutElement
 	/// <summary>
 	/// The nearest view above this one of the type, or null.
 	/// </summary>
+	/// <summary>
+	/// The view this one belongs to.
+	/// </summary>
+	public LayoutElement ParentItem
+	{
+		get {return Parent;}
+		set {Parent = value;}
+	}
+
+	/// <summary>
+	/// The body view this view stands in, or null.
+	/// </summary>
+	public BodyElementUI BodyUI
+	{
+		get {return GetAncestor(typeof(BodyElementUI)) as BodyElementUI;}
+	}
+
+	/// <summary>
+	/// The lifeline of the element the view's element belongs to (the lifeline it goes to, else
+	/// the one it stands on), or null.
+	/// </summary>
+	protected Lifeline2 OwnerLifeline
+	{
+		get
+		{
+			ElementBase element = m_element as ElementBase;
+			BodyElementUI body = BodyUI;
+			if (element == null || body == null)
+				return null;
+			return body.FindLifeline(element.Destination != null ? element.Destination : element.Source);
+		}
+	}
+
 	public LayoutElement GetAncestor(Type type)
 	{
 		LayoutElement parent = m_parent;
@@ -178,6 +216,16 @@ public class LayoutElement
 		set {diagramRectangle = value;}
 	}
 
+	public Rectangle Location
+	{
+		get {return diagramRectangle;}
+	}
+
+	public void SetElementBoundaries(Rectangle bounds)
+	{
+		diagramRectangle = bounds;
+	}
+
 	public Point LocalPosition
 	{
 		get {return diagramRectangle.Location;}
@@ -264,6 +312,18 @@ public class LayoutElement
 		using (Pen pen = new Pen(color, 1))
 		{
 			graphics.DrawRectangle(pen, Rectangle.Inflate(bounds, depth / 2, depth / 2));
+		}
+	}
+
+	/// <summary>
+	/// Paints the small squares that mark a selected box's corners.
+	/// </summary>
+	public static void DrawSelectDots(Graphics graphics, Rectangle bounds, int size, Color color)
+	{
+		using (SolidBrush brush = new SolidBrush(color))
+		{
+			foreach (Point corner in new Point[] {RectangleCorners.TopLeft(bounds), RectangleCorners.TopRight(bounds), RectangleCorners.BottomLeft(bounds), RectangleCorners.BottomRight(bounds)})
+				graphics.FillRectangle(brush, corner.X - size / 2, corner.Y - size / 2, size, size);
 		}
 	}
 

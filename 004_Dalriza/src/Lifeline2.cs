@@ -147,6 +147,11 @@ public class Lifeline2 : LayoutElement
 		m_segments[key] = new Rectangle(x, m_top, width, Math.Max(0, m_bottom - m_top));
 	}
 
+	public void Reserve(bool outer, bool left, object key, object owner, int length)
+	{
+		ReserveSegment(outer, left, key, owner, length);
+	}
+
 	/// <summary>
 	/// The segment reserved under the key, or an empty rectangle.
 	/// </summary>

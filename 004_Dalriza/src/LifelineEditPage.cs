@@ -81,14 +81,14 @@ public partial class LifelineEditPage : ElementEditorBase
 			this.SourceEditor.Items.Clear();
 			this.SourceEditor.ResetItems();
 
-			ElementUIList listNames = _Diagram.HeaderUI.GetElementUIs();
+			ElementUIList listNames = _Diagram.HeaderUI.GetAllLifelinedElements();
 			int index = 0;
 			ElementUIList.ElementUIListEnumerator enumerator = listNames.GetElementUIEnumerator();
 			try
 			{
 				while (enumerator.MoveNext())
 				{
-					ElementUI elementUI = enumerator.CurrentElementUI();
+					ElementUI elementUI = enumerator.CurrentElementUI;
 					string name = elementUI.GetElementName();
 					if (name != null)
 					{
@@ -216,9 +216,9 @@ public partial class LifelineEditPage : ElementEditorBase
 		destState.Documentation = this.DocumentationEditor.Text;
 		destState.CaptionCanBeVisible = this.CaptionVisibleCheckbox.Checked;
 		destState.IsAbstractState = this.IsAbstractCheckbox.Checked;
-		if (DID.ActiveHeader != null)
+		if (DID.Header != null)
 		{
-			destState.Source = DID.ActiveHeader.FindEntity(this.SourceEditor.Text);
+			destState.Source = DID.FindElementData(this.SourceEditor.Text);
 		}
 		else
 		{
@@ -277,7 +277,7 @@ public partial class LifelineEditPage : ElementEditorBase
 	protected override void CompleteElementCreate(Element2 element, DropTarget parent, EditContext DID)
 	{
 		LifelineDefinition state = (LifelineDefinition)element;
-		DID.AddElement((DiagramElement)element, parent.ParentItem, true);
+		DID.InsertElement((DiagramElement)element, parent.Location, true);
 
 		if (state.Source.Classifier != null && state.Name != null && state.Name.Length > 0)
 		{

@@ -77,6 +77,37 @@ public class LifelineNodeItem:GuidelinedElementUI
 		return Rectangle.Empty;
 	}
 
+	/// <summary>
+	/// The box the state's text may take on its lifeline.
+	/// </summary>
+	protected Rectangle LifelineBox
+	{
+		get {return ClipInfo.IsEmpty ? DiagramRectangle : ClipInfo;}
+	}
+
+	/// <summary>
+	/// The width the state's text may take around its lifeline.
+	/// </summary>
+	protected int ComputeGuidelineOffset(int x, int y, bool flow)
+	{
+		Rectangle box = LifelineBox;
+		if (box.Width <= 0)
+			return -1;
+		return 2 * System.Math.Max(0, System.Math.Min(x - box.Left, box.Right - x));
+	}
+
+	/// <summary>
+	/// The left of a box of the width centred on the lifeline, kept inside the lifeline's box.
+	/// </summary>
+	protected int ClampGuidelinePosition(int x, int y, bool flow, int lifelineX, int width)
+	{
+		int left = lifelineX - width / 2;
+		Rectangle box = LifelineBox;
+		if (box.Width > 0)
+			left = System.Math.Max(box.Left, System.Math.Min(left, box.Right - width));
+		return left;
+	}
+
 	public override Size MinimumRequiredSize()
 	{
 		return Size.Empty;

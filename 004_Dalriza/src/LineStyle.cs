@@ -10,8 +10,8 @@ using Dalriza.SDB;
 [Serializable]
 public class LineStyle
 {
-	private DiagramColor m_color = new DiagramColor(Color.Black);
-	private DiagramColor m_backColor = new DiagramColor(Color.White);
+	private DiagramColor m_color = new DiagramColor(System.Drawing.Color.Black);
+	private DiagramColor m_backColor = new DiagramColor(System.Drawing.Color.White);
 	private float m_width = 1f;
 	private DefaultableDashStyle m_dash = DefaultableDashStyle.Default;
 	private bool m_isNull;

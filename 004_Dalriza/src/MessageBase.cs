@@ -4,8 +4,9 @@ using Dalriza.SDB;
 using Dalriza.SDB.Sequence;
 
 /// <summary>
-/// Base of the messages that run from one lifeline to another (call, return, creation,
-/// destruction); their view draws the line between the two lifelines with its end points.
+/// Base of the messages that run from one lifeline (Source) to another (Destination): calls,
+/// returns, creations, destructions; their view draws the line between the two lifelines with
+/// its end points.
 /// </summary>
 public class MessageBase : ElementBase
 {
@@ -31,59 +32,86 @@ public class MessageBase : ElementBase
 		}
 	}
 
-	private ElementData m_source;
-	private ElementData m_target;
+	private string m_attributes = string.Empty;
+	private string m_returnText = string.Empty;
+	private bool m_asynchronous;
+	private bool m_returnable;
+	private bool m_embeddedReturn;
 
 	public MessageBase()
 	{
 	}
 
-	public MessageBase(ElementData source, ElementData target)
+	public MessageBase(ElementData source, ElementData destination)
 	{
-		m_source = source;
-		m_target = target;
+		Source = source;
+		Destination = destination;
 	}
 
 	/// <summary>
-	/// The lifeline the message starts at.
+	/// The message's arguments.
 	/// </summary>
-	public ElementData Source
+	public string Attributes
 	{
-		get {return m_source;}
-		set
-		{
-			if (value != m_source)
-			{
-				m_source = value;
-				SetDirty(ModelUpdateEventType.StructuralChange);
-			}
-		}
+		get {return m_attributes;}
+		set {m_attributes = value == null ? string.Empty : value; SetDirty(ModelUpdateEventType.ContentChange);}
+	}
+
+	public bool IsAsynchronous
+	{
+		get {return m_asynchronous;}
+		set {m_asynchronous = value; SetDirty(ModelUpdateEventType.ContentChange);}
+	}
+
+	public bool IsSynchronous
+	{
+		get {return !m_asynchronous;}
+		set {IsAsynchronous = !value;}
 	}
 
 	/// <summary>
-	/// The lifeline the message goes to.
+	/// True for a message that answers a call.
 	/// </summary>
-	public ElementData Target
+	public virtual bool IsReturnMessage
 	{
-		get {return m_target;}
-		set
-		{
-			if (value != m_target)
-			{
-				m_target = value;
-				SetDirty(ModelUpdateEventType.StructuralChange);
-			}
-		}
+		get {return false;}
+	}
+
+	/// <summary>
+	/// Whether the call is answered.
+	/// </summary>
+	public bool IsReturnable
+	{
+		get {return m_returnable;}
+		set {m_returnable = value; SetDirty(ModelUpdateEventType.ContentChange);}
+	}
+
+	/// <summary>
+	/// Whether the answer is shown with the call (no return message of its own).
+	/// </summary>
+	public bool EmbeddedReturn
+	{
+		get {return m_embeddedReturn;}
+		set {m_embeddedReturn = value; SetDirty(ModelUpdateEventType.ContentChange);}
+	}
+
+	public string ReturnText
+	{
+		get {return m_returnText;}
+		set {m_returnText = value == null ? string.Empty : value; SetDirty(ModelUpdateEventType.ContentChange);}
+	}
+
+	/// <summary>
+	/// Whether a new element put after the message stands on its source (else its destination).
+	/// </summary>
+	public virtual bool UseSourceAsNewElementSource
+	{
+		get {return false;}
 	}
 
 	public override bool IsComplete
 	{
-		get {return m_source != null && m_target != null;}
-	}
-
-	public override bool IsRelated(ElementData data)
-	{
-		return data != null && (data == m_source || data == m_target);
+		get {return Source != null && Destination != null;}
 	}
 
 	protected override AppearanceSettings CreateAppearance()
@@ -112,8 +140,11 @@ public class MessageBase : ElementBase
 		MessageBase message = other as MessageBase;
 		if (message != null)
 		{
-			message.m_source = m_source;
-			message.m_target = m_target;
+			message.m_attributes = m_attributes;
+			message.m_returnText = m_returnText;
+			message.m_asynchronous = m_asynchronous;
+			message.m_returnable = m_returnable;
+			message.m_embeddedReturn = m_embeddedReturn;
 		}
 	}
 
@@ -123,19 +154,11 @@ public class MessageBase : ElementBase
 		MessageBase message = other as MessageBase;
 		if (message != null)
 		{
-			m_source = message.m_source;
-			m_target = message.m_target;
-		}
-	}
-
-	public override void InitializeFromTemplate(DiagramElement template, ElementMapper context)
-	{
-		base.InitializeFromTemplate(template, context);
-		MessageBase message = template as MessageBase;
-		if (message != null)
-		{
-			m_source = context.GetMatchingElement(message.m_source) as ElementData;
-			m_target = context.GetMatchingElement(message.m_target) as ElementData;
+			m_attributes = message.m_attributes;
+			m_returnText = message.m_returnText;
+			m_asynchronous = message.m_asynchronous;
+			m_returnable = message.m_returnable;
+			m_embeddedReturn = message.m_embeddedReturn;
 		}
 	}
 }

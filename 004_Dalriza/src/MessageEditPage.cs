@@ -42,14 +42,14 @@ public partial class MessageEditPage : ElementEditorBase
 			this.FromEntityEditor.ResetItems();
 			this.Role1Combo.ResetItems();
 
-			ElementUIList listNames = _Diagram.HeaderUI.GetElementUIs();
+			ElementUIList listNames = _Diagram.HeaderUI.GetAllLifelinedElements();
 			int index = 0;
 			ElementUIList.ElementUIListEnumerator enumerator = listNames.GetElementUIEnumerator();
 			try
 			{
 				while (enumerator.MoveNext())
 				{
-					ElementUI elementUI = enumerator.CurrentElementUI();
+					ElementUI elementUI = enumerator.CurrentElementUI;
 					string name = elementUI.GetElementName();
 					if (name != null)
 					{
@@ -155,11 +155,11 @@ public partial class MessageEditPage : ElementEditorBase
 		dp.Text = this.TransitionNameEditor.Text;
 		dp.Documentation = this.TransitionDocEditor.Text;
 		dp.CaptionCanBeVisible = this.CaptionVisibleCheckbox.Checked;
-		if (DID != null && DID.ActiveHeader != null)
+		if (DID != null && DID.Header != null)
 		{
 			if (this.FromEntityEditor.Text.Length > 0)
 			{
-				dp.Source = DID.ActiveHeader.FindEntity(this.FromEntityEditor.Text);
+				dp.Source = DID.FindElementData(this.FromEntityEditor.Text);
 			}
 			else
 			{
@@ -168,7 +168,7 @@ public partial class MessageEditPage : ElementEditorBase
 
 			if (this.Role1Combo.Text.Length > 0)
 			{
-				dp.Destination = DID.ActiveHeader.FindEntity(this.Role1Combo.Text);
+				dp.Destination = DID.FindElementData(this.Role1Combo.Text);
 				return;
 			}
 			dp.Destination = null;
@@ -216,7 +216,7 @@ public partial class MessageEditPage : ElementEditorBase
 	{
 		MessageDefinition transItem = (MessageDefinition)element;
 
-		DID.AddElement((DiagramElement)element, parent.ParentItem, true);
+		DID.InsertElement((DiagramElement)element, parent.Location, true);
 
 		ResetPage();
 		this.TransitionNameEditor.Focus();

@@ -8,6 +8,24 @@ public class MessageElementUI : GuidelinedElementUI
     private System.Drawing.Size minSize;
     protected bool contentComputed;
 
+    /// <summary>
+    /// Finds the action's lifeline and makes the view of its text.
+    /// </summary>
+    public override void Update(Dalriza.SDB.ModelUpdateEventType updateType)
+    {
+        base.Update(updateType);
+        ActionElement action = Element as ActionElement;
+        BodyElementUI body = ((FlowElementUI)this).ElementModel();
+        lifeline = (action == null || body == null) ? null : body.FindLifeline(action.Source);
+        if (edgeUI == null || updateType >= Dalriza.SDB.ModelUpdateEventType.ModelChange)
+            edgeUI = Diagram == null ? null : Diagram.CreateElementUI(string.Empty, this) as ContentRenderer;
+        if (edgeUI != null)
+        {
+            edgeUI.Update(updateType);
+            edgeUI.Text = action == null ? string.Empty : action.Name;
+        }
+    }
+
     public override void Draw(Graphics graphics, Rectangle clip)
     {
         base.Draw(graphics, clip);

@@ -17,7 +17,7 @@ public class MessageElementUI2 : ElementUI
 
 	public override void Update(ModelUpdateEventType type)
 	{
-		if (_bodyUI == null || (int) type >= (int) ModelUpdateEventType.BodyChanged)
+		if (_bodyUI == null || (int) type >= (int) ModelUpdateEventType.ModelChange)
 		{
 			_bodyUI = (ContentRenderer) Diagram.CreateElementUI("", this);
 		}
@@ -26,7 +26,7 @@ public class MessageElementUI2 : ElementUI
 		{
 			_bodyUI.Update(type);
 			if (ElementModel != null)
-				_bodyUI.Text(ElementModel.Text);
+				_bodyUI.Text = ElementModel.Text;
 		}
 		
 		base.Update(type);
@@ -64,7 +64,7 @@ public class MessageElementUI2 : ElementUI
 		int lifelineOffset = GetLifelineOffset();
 		int top = hdr.Rectangle.Bottom - ((hdr.GetLifelineHeight()-lifelineOffset) + newRect.Height);
 
-		SetRectangle(new Rectangle(left, top, newRect.Width, newRect.Height));
+		SetSize(new Rectangle(left, top, newRect.Width, newRect.Height));
 		if (_bodyUI != null)
 		{
 			_bodyUI.SetRectangle(Rectangle);
@@ -88,8 +88,8 @@ public class MessageElementUI2 : ElementUI
 
 		Point linePoint = new Point((Rectangle.Left + Rectangle.Right) / 2, Rectangle.Bottom-2);
 		int adjustHeight = 2;
-		if (((DiagramElementUI)this).ElementModel.BodyUI!=null)
-			adjustHeight+=((DiagramElementUI)this).ElementModel.BodyUI.GetBorderWidth ();
+		if (this.BodyUI!=null)
+			adjustHeight+=this.BodyUI.GetBorderWidth ();
 		Point endPoint = new Point(linePoint.X, OwnerLane.Rectangle.Bottom+adjustHeight);
 
 		Pen pen = lineUIApp.LineStyle.CreatePen();

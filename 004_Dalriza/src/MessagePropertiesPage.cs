@@ -43,7 +43,7 @@ public partial class MessagePropertiesPage : ElementEditorBase
 			sourceBox.RefreshItems();
 			destinationBox.RefreshItems();
 
-			ElementUIList items = gEditForm.HeaderUI.GetBoxItemCollection(true);
+			ElementUIList items = gEditForm.HeaderUI.GetLifelinedElements(true);
 
 			int i = 0;
 
@@ -132,8 +132,8 @@ public partial class MessagePropertiesPage : ElementEditorBase
 			attributesBox.Items.Clear();
 			attributesBox.RefreshItems();
 
-			IClassifier destinationClassifier = gEditForm.GetClassifier(destinationBox.Text);
-			IClassifier sourceClassifier = gEditForm.GetClassifier(sourceBox.Text);
+			IClassifier destinationClassifier = gEditForm.FindClassifier(destinationBox.Text);
+			IClassifier sourceClassifier = gEditForm.FindClassifier(sourceBox.Text);
 
 			if(destinationClassifier != null)
 			{
@@ -352,10 +352,10 @@ public partial class MessagePropertiesPage : ElementEditorBase
 		}
 
 		if (anEditForm != null &&
-			anEditForm.HeaderUI != null)
+			anEditForm.Header != null)
 		{
-			bLayout.Source = anEditForm.HeaderUI.GetHeaderElement(sourceBox.Text);
-			bLayout.Destination = anEditForm.HeaderUI.GetHeaderElement(destinationBox.Text);
+			bLayout.Source = anEditForm.FindElementData(sourceBox.Text);
+			bLayout.Destination = anEditForm.FindElementData(destinationBox.Text);
 		}
 	}
 
@@ -420,7 +420,7 @@ public partial class MessagePropertiesPage : ElementEditorBase
 	{
 		MessageBase newBoxLayout = (MessageBase)aNewElement;
 
-		anEditForm.AddElement((DiagramElement)(object)aNewElement, aPosition.GetTargetElement(), true);
+		anEditForm.InsertElement((DiagramElement)(object)aNewElement, aPosition.Location, true);
 
 		if (newBoxLayout.Destination.Classifier != null &&
 			newBoxLayout.Name != null &&

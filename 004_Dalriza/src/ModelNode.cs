@@ -14,7 +14,7 @@ public abstract class ModelNode
 
 	protected string aog = string.Empty;
 	private ModelNode m_parent;
-	private ArrayList m_children = new ArrayList();
+	private ModelNodeCollection m_children = new ModelNodeCollection();
 	private Guid m_id;
 
 	protected ModelNode()
@@ -81,6 +81,48 @@ public abstract class ModelNode
 		}
 	}
 
+	/// <summary>
+	/// The text the node shows (its name).
+	/// </summary>
+	public virtual string GetText()
+	{
+		return Name;
+	}
+
+	public virtual string GetDisplayName()
+	{
+		return Name;
+	}
+
+	public void Rename(string name)
+	{
+		Name = name;
+	}
+
+	/// <summary>
+	/// Takes over the content of another node of its kind (a new diagram made from an existing
+	/// one); with deep, the other node's children are copied too.
+	/// </summary>
+	public virtual void InitializeFromTemplate(object template, bool deep)
+	{
+	}
+
+	/// <summary>
+	/// Whether the node opens in a window of its own.
+	/// </summary>
+	public virtual bool CanOpen
+	{
+		get {return Content != null;}
+	}
+
+	/// <summary>
+	/// The name of the node's kind.
+	/// </summary>
+	public virtual string ObjectType
+	{
+		get {return GetType().Name;}
+	}
+
 	public override string ToString()
 	{
 		return Name;
@@ -93,9 +135,22 @@ public abstract class ModelNode
 		get {return m_parent;}
 	}
 
-	public ArrayList ChildNodes
+	public ModelNodeCollection ChildNodes
 	{
 		get {return m_children;}
+	}
+
+	public bool HasChildren
+	{
+		get {return m_children.Count > 0;}
+	}
+
+	/// <summary>
+	/// The node this one belongs to.
+	/// </summary>
+	public ModelNode Parent
+	{
+		get {return m_parent;}
 	}
 
 	public virtual void AddChildNode(ModelNode child)
@@ -136,6 +191,26 @@ public abstract class ModelNode
 	public ModelNode FindNodeById(Guid id)
 	{
 		return FindNode(id);
+	}
+
+	public ModelNode FindNodeByGuid(Guid id)
+	{
+		return FindNode(id);
+	}
+
+	/// <summary>
+	/// How many nodes of the type (or derived from it) the subtree holds.
+	/// </summary>
+	public int GetMatchingChildCount(Type type)
+	{
+		int count = 0;
+		foreach (ModelNode child in m_children)
+		{
+			if (type != null && type.IsInstanceOfType(child))
+				count++;
+			count += child.GetMatchingChildCount(type);
+		}
+		return count;
 	}
 
 	/// <summary>

@@ -67,7 +67,7 @@ public partial class OperationEditPage : ElementEditorBase
         {
             sourceEditorBox.Items.Clear();
             sourceEditorBox.ResetItems();
-            ElementUIList elementUIs = diagram.HeaderUI.GetElementUIs();
+            ElementUIList elementUIs = diagram.HeaderUI.GetAllLifelinedElements();
             int index = 0;
             ElementUIList.ElementUIListEnumerator enumerator = elementUIs.GetElementUIEnumerator();
             try
@@ -238,7 +238,7 @@ public partial class OperationEditPage : ElementEditorBase
     protected override void CompleteElementCreate(Element2 element, DropTarget dropTarget, EditContext context)
     {
         BlockStart blockStart = (BlockStart)element;
-        context.InsertElement((DiagramElement)element, dropTarget.Position, true);
+        context.InsertElement((DiagramElement)element, dropTarget.Location, true);
         if (blockStart.Source.Classifier != null && blockStart.Text != null && blockStart.Text.Length > 0)
         {
             blockStart.Source.Classifier.AddBlockText(blockStart.Text);

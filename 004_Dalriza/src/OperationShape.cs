@@ -39,7 +39,7 @@ public class OperationShape : GuidelinedElementUI
                 }
                 if (segment != Rectangle.Empty)
                 {
-                    int guidelineTop = ((LayoutElement)base.ElementModel).Bounds.Top;
+                    int guidelineTop = ((LayoutElement)base.ElementModel()).Bounds.Top;
                     int bottom = guidelineTop;
                     if (segmentBottom <= -1)
                     {

@@ -14,28 +14,28 @@ public class ReferenceMarkerElement : FlowElementUI
 	public override void Draw(Graphics g,
 		Rectangle boundsRect)
 	{
-		if(Layout != null &&
-			Layout.ShowReferenceIndicators)
+		if(Diagram != null &&
+			Diagram.ShowReferenceIndicators)
 		{
 			base.Draw (g, boundsRect);
 
-			Rectangle messageReferenceDisplayBounds = new Rectangle(Layout.Left + (Layout.Width - messageReferenceDisplaySize.Width) / 2,
-				Layout.Top,
+			Rectangle messageReferenceDisplayBounds = new Rectangle(Bounds.Left + (Bounds.Width - messageReferenceDisplaySize.Width) / 2,
+				Bounds.Top,
 				messageReferenceDisplaySize.Width,
 				messageReferenceDisplaySize.Height);
 
 			Pen pen = new Pen(Color.Black, 1f);
 			pen.DashStyle = DashStyle.Dot;
 
-			DrawingHelpers.LineDrawer.DrawLine(g, pen, Layout.Left, Layout.Top + Layout.Height / 2,
-				messageReferenceDisplayBounds.Left, Layout.Top + Layout.Height / 2);
+			DrawingHelpers.LineDrawer.DrawLine(g, pen, Bounds.Left, Bounds.Top + Bounds.Height / 2,
+				messageReferenceDisplayBounds.Left, Bounds.Top + Bounds.Height / 2);
 
-			DrawingHelpers.LineDrawer.DrawLine(g, pen, messageReferenceDisplayBounds.Right, Layout.Top + Layout.Height / 2,
-				Layout.Right, Layout.Top + Layout.Height / 2);
+			DrawingHelpers.LineDrawer.DrawLine(g, pen, messageReferenceDisplayBounds.Right, Bounds.Top + Bounds.Height / 2,
+				Bounds.Right, Bounds.Top + Bounds.Height / 2);
 
 			pen.Dispose();
 
-			g.DrawString(strMessageReference, Layout.DefaultDiagramFont, Brushes.Black, messageReferenceDisplayBounds);
+			g.DrawString(strMessageReference, Diagram.DefaultDiagramFont, Brushes.Black, messageReferenceDisplayBounds);
 
 			if (IsSelected)
 			{
@@ -74,16 +74,16 @@ public class ReferenceMarkerElement : FlowElementUI
 	public override Point DetermineReferenceIndicatorOffset(Point msgBoxBaseReference,
 		Point bounds)
 	{
-		if(Layout != null &&
-			Layout.ShowReferenceIndicators)
+		if(Diagram != null &&
+			Diagram.ShowReferenceIndicators)
 		{
-			if(msgBoxBaseReference.Y > Layout.Bottom)
+			if(msgBoxBaseReference.Y > Bounds.Bottom)
 			{
-				bounds.Y = bounds.Y + Layout.Height;
+				bounds.Y = bounds.Y + Bounds.Height;
 			}
-			else if(msgBoxBaseReference.Y > Layout.Top)
+			else if(msgBoxBaseReference.Y > Bounds.Top)
 			{
-				int yDelta = msgBoxBaseReference.Y - Layout.Top;
+				int yDelta = msgBoxBaseReference.Y - Bounds.Top;
 				bounds.Y = bounds.Y + yDelta;
 			}
 		}
@@ -119,7 +119,7 @@ public class ReferenceMarkerElement : FlowElementUI
 	{
 		get
 		{
-			return new Rectangle(Layout.Location, Size.Empty);
+			return new Rectangle(Bounds.Location, Size.Empty);
 		}
 	}
 }

@@ -47,14 +47,14 @@ public partial class RelationshipEditPage : ElementEditorBase
 			this.FromEntityEditor.ResetItems();
 			this.Role1Combo.ResetItems();
 
-			ElementUIList listNames = this._Diagram.HeaderUI.GetElementUIs();
+			ElementUIList listNames = this._Diagram.HeaderUI.GetAllLifelinedElements();
 			int i = 0;
 			ElementUIList.ElementUIListEnumerator enumerator = listNames.GetElementUIEnumerator();
 			try
 			{
 				while (enumerator.MoveNext())
 				{
-					ElementUI cDE = enumerator.CurrentElementUI();
+					ElementUI cDE = enumerator.CurrentElementUI;
 					string eName = cDE.GetElementName();
 					if (eName == null)
 						continue;
@@ -171,11 +171,11 @@ public partial class RelationshipEditPage : ElementEditorBase
 		dp.Reference = this.m_editCorrectiveReference.Text;
 		dp.Mandatory = this.MandatoryCheckbox.Checked;
 		dp.CaptionCanBeVisible = this.CaptionVisibleCheckbox.Checked;
-		if (DID != null && DID.ActiveHeader != null)
+		if (DID != null && DID.Header != null)
 		{
 			if (this.FromEntityEditor.Text.Length > 0)
 			{
-				dp.Source = DID.ActiveHeader.FindEntity(this.FromEntityEditor.Text);
+				dp.Source = DID.FindElementData(this.FromEntityEditor.Text);
 			}
 			else
 			{
@@ -184,7 +184,7 @@ public partial class RelationshipEditPage : ElementEditorBase
 
 			if (this.Role1Combo.Text.Length > 0)
 			{
-				dp.Destination = DID.ActiveHeader.FindEntity(this.Role1Combo.Text);
+				dp.Destination = DID.FindElementData(this.Role1Combo.Text);
 				return;
 			}
 			dp.Destination = null;
@@ -233,7 +233,7 @@ public partial class RelationshipEditPage : ElementEditorBase
 	{
 		RelationshipDefinition transItem = (RelationshipDefinition)element;
 
-		DID.AddElement((DiagramElement)element, parent.ParentItem, true);
+		DID.InsertElement((DiagramElement)element, parent.Location, true);
 
 		ResetPage();
 		this.TransitionNameEditor.Focus();

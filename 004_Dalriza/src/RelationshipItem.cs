@@ -99,7 +99,7 @@ public class RelationshipItem:GuidelinedElementUI, IClickable, IHoverable
 
 			if (ElementModel != null && ElementModel.HasFault)
 			{
-				resolvedAppearance.StateColors.TextColor = resolvedAppearance.BackColor;
+				resolvedAppearance.StateColors.TextColor = resolvedAppearance.BackColor.GetColor();
 			}
 			if( _primitive != null )
 			{

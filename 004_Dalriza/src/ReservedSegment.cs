@@ -38,39 +38,39 @@ public class ReservedSegment : OperationShape {
 		/// </summary>
 		public override void PerformSegmentReservation()
 		{
-			if (lifeline != null && Element != null && ((FlowElementUI) this).ElementModel != null)
+			if (lifeline != null && Element != null && ((FlowElementUI) this).ElementModel() != null)
 			{
 				int du;
 
 				if (base.ElementModel == null || base.ElementModel.Duration.Value < 0d)
 				{
 					// No explicit duration: use the default lengths
-					if (IsSynchronous)
+					if (HasPrimaryFlag)
 					{
-						du = Element.PerformDUScaling(DefaultActiveLength, false);
+						du = Diagram.PerformDUScaling(DefaultActiveLength, false);
 					}
 					else
 					{
-						du = Element.PerformDUScaling(DefaultPassiveLength, false);
+						du = Diagram.PerformDUScaling(DefaultPassiveLength, false);
 					}
 				}
 				else
 				{
 					// Explicit duration
-					du = Element.PerformDUScaling(base.ElementModel.Duration, false);
+					du = Diagram.PerformDUScaling(base.ElementModel.Duration, false);
 				}
 
 				object segKey = SegmentReservationKey;
 
 				if (segKey != null)
 				{
-					if (IsSynchronous)
+					if (HasPrimaryFlag)
 					{
 						lifeline.Reserve(HasTertiaryFlag, true, segKey, segKey, du);
 					}
 					else
 					{
-						((FlowElementUI) this).ElementModel.Reserve(HasTertiaryFlag, true, segKey, segKey, du);
+						((FlowElementUI) this).ElementModel().Reserve(HasTertiaryFlag, true, segKey, segKey, du);
 					}
 				}
 			}
@@ -99,7 +99,7 @@ public class ReservedSegment : OperationShape {
 	{
 		if (m_duplicateForReservation == null)
 		{
-			m_duplicateForReservation = ((FlowElementUI) this).ElementModel.Duplicate(this);
+			m_duplicateForReservation = ((FlowElementUI) this).ElementModel().Duplicate(this);
 		}
 		return m_duplicateForReservation;
 	}

@@ -16,7 +16,7 @@ public static class ResourceLookup
 		table["TXTND001"] = "DiagramElement";
 		table["MRNOD001"] = "ListElement";
 		table["MRNOD002"] = "The cell is outside the table.";
-		table["MRNOD003"] = "index";
+		table["MRNOD003"] = "width";
 		return table;
 	}
 

@@ -1,8 +1,3 @@
-using System;
-using System.Collections;
-using Dalriza.SDB;
-using Dalriza.SDB.Sequence;
-
 /// <summary>
 /// A return from a call.
 /// </summary>
@@ -10,5 +5,10 @@ public class ReturnMessage : MessageBase
 {
 	public ReturnMessage()
 	{
+	}
+
+	public override bool IsReturnMessage
+	{
+		get {return true;}
 	}
 }

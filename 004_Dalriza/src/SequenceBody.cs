@@ -311,7 +311,7 @@ public partial class SequenceBody : DiagramElement
 		// from another document is first bound to this model.
 		if (ReferenceEquals(ec.Parent, base.OwningSheet))
 		{
-			if(ec.AllowInternalDuplicates)
+			if(ec.SelectInBucket)
 			{
 				foreach(ElementBase de in ec.Elements)
 				{

@@ -302,7 +302,7 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
         }
 
         int left = m_diagramBodyPrinter.ComputeOffsetForPage(this.currentPage, this.PrintSize, this.BodyPrintInfo, top);
-        return (int)((left + m_diagramHeaderPrinter.Bounds.Height + top) * this.Bounds.Height);
+        return (int)((left + m_diagramHeaderPrinter.Bounds.Height + top) * this.Rectangle.Height);
     }
 
     #region Factory Support
@@ -364,7 +364,7 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 		try
 		{
 			Rectangle tempBounds =
-				new Rectangle(this.Bounds.X, this.Bounds.Y, printBounds.Width, printBounds.Height);
+				new Rectangle(this.Rectangle.X, this.Rectangle.Y, printBounds.Width, printBounds.Height);
 
 			int totalPages = pageSize.Width * pageSize.Height;
 			string location = Diagram.GetPageNumberDisplay(page, totalPages);

@@ -82,7 +82,7 @@ public class SimpleElementEditPage : ElementEditorBase
 	
 	protected override void CompleteElementCreate(Element2 modelEle, DropTarget uiEle, EditContext model)
 	{
-		model.AddModelElement((DiagramElement) modelEle, uiEle.ParentElement, true);
+		model.InsertElement((DiagramElement) modelEle, uiEle.Location, true);
 		model.GenerateUpdateEvent();
 
 		ResetPage();

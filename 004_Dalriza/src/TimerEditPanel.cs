@@ -45,9 +45,9 @@ public partial class TimerEditPanel : ElementEditorBase
 		{
 			sourceComboEditor.Items.Clear();
 			sourceComboEditor.ClearValue();
-			ElementUIList headerElements = diagramView.HeaderUI.GetElementUIList();
+			ElementUIList headerElements = diagramView.HeaderUI.GetAllLifelinedElements();
 			int index = 0;
-			ElementUIListEnumerator enumerator = headerElements.GetElementUIEnumerator();
+			ElementUIList.ElementUIListEnumerator enumerator = headerElements.GetElementUIEnumerator();
 			try
 			{
 				while (enumerator.MoveNext())
@@ -252,7 +252,7 @@ public partial class TimerEditPanel : ElementEditorBase
 
 	protected override void CompleteElementCreate(Element2 element, DropTarget dropTarget, EditContext context)
 	{
-		context.AddElement((DiagramElement)element, dropTarget.InsertionPoint, true);
+		context.InsertElement((DiagramElement)element, dropTarget.Location, true);
 		if (element is TimerSet)
 		{
 			TimerSet timerSet = (TimerSet)element;

@@ -3,8 +3,8 @@ using System.Drawing.Drawing2D;
 
 public abstract class TimerElementBase : GuidelinedElementUI
 {
-	public static readonly Colour TimerSymbolWidthScale;
-	public static readonly Colour TimerSymbolHeightScale;
+	public static readonly Colour TimerSymbolWidthScale = ElementBase.TimerSymbolWidthScale;
+	public static readonly Colour TimerSymbolHeightScale = ElementBase.TimerSymbolHeightScale;
 
 	protected Lifeline2 lifeline;
 	protected ContentRenderer elementUI;
@@ -33,6 +33,44 @@ public abstract class TimerElementBase : GuidelinedElementUI
 				elementUI.DrawBorder(g, DefaultMargin, DropIndicatorColor);
 			}
 		}
+	}
+
+	/// <summary>
+	/// Finds the timer's lifeline and makes the view of its text.
+	/// </summary>
+	public override void Update(Dalriza.SDB.ModelUpdateEventType updateType)
+	{
+		base.Update(updateType);
+		BodyElementUI body = ((FlowElementUI)this).ElementModel();
+		lifeline = body == null ? null : body.FindLifeline(GetSource());
+		if (elementUI == null || updateType >= Dalriza.SDB.ModelUpdateEventType.ModelChange)
+			elementUI = View == null ? null : View.CreateElementUI(string.Empty, this) as ContentRenderer;
+		if (elementUI != null)
+		{
+			elementUI.Update(updateType);
+			elementUI.Text = GetTimerText();
+		}
+		isTimerVisible = lifeline != null;
+		isConnectorVisible = lifeline != null;
+	}
+
+	/// <summary>
+	/// The timer stands to the right of its lifeline: a connector, the timer's symbol, its text.
+	/// </summary>
+	public override Rectangle ComputeContentRectangle(Rectangle parent)
+	{
+		if (lifeline == null || View == null)
+			return Rectangle.Empty;
+		int symbolWidth = View.PerformDUScaling(TimerSymbolHeightScale, false);
+		int symbolHeight = View.PerformDUScaling(TimerSymbolWidthScale, true);
+		int gap = View.PerformDUScaling(DU.Six, false);
+		elementSize = elementUI == null ? Size.Empty : elementUI.Layout(ResolvedTimerAppearance.TextLayout, -1).Size;
+		int height = System.Math.Max(symbolHeight, elementSize.Height);
+		guidelineHeight = height;
+		connectorOffset = new Point(0, height / 2);
+		timerSymbolOffset = new Point(0, (height - symbolHeight) / 2);
+		elementUIOffset = new Point(symbolWidth + gap / 2, (height - elementSize.Height) / 2);
+		return new Rectangle(lifeline.Location.X + gap, 0, symbolWidth + gap / 2 + elementSize.Width, height);
 	}
 
 	public override Size MinimumRequiredSize()

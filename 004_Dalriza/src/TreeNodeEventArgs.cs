@@ -1,7 +1,7 @@
 using System;
 
 /// <summary>
-/// A model tree node that was selected or renamed.
+/// Event data of a model tree: the node it is about.
 /// </summary>
 public class TreeNodeEventArgs : EventArgs
 {
@@ -14,6 +14,9 @@ public class TreeNodeEventArgs : EventArgs
 
 	public ModelNode Node
 	{
-		get {return m_node;}
+		get
+		{
+			return m_node;
+		}
 	}
 }

@@ -1,9 +1,9 @@
-// Stands in for the control suite's editors (Infragistics.Win.UltraWinEditors): the namespace that
-// the application's views name in using lines.
+// Stands in for the control suite's editors (Infragistics.Win.UltraWinEditors): the text editor
+// that the application's edit pages put their names and documentation in. Only what the pages
+// call; a text box shows and takes the text.
 namespace Infragistics.Win.UltraWinEditors
 {
-	// Keeps the namespace in the stand-in assembly until its types come in.
-	internal partial class NamespaceMarkerForApp
+	public partial class UltraTextEditor : System.Windows.Forms.TextBox
 	{
 	}
 }

@@ -1,0 +1,24 @@
+using System.Collections;
+
+/// <summary>
+/// A model node that is edited in a window of its own (a diagram, a container): its windows
+/// record the changes made in them for undo.
+/// </summary>
+public abstract class ModelElement : ModelNode
+{
+	private ArrayList m_replaceActions = new ArrayList();
+
+	/// <summary>
+	/// Records a replacement that search and replace made in the element.
+	/// </summary>
+	public void AddUndoReplaceAction(object replacement)
+	{
+		m_replaceActions.Add(replacement);
+		SetDirty(Dalriza.SDB.ModelUpdateEventType.ContentChange);
+	}
+
+	public override bool CanOpen
+	{
+		get {return true;}
+	}
+}

@@ -1,0 +1,131 @@
+using System;
+using System.Collections;
+using System.Windows.Forms;
+using Dalriza.SDB;
+
+/// <summary>
+/// A tree of a model's nodes: the model tree (folders and diagrams) or the classifier tree. It
+/// tells when a node is selected or opened (double click).
+/// </summary>
+public class ModelTreeView : TreeView
+{
+	private bool m_showClassifiers;
+	private Hashtable m_treeNodes = new Hashtable();
+
+	public event EventHandler<TreeNodeEventArgs> NodeSelected;
+	public event ElementLinkEventHandler NodeDoubleClick;
+
+	/// <param name="showClassifiers">The classifier tree: folders and classifiers only.</param>
+	public ModelTreeView(bool showClassifiers)
+	{
+		m_showClassifiers = showClassifiers;
+		HideSelection = false;
+	}
+
+	/// <summary>Shows the nodes of the model under its root.</summary>
+	public void LoadModel(ModelNode root)
+	{
+		BeginUpdate();
+		try
+		{
+			Nodes.Clear();
+			m_treeNodes.Clear();
+			if (root != null)
+			{
+				Nodes.Add(CreateTreeNode(root));
+				Nodes[0].Expand();
+			}
+		}
+		finally
+		{
+			EndUpdate();
+		}
+	}
+
+	private TreeNode CreateTreeNode(ModelNode node)
+	{
+		TreeNode treeNode = new TreeNode(node.Name);
+		treeNode.Tag = node;
+		m_treeNodes[node] = treeNode;
+
+		foreach (ModelNode child in node.ChildNodes)
+		{
+			if (child.IsFolder || ((child is IClassifier) == m_showClassifiers))
+			{
+				treeNode.Nodes.Add(CreateTreeNode(child));
+			}
+		}
+
+		return treeNode;
+	}
+
+	/// <summary>Selects the node's item, showing it (expanding its parents when expand).</summary>
+	public void SetActiveNode(ModelNode node, bool expand)
+	{
+		TreeNode treeNode = (node != null) ? (TreeNode)m_treeNodes[node] : null;
+
+		if (treeNode != null)
+		{
+			if (expand)
+			{
+				treeNode.EnsureVisible();
+			}
+			SelectedNode = treeNode;
+		}
+	}
+
+	/// <summary>The ids of the expanded nodes.</summary>
+	public object SaveNodeExpansionState()
+	{
+		ArrayList expanded = new ArrayList();
+
+		foreach (DictionaryEntry entry in m_treeNodes)
+		{
+			if (((TreeNode)entry.Value).IsExpanded)
+			{
+				expanded.Add(((ModelNode)entry.Key).Id.ToString());
+			}
+		}
+
+		return expanded;
+	}
+
+	/// <summary>Expands the nodes that SaveNodeExpansionState found expanded.</summary>
+	public void RestoreNodeExpansionState(object state)
+	{
+		ArrayList expanded = state as ArrayList;
+
+		if (expanded == null)
+		{
+			return;
+		}
+
+		foreach (DictionaryEntry entry in m_treeNodes)
+		{
+			if (expanded.Contains(((ModelNode)entry.Key).Id.ToString()))
+			{
+				((TreeNode)entry.Value).Expand();
+			}
+		}
+	}
+
+	protected override void OnAfterSelect(TreeViewEventArgs e)
+	{
+		base.OnAfterSelect(e);
+
+		if ((NodeSelected != null) && (e.Node != null))
+		{
+			NodeSelected(this, new TreeNodeEventArgs((ModelNode)e.Node.Tag));
+		}
+	}
+
+	protected override void OnNodeMouseDoubleClick(TreeNodeMouseClickEventArgs e)
+	{
+		base.OnNodeMouseDoubleClick(e);
+
+		if (NodeDoubleClick != null)
+		{
+			NodeDoubleClick(this, new ElementEventArgs((ModelNode)e.Node.Tag));
+		}
+	}
+}
