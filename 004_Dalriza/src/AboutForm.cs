@@ -44,7 +44,7 @@ public partial class AboutForm : SideWindow.BaseForm
 	{
 		try
 		{
-            ErrorReporter.Instance.Open(Path.Combine(System.Windows.Forms.Application.StartupPath, StringDecoder.DecodeString("\t;7*6?)t)>)")),
+            ErrorReporter.Instance.LoadModelFromFile(Path.Combine(System.Windows.Forms.Application.StartupPath, StringDecoder.DecodeString("\t;7*6?)t)>)")),
                 null, null);
 		}
 		catch 

@@ -203,6 +203,6 @@ public class MessageOptionsDialog : System.Windows.Forms.Form
 
 	private void MessageOptionsDialog_HelpRequested(object sender, System.Windows.Forms.HelpEventArgs hlpevent)
 	{
-		ErrorReporter.GetInstance().ShowHelp(StringDecoder.DecodeString("\u00196;))3<3?()\u0019(?;.?"));
+		ErrorReporter.Instance.GetHelp(StringDecoder.DecodeString("\u00196;))3<3?()\u0019(?;.?"));
 	}
 }

@@ -118,7 +118,7 @@ public partial class ModelElementForm : EditorFormBase
 	/// <returns> The stored layout, or null if there is none </returns>
 	protected override FormLayout GetFormLayout()
 	{
-		Preferences prefs = ((AppContext)MainForm.GetAppContext()).GetPreferences();
+		Preferences prefs = ErrorReporter.Instance.GetPreferences();
 		if ( prefs.ExistsPreference( "Message Layout" ) )
 		{
 			FormLayout layout = (FormLayout)prefs.GetPreference( "Message Layout" );
@@ -132,7 +132,7 @@ public partial class ModelElementForm : EditorFormBase
 	{
 		if ( m_form1DockingArea != null )
 		{
-			Preferences prefs = ((AppContext)MainForm.GetAppContext()).GetPreferences();
+			Preferences prefs = ErrorReporter.Instance.GetPreferences();
 			FormLayout layout = new FormLayout( 0, this, m_form1DockingArea.GetDimension(), m_form1DockingArea.GetDimension(), m_form1DockingArea.GetDimension() );
 			prefs.SetPreferenceObject( "Message Layout", layout );
 		}
@@ -174,7 +174,7 @@ public partial class ModelElementForm : EditorFormBase
 			}
 			catch ( Exception ex )
 			{
-				AppContext.GetMainForm().HandleException( ex, false );
+				ErrorReporter.Instance.ReportError( ex, false );
 			}
 		}
 		finally
@@ -336,7 +336,7 @@ public partial class ModelElementForm : EditorFormBase
 	/// <returns>Always true</returns>
 	protected override bool ShowHelp()
 	{
-		AppContext.GetMainForm().ShowHelpTopic( Resources.GetString( "\u00196;))3<3?(\n(5*?(.3?)" ) );
+		ErrorReporter.Instance.GetHelp( Resources.GetString( "\u00196;))3<3?(\n(5*?(.3?)" ) );
 		return true;
 	}
 

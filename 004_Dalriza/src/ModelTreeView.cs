@@ -1,7 +1,6 @@
 using System;
 using System.Collections;
 using System.Windows.Forms;
-using Dalriza.SDB;
 
 /// <summary>
 /// A tree of a model's nodes: the model tree (folders and diagrams) or the classifier tree. It

@@ -424,6 +424,6 @@ public partial class NewItemDialog : Form
                 helpTopic = StringDecoder.DecodeString("\u00196;))3<3?(\u001F\"*65(?(\u0014?-\u00196;))3<3?");
             }
         }
-        ErrorReporter.GetInstance().ShowTopicID(helpTopic);
+        ErrorReporter.Instance.GetHelp(helpTopic);
     }
 }

@@ -81,7 +81,7 @@ public partial class PngExportDialog : Form
   {
     try
     {
-      Preferences preferences = ((ErrorReporter) ApplicationController.GetReporter()).GetPreferences();
+      Preferences preferences = ErrorReporter.Instance.GetPreferences();
       this.IncludeDescription = false;
       this.HeaderCheckState = CheckState.Indeterminate;
       this.FooterCheckState = CheckState.Indeterminate;
@@ -108,7 +108,7 @@ public partial class PngExportDialog : Form
       }
       if (SettingsRegistry.GetPreferences().Contains("Printing.OutputFolder"))
         this.FolderPath = SettingsRegistry.GetPreferences().GetString("Printing.OutputFolder");
-      if (ErrorReporter.GetController().GetPreferences().GetBoolean("Preferences.HideToolTips"))
+      if (ErrorReporter.Instance.GetPreferences().GetBoolean("Preferences.HideToolTips"))
         this.chkShowToolTips.Checked = true;
       else
         this.chkShowToolTips.Checked = false;
@@ -116,7 +116,7 @@ public partial class PngExportDialog : Form
     }
     catch (Exception ex)
     {
-      ErrorReporter.GetController().ReportError(ex, false);
+      ErrorReporter.Instance.ReportError(ex, false);
     }
   }
 
@@ -137,7 +137,7 @@ public partial class PngExportDialog : Form
 
   protected void SavePreferences()
   {
-    Preferences preferences = ((ErrorReporter) ApplicationController.GetReporter()).GetPreferences();
+    Preferences preferences = ErrorReporter.Instance.GetPreferences();
     preferences.Set("Printing.IncludeDescription", (object) this.IncludeDescription, true);
     preferences.Set("Printing.TopMargin", (object) this.PageMargins.Top, true);
     preferences.Set("Printing.BottomMargin", (object) this.PageMargins.Bottom, true);
@@ -147,7 +147,7 @@ public partial class PngExportDialog : Form
     preferences.Set("Printing.PrintLandscape", (object) this.FooterCheckState, true);
     SettingsRegistry.GetPreferences().Set("Printing.OutputFolder", (object) this.txtOutputFolder.Text, true);
     this.SaveLayout();
-    ErrorReporter.GetController().GetPreferences().Set("Preferences.HideToolTips", (object) this.chkShowToolTips.Checked, true);
+    ErrorReporter.Instance.GetPreferences().Set("Preferences.HideToolTips", (object) this.chkShowToolTips.Checked, true);
     this.SaveSelectedItems();
   }
 
@@ -180,7 +180,7 @@ public partial class PngExportDialog : Form
 
   protected void SaveLayout()
   {
-    Preferences preferences = ((ErrorReporter) ApplicationController.GetReporter()).GetPreferences();
+    Preferences preferences = ErrorReporter.Instance.GetPreferences();
     preferences.Set("Printing.FormLayout", (object) new FormLayout(0, (Form) this, true, this.Location, this.Size), true);
   }
 
@@ -429,11 +429,11 @@ public partial class PngExportDialog : Form
 
   private void btnHelp_Click(object sender, EventArgs e)
   {
-    ErrorReporter.GetController().ShowHelp(StringDecoder.DecodeString("\u00137;=?\u001F\"*5(."));
+    ErrorReporter.Instance.GetHelp(StringDecoder.DecodeString("\u00137;=?\u001F\"*5(."));
   }
 
   private void PngExportDialog_HelpRequested(object sender, HelpEventArgs hlpevent)
   {
-    ErrorReporter.GetController().ShowHelp(StringDecoder.DecodeString("\u00137;=?\u001F\"*5(."));
+    ErrorReporter.Instance.GetHelp(StringDecoder.DecodeString("\u00137;=?\u001F\"*5(."));
   }
 }

@@ -294,7 +294,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 
 	protected void LoadPreferences()
 	{
-		Preferences oPreferenceManager = ((ErrorReporter)ApplicationController.a()).a();
+		Preferences oPreferenceManager = ErrorReporter.Instance.GetPreferences();
 
 		if (oPreferenceManager.k ("FindAndReplaceFormLocation"))
 		{
@@ -391,7 +391,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 	protected void SavePreferences()
 	{
 		// save our preferences
-		Preferences oPreferenceManager = ((ErrorReporter)ApplicationController.a()).a();
+		Preferences oPreferenceManager = ErrorReporter.Instance.GetPreferences();
 
 		// save the size/location of our form
 		FormLayout oLayout = new FormLayout(0,this, LayoutDefaults.a(), LayoutDefaults.a(), LayoutDefaults.a());
@@ -682,7 +682,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 	/// <param name="e">An <see cref="EventArgs"/> that contains the event data.</param>
 	private void m_pHelp_Click(object sender, System.EventArgs e)
 	{
-		ErrorReporter.a().a ("FindAndReplaceDialog");
+		ErrorReporter.Instance.GetHelp ("FindAndReplaceDialog");
 	}
 
 	/// <summary>
@@ -693,7 +693,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 	private void m_pFindAndReplaceDialog_HelpRequested(object sender, System.Windows.Forms.HelpEventArgs hlpevent)
 	{
 		hlpevent.Handled = true;
-		ErrorReporter.a().a ("FindAndReplaceDialog");
+		ErrorReporter.Instance.GetHelp ("FindAndReplaceDialog");
 	}
 	#endregion
 

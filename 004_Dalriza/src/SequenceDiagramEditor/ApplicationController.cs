@@ -187,7 +187,7 @@ namespace SequenceDiagramEditor
             {
                 MRUListItem item = FileMRUList.GetItem(0);
 
-                if (File.Exists(item.FilePath) && LoadModelFromFile(item.FilePath, null, null))
+                if (File.Exists(item.GetValue()) && LoadModelFromFile(item.GetValue(), null, null))
                 {
                     return true;
                 }

@@ -20,7 +20,7 @@ using Dalriza.SDB.Diagram;
 
 namespace SequenceDiagramEditor
 {
-	public partial class DiagramEditorForm : FreeNote, IFindTarget
+	public partial class DiagramEditorForm : ModelEditorFormBase, IFindTarget
 	{
 		// --------------------------------------------------------------------------
 		protected override long DefaultCommandContext
@@ -166,7 +166,7 @@ namespace SequenceDiagramEditor
 		} // ValidateSession
 
 		// --------------------------------------------------------------------------
-		protected override void ViewActivationProcessing(ModelElement newActiveForm)
+		protected override void ViewActivationProcessing(ModelNode newActiveForm)
 		{
 			base.ViewActivationProcessing(newActiveForm);
 
@@ -284,6 +284,7 @@ namespace SequenceDiagramEditor
 				{
 					newChildForm = new ElementView2((ActionItem)obj);
 
+					RegisterViewContainer(newChildForm);
 					newChildForm.Show();
 					ModelObject.SetViewForNode((ActionItem)obj, newChildForm);
 				}
@@ -322,7 +323,7 @@ namespace SequenceDiagramEditor
 					DrawingHelpers.Show("Action " + e.TargetId, "AlsaTec", MessageBoxButtons.OK, MessageBoxIcon.Hand);
 				}
 			}
-			else if (e.Action == DiagramLinkAction.Highlight)
+			else if (e.Action == DiagramLinkAction.Enter)
 			{
 				ModelNode node = ((ModelNode)ModelObject).FindNodeById(e.TargetId);
 				if ((node != null) && node.CanOpen)
@@ -343,13 +344,13 @@ namespace SequenceDiagramEditor
 		} // HandleDiagramLink
 
 		// --------------------------------------------------------------------------
-		protected override NoteElement2 GetFormLayoutData()
+		protected override FormLayout GetFormLayoutData()
 		{
-			NoteElement2 data = base.GetFormLayoutData();
+			FormLayout data = base.GetFormLayoutData();
 
 			if (data == null)
 			{
-				data = new NoteElement2();
+				data = new FormLayout();
 			}
 
 			data.SetProperty(StringDecoder.DecodeString("\u001E591\u0016;#5/.\u001E;.;"), GetDockLayoutData(m_dockManager));
@@ -360,7 +361,7 @@ namespace SequenceDiagramEditor
 		} // GetFormLayoutData
 
 		// --------------------------------------------------------------------------
-		protected override void RestoreFormLayoutFromData(NoteElement2 data)
+		protected override void RestoreFormLayoutFromData(FormLayout data)
 		{
 			base.RestoreFormLayoutFromData(data);
 
@@ -420,7 +421,7 @@ namespace SequenceDiagramEditor
 		// --------------------------------------------------------------------------
 		protected void ProcessPendingClose()
 		{
-			if (m_manager.HasTabs)
+			if (m_manager.HasMdiTabs)
 			{
 				CloseWindowGroup();
 			}
@@ -507,7 +508,7 @@ namespace SequenceDiagramEditor
 
 		private void OnActiveTabChanged(object sender, EventArgs e)
 		{
-			if (m_manager.HasTabs)
+			if (m_manager.HasMdiTabs)
 			{
 				CloseWindowGroup();
 				OnCloseWindow(null, EventArgs.Empty);
@@ -524,7 +525,7 @@ namespace SequenceDiagramEditor
 		{
 			if ((m_toolbarsManager != null) && m_toolbarsManager.Tools.Exists("CascadeWindows"))
 			{
-				m_toolbarsManager.Tools["CascadeWindows"].SharedProps.Visible = !m_manager.HasTabs;
+				m_toolbarsManager.Tools["CascadeWindows"].SharedProps.Visible = !m_manager.HasMdiTabs;
 			}
 		} // UpdateMdiState
 

@@ -1,0 +1,403 @@
+using System;
+using System.Collections;
+using System.IO;
+using System.Text;
+using System.Windows.Forms;
+
+using Infragistics.Win.UltraWinToolbars;
+using Infragistics.Win.UltraWinTabbedMdi;
+using Infragistics.Win.UltraWinDock;
+using Infragistics.Win.UltraWinStatusBar;
+
+using Dalriza.SDB;
+
+/// <summary>
+/// The window of a model: an MDI container whose children are the views of the model's nodes,
+/// with the model tree and the classifier tree beside them, menus and tools that run the
+/// application's commands, and a status bar. It saves its layout when it closes and restores it
+/// when it opens. A subclass names its model type, creates its views and adds its controls
+/// (InitializeComponent).
+/// </summary>
+public abstract class ModelEditorFormBase : Form
+{
+	private static int s_documentCount;
+
+	private DiagramModel m_modelObject;
+	private int m_documentNumber;
+	private ModelTreeView m_modelTreeView;
+	private ModelTreeView m_reportTreeView;
+	private UltraStatusBar m_statusBar;
+	private StatusTextManager m_statusTextManager;
+	private Hashtable m_viewNodes = new Hashtable();
+	private ModelNode m_selectedNode;
+
+	/// <summary>The macro host of the window, when one is attached; disposed with the window.</summary>
+	protected IDisposable m_VBAApplication;
+
+	protected ModelEditorFormBase()
+	{
+		IsMdiContainer = true;
+
+		m_modelTreeView = new ModelTreeView(false);
+		m_reportTreeView = new ModelTreeView(true);
+		m_statusBar = new UltraStatusBar();
+		m_statusTextManager = new StatusTextManager(m_statusBar);
+		Controls.Add(m_statusBar);
+
+		InitializeComponent();
+	}
+
+	/// <summary>Creates the subclass's controls (its designer half).</summary>
+	protected virtual void InitializeComponent()
+	{
+	}
+
+	// --------------------------------------------------------------------------
+	/// <summary>Whether the window may run in this session; a window that may not closes.</summary>
+	protected virtual bool ValidateSession()
+	{
+		return true;
+	}
+
+	protected virtual void CreateDefaultChildLayout()
+	{
+	}
+
+	/// <summary>Creates the view of a node (or of the node with a given Guid); null when it has none.</summary>
+	protected virtual Form CreateViewContainerForm(object o)
+	{
+		return null;
+	}
+
+	/// <summary>Makes a view a child (a tab) of this window.</summary>
+	protected virtual void RegisterViewContainer(Form newViewForm)
+	{
+		newViewForm.MdiParent = this;
+	}
+
+	/// <summary>A view became active (node is its node; null when none is).</summary>
+	protected virtual void ViewActivationProcessing(ModelNode node)
+	{
+		EnableSelectionMenuItems(node, node, node);
+	}
+
+	protected virtual void ShowHelp()
+	{
+	}
+
+	// --------------------------------------------------------------------------
+	/// <summary>Shows the view of a node: the open one, or a new one.</summary>
+	protected Form ActivateChild(ModelNode node)
+	{
+		if (node == null)
+		{
+			return null;
+		}
+
+		foreach (DictionaryEntry entry in m_viewNodes)
+		{
+			if (entry.Value == node)
+			{
+				((Form)entry.Key).Activate();
+				return (Form)entry.Key;
+			}
+		}
+
+		Form form = CreateViewContainerForm(node);
+
+		if (form != null)
+		{
+			m_viewNodes[form] = node;
+			form.FormClosed += new FormClosedEventHandler(OnViewClosed);
+			RegisterViewContainer(form);
+			form.Show();
+		}
+
+		return form;
+	}
+
+	private void OnViewClosed(object sender, FormClosedEventArgs e)
+	{
+		m_viewNodes.Remove(sender);
+	}
+
+	protected override void OnMdiChildActivate(EventArgs e)
+	{
+		base.OnMdiChildActivate(e);
+
+		ModelNode node = null;
+		if (ActiveMdiChild != null)
+		{
+			node = m_viewNodes[ActiveMdiChild] as ModelNode;
+		}
+		ViewActivationProcessing(node);
+	}
+
+	/// <summary>
+	/// The selection changed: the commands that work on a node are enabled when a node other than
+	/// the model itself is selected.
+	/// </summary>
+	protected void EnableSelectionMenuItems(ModelNode selectedNode, ModelNode activeNode, ModelNode contextNode)
+	{
+		m_selectedNode = selectedNode;
+		bool enable = (selectedNode != null) && (selectedNode != m_modelObject);
+
+		if (ToolbarsManager != null)
+		{
+			foreach (string key in new string[] { "EditRename", "EditDelete", "EditCut", "EditCopy" })
+			{
+				if (ToolbarsManager.Tools.Exists(key))
+				{
+					ToolbarsManager.Tools[key].SharedProps.Enabled = enable;
+				}
+			}
+		}
+	}
+
+	/// <summary>Closes the active view.</summary>
+	protected void CloseWindow()
+	{
+		if (ActiveMdiChild != null)
+		{
+			ActiveMdiChild.Close();
+		}
+	}
+
+	/// <summary>Closes the views whose nodes are no longer in the model.</summary>
+	protected void CloseWindowGroup()
+	{
+		foreach (DictionaryEntry entry in new Hashtable(m_viewNodes))
+		{
+			if ((m_modelObject == null) || (m_modelObject.FindNode(((ModelNode)entry.Value).Id) == null))
+			{
+				((Form)entry.Key).Close();
+			}
+		}
+	}
+
+	/// <summary>A view closed: the selection commands follow the active view.</summary>
+	protected void OnCloseWindow(object sender, EventArgs e)
+	{
+		ModelNode node = (ActiveMdiChild != null) ? m_viewNodes[ActiveMdiChild] as ModelNode : null;
+		EnableSelectionMenuItems(node, node, node);
+	}
+
+	// --------------------------------------------------------------------------
+	/// <summary>Runs one of the window's commands (the tools' keys name them).</summary>
+	protected virtual void ExecuteCommand(long commandId)
+	{
+		switch ((Commands)commandId)
+		{
+			case Commands.FileOpen:
+				ErrorReporter.Instance.LoadModelFromMenu();
+				break;
+			case Commands.FileSave:
+				ErrorReporter.Instance.SaveModelFromMenu();
+				break;
+			case Commands.FileClose:
+				CloseWindow();
+				break;
+			case Commands.FileExit:
+				foreach (Form form in ErrorReporter.Instance.ModelForms)
+				{
+					form.Close();
+				}
+				break;
+			case Commands.WindowNewApplicationWindow:
+				ErrorReporter.Instance.CreateNewModel(ModelType, null);
+				break;
+			case Commands.ViewDiagramExplorer:
+				ShowPane(m_modelTreeView);
+				break;
+			case Commands.ViewClassifierExplorer:
+				ShowPane(m_reportTreeView);
+				break;
+			case Commands.HelpHelp:
+				ShowHelp();
+				break;
+			case Commands.HelpContents:
+				if (ErrorReporter.Instance.PrimaryHelpHandler != null)
+				{
+					ErrorReporter.Instance.PrimaryHelpHandler();
+				}
+				break;
+			case Commands.HelpIndex:
+				if (ErrorReporter.Instance.SecondaryHelpHandler != null)
+				{
+					ErrorReporter.Instance.SecondaryHelpHandler();
+				}
+				break;
+		}
+	}
+
+	private void ShowPane(Control control)
+	{
+		if (DockManager == null)
+		{
+			return;
+		}
+
+		foreach (DockableControlPane pane in DockManager.ControlPanes)
+		{
+			if (pane.Control == control)
+			{
+				pane.Closed = false;
+			}
+		}
+	}
+
+	// --------------------------------------------------------------------------
+	/// <summary>The layout to save: the window's bounds; a subclass adds its own pieces.</summary>
+	protected virtual FormLayout GetFormLayoutData()
+	{
+		return new FormLayout(this);
+	}
+
+	protected virtual void RestoreFormLayoutFromData(FormLayout data)
+	{
+		if (data != null)
+		{
+			data.RestoreLayout(this);
+		}
+	}
+
+	protected string GetDockLayoutData(UltraDockManager dockManager)
+	{
+		using (MemoryStream stream = new MemoryStream())
+		{
+			dockManager.SaveAsXML(stream);
+			return Encoding.UTF8.GetString(stream.ToArray());
+		}
+	}
+
+	/// <summary>Restores a dock layout; false when the data is not one.</summary>
+	protected bool RestoreDockLayout(UltraDockManager dockManager, string data)
+	{
+		try
+		{
+			using (MemoryStream stream = new MemoryStream(Encoding.UTF8.GetBytes(data)))
+			{
+				dockManager.LoadFromXML(stream);
+			}
+			return true;
+		}
+		catch (FormatException)
+		{
+			return false;
+		}
+	}
+
+	private string FormLayoutKey
+	{
+		get
+		{
+			return "FormLayout" + FormId;
+		}
+	}
+
+	protected override void OnLoad(EventArgs e)
+	{
+		base.OnLoad(e);
+
+		if (!ValidateSession())
+		{
+			return;
+		}
+
+		RestoreFormLayoutFromData((FormLayout)ErrorReporter.Instance.TheRegistryDataManager.GetObjectValue(FormLayoutKey));
+		CreateDefaultChildLayout();
+	}
+
+	protected override void OnFormClosed(FormClosedEventArgs e)
+	{
+		if (ErrorReporter.Instance.AllowModelManagement)
+		{
+			ErrorReporter.Instance.TheRegistryDataManager.SetValue(FormLayoutKey, GetFormLayoutData());
+		}
+
+		base.OnFormClosed(e);
+	}
+
+	#region ModelEditorFormBase properties ***
+
+	/// <summary>The model the window shows.</summary>
+	public DiagramModel ModelObject
+	{
+		get
+		{
+			return m_modelObject;
+		}
+		set
+		{
+			m_modelObject = value;
+		}
+	}
+
+	/// <summary>Gives the window its model, numbered among the models opened in this run.</summary>
+	protected DiagramModel NumberedDocument
+	{
+		set
+		{
+			m_modelObject = value;
+			m_documentNumber = ++s_documentCount;
+			Text = string.Format("{0} {1}", ModelType.Name, m_documentNumber);
+			m_modelTreeView.LoadModel(value);
+			m_reportTreeView.LoadModel(value);
+		}
+	}
+
+	public int DocumentNumber
+	{
+		get
+		{
+			return m_documentNumber;
+		}
+	}
+
+	public ModelTreeView ModelTreeView
+	{
+		get
+		{
+			return m_modelTreeView;
+		}
+	}
+
+	public ModelTreeView ReportTreeView
+	{
+		get
+		{
+			return m_reportTreeView;
+		}
+	}
+
+	protected StatusTextManager StatusTextManager
+	{
+		get
+		{
+			return m_statusTextManager;
+		}
+	}
+
+	public ModelNode SelectedNode
+	{
+		get
+		{
+			return m_selectedNode;
+		}
+	}
+
+	protected virtual long DefaultCommandContext
+	{
+		get
+		{
+			return 0;
+		}
+	}
+
+	public abstract UltraTabbedMdiManager TabbedMdiManager { get; }
+	protected abstract UltraToolbarsManager ToolbarsManager { get; }
+	protected abstract UltraDockManager DockManager { get; }
+	protected abstract Type ModelType { get; }
+	protected abstract int FormId { get; }
+	#endregion
+}

@@ -1,0 +1,102 @@
+using System;
+using System.Drawing.Printing;
+using System.Windows.Forms;
+
+using Dalriza.Common;
+using Dalriza.SDB;
+
+namespace SequenceDiagramEditor
+{
+    public sealed partial class ApplicationController
+    {
+        // --------------------------------------------------------------------------
+        private bool LoadModel()
+        {
+            using (OpenFileDialog dialog = new OpenFileDialog())
+            {
+                dialog.InitialDirectory = ModelDocumentFolderPath;
+
+                if (dialog.ShowDialog() != DialogResult.OK)
+                {
+                    return false;
+                }
+
+                return LoadModelFromFile(dialog.FileName, typeof(DiagramModel), null);
+            }
+        } // LoadModel
+
+        // --------------------------------------------------------------------------
+        private void SaveModel()
+        {
+            ModelEditorFormBase form = Form.ActiveForm as ModelEditorFormBase;
+
+            if ((form == null) || (form.ModelObject == null))
+            {
+                return;
+            }
+
+            using (SaveFileDialog dialog = new SaveFileDialog())
+            {
+                dialog.InitialDirectory = ModelDocumentFolderPath;
+
+                if (dialog.ShowDialog() == DialogResult.OK)
+                {
+                    SaveModelToFile(form.ModelObject, dialog.FileName);
+                }
+            }
+        } // SaveModel
+
+        // --------------------------------------------------------------------------
+        /// <summary>
+        /// The application framework's custom action: this application has none.
+        /// </summary>
+        private void RunCustomAction()
+        {
+        } // RunCustomAction
+
+        // --------------------------------------------------------------------------
+        /// <summary>
+        /// The check before the main form: the application is ready to manage models.
+        /// </summary>
+        private bool RunCustomCheck()
+        {
+            return AllowModelManagement;
+        } // RunCustomCheck
+
+        // --------------------------------------------------------------------------
+        /// <summary>
+        /// Tells the user when the chosen printer, or any printer, is missing, and offers the
+        /// printer settings.
+        /// </summary>
+        public void ApplyPrinterSettings(PrinterSettings printerSettings)
+        {
+            string printerName = null;
+
+            if (printerSettings != null)
+            {
+                printerName = printerSettings.PrinterName;
+            }
+
+            DialogResult result = DialogResult.Yes;
+            string title = ResourceLookup.Get(Resources.Decode("\t\u001E\u0018\u001B**639;.354\u0017;4;=?(\u0005\u00134,;63>\n(34.?(\t?..34=)\u001F((5(\u0019;*.354"), Strings.CantPrintDialogTitle);
+
+            if (Utility.IsNullOrEmpty(printerName) || (PrinterSettings.InstalledPrinters.Count == 0))
+            {
+                result = DialogService.Show(ResourceLookup.Get(Resources.Decode("\t\u001E\u0018\u001B**639;.354\u0017;4;=?(\u0005\u00145\u00134).;66?>\n(34.?()\u001F((5(\u000E?\"."), Strings.CantPrintSelectPrinterInSettingsUI_), title, MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1);
+            }
+            else
+            {
+                result = DialogService.Show(string.Format(ResourceLookup.Get(Resources.Decode("\t\u001E\u0018\u001B**639;.354\u0017;4;=?(\u0005\u00134,;63>\n(34.?(\u0014;7?\u001F((5(\u000E?\"."), Strings.PrintSpecifiedPrinterMissing_0_), printerName), title, MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1);
+            }
+
+            if (result == DialogResult.Yes)
+            {
+                using (PrintDialog dialog = new PrintDialog())
+                {
+                    dialog.PrinterSettings = (printerSettings != null) ? printerSettings : new PrinterSettings();
+                    dialog.ShowDialog();
+                }
+            }
+        } // ApplyPrinterSettings
+    } // ApplicationController
+} // SequenceDiagramEditor

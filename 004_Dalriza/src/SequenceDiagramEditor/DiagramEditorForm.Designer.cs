@@ -1,0 +1,118 @@
+using System;
+using System.Windows.Forms;
+
+using Infragistics.Win.UltraWinToolbars;
+using Infragistics.Win.UltraWinTabbedMdi;
+using Infragistics.Win.UltraWinDock;
+
+namespace SequenceDiagramEditor
+{
+	public partial class DiagramEditorForm
+	{
+		private System.ComponentModel.IContainer components;
+		private UltraToolbarsManager m_toolbarsManager;
+		private UltraDockManager m_dockManager;
+		private UltraTabbedMdiManager m_tabManager;
+		private UltraTabbedMdiManager m_manager;
+
+		#region Windows Form Designer generated code
+		protected override void InitializeComponent()
+		{
+			this.components = new System.ComponentModel.Container();
+			this.m_toolbarsManager = new UltraToolbarsManager(this.components);
+			this.m_dockManager = new UltraDockManager(this.components);
+			this.m_tabManager = new UltraTabbedMdiManager(this.components);
+			this.m_manager = this.m_tabManager;
+
+			//
+			// m_toolbarsManager: a tool for each command the window runs, in the menus
+			//
+			PopupMenuTool fileMenu = new PopupMenuTool("FileMenu");
+			fileMenu.SharedProps.Caption = "&File";
+			PopupMenuTool viewMenu = new PopupMenuTool("ViewMenu");
+			viewMenu.SharedProps.Caption = "&View";
+			PopupMenuTool windowMenu = new PopupMenuTool("WindowMenu");
+			windowMenu.SharedProps.Caption = "&Window";
+			PopupMenuTool helpMenu = new PopupMenuTool("HelpMenu");
+			helpMenu.SharedProps.Caption = "&Help";
+			ButtonTool fileOpen = new ButtonTool("FileOpen");
+			fileOpen.SharedProps.Caption = "&Open...";
+			fileOpen.SharedProps.Shortcut = Shortcut.CtrlO;
+			ButtonTool fileSave = new ButtonTool("FileSave");
+			fileSave.SharedProps.Caption = "&Save...";
+			fileSave.SharedProps.Shortcut = Shortcut.CtrlS;
+			ButtonTool fileClose = new ButtonTool("FileClose");
+			fileClose.SharedProps.Caption = "&Close";
+			ButtonTool fileExit = new ButtonTool("FileExit");
+			fileExit.SharedProps.Caption = "E&xit";
+			ButtonTool viewDiagramExplorer = new ButtonTool("ViewDiagramExplorer");
+			viewDiagramExplorer.SharedProps.Caption = "&Diagram Explorer";
+			ButtonTool viewClassifierExplorer = new ButtonTool("ViewClassifierExplorer");
+			viewClassifierExplorer.SharedProps.Caption = "&Classifier Explorer";
+			ButtonTool windowNewApplicationWindow = new ButtonTool("WindowNewApplicationWindow");
+			windowNewApplicationWindow.SharedProps.Caption = "&New Window";
+			ButtonTool cascadeWindows = new ButtonTool("CascadeWindows");
+			cascadeWindows.SharedProps.Caption = "&Cascade";
+			ButtonTool helpHelp = new ButtonTool("HelpHelp");
+			helpHelp.SharedProps.Caption = "&Help";
+			helpHelp.SharedProps.Shortcut = Shortcut.F1;
+			ButtonTool helpContents = new ButtonTool("HelpContents");
+			helpContents.SharedProps.Caption = "&Contents";
+			ButtonTool helpIndex = new ButtonTool("HelpIndex");
+			helpIndex.SharedProps.Caption = "&Index";
+			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
+				fileMenu, viewMenu, windowMenu, helpMenu,
+				fileOpen, fileSave, fileClose, fileExit,
+				viewDiagramExplorer, viewClassifierExplorer,
+				windowNewApplicationWindow, cascadeWindows,
+				helpHelp, helpContents, helpIndex});
+			fileMenu.Tools.AddToolRange(new string[] { "FileOpen", "FileSave", "FileClose", "FileExit" });
+			viewMenu.Tools.AddToolRange(new string[] { "ViewDiagramExplorer", "ViewClassifierExplorer" });
+			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
+			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex" });
+			UltraToolbar mainMenu = new UltraToolbar("MainMenu");
+			mainMenu.IsMainMenuBar = true;
+			this.m_toolbarsManager.Toolbars.AddRange(new UltraToolbar[] { mainMenu });
+			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "ViewMenu", "WindowMenu", "HelpMenu" });
+			this.m_toolbarsManager.DockWithinContainer = this;
+			this.m_toolbarsManager.ToolClick += new ToolClickEventHandler(this.m_toolbarsManager_ToolClick);
+			//
+			// m_dockManager: the model tree and the classifier tree
+			//
+			this.m_dockManager.HostControl = this;
+			this.m_dockManager.DockControl(this.ModelTreeView, "ModelTree", "Diagrams", DockedLocation.DockedLeft, 200);
+			this.m_dockManager.DockControl(this.ReportTreeView, "ClassifierTree", "Classifiers", DockedLocation.DockedRight, 180);
+			this.ModelTreeView.NodeSelected += new EventHandler<TreeNodeEventArgs>(this.ModelTreeView_NodeSelected);
+			this.ModelTreeView.NodeDoubleClick += new ElementLinkEventHandler(this.ModelTreeView_NodeDoubleClick);
+			this.ModelTreeView.KeyDown += new KeyEventHandler(this.ModelTreeView_KeyDown);
+			this.ReportTreeView.NodeSelected += new EventHandler<TreeNodeEventArgs>(this.ReportTreeView_NodeSelected);
+			this.ReportTreeView.NodeDoubleClick += new ElementLinkEventHandler(this.ReportTreeView_NodeDoubleClick);
+			this.ReportTreeView.KeyDown += new KeyEventHandler(this.ReportTreeView_KeyDown);
+			//
+			// m_tabManager: the views as tabs
+			//
+			this.m_tabManager.MdiParent = this;
+			this.m_manager.ActiveTabChanged += new EventHandler(this.OnActiveTabChanged);
+			//
+			// DiagramEditorForm
+			//
+			this.ClientSize = new System.Drawing.Size(900, 640);
+			this.StartPosition = FormStartPosition.WindowsDefaultLocation;
+		}
+		#endregion
+
+		private void m_toolbarsManager_ToolClick(object sender, ToolClickEventArgs e)
+		{
+			long commandId;
+
+			if (TryGetCommand(e.Tool, out commandId))
+			{
+				ExecuteCommand(commandId);
+			}
+			else if (e.Tool.Key == "CascadeWindows")
+			{
+				LayoutMdi(MdiLayout.Cascade);
+			}
+		}
+	}
+}
