@@ -3,7 +3,6 @@ using System.Collections;
 using System.Drawing;
 using Dalriza.SDB;
 using Dalriza.SDB.Sequence;
-using SequenceDiagramEditor;
 
 public class DiagramElementUI : LayoutElement, IElementUIHost
 {
@@ -28,7 +27,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ApplicationController.GetInstance().ReportError(ex, false);
+					ErrorReporter.Instance.ReportError(ex, false);
 				}
 			}
 
@@ -38,7 +37,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 			}
 			catch(Exception ex)
 			{
-				ApplicationController.GetInstance().ReportError(ex, false);
+				ErrorReporter.Instance.ReportError(ex, false);
 			}
 		}
 
@@ -57,7 +56,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ApplicationController.GetInstance().ReportError(ex, false);
+					ErrorReporter.Instance.ReportError(ex, false);
 				}
 
 				foreach(DiagramElementUI elementUI in subElementUIList)
@@ -71,7 +70,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 					}
 					catch(Exception ex)
 					{
-						ApplicationController.GetInstance().ReportError(ex, false);
+						ErrorReporter.Instance.ReportError(ex, false);
 					}
 				}
 
@@ -86,7 +85,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ApplicationController.GetInstance().ReportError(ex, false);
+					ErrorReporter.Instance.ReportError(ex, false);
 				}
 			}
 			else
@@ -105,7 +104,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ApplicationController.GetInstance().ReportError(ex, false);
+					ErrorReporter.Instance.ReportError(ex, false);
 				}
 			}
 		}

@@ -153,7 +153,7 @@ public class PdfDiagramExporter : DiagramExporterBase
 		// keeps the default.
 		if( m_arrControlPageList.Count == 0 )
 		{
-			objInfo.SetFirstPage(true);
+			objInfo.IsFirst = true;
 		}
 
         // The list keeps every diagram of this export so FindExport can look up its page settings

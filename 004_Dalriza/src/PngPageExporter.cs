@@ -75,7 +75,7 @@ public class PngPageExporter : DiagramExporterBase
     Size defaultPageSize,
     int defaultPageCount)
   {
-    this.GetPrintController().SetDefaultPage(defaultPageSize, defaultPageCount);
+    this.GetPrintController().SetRenderArea(defaultPageSize, defaultPageCount);
     base.QueryPageSettings(pageIndex, e, defaultPageSize, defaultPageCount);
   }
 
@@ -86,7 +86,7 @@ public class PngPageExporter : DiagramExporterBase
     base.EndDiagramExport(diagramId);
     if (this.GetPrintController() == null)
       return;
-    PreviewPageInfo[] pageInfo = this.GetPrintController().GetPageInfo();
+    PreviewPageInfo[] pageInfo = this.GetPrintController().GetPreviewPageInfo();
     DiagramExport2 pageInformation = this.FindDiagram(diagramId);
     this._pageInfo = pageInformation;
     int num = 1;
@@ -106,7 +106,7 @@ public class PngPageExporter : DiagramExporterBase
       }
       ++num;
     }
-    this.GetPrintController().EndPage();
+    this.GetPrintController().ReleasePreviewPages();
     this.SetPrintController((PrintController) null);
   }
 
@@ -133,7 +133,7 @@ public class PngPageExporter : DiagramExporterBase
     }
     if (this.GetPrintController() != null)
     {
-      this.GetPrintController().EndPage();
+      this.GetPrintController().ReleasePreviewPages();
       this.SetPrintController((PrintController) null);
     }
     base.Dispose();
@@ -143,7 +143,7 @@ public class PngPageExporter : DiagramExporterBase
   {
     foreach (DiagramExport2 pageInformation in this._pagesInformation)
     {
-      if (pageInformation.GetDiagramId().Equals((object) diagramId))
+      if (pageInformation.DiagramId.Equals((object) diagramId))
         return pageInformation;
     }
     return (DiagramExport2) null;

@@ -61,7 +61,7 @@ public class TextControlDiagramExporter : DiagramExporterBase
 		DiagramExport2 info = new DiagramExport2(diagramGUID, diagramName, document.DefaultPageSettings.Bounds.Size, document.DefaultPageSettings.Margins, document.DefaultPageSettings.Landscape);
 		if (m_Documents.Count == 0)
 		{
-			info.FirstDocument = true;
+			info.IsFirst = true;
 		}
 
 		m_Documents.Add(info);
@@ -175,7 +175,7 @@ public class TextControlDiagramExporter : DiagramExporterBase
 
 	public override void QueryPageSettings(int pageNumber, QueryPageSettingsEventArgs eventArgs, Size pageSize, int documentationIndent)
 	{
-		this.PrintController.SetPageSize(pageSize, documentationIndent);
+		this.PrintController.SetRenderArea(pageSize, documentationIndent);
 		base.QueryPageSettings(pageNumber, eventArgs, pageSize, documentationIndent);
 	}
 
@@ -190,7 +190,7 @@ public class TextControlDiagramExporter : DiagramExporterBase
 
 		if (this.PrintController != null)
 		{
-			PreviewPageInfo[] pageInfos = this.PrintController.PageInfo;
+			PreviewPageInfo[] pageInfos = this.PrintController.GetPreviewPageInfo();
 			int index = 0;
 
 			foreach (PreviewPageInfo pageInfo in pageInfos)
@@ -223,7 +223,7 @@ public class TextControlDiagramExporter : DiagramExporterBase
 				index++;
 			}
 
-			this.PrintController.ClearCachedPreviewPages();
+			this.PrintController.ReleasePreviewPages();
 
 			this.SetPrintController(null);
 		}
@@ -353,7 +353,7 @@ public class TextControlDiagramExporter : DiagramExporterBase
 
 		if (this.PrintController != null)
 		{
-			this.PrintController.ClearCachedPreviewPages();
+			this.PrintController.ReleasePreviewPages();
 			this.SetPrintController(null);
 		}
 
@@ -460,13 +460,13 @@ public class TextControlDiagramExporter : DiagramExporterBase
 	protected void AppendDiagramItem(StringBuilder builder, DiagramExport2 info)
 	{
 		string markerText = this.BuildDiagramTag(info);
-		builder.Replace(GuidUtilities.SafeSubstitute + info.DiagramGuid.ToString(), markerText);
+		builder.Replace(GuidUtilities.SafeSubstitute + info.DiagramId.ToString(), markerText);
 	}
 
 	protected string BuildDiagramTag(DiagramExport2 info)
 	{
 		StringBuilder builder = new StringBuilder();
-		if (info.FirstDocument == true)
+		if (info.IsFirst == true)
 		{
 			builder.Append(StringDecoder.DecodeString("\u0006)?9.>\u0006)81454?"));
 		}
@@ -475,7 +475,7 @@ public class TextControlDiagramExporter : DiagramExporterBase
 			builder.Append(StringDecoder.DecodeString("\u0006)?9.\u0006)?9.>\u0006)81*;=?"));
 		}
 
-		if (info.Landscape)
+		if (info.ControlPageLandscape)
 			builder.Append(StringDecoder.DecodeString("\u000664>)9*)\"4"));
 
 		int pageWidthInMM = DrawingHelpers.LineDrawer.ConvertPixelToMillimeters(info.PageSizeIncludingMargins.Width);
