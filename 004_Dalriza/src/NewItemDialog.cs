@@ -63,8 +63,8 @@ public partial class NewItemDialog : Form
         if ((this.selectedItem == null) && (this.descriptors.Count > 0)) { this.selectedItem = (ElementDescriptor)this.descriptors[0]; }
         if (this.selectedItem != null)
         {
-            this.itemNumber = Math.Max(1, this.diagramModel.GetMatchingChildCount(this.selectedItem.DefaultOperationFamily) + 1);
-            this.nameTextBox.Text = this.selectedItem.DefaultName + this.itemNumber.ToString();
+            this.itemNumber = Math.Max(1, this.diagramModel.GetMatchingChildCount(this.selectedItem.ControlType) + 1);
+            this.nameTextBox.Text = this.selectedItem.Name + this.itemNumber.ToString();
         }
         else
         {
@@ -79,15 +79,15 @@ public partial class NewItemDialog : Form
         this.categoryTextBox.Text = paletteItem.Category;
         this.currentValue = null;
         this.templateTextBox.Clear();
-        this.templateTextBox.Enabled = paletteItem.HasTemplateSet;
-        this.selectTemplateButton.Enabled = paletteItem.HasTemplateSet;
-        this.clearTemplateButton.Enabled = paletteItem.HasTemplateSet;
-        this.firstChoiceRadioButton.Enabled = paletteItem.HasAutomationOption;
-        this.secondChoiceRadioButton.Enabled = paletteItem.HasAutomationOption;
-        this.itemNumber = Math.Max(1, this.diagramModel.GetMatchingChildCount(paletteItem.DefaultOperationFamily) + 1);
+        this.templateTextBox.Enabled = paletteItem.DefaultActive;
+        this.selectTemplateButton.Enabled = paletteItem.DefaultActive;
+        this.clearTemplateButton.Enabled = paletteItem.DefaultActive;
+        this.firstChoiceRadioButton.Enabled = paletteItem.DefaultInsert;
+        this.secondChoiceRadioButton.Enabled = paletteItem.DefaultInsert;
+        this.itemNumber = Math.Max(1, this.diagramModel.GetMatchingChildCount(paletteItem.ControlType) + 1);
         if (this.nameTextBox.Text == this.defaultName)
         {
-            string text = paletteItem.DefaultName + this.itemNumber.ToString();
+            string text = paletteItem.Name + this.itemNumber.ToString();
             if (text != this.nameTextBox.Text) { this.nameTextBox.Text = text; }
             this.defaultName = text;
         }
@@ -110,14 +110,14 @@ public partial class NewItemDialog : Form
             if (image != null)
             {
                 this.elementListView.SmallImageList.Images.Add(paletteItem.Image);
-                listItem = new ListViewItem(paletteItem.DisplayName, imageKey);
+                listItem = new ListViewItem(paletteItem.Name, imageKey);
                 listItem.Tag = paletteItem;
                 this.elementListView.Items.Add(listItem);
                 imageKey++;
             }
             else
             {
-                listItem = new ListViewItem(paletteItem.DisplayName);
+                listItem = new ListViewItem(paletteItem.Name);
                 listItem.Tag = paletteItem;
                 this.elementListView.Items.Add(listItem);
             }
@@ -419,7 +419,7 @@ public partial class NewItemDialog : Form
         if (this.elementListView.SelectedItems.Count > 0)
         {
             ElementDescriptor paletteItem = this.elementListView.SelectedItems[0].Tag as ElementDescriptor;
-            if ((paletteItem != null) && (typeof(ActionItem)).IsAssignableFrom(paletteItem.AssignableType))
+            if ((paletteItem != null) && (typeof(ActionItem)).IsAssignableFrom(paletteItem.ControlType))
             {
                 helpTopic = StringDecoder.DecodeString("\u00196;))3<3?(\u001F\"*65(?(\u0014?-\u00196;))3<3?");
             }

@@ -104,7 +104,7 @@ namespace SequenceDiagramEditor
 						newChild = elementDescriptor.CreateElement();
 						newChild.Rename(newChildDialog.NameText);
 
-						if (elementDescriptor.CreateFromSource && (newChildDialog.CurrentValue != null))
+						if (elementDescriptor.DefaultActive && (newChildDialog.CurrentValue != null))
 						{
 							newChild.InitializeFromTemplate(newChildDialog.CurrentValue, newChildDialog.IsFirstChoiceChecked);
 						}
