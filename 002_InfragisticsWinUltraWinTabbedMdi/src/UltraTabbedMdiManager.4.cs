@@ -134,9 +134,6 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 				if ( this.mdiParent == value )
 					return;
 
-				if ( null != value && !value.IsMdiContainer )
-					throw new ArgumentException( SR.GetString( "LE_V2_Exception_1" ) );
-
 				this.UnhookMdiParent();
 				this.mdiParent = value;
 				this.HookMdiParent();
@@ -890,7 +887,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 				throw new ArgumentNullException( "tabGroup" );
 
 			if ( tabGroup.Manager != this || tabGroup.HasTabGroups )
-				throw new ArgumentException( SR.GetString( "LE_V2_Exception_2" ), "tabGroup" );
+				throw new ArgumentException( null, "tabGroup" );
 
 			return this.MoveTab( tab, tabGroup, index, true, true );
 		}
@@ -1115,9 +1112,15 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 				}
 			}
 
+			// The form may become an MDI container later: its MDI client is then added to it.
 			if ( null == this.mdiClient )
+			{
+				this.mdiParent.ControlAdded -= new ControlEventHandler( this.OnMdiParentControlAdded );
+				this.mdiParent.ControlAdded += new ControlEventHandler( this.OnMdiParentControlAdded );
 				return;
+			}
 
+			this.mdiParent.ControlAdded -= new ControlEventHandler( this.OnMdiParentControlAdded );
 			this.mdiParent.MdiChildActivate += new EventHandler( this.OnMdiChildActivate );
 			this.mdiClientSubclasser = new MdiClientSubclasser( this, this.mdiClient );
 			this.CachedMdiClientSize();
@@ -1139,6 +1142,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 			if ( null == this.mdiParent )
 				return;
 
+			this.mdiParent.ControlAdded -= new ControlEventHandler( this.OnMdiParentControlAdded );
 			this.mdiParent.MdiChildActivate -= new EventHandler( this.OnMdiChildActivate );
 
 			foreach ( Form form in this.mdiParent.MdiChildren )
@@ -1153,6 +1157,12 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 			}
 
 			this.mdiClient = null;
+		}
+
+		private void OnMdiParentControlAdded( object sender, ControlEventArgs e )
+		{
+			if ( e.Control is MdiClient )
+				this.HookMdiParent();
 		}
 
 		private void HookForm( Form form )
@@ -1183,17 +1193,18 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 		internal void OnMdiChildRemoved( Form form )
 		{
 			this.UnhookForm( form );
-			this.RemoveTabOfForm( form );
+			this.RemoveTabOfForm( form, true );
 		}
 
 		private void OnMdiChildDisposed( object sender, EventArgs e )
 		{
 			Form form = (Form)sender;
 			this.UnhookForm( form );
-			this.RemoveTabOfForm( form );
+			this.RemoveTabOfForm( form, false );
 		}
 
-		private void RemoveTabOfForm( Form form )
+		/// <summary>Takes the tab of a form out of its group; a form that left the MDI client or is gone keeps no tab at all.</summary>
+		private void RemoveTabOfForm( Form form, bool leftMdiClient )
 		{
 			MdiTab tab = this.GetTabFromForm( form );
 			if ( null == tab )
@@ -1204,11 +1215,10 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 			{
 				this.RemoveTabFromTabGroup( tab );
 
-				// A form that is gone keeps no tab at all, not even a hidden one.
-				if ( this.HiddenTabs.Contains( tab ) && ( form.IsDisposed || form.Disposing || form.MdiParent != this.mdiParent ) )
+				if ( this.HiddenTabs.Contains( tab ) && ( leftMdiClient || form.IsDisposed || form.Disposing ) )
 				{
 					this.HiddenTabs.Remove( tab );
-					tab.InitializeOwner( null );
+					this.ReleaseTab( tab );
 				}
 			}
 			finally
@@ -1290,7 +1300,8 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 
 		internal void OnMdiClientResized()
 		{
-			if ( this.MdiClientSize == this.lastMdiClientSize )
+			// A size change while the controls are being placed is taken up once they are.
+			if ( this.MdiClientSize == this.lastMdiClientSize || this.positioningControls )
 				return;
 
 			this.CachedMdiClientSize();
@@ -1438,12 +1449,13 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 			if ( null == tabGroup || !tabGroup.HasTabs )
 				return;
 
+			// The active tab is always the selected tab of its group.
 			MdiTab selectedTab = tabGroup.SelectedTab;
-			if ( null == selectedTab || !tabGroup.Tabs.Contains( selectedTab ) )
-			{
-				MdiTab activeTab = this.ActiveTab;
-				tabGroup.SelectedTab = null != activeTab && activeTab.TabGroup == tabGroup ? activeTab : tabGroup.Tabs[ tabGroup.Tabs.Count - 1 ];
-			}
+			MdiTab activeTab = this.ActiveTab;
+			if ( null != activeTab && activeTab.TabGroup == tabGroup )
+				tabGroup.SelectedTab = activeTab;
+			else if ( null == selectedTab || !tabGroup.Tabs.Contains( selectedTab ) )
+				tabGroup.SelectedTab = tabGroup.Tabs[ tabGroup.Tabs.Count - 1 ];
 
 			if ( null == tabGroup.FirstDisplayedTab || !tabGroup.Tabs.Contains( tabGroup.FirstDisplayedTab ) )
 				tabGroup.FirstDisplayedTab = tabGroup.Tabs[ 0 ];
@@ -1469,8 +1481,20 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 		private void ShowSelectedForm( MdiTabGroup tabGroup )
 		{
 			MdiTab selectedTab = tabGroup.SelectedTab;
-			if ( null != selectedTab && selectedTab.IsFormVisible )
-				selectedTab.Form.BringToFront();
+			if ( null == selectedTab || !selectedTab.IsFormVisible )
+				return;
+
+			// The active form of another group stays the front MDI child (where the front child is the active one,
+			// bringing another forward would activate it).
+			Form activeForm = null != this.mdiParent ? this.mdiParent.ActiveMdiChild : null;
+			selectedTab.Form.BringToFront();
+
+			if ( null != activeForm && activeForm != selectedTab.Form )
+			{
+				MdiTab activeTab = this.GetTabFromForm( activeForm );
+				if ( null != activeTab && null != activeTab.TabGroup && activeTab.TabGroup != tabGroup )
+					activeForm.BringToFront();
+			}
 		}
 
 		/// <summary>The index, in the collection of parent (null: the top groups), of the group that holds the tab; -1 when none does.</summary>
@@ -1911,6 +1935,9 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 				this.suspendExtentInitialization = false;
 				this.positioningControls = false;
 			}
+
+			if ( this.MdiClientSize != this.lastMdiClientSize )
+				this.OnMdiClientResized();
 		}
 
 		/// <summary>Draws the image of a "new group" menu item: a window split in two.</summary>

@@ -27,7 +27,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ApplicationController.GetInstance().ReportError(ex, false);
+					ErrorReporter.Instance.ReportError(ex, false);
 				}
 			}
 
@@ -37,7 +37,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 			}
 			catch(Exception ex)
 			{
-				ApplicationController.GetInstance().ReportError(ex, false);
+				ErrorReporter.Instance.ReportError(ex, false);
 			}
 		}
 
@@ -56,7 +56,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ApplicationController.GetInstance().ReportError(ex, false);
+					ErrorReporter.Instance.ReportError(ex, false);
 				}
 
 				foreach(DiagramElementUI elementUI in subElementUIList)
@@ -70,7 +70,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 					}
 					catch(Exception ex)
 					{
-						ApplicationController.GetInstance().ReportError(ex, false);
+						ErrorReporter.Instance.ReportError(ex, false);
 					}
 				}
 
@@ -85,7 +85,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ApplicationController.GetInstance().ReportError(ex, false);
+					ErrorReporter.Instance.ReportError(ex, false);
 				}
 			}
 			else
@@ -104,7 +104,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ApplicationController.GetInstance().ReportError(ex, false);
+					ErrorReporter.Instance.ReportError(ex, false);
 				}
 			}
 		}
