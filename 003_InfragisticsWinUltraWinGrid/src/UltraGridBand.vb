@@ -474,6 +474,22 @@ Public Class UltraGridBand
 		End Get
 	End Property
 
+	''' <summary>
+	''' The height of the band's rows: the Override's DefaultRowHeight when set, else one line of
+	''' the grid's font with the cell padding around it.
+	''' </summary>
+	Friend ReadOnly Property RowHeightResolved() As Integer
+		Get
+			If Me.HasOverride AndAlso Me.overrideValue.DefaultRowHeight > 0 Then
+				Return Me.overrideValue.DefaultRowHeight
+			End If
+			If Not Me.Layout Is Nothing AndAlso Me.Layout.HasOverride AndAlso Me.Layout.Override.DefaultRowHeight > 0 Then
+				Return Me.Layout.Override.DefaultRowHeight
+			End If
+			Dim font As Font = If(Me.Layout Is Nothing OrElse Me.Layout.Grid Is Nothing, Control.DefaultFont, Me.Layout.Grid.Font)
+			Return font.Height + 2 * (Me.CellPaddingResolved + Me.CellSpacingResolved) + 4
+		End Get
+	End Property
 	Friend ReadOnly Property RowFilterModeResolved() As RowFilterMode
 		Get
 			Return RowFilterMode.AllRowsInBand
@@ -778,8 +794,6 @@ Public Class UltraGridBand
 
 	Friend Sub ResizeLayoutItem(ByVal ParamArray args() As Object)
 	End Sub
-
-	Friend ReadOnly Property RowHeightResolved() As Integer
 
 	Friend ReadOnly Property RowLayoutManager() As Object
 

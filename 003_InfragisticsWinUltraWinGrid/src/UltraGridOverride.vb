@@ -135,7 +135,22 @@ Public Class UltraGridOverride
 
 	Public Property RowFilterMode() As RowFilterMode
 
+	Private rowSelectorAppearanceValue As AppearanceBase = Nothing
+
+	''' <summary>
+	''' Made when first asked for.
+	''' </summary>
 	Public Property RowSelectorAppearance() As AppearanceBase
+		Get
+			If Me.rowSelectorAppearanceValue Is Nothing Then
+				Me.rowSelectorAppearanceValue = New Infragistics.Win.Appearance()
+			End If
+			Return Me.rowSelectorAppearanceValue
+		End Get
+		Set(ByVal value As AppearanceBase)
+			Me.rowSelectorAppearanceValue = value
+		End Set
+	End Property
 
 	Public Property RowSelectorHeaderStyle() As RowSelectorHeaderStyle
 
@@ -415,7 +430,22 @@ Public Class UltraGridOverride
 
 	Public Property HasMaskLiteralsAppearance() As Boolean
 
+	Private maskLiteralsAppearanceValue As AppearanceBase = Nothing
+
+	''' <summary>
+	''' Made when first asked for.
+	''' </summary>
 	Public Property MaskLiteralsAppearance() As AppearanceBase
+		Get
+			If Me.maskLiteralsAppearanceValue Is Nothing Then
+				Me.maskLiteralsAppearanceValue = New Infragistics.Win.Appearance()
+			End If
+			Return Me.maskLiteralsAppearanceValue
+		End Get
+		Set(ByVal value As AppearanceBase)
+			Me.maskLiteralsAppearanceValue = value
+		End Set
+	End Property
 
 	Public Property ShowCalculatingText() As String
 

@@ -1,0 +1,41 @@
+Public Class DialogTests
+
+	Private Shared Function FindControl(ByVal parent As Control, ByVal name As String) As Control
+		For Each child As Control In parent.Controls
+			If child.Name = name Then
+				Return child
+			End If
+			Dim found As Control = FindControl(child, name)
+			If Not found Is Nothing Then
+				Return found
+			End If
+		Next
+		Return Nothing
+	End Function
+
+	<Fact>
+	Public Sub TheCustomFilterDialogAppliesWhatItShows()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim qty As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Qty")
+		Dim filter As ColumnFilter = grid.DisplayLayout.Bands(0).ColumnFilters(qty)
+		filter.FilterConditions.Add(FilterComparisionOperator.LessThan, 2)
+		filter.FilterConditions.Add(FilterComparisionOperator.GreaterThan, 3)
+
+		Using dialog As New CustomRowFiltersDialog(grid)
+			Assert.True(dialog.InitializeDialog(qty, filter, grid.Rows))
+			Assert.Equal(2, dialog.Grid.Rows.Count)
+			' The person picks "Or" and presses OK.
+			AddHandler dialog.Shown, Sub(sender As Object, e As EventArgs)
+										 CType(FindControl(dialog, "orRadioButton"), RadioButton).Checked = True
+										 CType(FindControl(dialog, "okButton"), Button).PerformClick()
+									 End Sub
+
+			Assert.Equal(DialogResult.OK, dialog.InternalShowDialog())
+		End Using
+
+		Assert.Equal(FilterLogicalOperator.Or, filter.LogicalOperator)
+		Assert.Equal(2, filter.FilterConditions.Count)
+		Assert.Equal(New Object() {"Apple", "Plum"}, GridFixture.FilteredInValues(grid, "Name"))
+	End Sub
+
+End Class
