@@ -38,4 +38,22 @@ Public Class DialogTests
 		Assert.Equal(New Object() {"Apple", "Plum"}, GridFixture.FilteredInValues(grid, "Name"))
 	End Sub
 
+	<Fact>
+	Public Sub TheColumnEditorAddsAColumn()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim columns As ColumnsCollection = grid.DisplayLayout.Bands(0).Columns
+
+		Using dialog As New ColumnEditorDialog(columns)
+			' The person presses Add, then OK.
+			AddHandler dialog.Shown, Sub(sender As Object, e As EventArgs)
+										 CType(FindControl(dialog, "AddButton"), Button).PerformClick()
+										 CType(FindControl(dialog, "OkButton"), Button).PerformClick()
+									 End Sub
+			dialog.ShowDialog()
+		End Using
+
+		Assert.Equal(4, columns.Count)
+		Assert.False(columns(3).IsBound)
+	End Sub
+
 End Class
