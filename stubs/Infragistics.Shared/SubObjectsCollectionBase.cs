@@ -126,7 +126,7 @@ namespace Infragistics.Shared
 		void IList.RemoveAt(int index) { throw new NotSupportedException(); }
 		void IList.Clear() { throw new NotSupportedException(); }
 
-		private sealed class SubObjectsCollectionEnumerator : IEnumerator
+		private sealed partial class SubObjectsCollectionEnumerator : IEnumerator
 		{
 			private readonly SubObjectsCollectionBase collection;
 			private int index = -1;

@@ -255,7 +255,7 @@ namespace Infragistics.Win.Layout
 		public int[] ColumnWidths { get { return this.columnWidths; } }
 		public int[] RowHeights { get { return this.rowHeights; } }
 
-		private sealed class Placed
+		private sealed partial class Placed
 		{
 			public ILayoutItem Item;
 			public int X, Y, SpanX, SpanY;

@@ -750,7 +750,7 @@ namespace Infragistics.Win
 			}
 		}
 
-		private sealed class ElementAccessibleObject : AccessibleObject
+		private sealed partial class ElementAccessibleObject : AccessibleObject
 		{
 			private readonly UIElementAccessibleObject owner;
 

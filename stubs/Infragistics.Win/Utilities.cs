@@ -83,7 +83,7 @@ namespace Infragistics.Win
 	/// <summary>Shows a control in a drop-down window for an owner control, one drop-down per owner.</summary>
 	public static partial class DropDownManager
 	{
-		private sealed class DropDownForm : ToolStripDropDown
+		private sealed partial class DropDownForm : ToolStripDropDown
 		{
 			public Control Owner;
 			public EventHandler CloseUpHandler;

@@ -466,7 +466,7 @@ namespace Infragistics.Win
 			list.Sort(new ItemComparer(sign));
 		}
 
-		private sealed class ItemComparer : IComparer
+		private sealed partial class ItemComparer : IComparer
 		{
 			private readonly int sign;
 
