@@ -42,9 +42,11 @@ Public Class LayoutTests
 		Assert.Equal(New String() {"Name", "Qty", "Price"}, (From c As UltraGridColumn In band.Columns Select c.Key).ToArray())
 	End Sub
 
-	<Fact>
-	Public Sub SavingAndLoadingTheLayoutKeepsTheSummaries()
-		Dim grid As UltraGrid = SaveAndLoad(False)
+	<Theory>
+	<InlineData(False)>
+	<InlineData(True)>
+	Public Sub SavingAndLoadingTheLayoutKeepsTheSummaries(ByVal xml As Boolean)
+		Dim grid As UltraGrid = SaveAndLoad(xml)
 
 		Assert.Equal(10D, grid.Rows.SummaryValues("total").Value)
 	End Sub
