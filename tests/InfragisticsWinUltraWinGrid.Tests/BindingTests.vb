@@ -89,6 +89,19 @@ Public Class BindingTests
 	End Sub
 
 	<Fact>
+	Public Sub TheRowsFollowTheList()
+		Dim table As DataTable = GridFixture.NewItemsTable()
+		Dim grid As UltraGrid = GridFixture.BindGrid(table)
+		Dim pear As UltraGridRow = grid.Rows(0)
+
+		table.Rows.Add("Kiwi", 5, 1D)
+		table.Rows(1).Delete()
+
+		Assert.Equal(New Object() {"Pear", "Plum", "Fig", "Kiwi"}, GridFixture.ColumnValues(grid, "Name"))
+		Assert.Same(pear, grid.Rows(0))
+	End Sub
+
+	<Fact>
 	Public Sub AnUnknownColumnKeyThrows()
 		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
 
