@@ -195,6 +195,9 @@ Public Class UltraGrid
 	End Function
 
 	Protected Friend Overrides Function PerformKeyAction(ByVal actionCode As [Enum], ByVal shiftKeyDown As Boolean, ByVal ctlKeyDown As Boolean) As Boolean
+		If TypeOf actionCode Is UltraGridAction Then
+			Return Me.PerformAction(CType(actionCode, UltraGridAction), shiftKeyDown, ctlKeyDown)
+		End If
 		Return False
 	End Function
 
@@ -308,6 +311,25 @@ Public Class UltraGrid
 
 #End Region
 
+#Region "Actions"
+
+	''' <summary>
+	''' Performs a grid action (leave edit mode, move to the next row, expand a row...), as the
+	''' keys mapped to it would. Returns whether it was performed.
+	''' </summary>
+	Public Function PerformAction(ByVal actionCode As UltraGridAction) As Boolean
+		Return Me.PerformAction(actionCode, False, False)
+	End Function
+
+	''' <summary>
+	''' Performs a grid action as with the Shift and Ctrl keys in the given state.
+	''' </summary>
+	Public Function PerformAction(ByVal actionCode As UltraGridAction, ByVal shiftKeyDown As Boolean, ByVal ctlKeyDown As Boolean) As Boolean
+		Return Me.DisplayLayout.PerformAction(actionCode, shiftKeyDown, ctlKeyDown)
+	End Function
+
+#End Region
+
 	Friend ReadOnly Property ActiveCellInternal() As Object
 
 	Friend Function ClearAllSelected() As Object
@@ -354,9 +376,6 @@ Public Class UltraGrid
 	Friend ReadOnly Property IsUpdating() As Boolean
 
 	Friend ReadOnly Property KeyActionMappings() As KeyActionMappingsBase
-
-	Friend Sub PerformAction(ByVal ParamArray args() As Object)
-	End Sub
 
 	Friend ReadOnly Property Printing_DontInitializeRows() As Boolean
 
