@@ -30,12 +30,12 @@ Public Class AddNewBox
 
 	Friend ReadOnly Property ButtonStyleResolved() As Object
 
-	Friend Sub InitializeFrom(ByVal ParamArray args() As Object)
+	Friend Sub InitializeFrom(ByVal addNewBox As AddNewBox, ByVal propertyCategories As PropertyCategories)
 	End Sub
 
 	Friend ReadOnly Property PromptSize() As Object
 
-	Friend Sub Reset(ByVal ParamArray args() As Object)
+	Friend Sub Reset()
 	End Sub
 
 	Friend Function ShouldSerialize() As Boolean

@@ -223,13 +223,13 @@ Public Class BandsCollection
 		MyBase.OnDispose()
 	End Sub
 
-	Friend Sub ClearDrawCache(ByVal ParamArray args() As Object)
+	Friend Sub ClearDrawCache()
 	End Sub
 
-	Friend Sub DirtyOrigins(ByVal ParamArray args() As Object)
+	Friend Sub DirtyOrigins()
 	End Sub
 
-	Friend Sub OnBaseFontChanged(ByVal ParamArray args() As Object)
+	Friend Sub OnBaseFontChanged()
 	End Sub
 
 End Class

@@ -37,10 +37,10 @@ Public Class ColScrollRegion
 
 	Friend ReadOnly Property ClippedExtent() As Integer
 
-	Friend Sub DoDragScroll(ByVal ParamArray args() As Object)
+	Friend Sub DoDragScroll(ByVal p As Point, ByVal timerInterval As Integer)
 	End Sub
 
-	Friend Function DoesDragNeedScroll(ByVal ParamArray args() As Object) As Object
+	Friend Function DoesDragNeedScroll(ByVal mouseLoc As Point, ByVal timerInterval As Integer) As Boolean
 		Return Nothing
 	End Function
 
@@ -50,13 +50,13 @@ Public Class ColScrollRegion
 
 	Friend ReadOnly Property Position() As Integer
 
-	Friend Sub ScrollHeaderIntoView(ByVal ParamArray args() As Object)
+	Friend Sub ScrollHeaderIntoView(ByVal firstNonFixedHeader As HeaderBase, ByVal value2 As Boolean)
 	End Sub
 
-	Friend Sub SetPivotCell(ByVal ParamArray args() As Object)
+	Friend Sub SetPivotCell(ByVal value1 As Object)
 	End Sub
 
-	Friend Sub SetPivotItem(ByVal ParamArray args() As Object)
+	Friend Sub SetPivotItem(ByVal value1 As Object)
 	End Sub
 
 End Class

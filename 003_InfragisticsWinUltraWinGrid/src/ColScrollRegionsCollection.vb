@@ -72,38 +72,38 @@ Public Class ColScrollRegionsCollection
 
 	Friend ReadOnly Property DefaultActiveRegion() As Object
 
-	Friend Sub DirtyMetrics(ByVal ParamArray args() As Object)
+	Friend Sub DirtyMetrics(Optional ByVal setScrollToBeginning As Boolean = Nothing)
 	End Sub
 
 	Friend ReadOnly Property FirstVisibleRegion() As Object
 
-	Friend Sub InitializeMetrics(ByVal ParamArray args() As Object)
+	Friend Sub InitializeMetrics()
 	End Sub
 
 	Friend ReadOnly Property InitializingMetrics() As Boolean
 
-	Friend Sub InitLayout(ByVal ParamArray args() As Object)
+	Friend Sub InitLayout(ByVal value1 As UltraGridLayout)
 	End Sub
 
-	Friend Sub Reset(ByVal ParamArray args() As Object)
+	Friend Sub Reset()
 	End Sub
 
 	Friend Function ShouldSerialize() As Boolean
 		Return Nothing
 	End Function
 
-	Friend Sub CheckIfSizeChanged(ByVal ParamArray args() As Object)
+	Friend Sub CheckIfSizeChanged()
 	End Sub
 
-	Friend Function GetNextVisibleRegion(ByVal ParamArray args() As Object) As ColScrollRegion
+	Friend Function GetNextVisibleRegion(ByVal activeColScrollRegion As ColScrollRegion, ByVal value2 As Boolean) As ColScrollRegion
 		Return Nothing
 	End Function
 
-	Friend Function GetPreviousVisibleRegion(ByVal ParamArray args() As Object) As ColScrollRegion
+	Friend Function GetPreviousVisibleRegion(ByVal activeColScrollRegion As ColScrollRegion, ByVal value2 As Boolean) As ColScrollRegion
 		Return Nothing
 	End Function
 
-	Friend Sub InitializeFrom(ByVal ParamArray args() As Object)
+	Friend Sub InitializeFrom(ByVal colScrollRegions As ColScrollRegionsCollection, ByVal propertyCategories As PropertyCategories)
 	End Sub
 
 End Class

@@ -151,7 +151,7 @@ Public Class ColumnHeader
 
 	Friend ReadOnly Property proportionalResizeOverride() As DefaultableBoolean
 
-	Friend Sub SetOrigin(ByVal ParamArray args() As Object)
+	Friend Sub SetOrigin(ByVal originAdjustmentDuringColSynch As Object)
 	End Sub
 
 	Friend ReadOnly Property AllowRowSummaries() As AllowRowSummaries
@@ -170,7 +170,7 @@ Public Class ColumnHeader
 
 	Friend ReadOnly Property FixedResolved() As Boolean
 
-	Friend Sub GetResizeRange(ByVal ParamArray args() As Object)
+	Friend Sub GetResizeRange(ByVal deltaLeft As Integer, ByVal deltaRight As Integer)
 	End Sub
 
 	Friend ReadOnly Property HasFilterIcons() As Boolean
@@ -179,22 +179,22 @@ Public Class ColumnHeader
 
 	Friend ReadOnly Property HiddenResolved() As Boolean
 
-	Friend Sub InternalSetFixed(ByVal ParamArray args() As Object)
+	Friend Sub InternalSetFixed(ByVal swapFixed As Boolean)
 	End Sub
 
-	Friend Sub InternalSetVisiblePosValue(ByVal ParamArray args() As Object)
+	Friend Sub InternalSetVisiblePosValue(ByVal swapVisiblePos As Integer)
 	End Sub
 
 	Friend Property LastItem() As Object
 
-	Friend Sub NotifyFixedChanged(ByVal ParamArray args() As Object)
+	Friend Sub NotifyFixedChanged()
 	End Sub
 
 	Friend ReadOnly Property OverallExtent() As Integer
 
 	Friend ReadOnly Property OverallOrigin() As Integer
 
-	Friend Sub ResolveAppearance(ByVal ParamArray args() As Object)
+	Friend Sub ResolveAppearance(ByVal cardAppData As Global.Infragistics.Win.AppearanceData, Optional ByVal value2 As Global.Infragistics.Win.AppearancePropFlags = Nothing)
 	End Sub
 
 	Friend ReadOnly Property RowSelectorExtent() As Integer

@@ -39,7 +39,7 @@ Friend Class FormulaHolder
 		End Get
 	End Property
 
-	Friend Sub AddReferenceToCalcNetwork(ByVal ParamArray args() As Object)
+	Friend Sub AddReferenceToCalcNetwork()
 	End Sub
 
 	Friend ReadOnly Property CalcManager() As Object
@@ -52,15 +52,15 @@ Friend Class FormulaHolder
 
 	Friend ReadOnly Property NormalizedCalcReferenceName() As String
 
-	Friend Sub ReaddFormulaToCalcNetwork(ByVal ParamArray args() As Object)
+	Friend Sub ReaddFormulaToCalcNetwork()
 	End Sub
 
-	Friend Sub ReaddReferenceToCalcNetwork(ByVal ParamArray args() As Object)
+	Friend Sub ReaddReferenceToCalcNetwork(ByVal oldCalcManager As Global.Infragistics.Win.CalcEngine.IUltraCalcManager)
 	End Sub
 
 	Friend ReadOnly Property ReferenceName() As String
 
-	Friend Sub RemoveReferenceFromCalcNetwork(ByVal ParamArray args() As Object)
+	Friend Sub RemoveReferenceFromCalcNetwork()
 	End Sub
 
 End Class

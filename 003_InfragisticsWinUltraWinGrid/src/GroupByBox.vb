@@ -27,10 +27,10 @@ Public Class GroupByBox
 		End Get
 	End Property
 
-	Friend Sub InitializeFrom(ByVal ParamArray args() As Object)
+	Friend Sub InitializeFrom(ByVal groupByBox As GroupByBox, ByVal propertyCategories As PropertyCategories)
 	End Sub
 
-	Friend Sub Reset(ByVal ParamArray args() As Object)
+	Friend Sub Reset()
 	End Sub
 
 	Friend Function ShouldSerialize() As Boolean

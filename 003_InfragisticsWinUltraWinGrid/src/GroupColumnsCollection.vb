@@ -28,16 +28,16 @@ Public Class GroupColumnsCollection
 		MyBase.InternalRemove(column)
 	End Sub
 
-	Friend Sub GetVisiblePosition(ByVal ParamArray args() As Object)
+	Friend Sub GetVisiblePosition(ByVal value1 As UltraGridColumn, ByVal visiblePosition As Integer)
 	End Sub
 
-	Friend Sub SetLevel(ByVal ParamArray args() As Object)
+	Friend Sub SetLevel(ByVal value1 As UltraGridColumn, ByVal value2 As Short, ByVal levelChanged As Boolean)
 	End Sub
 
-	Friend Sub SetVisiblePosition(ByVal ParamArray args() As Object)
+	Friend Sub SetVisiblePosition(ByVal value1 As UltraGridColumn, ByVal value2 As Short, ByVal posChanged As Boolean)
 	End Sub
 
-	Friend Sub Swap(ByVal ParamArray args() As Object)
+	Friend Sub Swap(ByVal value1 As UltraGridColumn, ByVal swapColumn As UltraGridColumn)
 	End Sub
 
 End Class

@@ -44,7 +44,7 @@ Public Class GroupsCollection
 		Return Me.InternalAdd(group)
 	End Function
 
-	Friend Sub ClearClonedGroups(ByVal ParamArray args() As Object)
+	Friend Sub ClearClonedGroups()
 	End Sub
 
 End Class

@@ -74,14 +74,14 @@ Public MustInherit Class HeaderBase
 		End Get
 	End Property
 
-	Friend Sub GetDimensions(ByVal ParamArray args() As Object)
+	Friend Sub GetDimensions(ByVal insidePreRowSelectors As PositionDimensions, ByVal onScreen As DimOriginBase, ByVal groupHeaderOrigin As Integer, ByVal groupHeaderHeight As Integer, ByVal scrollColumn As ColScrollRegion)
 	End Sub
 
-	Friend Function GetFirstVisibleCol(ByVal ParamArray args() As Object) As UltraGridColumn
+	Friend Function GetFirstVisibleCol(ByVal value1 As Boolean) As UltraGridColumn
 		Return Nothing
 	End Function
 
-	Friend Function GetOnScreenOrigin(ByVal ParamArray args() As Object) As Integer
+	Friend Function GetOnScreenOrigin(ByVal scrollColumn As ColScrollRegion, ByVal value2 As Boolean) As Integer
 		Return Nothing
 	End Function
 
@@ -89,18 +89,18 @@ Public MustInherit Class HeaderBase
 
 	Friend ReadOnly Property IsGroup() As Boolean
 
-	Friend Sub OnFixedHeaderIndicatorClicked(ByVal ParamArray args() As Object)
+	Friend Sub OnFixedHeaderIndicatorClicked(ByVal scrollRegion As ColScrollRegion)
 	End Sub
 
-	Friend Sub SetDragBitmap(ByVal ParamArray args() As Object)
+	Friend Sub SetDragBitmap(ByVal value1 As DragEffect, ByVal value2 As Boolean)
 	End Sub
 
-	Friend Sub Synchronize(ByVal ParamArray args() As Object)
+	Friend Sub Synchronize()
 	End Sub
 
 	Friend ReadOnly Property FixedHeaderIndicatorResolved() As Object
 
-	Friend Sub InternalSetFixed(ByVal ParamArray args() As Object)
+	Friend Sub InternalSetFixed(ByVal value1 As Boolean)
 	End Sub
 
 	Friend ReadOnly Property SizeResolved() As Object

@@ -112,7 +112,7 @@ Public Class RowLayoutColumnInfo
 
 	Friend Property PreferredLabelSize() As Object
 
-	Friend Sub Reset(ByVal ParamArray args() As Object)
+	Friend Sub Reset()
 	End Sub
 
 	Friend Function ShouldSerialize() As Boolean

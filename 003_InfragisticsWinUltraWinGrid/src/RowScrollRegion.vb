@@ -19,10 +19,10 @@ Public Class RowScrollRegion
 		End Get
 	End Property
 
-	Friend Sub DoDragScroll(ByVal ParamArray args() As Object)
+	Friend Sub DoDragScroll(ByVal p As Point, ByVal timerInterval As Integer)
 	End Sub
 
-	Friend Function DoesDragNeedScroll(ByVal ParamArray args() As Object) As Object
+	Friend Function DoesDragNeedScroll(ByVal mouseLoc As Point, ByVal timerInterval As Integer) As Boolean
 		Return Nothing
 	End Function
 
@@ -30,15 +30,15 @@ Public Class RowScrollRegion
 
 	Friend Property FirstRow() As UltraGridRow
 
-	Friend Function GetFirstVisibleRow(ByVal ParamArray args() As Object) As UltraGridRow
+	Friend Function GetFirstVisibleRow(ByVal band As UltraGridBand, ByVal cellNavigation As Boolean, ByVal fixedOnTop As Boolean) As UltraGridRow
 		Return Nothing
 	End Function
 
-	Friend Function GetLastVisibleRow(ByVal ParamArray args() As Object) As UltraGridRow
+	Friend Function GetLastVisibleRow(ByVal band As UltraGridBand, ByVal cellNavigation As Boolean, ByVal fixedOnBottom As Boolean) As UltraGridRow
 		Return Nothing
 	End Function
 
-	Friend Function GetNearestSameBandRow(ByVal ParamArray args() As Object) As VisibleRow
+	Friend Function GetNearestSameBandRow(ByVal point As Point, ByVal value2 As GridItemBase) As VisibleRow
 		Return Nothing
 	End Function
 
@@ -50,31 +50,31 @@ Public Class RowScrollRegion
 		Return Nothing
 	End Function
 
-	Friend Function IsLastScrollableRowVisible(ByVal ParamArray args() As Object) As Boolean
+	Friend Function IsLastScrollableRowVisible(Optional ByVal value1 As Boolean = Nothing) As Boolean
 		Return Nothing
 	End Function
 
-	Friend Sub KybdScroll(ByVal ParamArray args() As Object)
+	Friend Sub KybdScroll(ByVal largeDecrement As Global.System.Windows.Forms.ScrollEventType)
 	End Sub
 
 	Friend ReadOnly Property Layout() As UltraGridLayout
 
-	Friend Sub RegenerateVisibleRows(ByVal ParamArray args() As Object)
+	Friend Sub RegenerateVisibleRows(Optional ByVal value1 As Boolean = Nothing)
 	End Sub
 
-	Friend Sub Scroll(ByVal ParamArray args() As Object)
+	Friend Sub Scroll(ByVal lineDown As RowScrollAction)
 	End Sub
 
-	Friend Sub ScrollRowIntoView(ByVal ParamArray args() As Object)
+	Friend Sub ScrollRowIntoView(ByVal row As Object, Optional ByVal value2 As Boolean = Nothing, Optional ByVal value3 As Boolean = Nothing)
 	End Sub
 
-	Friend Sub SetDestroyVisibleRows(ByVal ParamArray args() As Object)
+	Friend Sub SetDestroyVisibleRows()
 	End Sub
 
-	Friend Sub SetPivotItem(ByVal ParamArray args() As Object)
+	Friend Sub SetPivotItem(ByVal value1 As Object)
 	End Sub
 
-	Friend Sub EnsureScrollRegionFilled(ByVal ParamArray args() As Object)
+	Friend Sub EnsureScrollRegionFilled()
 	End Sub
 
 End Class

@@ -58,36 +58,36 @@ Public Class RowScrollRegionsCollection
 
 	Friend ReadOnly Property DefaultActiveRegion() As Object
 
-	Friend Sub DirtyAllVisibleRows(ByVal ParamArray args() As Object)
+	Friend Sub DirtyAllVisibleRows(Optional ByVal value1 As Boolean = Nothing)
 	End Sub
 
 	Friend ReadOnly Property FirstVisibleRegion() As Object
 
-	Friend Function GetNextVisibleRegion(ByVal ParamArray args() As Object) As RowScrollRegion
+	Friend Function GetNextVisibleRegion(ByVal activeRowScrollRegion As RowScrollRegion, ByVal value2 As Boolean) As RowScrollRegion
 		Return Nothing
 	End Function
 
-	Friend Function GetPreviousVisibleRegion(ByVal ParamArray args() As Object) As RowScrollRegion
+	Friend Function GetPreviousVisibleRegion(ByVal activeRowScrollRegion As RowScrollRegion, ByVal value2 As Boolean) As RowScrollRegion
 		Return Nothing
 	End Function
 
-	Friend Sub InitLayout(ByVal ParamArray args() As Object)
+	Friend Sub InitLayout(ByVal value1 As UltraGridLayout)
 	End Sub
 
-	Friend Sub Reset(ByVal ParamArray args() As Object)
+	Friend Sub Reset()
 	End Sub
 
 	Friend Function ShouldSerialize() As Boolean
 		Return Nothing
 	End Function
 
-	Friend Sub CheckIfSizeChanged(ByVal ParamArray args() As Object)
+	Friend Sub CheckIfSizeChanged()
 	End Sub
 
-	Friend Sub InitializeFrom(ByVal ParamArray args() As Object)
+	Friend Sub InitializeFrom(ByVal rowScrollRegions As RowScrollRegionsCollection, ByVal propertyCategories As PropertyCategories)
 	End Sub
 
-	Friend Sub RemoveAt(ByVal ParamArray args() As Object)
+	Friend Sub RemoveAt(ByVal value1 As Integer)
 	End Sub
 
 End Class

@@ -547,7 +547,7 @@ Public Class RowsCollection
 		End Get
 	End Property
 
-	Friend Function HasFixedRows(ByVal ParamArray args() As Object) As Boolean
+	Friend Function HasFixedRows(ByVal value1 As Boolean) As Boolean
 		Return Nothing
 	End Function
 
@@ -555,13 +555,13 @@ Public Class RowsCollection
 
 	Friend Property IsTopLevel() As Boolean
 
-	Friend Sub MoveFixedRowsToProperLocation(ByVal ParamArray args() As Object)
+	Friend Sub MoveFixedRowsToProperLocation()
 	End Sub
 
-	Friend Sub MoveRowToCorrectSortOrder(ByVal ParamArray args() As Object)
+	Friend Sub MoveRowToCorrectSortOrder(ByVal row As UltraGridRow)
 	End Sub
 
-	Friend Shared Sub NotifyCalcManager_ValueChanged(ByVal ParamArray args() As Object)
+	Friend Shared Sub NotifyCalcManager_ValueChanged(ByVal storedCellValuesRow As Object, Optional ByVal column As UltraGridColumn = Nothing)
 	End Sub
 
 	Friend ReadOnly Property TemplateAddRow() As UltraGridRow
@@ -572,14 +572,14 @@ Public Class RowsCollection
 
 	Friend ReadOnly Property VerifyVersion() As Integer
 
-	Friend Sub AddTemplateAddRowToDataList(ByVal ParamArray args() As Object)
+	Friend Sub AddTemplateAddRowToDataList(ByVal value1 As Boolean)
 	End Sub
 
 	Friend ReadOnly Property CurrentAddRow() As UltraGridRow
 
 	Friend ReadOnly Property CurrentAddRowModifiedByUser() As Boolean
 
-	Friend Function GetRelatedVisibleCard(ByVal ParamArray args() As Object) As Object
+	Friend Function GetRelatedVisibleCard(ByVal row As UltraGridRow, ByVal navType As NavigateType, ByVal includeNonActivateable As Boolean) As UltraGridRow
 		Return Nothing
 	End Function
 

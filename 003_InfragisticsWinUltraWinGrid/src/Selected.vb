@@ -29,7 +29,7 @@ Public Class Selected
 		End Get
 	End Property
 
-	Friend Sub ClearAllSelected(ByVal ParamArray args() As Object)
+	Friend Sub ClearAllSelected()
 	End Sub
 
 End Class

@@ -139,10 +139,10 @@ Public Class SummaryValue
 
 	Friend ReadOnly Property BorderStyleResolved() As UIElementBorderStyle
 
-	Friend Sub InvalidateItemAllRegions(ByVal ParamArray args() As Object)
+	Friend Sub InvalidateItemAllRegions()
 	End Sub
 
-	Friend Sub ResolveAppearance(ByVal ParamArray args() As Object)
+	Friend Sub ResolveAppearance(ByVal appearance As Global.Infragistics.Win.AppearanceData, ByVal requestedProps As Global.Infragistics.Win.AppearancePropFlags, Optional ByVal summaryDisplayAreaContext As SummaryDisplayAreaContext = Nothing)
 	End Sub
 
 	Friend ReadOnly Property ToolTipTextResolved() As String

@@ -96,18 +96,18 @@ Public Class SummaryValuesCollection
 		Return String.Empty
 	End Function
 
-	Friend Function GetFixedSummaryLineHeight(ByVal ParamArray args() As Object) As Integer
+	Friend Function GetFixedSummaryLineHeight(ByVal summaryDisplayAreaContext As SummaryDisplayAreaContext, ByVal level As Integer) As Integer
 		Return Nothing
 	End Function
 
-	Friend Function GetFreeFormSummaryLineHeight(ByVal ParamArray args() As Object) As Integer
+	Friend Function GetFreeFormSummaryLineHeight(ByVal summaryDisplayAreaContext As SummaryDisplayAreaContext, ByVal level As Integer) As Integer
 		Return Nothing
 	End Function
 
-	Friend Sub ResolveSummaryFooterCaptionAppearance(ByVal ParamArray args() As Object)
+	Friend Sub ResolveSummaryFooterCaptionAppearance(ByVal appearance As Global.Infragistics.Win.AppearanceData, ByVal requestedProps As Global.Infragistics.Win.AppearancePropFlags)
 	End Sub
 
-	Friend Function GetSummaryValueFromPosition(ByVal ParamArray args() As Object) As SummaryValue
+	Friend Function GetSummaryValueFromPosition(ByVal useSummaryPositionColumn As SummaryPosition, ByVal value2 As UltraGridColumn, ByVal index As Integer) As SummaryValue
 		Return Nothing
 	End Function
 

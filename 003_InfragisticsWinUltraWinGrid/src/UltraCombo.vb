@@ -201,7 +201,7 @@ Public Class UltraCombo
 
 	Friend ReadOnly Property InternalEditor() As Object
 
-	Friend Function InternalIsInputKey(ByVal ParamArray args() As Object) As String
+	Friend Function InternalIsInputKey(ByVal keyData As Global.System.Windows.Forms.Keys) As String
 		Return Nothing
 	End Function
 
@@ -209,7 +209,7 @@ Public Class UltraCombo
 
 	Friend ReadOnly Property MaxLength() As Object
 
-	Friend Sub ResolveAppearance(ByVal ParamArray args() As Object)
+	Friend Sub ResolveAppearance(ByVal appearance As Global.Infragistics.Win.AppearanceData, ByVal requestedProps As Global.Infragistics.Win.AppearancePropFlags)
 	End Sub
 
 	Friend ReadOnly Property UIElement() As UIElement

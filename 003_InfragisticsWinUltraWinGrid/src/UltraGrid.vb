@@ -336,31 +336,31 @@ Public Class UltraGrid
 		Return Nothing
 	End Function
 
-	Friend Sub ClearSelectedCells(ByVal ParamArray args() As Object)
+	Friend Sub ClearSelectedCells()
 	End Sub
 
-	Friend Sub ClearSelectedRows(ByVal ParamArray args() As Object)
+	Friend Sub ClearSelectedRows()
 	End Sub
 
-	Friend Sub DeleteSelectedRows(ByVal ParamArray args() As Object)
+	Friend Sub DeleteSelectedRows(ByVal value1 As Boolean)
 	End Sub
 
-	Friend Sub DragSpanEnd(ByVal ParamArray args() As Object)
+	Friend Sub DragSpanEnd(ByVal spanSizeTooltipPos As Point, ByVal value2 As CellUIElementBase, ByVal header As ColumnHeader, ByVal column As UltraGridColumn)
 	End Sub
 
-	Friend Sub DragSpanMove(ByVal ParamArray args() As Object)
+	Friend Sub DragSpanMove(ByVal clientPoint As Point, ByVal value2 As CellUIElementBase, ByVal header As ColumnHeader, ByVal column As UltraGridColumn)
 	End Sub
 
 	Friend Property editorWantedLastKeyDown() As Boolean
 
-	Friend Sub EnsureTempActiveRowAssigned(ByVal ParamArray args() As Object)
+	Friend Sub EnsureTempActiveRowAssigned()
 	End Sub
 
 	Friend ReadOnly Property gridBagLayoutDragStrategy() As Object
 
 	Friend ReadOnly Property HasSwapDropDown() As Boolean
 
-	Friend Sub InternalHandleDataError(ByVal ParamArray args() As Object)
+	Friend Sub InternalHandleDataError(ByVal de As DataErrorInfo)
 	End Sub
 
 	Friend ReadOnly Property InvalidateCellOnMouseEnterLeave() As Boolean
@@ -379,14 +379,14 @@ Public Class UltraGrid
 
 	Friend ReadOnly Property Printing_DontInitializeRows() As Boolean
 
-	Friend Sub ResetGridBagLayoutDragStrategy(ByVal ParamArray args() As Object)
+	Friend Sub ResetGridBagLayoutDragStrategy()
 	End Sub
 
 	Friend ReadOnly Property SpanResizeCursorHoriz() As Object
 
 	Friend ReadOnly Property SpanResizeCursorVert() As Object
 
-	Friend Function StartRowLayoutSpanResizeDrag(ByVal ParamArray args() As Object) As Object
+	Friend Function StartRowLayoutSpanResizeDrag(ByVal column As UltraGridColumn, ByVal allowHorizontal As Boolean, ByVal allowVertical As Boolean) As Boolean
 		Return Nothing
 	End Function
 

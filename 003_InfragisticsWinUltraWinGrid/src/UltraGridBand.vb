@@ -691,24 +691,24 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property AllowRowLayoutCellSpanSizingResolved() As GridBagLayoutAllowSpanSizing
 
-	Friend Sub AutoResizeLayoutItem(ByVal ParamArray args() As Object)
+	Friend Sub AutoResizeLayoutItem(ByVal column As UltraGridColumn, ByVal parentCollection As RowsCollection)
 	End Sub
 
 	Friend ReadOnly Property BorderStyleCellResolved() As Object
 
 	Friend ReadOnly Property BorderStyleRowResolved() As Object
 
-	Friend Sub BumpGroupByHierarchyVersion(ByVal ParamArray args() As Object)
+	Friend Sub BumpGroupByHierarchyVersion()
 	End Sub
 
-	Friend Sub BumpMergedCellVersion(ByVal ParamArray args() As Object)
+	Friend Sub BumpMergedCellVersion()
 	End Sub
 
 	Friend ReadOnly Property ButtonStyleResolved() As Object
 
 	Friend ReadOnly Property CalcReferenceName() As String
 
-	Friend Function CalculateRequiredCardAreaWidth(ByVal ParamArray args() As Object) As Integer
+	Friend Function CalculateRequiredCardAreaWidth(ByVal maxColumns As Integer) As Integer
 		Return Nothing
 	End Function
 
@@ -726,13 +726,13 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property CellSpacingResolved() As Integer
 
-	Friend Sub ClearCachedHeaderFontHeights(ByVal ParamArray args() As Object)
+	Friend Sub ClearCachedHeaderFontHeights()
 	End Sub
 
-	Friend Sub ClearCachedHeightValues(ByVal ParamArray args() As Object)
+	Friend Sub ClearCachedHeightValues()
 	End Sub
 
-	Friend Sub ClearGroupByColumns(ByVal ParamArray args() As Object)
+	Friend Sub ClearGroupByColumns()
 	End Sub
 
 	Friend ReadOnly Property ColHeadersAccessibilityObject() As Object
@@ -753,18 +753,18 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property FormulaRowIndexSourceResolved() As FormulaRowIndexSource
 
-	Friend Function GetBLOverrideAppearanceFontHeight(ByVal ParamArray args() As Object) As Integer
+	Friend Function GetBLOverrideAppearanceFontHeight(ByVal filterOperatorAppearance As Global.Infragistics.Win.UltraWinGrid.UltraGridOverride.OverrideAppearanceIndex) As Integer
 		Return Nothing
 	End Function
 
-	Friend Sub GetLayoutItemResizeRange(ByVal ParamArray args() As Object)
+	Friend Sub GetLayoutItemResizeRange(ByVal column As UltraGridColumn, ByVal value2 As Size, ByVal deltaLeft As Integer, ByVal deltaRight As Integer, ByVal deltaUp As Integer, ByVal deltaDown As Integer)
 	End Sub
 
-	Friend Function GetOrigin(ByVal ParamArray args() As Object) As Integer
+	Friend Function GetOrigin(Optional ByVal preRowArea As BandOrigin = Nothing) As Integer
 		Return Nothing
 	End Function
 
-	Friend Function GetRelatedVisibleCol(ByVal ParamArray args() As Object) As Object
+	Friend Function GetRelatedVisibleCol(ByVal column As UltraGridColumn, ByVal navType As Object, ByVal value3 As Boolean) As UltraGridColumn
 		Return Nothing
 	End Function
 
@@ -778,7 +778,7 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property LevelCount() As Integer
 
-	Friend Shared Function MapToNavigateType(ByVal ParamArray args() As Object) As Object
+	Friend Shared Function MapToNavigateType(ByVal relation As VisibleRelation) As Object
 		Return Nothing
 	End Function
 
@@ -786,13 +786,13 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property OrderedColumnHeaders() As Object
 
-	Friend Sub Reset(ByVal ParamArray args() As Object)
+	Friend Sub Reset()
 	End Sub
 
-	Friend Sub ResetAutoFit_ColumnLastAdjustmentFullyAppliedToIndex(ByVal ParamArray args() As Object)
+	Friend Sub ResetAutoFit_ColumnLastAdjustmentFullyAppliedToIndex()
 	End Sub
 
-	Friend Sub ResizeLayoutItem(ByVal ParamArray args() As Object)
+	Friend Sub ResizeLayoutItem(ByVal column As UltraGridColumn, ByVal value2 As Size, ByVal delta As Point)
 	End Sub
 
 	Friend ReadOnly Property RowLayoutManager() As Object
@@ -805,13 +805,13 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property UseRowLayoutResolved() As Boolean
 
-	Friend Sub ValidateColumnCardFontCache(ByVal ParamArray args() As Object)
+	Friend Sub ValidateColumnCardFontCache()
 	End Sub
 
-	Friend Sub AddSwapDropdownFixUnfixItem(ByVal ParamArray args() As Object)
+	Friend Sub AddSwapDropdownFixUnfixItem(ByVal swapDropDown As Global.Infragistics.Win.ValueList, ByVal header As ColumnHeader)
 	End Sub
 
-	Friend Sub AdjustWidthDuringColSynch(ByVal ParamArray args() As Object)
+	Friend Sub AdjustWidthDuringColSynch(ByVal adjustment As Integer)
 	End Sub
 
 	Friend ReadOnly Property AllowAddNewResolved() As AllowAddNew
@@ -832,13 +832,13 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property AreColumnHeadersInSeparateLayoutArea() As Boolean
 
-	Friend Function AreFixedHeadersAllowed(ByVal ParamArray args() As Object) As Object
+	Friend Function AreFixedHeadersAllowed(ByVal scrollRegion As ColScrollRegion) As Object
 		Return Nothing
 	End Function
 
 	Friend ReadOnly Property BorderStyleFilterOperatorResolved() As Object
 
-	Friend Sub BumpFixedHeadersVerifyVersion(ByVal ParamArray args() As Object)
+	Friend Sub BumpFixedHeadersVerifyVersion(Optional ByVal value1 As Boolean = Nothing)
 	End Sub
 
 	Friend Property CellClickActionResolved() As CellClickAction
@@ -849,34 +849,34 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property ColWidthResolved() As Integer
 
-	Friend Sub DirtyRowLayoutCachedInfo(ByVal ParamArray args() As Object)
+	Friend Sub DirtyRowLayoutCachedInfo()
 	End Sub
 
 	Friend Function GetColumnHeaderHeight() As Integer
 		Return Nothing
 	End Function
 
-	Friend Function GetFirstNonFixedHeader(ByVal ParamArray args() As Object) As HeaderBase
+	Friend Function GetFirstNonFixedHeader(ByVal activeRegion As ColScrollRegion) As HeaderBase
 		Return Nothing
 	End Function
 
-	Friend Function GetFirstVisibleCol(ByVal ParamArray args() As Object) As Object
+	Friend Function GetFirstVisibleCol(ByVal activeColScrollRegion As ColScrollRegion, ByVal value2 As Boolean) As UltraGridColumn
 		Return Nothing
 	End Function
 
-	Friend Function GetLastVisibleCol(ByVal ParamArray args() As Object) As Object
+	Friend Function GetLastVisibleCol(ByVal activeColScrollRegion As ColScrollRegion, ByVal value2 As Boolean) As UltraGridColumn
 		Return Nothing
 	End Function
 
-	Friend Function GetSyncPosition(ByVal ParamArray args() As Object) As Integer
+	Friend Function GetSyncPosition(ByVal value1 As UltraGridColumn) As Integer
 		Return Nothing
 	End Function
 
-	Friend Function GetTotalHeaderHeight(ByVal ParamArray args() As Object) As Integer
+	Friend Function GetTotalHeaderHeight(Optional ByVal firstVisibleRowHasNoSpacing As Boolean = Nothing) As Integer
 		Return Nothing
 	End Function
 
-	Friend Function GetVisiblePosition(ByVal ParamArray args() As Object) As Integer
+	Friend Function GetVisiblePosition(ByVal value1 As UltraGridColumn) As Integer
 		Return Nothing
 	End Function
 
@@ -884,19 +884,19 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property HeaderStyleResolved() As Object
 
-	Friend Sub InternalAddNew(ByVal ParamArray args() As Object)
+	Friend Sub InternalAddNew()
 	End Sub
 
-	Friend Function IsHeaderFixed(ByVal ParamArray args() As Object) As Boolean
+	Friend Function IsHeaderFixed(ByVal activeRegion As ColScrollRegion, ByVal targetHeader As Object) As Boolean
 		Return Nothing
 	End Function
 
 	Friend ReadOnly Property LayoutOrderedVisibleColumnHeadersVertical() As HeadersCollection
 
-	Friend Sub LoadFilterValueListHelper(ByVal ParamArray args() As Object)
+	Friend Sub LoadFilterValueListHelper(ByVal filterDropDown As Global.Infragistics.Win.ValueList, ByVal value2 As RowsCollection, ByVal filterCol As UltraGridColumn, ByVal value4 As Boolean, Optional ByVal value5 As Boolean = Nothing)
 	End Sub
 
-	Friend Sub MergeBLOverrideAppearances(ByVal ParamArray args() As Object)
+	Friend Sub MergeBLOverrideAppearances(ByVal appData As Global.Infragistics.Win.AppearanceData, ByVal flags As Global.Infragistics.Win.AppearancePropFlags, ByVal filterOperatorAppearance As Global.Infragistics.Win.UltraWinGrid.UltraGridOverride.OverrideAppearanceIndex)
 	End Sub
 
 	Friend ReadOnly Property MinRows() As Integer
@@ -907,17 +907,17 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property PreRowAreaExtent() As Integer
 
-	Friend Sub ResolveAppearance(ByVal ParamArray args() As Object)
+	Friend Sub ResolveAppearance(ByVal appData As Global.Infragistics.Win.AppearanceData, ByVal context As ResolveAppearanceContext)
 	End Sub
 
-	Friend Sub ResolveFilterClearButtonAppearance(ByVal ParamArray args() As Object)
+	Friend Sub ResolveFilterClearButtonAppearance(ByVal appData As Global.Infragistics.Win.AppearanceData, ByVal flags As Global.Infragistics.Win.AppearancePropFlags)
 	End Sub
 
 	Friend ReadOnly Property RowLayoutCellNavigationVerticalResolved() As Object
 
 	Friend ReadOnly Property RowSelectorHeaderStyleResolved() As RowSelectorHeaderStyle
 
-	Friend Sub SetVisiblePosition(ByVal ParamArray args() As Object)
+	Friend Sub SetVisiblePosition(ByVal value1 As UltraGridColumn, ByVal newVisPos As Integer, ByVal posChanged As Boolean)
 	End Sub
 
 	Friend ReadOnly Property SupportsDataErrorInfoOnCellsResolved() As Object
@@ -938,14 +938,14 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property BorderStyleSummaryValueResolved() As UIElementBorderStyle
 
-	Friend Sub BuildSynchronizedColLists(ByVal ParamArray args() As Object)
+	Friend Sub BuildSynchronizedColLists(ByVal value1 As Object)
 	End Sub
 
-	Friend Function CalcGroupByRowIndent(ByVal ParamArray args() As Object) As Integer
+	Friend Function CalcGroupByRowIndent(ByVal parentCollection As RowsCollection) As Integer
 		Return Nothing
 	End Function
 
-	Friend Function CalcGroupBySummariesIndent(ByVal ParamArray args() As Object) As Integer
+	Friend Function CalcGroupBySummariesIndent(ByVal rows As RowsCollection) As Integer
 		Return Nothing
 	End Function
 
@@ -963,7 +963,7 @@ Public Class UltraGridBand
 		Return Nothing
 	End Function
 
-	Friend Function GetFixedHeadersExtent(ByVal ParamArray args() As Object) As Integer
+	Friend Function GetFixedHeadersExtent(ByVal scrollRegion As ColScrollRegion) As Integer
 		Return Nothing
 	End Function
 
@@ -971,17 +971,17 @@ Public Class UltraGridBand
 		Return Nothing
 	End Function
 
-	Friend Function GetSpecialRowSeparatorResolved(ByVal ParamArray args() As Object) As Object
+	Friend Function GetSpecialRowSeparatorResolved(ByVal value1 As UltraGridFilterRow) As Object
 		Return Nothing
 	End Function
 
-	Friend Function GetSummaryLayoutManager(ByVal ParamArray args() As Object) As LayoutManagerBase
+	Friend Function GetSummaryLayoutManager(ByVal sumDisplayAreaContext As SummaryDisplayAreaContext) As LayoutManagerBase
 		Return Nothing
 	End Function
 
 	Friend ReadOnly Property GroupByColumnsHiddenResolved() As Boolean
 
-	Friend Function HasFixedHeaders(ByVal ParamArray args() As Object) As Boolean
+	Friend Function HasFixedHeaders(ByVal scrollRegion As ColScrollRegion) As Boolean
 		Return Nothing
 	End Function
 
@@ -993,11 +993,11 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property SummaryFooterCaptionVisibleResolved() As Boolean
 
-	Friend Function UseFixedHeadersResolved(ByVal ParamArray args() As Object) As Boolean
+	Friend Function UseFixedHeadersResolved(ByVal scrollRegion As ColScrollRegion) As Boolean
 		Return Nothing
 	End Function
 
-	Friend Sub VerifyRowLayoutCache(ByVal ParamArray args() As Object)
+	Friend Sub VerifyRowLayoutCache()
 	End Sub
 
 	Friend ReadOnly Property AllowGroupMovingResolved() As AllowGroupMoving
@@ -1006,7 +1006,7 @@ Public Class UltraGridBand
 		Return Nothing
 	End Function
 
-	Friend Sub SetOrderedGroups(ByVal ParamArray args() As Object)
+	Friend Sub SetOrderedGroups(ByVal orderedGroupHeaders As Global.System.Collections.ArrayList, ByVal value2 As HeaderBase())
 	End Sub
 
 End Class

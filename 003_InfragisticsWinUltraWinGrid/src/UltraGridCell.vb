@@ -264,7 +264,7 @@ Public Class UltraGridCell
 
 	Friend ReadOnly Property AccessibilityObject() As Object
 
-	Friend Sub CancelUpdate(ByVal ParamArray args() As Object)
+	Friend Sub CancelUpdate()
 	End Sub
 
 	Friend ReadOnly Property CanEnterEditMode() As Boolean
@@ -273,7 +273,7 @@ Public Class UltraGridCell
 
 	Friend ReadOnly Property CellDisplayStyle() As CellDisplayStyle
 
-	Friend Function CommitEditValue(ByVal ParamArray args() As Object) As Object
+	Friend Function CommitEditValue(ByVal keepEditingMode As Boolean, ByVal value2 As Boolean, Optional ByVal value3 As Boolean = Nothing) As Object
 		Return Nothing
 	End Function
 
@@ -283,46 +283,46 @@ Public Class UltraGridCell
 
 	Friend ReadOnly Property EditorResolved() As EmbeddableEditorBase
 
-	Friend Function EnterEditMode(ByVal ParamArray args() As Object) As Object
+	Friend Function EnterEditMode(Optional ByVal value1 As Boolean = Nothing, Optional ByVal value2 As Boolean = Nothing) As Boolean
 		Return Nothing
 	End Function
 
-	Friend Function ExitEditMode(ByVal ParamArray args() As Object) As Object
+	Friend Function ExitEditMode(Optional ByVal value1 As Boolean = Nothing, Optional ByVal value2 As Boolean = Nothing) As Boolean
 		Return Nothing
 	End Function
 
-	Friend Sub HideDropDown(ByVal ParamArray args() As Object)
+	Friend Sub HideDropDown()
 	End Sub
 
 	Friend ReadOnly Property InCommitEditValue() As Boolean
 
-	Friend Sub InternalOnSubObjectPropChanged(ByVal ParamArray args() As Object)
+	Friend Sub InternalOnSubObjectPropChanged(ByVal propChange As Global.Infragistics.Shared.PropChangeInfo)
 	End Sub
 
-	Friend Sub InvalidateItem(ByVal ParamArray args() As Object)
+	Friend Sub InvalidateItem()
 	End Sub
 
 	Friend ReadOnly Property IsDisabled() As Boolean
 
 	Friend ReadOnly Property IsInEditMode() As Boolean
 
-	Friend Sub SetFocusAndActivate(ByVal ParamArray args() As Object)
+	Friend Sub SetFocusAndActivate(ByVal value1 As Boolean, ByVal value2 As Boolean, Optional ByVal value3 As Boolean = Nothing)
 	End Sub
 
-	Friend Sub ShowDropDown(ByVal ParamArray args() As Object)
+	Friend Sub ShowDropDown()
 	End Sub
 
 	Friend ReadOnly Property Style() As ColumnStyle
 
 	Friend ReadOnly Property StyleResolved() As ColumnStyle
 
-	Friend Sub ToggleCheckBox(ByVal ParamArray args() As Object)
+	Friend Sub ToggleCheckBox()
 	End Sub
 
-	Friend Sub ToggleDropDown(ByVal ParamArray args() As Object)
+	Friend Sub ToggleDropDown()
 	End Sub
 
-	Friend Sub ToggleEditMode(ByVal ParamArray args() As Object)
+	Friend Sub ToggleEditMode()
 	End Sub
 
 	Friend ReadOnly Property ToolTipTextResolved() As String

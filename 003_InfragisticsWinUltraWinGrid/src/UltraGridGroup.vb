@@ -47,7 +47,7 @@ Public Class UltraGridGroup
 		End Set
 	End Property
 
-	Friend Function Clone(ByVal ParamArray args() As Object) As Object
+	Friend Function Clone(ByVal moved As PosChanged, ByVal value2 As Boolean) As UltraGridGroup
 		Return Nothing
 	End Function
 
@@ -55,24 +55,24 @@ Public Class UltraGridGroup
 
 	Friend ReadOnly Property OverallWidth() As Integer
 
-	Friend Sub Reset(ByVal ParamArray args() As Object)
+	Friend Sub Reset()
 	End Sub
 
-	Friend Sub SetPositionInfo(ByVal ParamArray args() As Object)
+	Friend Sub SetPositionInfo(ByVal postionInfo As PositionInfo)
 	End Sub
 
-	Friend Sub AdjustAllColumnWidths(ByVal ParamArray args() As Object)
+	Friend Sub AdjustAllColumnWidths(ByVal value1 As Boolean, ByVal value2 As Boolean, ByVal value3 As Boolean, ByVal value4 As Boolean, ByVal value5 As Boolean, ByVal value6 As UltraGridColumn)
 	End Sub
 
-	Friend Sub CalculateHeaderRect(ByVal ParamArray args() As Object)
+	Friend Sub CalculateHeaderRect(ByVal emptyRect As Rectangle, ByVal prcFixedHeaders As Rectangle)
 	End Sub
 
-	Friend Sub GetColumnWidthRange(ByVal ParamArray args() As Object)
+	Friend Sub GetColumnWidthRange(ByVal byMouse As Boolean, ByVal adjustGroupWidthAlso As Boolean, ByVal value3 As UltraGridColumn, ByVal minimumWidth As Integer, ByVal maximumWidth As Integer)
 	End Sub
 
 	Friend ReadOnly Property InternalID() As Integer
 
-	Friend Sub ResolveAppearance(ByVal ParamArray args() As Object)
+	Friend Sub ResolveAppearance(ByVal appData As Global.Infragistics.Win.AppearanceData, ByVal context As ResolveAppearanceContext)
 	End Sub
 
 	Friend Function GetClonedFromGroup() As Object

@@ -69,7 +69,7 @@ Public Class UltraGridOverride
 
 	Public Property CellSpacing() As Integer
 
-	Friend Sub ClearSelectionStrategies(ByVal ParamArray args() As Object)
+	Friend Sub ClearSelectionStrategies()
 	End Sub
 
 	Public Property ColumnAutoSizeMode() As ColumnAutoSizeMode
@@ -94,7 +94,7 @@ Public Class UltraGridOverride
 
 	Public Property FormulaRowIndexSource() As FormulaRowIndexSource
 
-	Friend Function GetAppearanceIfAllocated(ByVal ParamArray args() As Object) As AppearanceBase
+	Friend Function GetAppearanceIfAllocated(ByVal index As Global.Infragistics.Win.UltraWinGrid.UltraGridOverride.OverrideAppearanceIndex) As AppearanceBase
 		Return Nothing
 	End Function
 
@@ -108,13 +108,13 @@ Public Class UltraGridOverride
 
 	Public Property GroupByRowSpacingBefore() As Object
 
-	Friend Function HasAppearance(ByVal ParamArray args() As Object) As Boolean
+	Friend Function HasAppearance(ByVal index As Global.Infragistics.Win.UltraWinGrid.UltraGridOverride.OverrideAppearanceIndex) As Boolean
 		Return Nothing
 	End Function
 
 	Public Property HeaderClickAction() As HeaderClickAction
 
-	Friend Sub InitializeFrom(ByVal ParamArray args() As Object)
+	Friend Sub InitializeFrom(ByVal overrideObj As UltraGridOverride, ByVal propertyCategories As PropertyCategories)
 	End Sub
 
 	Public Property MaxSelectedCells() As Object
@@ -128,7 +128,7 @@ Public Class UltraGridOverride
 	Public Property NullText() As String
 
 
-	Friend Sub Reset(ByVal ParamArray args() As Object)
+	Friend Sub Reset()
 	End Sub
 
 	Public Property RowFilterAction() As RowFilterAction

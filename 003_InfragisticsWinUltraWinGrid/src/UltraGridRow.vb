@@ -680,7 +680,7 @@ Public Class UltraGridRow
 
 	Friend ReadOnly Property Appearance() As AppearanceBase
 
-	Friend Sub DeleteHelper(ByVal ParamArray args() As Object)
+	Friend Sub DeleteHelper()
 	End Sub
 
 	Friend ReadOnly Property Fixed() As Boolean
@@ -691,30 +691,30 @@ Public Class UltraGridRow
 		Return Nothing
 	End Function
 
-	Friend Function GetCellActivationResolved(ByVal ParamArray args() As Object) As Activation
+	Friend Function GetCellActivationResolved(ByVal column As UltraGridColumn) As Activation
 		Return Nothing
 	End Function
 
-	Friend Sub GetCellRect(ByVal ParamArray args() As Object)
+	Friend Sub GetCellRect(ByVal column As UltraGridColumn, ByVal cellRect As Rectangle, ByVal cellAppearance As Global.Infragistics.Win.AppearanceData)
 	End Sub
 
-	Friend Function GetChild(ByVal ParamArray args() As Object) As Object
+	Friend Function GetChild(ByVal first As ChildRow, ByVal value2 As Object, ByVal specialRows As IncludeRowTypes) As UltraGridRow
 		Return Nothing
 	End Function
 
-	Friend Function GetCrossParentSibling(ByVal ParamArray args() As Object) As Object
+	Friend Function GetCrossParentSibling(ByVal value1 As Boolean, ByVal spanBands As Boolean) As UltraGridRow
 		Return Nothing
 	End Function
 
-	Friend Function GetLevelHeight(ByVal ParamArray args() As Object) As Integer
+	Friend Function GetLevelHeight(ByVal displayLevel As Integer) As Integer
 		Return Nothing
 	End Function
 
-	Friend Function GetLevelOffset(ByVal ParamArray args() As Object) As Integer
+	Friend Function GetLevelOffset(ByVal displayLevel As Integer, ByVal value2 As Boolean) As Integer
 		Return Nothing
 	End Function
 
-	Friend Function GetNextVisibleRelative(ByVal ParamArray args() As Object) As Object
+	Friend Function GetNextVisibleRelative(ByVal value1 As Boolean, ByVal value2 As Boolean, ByVal value3 As Boolean) As UltraGridRow
 		Return Nothing
 	End Function
 
@@ -722,7 +722,7 @@ Public Class UltraGridRow
 		Return Nothing
 	End Function
 
-	Friend Function GetPrevVisibleRelative(ByVal ParamArray args() As Object) As Object
+	Friend Function GetPrevVisibleRelative(ByVal value1 As Boolean, ByVal value2 As Boolean, ByVal value3 As Boolean) As UltraGridRow
 		Return Nothing
 	End Function
 
@@ -730,26 +730,26 @@ Public Class UltraGridRow
 		Return Nothing
 	End Function
 
-	Friend Function GetSibling(ByVal ParamArray args() As Object) As Object
+	Friend Function GetSibling(ByVal last As SiblingRow, ByVal forward As Boolean, Optional ByVal value3 As Boolean = Nothing, Optional ByVal specialRows As IncludeRowTypes = Nothing) As UltraGridRow
 		Return Nothing
 	End Function
 
 	Friend ReadOnly Property HasAppearance() As Boolean
 
-	Friend Function HasNextSibling(ByVal ParamArray args() As Object) As Boolean
+	Friend Function HasNextSibling(ByVal forward As Boolean, ByVal specialRows As Object, Optional ByVal specialRows2 As IncludeRowTypes = Nothing) As Boolean
 		Return Nothing
 	End Function
 
-	Friend Function HasPrevSibling(ByVal ParamArray args() As Object) As Boolean
+	Friend Function HasPrevSibling(ByVal forward As Boolean, ByVal specialRows As Object, Optional ByVal specialRows2 As IncludeRowTypes = Nothing) As Boolean
 		Return Nothing
 	End Function
 
 	Friend ReadOnly Property HeightInsideRowBorders() As Object
 
-	Friend Sub InternalOnSubObjectPropChanged(ByVal ParamArray args() As Object)
+	Friend Sub InternalOnSubObjectPropChanged(ByVal propChange As Global.Infragistics.Shared.PropChangeInfo)
 	End Sub
 
-	Friend Sub InvalidateItemAllRegions(ByVal ParamArray args() As Object)
+	Friend Sub InvalidateItemAllRegions(Optional ByVal value1 As Boolean = Nothing, Optional ByVal value2 As Boolean = Nothing)
 	End Sub
 
 	Friend ReadOnly Property IsCard() As Boolean
@@ -760,15 +760,15 @@ Public Class UltraGridRow
 
 	Friend ReadOnly Property IsDisabled() As Boolean
 
-	Friend Sub OnFixedRowIndicatorClicked(ByVal ParamArray args() As Object)
+	Friend Sub OnFixedRowIndicatorClicked()
 	End Sub
 
 	Friend ReadOnly Property OverallHierarchyLevel() As Integer
 
-	Friend Sub ResolveCellAppearance(ByVal ParamArray args() As Object)
+	Friend Sub ResolveCellAppearance(ByVal column As UltraGridColumn, ByVal appData As Global.Infragistics.Win.AppearanceData, Optional ByVal flags As Global.Infragistics.Win.AppearancePropFlags = Nothing, Optional ByVal value4 As Boolean = Nothing, Optional ByVal value5 As Boolean = Nothing, Optional ByVal none As ForceActive = Nothing, Optional ByVal value7 As Boolean = Nothing)
 	End Sub
 
-	Friend Sub ResolveCellButtonAppearance(ByVal ParamArray args() As Object)
+	Friend Sub ResolveCellButtonAppearance(ByVal column As UltraGridColumn, ByVal appearance As Global.Infragistics.Win.AppearanceData, ByVal requestedProps As Global.Infragistics.Win.AppearancePropFlags)
 	End Sub
 
 	Friend ReadOnly Property ScrollCountInternal() As Integer

@@ -27,7 +27,7 @@ Public MustInherit Class ViewStyleBase
 		End Get
 	End Property
 
-	Friend Function GetLastDescendantRow(ByVal ParamArray args() As Object) As UltraGridRow
+	Friend Function GetLastDescendantRow(ByVal preRow As UltraGridRow) As UltraGridRow
 		Return Nothing
 	End Function
 
@@ -37,7 +37,7 @@ Public MustInherit Class ViewStyleBase
 
 	Friend ReadOnly Property HasFixedHeaders() As Boolean
 
-	Friend Function IsLastRow(ByVal ParamArray args() As Object) As Boolean
+	Friend Function IsLastRow(ByVal lastVisibleRow As UltraGridRow) As Boolean
 		Return Nothing
 	End Function
 
