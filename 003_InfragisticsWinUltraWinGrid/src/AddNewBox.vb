@@ -24,11 +24,11 @@ Public Class AddNewBox
 		End Set
 	End Property
 
-	Friend ReadOnly Property BorderStyle() As Object
+	Friend ReadOnly Property BorderStyle() As Global.Infragistics.Win.UIElementBorderStyle
 
 	Friend ReadOnly Property ButtonHeight() As Integer
 
-	Friend ReadOnly Property ButtonStyleResolved() As Object
+	Friend ReadOnly Property ButtonStyleResolved() As Global.Infragistics.Win.UIElementButtonStyle
 
 	Friend Sub InitializeFrom(ByVal addNewBox As AddNewBox, ByVal propertyCategories As PropertyCategories)
 	End Sub

@@ -70,7 +70,7 @@ Public Class ColScrollRegionsCollection
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property DefaultActiveRegion() As Object
+	Friend ReadOnly Property DefaultActiveRegion() As ColScrollRegion
 
 	Friend Sub DirtyMetrics(Optional ByVal setScrollToBeginning As Boolean = Nothing)
 	End Sub

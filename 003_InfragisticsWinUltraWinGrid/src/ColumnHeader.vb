@@ -185,7 +185,7 @@ Public Class ColumnHeader
 	Friend Sub InternalSetVisiblePosValue(ByVal swapVisiblePos As Integer)
 	End Sub
 
-	Friend Property LastItem() As Object
+	Friend Property LastItem() As Boolean
 
 	Friend Sub NotifyFixedChanged()
 	End Sub

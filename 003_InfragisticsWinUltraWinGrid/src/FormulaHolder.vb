@@ -44,9 +44,9 @@ Friend Class FormulaHolder
 
 	Friend ReadOnly Property CalcManager() As Object
 
-	Friend Property Formula() As Object
+	Friend Property Formula() As String
 
-	Friend Property FormulaValueConverter() As Object
+	Friend Property FormulaValueConverter() As Global.Infragistics.Win.CalcEngine.IFormulaValueConverter
 
 	Friend ReadOnly Property HasActiveFormula() As Boolean
 

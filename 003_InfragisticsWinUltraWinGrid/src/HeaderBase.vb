@@ -103,6 +103,6 @@ Public MustInherit Class HeaderBase
 	Friend Sub InternalSetFixed(ByVal value1 As Boolean)
 	End Sub
 
-	Friend ReadOnly Property SizeResolved() As Object
+	Friend ReadOnly Property SizeResolved() As Size
 
 End Class

@@ -104,13 +104,13 @@ Public Class RowLayoutColumnInfo
 
 	Friend ReadOnly Property LabelSpanResolved() As Object
 
-	Friend ReadOnly Property OriginXResolved() As Object
+	Friend ReadOnly Property OriginXResolved() As Integer
 
-	Friend ReadOnly Property OriginYResolved() As Object
+	Friend ReadOnly Property OriginYResolved() As Integer
 
-	Friend Property PreferredCellSize() As Object
+	Friend Property PreferredCellSize() As Size
 
-	Friend Property PreferredLabelSize() As Object
+	Friend Property PreferredLabelSize() As Size
 
 	Friend Sub Reset()
 	End Sub
@@ -119,20 +119,20 @@ Public Class RowLayoutColumnInfo
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property SpanXResolved() As Object
+	Friend ReadOnly Property SpanXResolved() As Integer
 
-	Friend ReadOnly Property SpanYResolved() As Object
+	Friend ReadOnly Property SpanYResolved() As Integer
 
 	Friend ReadOnly Property CachedItemRectCell() As UltraGridCell
 
-	Friend ReadOnly Property CellInsets() As Object
+	Friend ReadOnly Property CellInsets() As Global.Infragistics.Win.Layout.Insets
 
 	Friend ReadOnly Property MinimumCellSize() As Size
 
 	Friend ReadOnly Property SpansEntireLayoutHeight() As Integer
 
-	Friend ReadOnly Property WeightX() As Object
+	Friend ReadOnly Property WeightX() As Single
 
-	Friend ReadOnly Property WeightY() As Object
+	Friend ReadOnly Property WeightY() As Single
 
 End Class

@@ -56,7 +56,7 @@ Public Class RowScrollRegionsCollection
 		Me.InternalClear()
 	End Sub
 
-	Friend ReadOnly Property DefaultActiveRegion() As Object
+	Friend ReadOnly Property DefaultActiveRegion() As RowScrollRegion
 
 	Friend Sub DirtyAllVisibleRows(Optional ByVal value1 As Boolean = Nothing)
 	End Sub

@@ -177,7 +177,7 @@ Public Class UltraCombo
 
 	Friend ReadOnly Property Appearance() As AppearanceBase
 
-	Friend ReadOnly Property AutoEdit() As Object
+	Friend ReadOnly Property AutoEdit() As Boolean
 
 	Friend ReadOnly Property BaseText() As String
 
@@ -185,21 +185,21 @@ Public Class UltraCombo
 
 	Friend ReadOnly Property ButtonAppearance() As AppearanceBase
 
-	Friend ReadOnly Property CharacterCasing() As Object
+	Friend ReadOnly Property CharacterCasing() As Global.System.Windows.Forms.CharacterCasing
 
-	Friend ReadOnly Property CurrentState() As Object
+	Friend ReadOnly Property CurrentState() As Long
 
 	Friend ReadOnly Property DisplayStyle() As EmbeddableElementDisplayStyle
 
 	Friend Property DropDownStyle() As Object
 
-	Friend ReadOnly Property EditorOwner() As Object
+	Friend ReadOnly Property EditorOwner() As Global.Infragistics.Win.EmbeddableEditorOwnerBase
 
 	Friend ReadOnly Property HasAppearance() As Boolean
 
 	Friend ReadOnly Property HasButtonAppearance() As Boolean
 
-	Friend ReadOnly Property InternalEditor() As Object
+	Friend ReadOnly Property InternalEditor() As Global.Infragistics.Win.EmbeddableEditorBase
 
 	Friend Function InternalIsInputKey(ByVal keyData As Global.System.Windows.Forms.Keys) As String
 		Return Nothing
@@ -207,7 +207,7 @@ Public Class UltraCombo
 
 	Friend ReadOnly Property KeyActionMappings() As KeyActionMappingsBase
 
-	Friend ReadOnly Property MaxLength() As Object
+	Friend ReadOnly Property MaxLength() As Integer
 
 	Friend Sub ResolveAppearance(ByVal appearance As Global.Infragistics.Win.AppearanceData, ByVal requestedProps As Global.Infragistics.Win.AppearancePropFlags)
 	End Sub

@@ -330,9 +330,9 @@ Public Class UltraGrid
 
 #End Region
 
-	Friend ReadOnly Property ActiveCellInternal() As Object
+	Friend ReadOnly Property ActiveCellInternal() As UltraGridCell
 
-	Friend Function ClearAllSelected() As Object
+	Friend Function ClearAllSelected() As Boolean
 		Return Nothing
 	End Function
 
@@ -356,7 +356,7 @@ Public Class UltraGrid
 	Friend Sub EnsureTempActiveRowAssigned()
 	End Sub
 
-	Friend ReadOnly Property gridBagLayoutDragStrategy() As Object
+	Friend ReadOnly Property gridBagLayoutDragStrategy() As Global.Infragistics.Win.Layout.GridBagLayoutDragStrategy
 
 	Friend ReadOnly Property HasSwapDropDown() As Boolean
 
@@ -382,9 +382,9 @@ Public Class UltraGrid
 	Friend Sub ResetGridBagLayoutDragStrategy()
 	End Sub
 
-	Friend ReadOnly Property SpanResizeCursorHoriz() As Object
+	Friend ReadOnly Property SpanResizeCursorHoriz() As Global.System.Windows.Forms.Cursor
 
-	Friend ReadOnly Property SpanResizeCursorVert() As Object
+	Friend ReadOnly Property SpanResizeCursorVert() As Global.System.Windows.Forms.Cursor
 
 	Friend Function StartRowLayoutSpanResizeDrag(ByVal column As UltraGridColumn, ByVal allowHorizontal As Boolean, ByVal allowVertical As Boolean) As Boolean
 		Return Nothing
@@ -392,6 +392,6 @@ Public Class UltraGrid
 
 	Friend ReadOnly Property SwapDropDown() As Object
 
-	Friend Property UpdateMode() As Object
+	Friend Property UpdateMode() As UpdateMode
 
 End Class

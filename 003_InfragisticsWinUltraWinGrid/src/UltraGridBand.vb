@@ -694,9 +694,9 @@ Public Class UltraGridBand
 	Friend Sub AutoResizeLayoutItem(ByVal column As UltraGridColumn, ByVal parentCollection As RowsCollection)
 	End Sub
 
-	Friend ReadOnly Property BorderStyleCellResolved() As Object
+	Friend ReadOnly Property BorderStyleCellResolved() As Global.Infragistics.Win.UIElementBorderStyle
 
-	Friend ReadOnly Property BorderStyleRowResolved() As Object
+	Friend ReadOnly Property BorderStyleRowResolved() As Global.Infragistics.Win.UIElementBorderStyle
 
 	Friend Sub BumpGroupByHierarchyVersion()
 	End Sub
@@ -704,7 +704,7 @@ Public Class UltraGridBand
 	Friend Sub BumpMergedCellVersion()
 	End Sub
 
-	Friend ReadOnly Property ButtonStyleResolved() As Object
+	Friend ReadOnly Property ButtonStyleResolved() As Global.Infragistics.Win.UIElementButtonStyle
 
 	Friend ReadOnly Property CalcReferenceName() As String
 
@@ -714,7 +714,7 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property CardLabelHeightDefault() As Object
 
-	Friend ReadOnly Property CardScrollbarAccessibilityObject() As Object
+	Friend ReadOnly Property CardScrollbarAccessibilityObject() As Global.System.Windows.Forms.AccessibleObject
 
 	Friend ReadOnly Property CardSettings() As Object
 
@@ -735,7 +735,7 @@ Public Class UltraGridBand
 	Friend Sub ClearGroupByColumns()
 	End Sub
 
-	Friend ReadOnly Property ColHeadersAccessibilityObject() As Object
+	Friend ReadOnly Property ColHeadersAccessibilityObject() As Global.System.Windows.Forms.AccessibleObject
 
 	Friend ReadOnly Property ColumnSizingAreaResolved() As Object
 
@@ -820,11 +820,11 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property AllowGroupByResolved() As DefaultableBoolean
 
-	Friend ReadOnly Property AllowRowFilteringResolved() As Object
+	Friend ReadOnly Property AllowRowFilteringResolved() As Global.Infragistics.Win.DefaultableBoolean
 
-	Friend ReadOnly Property AllowRowLayoutColMovingResolved() As Object
+	Friend ReadOnly Property AllowRowLayoutColMovingResolved() As Global.Infragistics.Win.Layout.GridBagLayoutAllowMoving
 
-	Friend ReadOnly Property AllowRowLayoutLabelSpanSizingResolved() As Object
+	Friend ReadOnly Property AllowRowLayoutLabelSpanSizingResolved() As Global.Infragistics.Win.Layout.GridBagLayoutAllowSpanSizing
 
 	Friend ReadOnly Property AllowRowSummariesResolved() As AllowRowSummaries
 
@@ -836,7 +836,7 @@ Public Class UltraGridBand
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property BorderStyleFilterOperatorResolved() As Object
+	Friend ReadOnly Property BorderStyleFilterOperatorResolved() As Global.Infragistics.Win.UIElementBorderStyle
 
 	Friend Sub BumpFixedHeadersVerifyVersion(Optional ByVal value1 As Boolean = Nothing)
 	End Sub
@@ -920,7 +920,7 @@ Public Class UltraGridBand
 	Friend Sub SetVisiblePosition(ByVal value1 As UltraGridColumn, ByVal newVisPos As Integer, ByVal posChanged As Boolean)
 	End Sub
 
-	Friend ReadOnly Property SupportsDataErrorInfoOnCellsResolved() As Object
+	Friend ReadOnly Property SupportsDataErrorInfoOnCellsResolved() As Boolean
 
 	Friend ReadOnly Property TipStyleCellResolved() As TipStyle
 
@@ -930,9 +930,9 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property AllowDelete() As Object
 
-	Friend ReadOnly Property BorderStyleFilterCellResolved() As Object
+	Friend ReadOnly Property BorderStyleFilterCellResolved() As Global.Infragistics.Win.UIElementBorderStyle
 
-	Friend ReadOnly Property BorderStyleFilterRowResolved() As Object
+	Friend ReadOnly Property BorderStyleFilterRowResolved() As Global.Infragistics.Win.UIElementBorderStyle
 
 	Friend ReadOnly Property BorderStyleSummaryFooterCaptionResolved() As UIElementBorderStyle
 
@@ -955,9 +955,9 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property FilterRowPromptResolved() As String
 
-	Friend ReadOnly Property FilterRowSpacingAfterDefault() As Object
+	Friend ReadOnly Property FilterRowSpacingAfterDefault() As Integer
 
-	Friend ReadOnly Property FilterRowSpacingBeforeDefault() As Object
+	Friend ReadOnly Property FilterRowSpacingBeforeDefault() As Integer
 
 	Friend Function GetCachedLayoutContainerCalcSize() As Size
 		Return Nothing

@@ -262,7 +262,7 @@ Public Class UltraGridCell
 		End Get
 	End Property
 
-	Friend ReadOnly Property AccessibilityObject() As Object
+	Friend ReadOnly Property AccessibilityObject() As Global.System.Windows.Forms.AccessibleObject
 
 	Friend Sub CancelUpdate()
 	End Sub
@@ -335,6 +335,6 @@ Public Class UltraGridCell
 		Return Nothing
 	End Function
 
-	Friend ReadOnly Property Size() As Object
+	Friend ReadOnly Property Size() As Size
 
 End Class

@@ -416,7 +416,7 @@ Public Class UltraGridOverride
 		Return Nothing
 	End Function
 
-	Public Property SummaryDisplayArea() As Object
+	Public Property SummaryDisplayArea() As SummaryDisplayAreas
 
 	Public Property SummaryFooterCaptionVisible() As Boolean
 
@@ -424,7 +424,7 @@ Public Class UltraGridOverride
 
 	Public Property TipStyleRowConnector() As Object
 
-	Public Property TipStyleScroll() As Object
+	Public Property TipStyleScroll() As TipStyle
 
 	Public Property FilterComparisonType() As FilterComparisonType
 

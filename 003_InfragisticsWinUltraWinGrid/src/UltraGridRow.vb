@@ -674,7 +674,7 @@ Public Class UltraGridRow
 		End Get
 	End Property
 
-	Friend ReadOnly Property AccessibilityObject() As Object
+	Friend ReadOnly Property AccessibilityObject() As Global.System.Windows.Forms.AccessibleObject
 
 	Friend ReadOnly Property ActivationResolved() As Activation
 
