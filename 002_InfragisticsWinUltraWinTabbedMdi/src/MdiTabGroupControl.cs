@@ -64,18 +64,41 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 			if ( tabs.Count == 0 )
 				return result;
 
-			int first = null != this.tabGroup.FirstDisplayedTab ? Math.Max( 0, tabs.IndexOf( this.tabGroup.FirstDisplayedTab ) ) : 0;
-			int x = 0;
+			int[] widths = new int[ tabs.Count ];
+			for ( int i = 0; i < tabs.Count; i++ )
+				widths[i] = TextRenderer.MeasureText( tabs[i].Text, this.Font ).Width + 2 * TabPadding;
 
+			int first = null != this.tabGroup.FirstDisplayedTab ? Math.Max( 0, tabs.IndexOf( this.tabGroup.FirstDisplayedTab ) ) : 0;
+
+			// The selected tab always shows: the strip starts at it when it lies before the first shown tab, and
+			// starts further on while it lies past the strip's end.
+			int selected = null != this.tabGroup.SelectedTab ? tabs.IndexOf( this.tabGroup.SelectedTab ) : -1;
+			if ( selected >= 0 )
+			{
+				if ( selected < first )
+					first = selected;
+
+				while ( first < selected && this.GetTabsWidth( widths, first, selected ) > this.Width )
+					first++;
+			}
+
+			int x = 0;
 			for ( int i = first; i < tabs.Count; i++ )
 			{
-				MdiTab tab = tabs[i];
-				int width = TextRenderer.MeasureText( tab.Text, this.Font ).Width + 2 * TabPadding;
-				result.Add( new DictionaryEntry( tab, new Rectangle( x, 0, width, this.Height ) ) );
-				x += width;
+				result.Add( new DictionaryEntry( tabs[i], new Rectangle( x, 0, widths[i], this.Height ) ) );
+				x += widths[i];
 			}
 
 			return result;
+		}
+
+		private int GetTabsWidth( int[] widths, int first, int last )
+		{
+			int width = 0;
+			for ( int i = first; i <= last; i++ )
+				width += widths[i];
+
+			return width;
 		}
 
 		/// <summary>The tab at a point of the strip, or null.</summary>
