@@ -65,8 +65,6 @@ namespace Infragistics.Shared
 		public PropChangeInfo ChangeInfo { get { return this.changeInfo; } }
 	}
 
-	public delegate void PropertyChangedEventHandler( object sender, PropertyChangedEventArgs e );
-
 	/// <summary>The design-time editor of a component's About property.</summary>
 	public partial class AboutDialogEditor : UITypeEditor
 	{

@@ -34,7 +34,7 @@ namespace Infragistics.Win
 		}
 
 		/// <summary>Raised after a property of the component or of one of its sub objects changed.</summary>
-		public event Infragistics.Shared.PropertyChangedEventHandler PropertyChanged;
+		public event EventHandler<Infragistics.Shared.PropertyChangedEventArgs> PropertyChanged;
 
 		/// <summary>Whether the managed controls are enabled.</summary>
 		[DefaultValue( true )]
@@ -187,7 +187,7 @@ namespace Infragistics.Win
 
 		protected virtual void OnPropertyChanged( Infragistics.Shared.PropertyChangedEventArgs e )
 		{
-			Infragistics.Shared.PropertyChangedEventHandler handler = this.PropertyChanged;
+			EventHandler<Infragistics.Shared.PropertyChangedEventArgs> handler = this.PropertyChanged;
 			if ( null != handler )
 				handler( this, e );
 		}
