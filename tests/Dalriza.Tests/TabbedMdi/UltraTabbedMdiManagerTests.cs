@@ -167,9 +167,10 @@ namespace Dalriza.Tests.TabbedMdi
 			MemoryStream stream = new MemoryStream();
 			manager.SaveAsXml(stream);
 
-			// Another layout: one group, in another order.
+			// Another layout: one group, in another order, and a form the saved layout does not know.
 			manager.MoveToGroup(TabOf(c), manager.TabGroups[0], 0);
 			Assert.Equal(new[] { c, a, b }, FormsOf(manager.TabGroups[0]));
+			Form d = AddChild("d");
 
 			int restored = 0;
 			manager.RestoreTab += (s, e) => { restored++; Assert.Equal(e.Tab.PersistedInfo, e.Form.Name); };
@@ -178,9 +179,10 @@ namespace Dalriza.Tests.TabbedMdi
 
 			Assert.Equal(3, restored);
 			Assert.Equal(2, manager.TabGroups.Count);
-			Assert.Equal(new[] { a, b }, FormsOf(manager.TabGroups[0]));
-			Assert.Equal(new[] { c }, FormsOf(manager.TabGroups[1]));
+			Assert.Equal(new[] { a, b }, FormsOf(manager.TabGroups[0]).Take(2));
+			Assert.Equal(new[] { c }, FormsOf(manager.TabGroups[1]).Take(1));
 			Assert.False(manager.HasHiddenTabs);
+			Assert.NotNull(TabOf(d));
 			Assert.True(c.Left >= b.Right);
 		}
 
