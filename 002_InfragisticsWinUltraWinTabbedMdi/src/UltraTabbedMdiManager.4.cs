@@ -1060,10 +1060,15 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 
 		#region Property change handling
 
-		/// <summary>A property that moves the groups changed: lay them out again.</summary>
+		/// <summary>
+		/// A property that moves the groups changed: lay them out again. While layout is suspended the change is
+		/// part of a regrouping, which sets the extents itself.
+		/// </summary>
 		private void OnLayoutPropertyChanged( TabbedMdiPropertyIds property )
 		{
-			if ( !this.IsInitializing )
+			if ( this.IsLayoutSuspended )
+				this.TabGroupManager.DirtyAllTabGroups();
+			else if ( !this.IsInitializing )
 			{
 				this.SuspendLayout();
 				try
