@@ -42,9 +42,11 @@ public abstract class ModelEditorFormBase : Form
 		m_reportTreeView = new ModelTreeView(true);
 		m_statusBar = new UltraStatusBar();
 		m_statusTextManager = new StatusTextManager(m_statusBar);
-		Controls.Add(m_statusBar);
 
 		InitializeComponent();
+
+		// Docked last, laid out first: the status bar spans the window's width.
+		Controls.Add(m_statusBar);
 	}
 
 	/// <summary>Creates the subclass's controls (its designer half).</summary>
@@ -340,7 +342,7 @@ public abstract class ModelEditorFormBase : Form
 		{
 			m_modelObject = value;
 			m_documentNumber = ++s_documentCount;
-			Text = string.Format("{0} {1}", ModelType.Name, m_documentNumber);
+			Text = string.Format("{0} {1}", PathValidator.StringIsBlank(value.Name) ? ModelType.Name : value.Name, m_documentNumber);
 			m_modelTreeView.LoadModel(value);
 			m_reportTreeView.LoadModel(value);
 		}

@@ -25,6 +25,10 @@ public class SideWindow : Form
 			Owner = (topLevel != null) ? topLevel : form;
 			Location = new Point(Owner.Right - Width - 24, Owner.Top + 80);
 		}
+		else
+		{
+			StartPosition = FormStartPosition.WindowsDefaultLocation;
+		}
 
 		m_primaryHelpLink.SetBounds(12, 12, 176, 20);
 		m_primaryHelpLink.Text = "Getting started";

@@ -25,7 +25,19 @@ namespace SequenceDiagramEditor
 			this.m_manager = this.m_tabManager;
 
 			//
-			// m_toolbarsManager: a tool for each command the window runs, in the menus
+			// m_dockManager: the model tree and the classifier tree
+			//
+			this.m_dockManager.HostControl = this;
+			this.m_dockManager.DockControl(this.ModelTreeView, "ModelTree", "Diagrams", DockedLocation.DockedLeft, 200);
+			this.m_dockManager.DockControl(this.ReportTreeView, "ClassifierTree", "Classifiers", DockedLocation.DockedRight, 180);
+			this.ModelTreeView.NodeSelected += new EventHandler<TreeNodeEventArgs>(this.ModelTreeView_NodeSelected);
+			this.ModelTreeView.NodeDoubleClick += new ElementLinkEventHandler(this.ModelTreeView_NodeDoubleClick);
+			this.ModelTreeView.KeyDown += new KeyEventHandler(this.ModelTreeView_KeyDown);
+			this.ReportTreeView.NodeSelected += new EventHandler<TreeNodeEventArgs>(this.ReportTreeView_NodeSelected);
+			this.ReportTreeView.NodeDoubleClick += new ElementLinkEventHandler(this.ReportTreeView_NodeDoubleClick);
+			this.ReportTreeView.KeyDown += new KeyEventHandler(this.ReportTreeView_KeyDown);
+			//
+			// m_toolbarsManager: a tool for each command the window runs, in the menus (after the panes, so the menu bar spans the window)
 			//
 			PopupMenuTool fileMenu = new PopupMenuTool("FileMenu");
 			fileMenu.SharedProps.Caption = "&File";
@@ -76,18 +88,6 @@ namespace SequenceDiagramEditor
 			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "ViewMenu", "WindowMenu", "HelpMenu" });
 			this.m_toolbarsManager.DockWithinContainer = this;
 			this.m_toolbarsManager.ToolClick += new ToolClickEventHandler(this.m_toolbarsManager_ToolClick);
-			//
-			// m_dockManager: the model tree and the classifier tree
-			//
-			this.m_dockManager.HostControl = this;
-			this.m_dockManager.DockControl(this.ModelTreeView, "ModelTree", "Diagrams", DockedLocation.DockedLeft, 200);
-			this.m_dockManager.DockControl(this.ReportTreeView, "ClassifierTree", "Classifiers", DockedLocation.DockedRight, 180);
-			this.ModelTreeView.NodeSelected += new EventHandler<TreeNodeEventArgs>(this.ModelTreeView_NodeSelected);
-			this.ModelTreeView.NodeDoubleClick += new ElementLinkEventHandler(this.ModelTreeView_NodeDoubleClick);
-			this.ModelTreeView.KeyDown += new KeyEventHandler(this.ModelTreeView_KeyDown);
-			this.ReportTreeView.NodeSelected += new EventHandler<TreeNodeEventArgs>(this.ReportTreeView_NodeSelected);
-			this.ReportTreeView.NodeDoubleClick += new ElementLinkEventHandler(this.ReportTreeView_NodeDoubleClick);
-			this.ReportTreeView.KeyDown += new KeyEventHandler(this.ReportTreeView_KeyDown);
 			//
 			// m_tabManager: the views as tabs
 			//
