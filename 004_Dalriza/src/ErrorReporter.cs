@@ -145,6 +145,15 @@ public class ErrorReporter
 		}
 	}
 
+	/// <summary>
+	/// Whether this copy is registered. No registration is installed on this machine and nothing
+	/// in the program installs one: the program runs its unregistered path.
+	/// </summary>
+	public bool IsRegistered()
+	{
+		return false;
+	}
+
 	public Preferences GetPreferences()
 	{
 		return SettingsRegistry.GetPreferences();

@@ -214,6 +214,9 @@ public abstract class ModelEditorFormBase : Form
 			case Commands.ViewClassifierExplorer:
 				ShowPane(m_reportTreeView);
 				break;
+			case Commands.HelpAbout:
+				SequenceDiagramEditor.ApplicationController.Instance.ShowAbout();
+				break;
 			case Commands.HelpHelp:
 				ShowHelp();
 				break;

@@ -65,6 +65,22 @@ namespace SequenceDiagramEditor
 
         // --------------------------------------------------------------------------
         /// <summary>
+        /// The about box; an unregistered copy says so in it.
+        /// </summary>
+        public void ShowAbout()
+        {
+            using (AboutForm dialog = new AboutForm())
+            {
+                if (!IsRegistered())
+                {
+                    dialog.AddCustomInfo(ResourceLookup.Get(Resources.Decode("\u001B85/.\u001E3;65=\u0005\u000F4(?=3).?(?>\u001639?4)?"), Resources.Decode("\u000F4(?=3).?(?>z)5<.-;(?z<5(z?,;6/;.354z*/(*5)?)z546#t")));
+                }
+                dialog.ShowDialog();
+            }
+        } // ShowAbout
+
+        // --------------------------------------------------------------------------
+        /// <summary>
         /// Tells the user when the chosen printer, or any printer, is missing, and offers the
         /// printer settings.
         /// </summary>

@@ -72,16 +72,18 @@ namespace SequenceDiagramEditor
 			helpContents.SharedProps.Caption = "&Contents";
 			ButtonTool helpIndex = new ButtonTool("HelpIndex");
 			helpIndex.SharedProps.Caption = "&Index";
+			ButtonTool helpAbout = new ButtonTool("HelpAbout");
+			helpAbout.SharedProps.Caption = "&About";
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
 				fileMenu, viewMenu, windowMenu, helpMenu,
 				fileOpen, fileSave, fileClose, fileExit,
 				viewDiagramExplorer, viewClassifierExplorer,
 				windowNewApplicationWindow, cascadeWindows,
-				helpHelp, helpContents, helpIndex});
+				helpHelp, helpContents, helpIndex, helpAbout});
 			fileMenu.Tools.AddToolRange(new string[] { "FileOpen", "FileSave", "FileClose", "FileExit" });
 			viewMenu.Tools.AddToolRange(new string[] { "ViewDiagramExplorer", "ViewClassifierExplorer" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
-			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex" });
+			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpAbout" });
 			UltraToolbar mainMenu = new UltraToolbar("MainMenu");
 			mainMenu.IsMainMenuBar = true;
 			this.m_toolbarsManager.Toolbars.AddRange(new UltraToolbar[] { mainMenu });
