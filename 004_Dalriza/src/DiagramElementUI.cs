@@ -3,6 +3,7 @@ using System.Collections;
 using System.Drawing;
 using Dalriza.SDB;
 using Dalriza.SDB.Sequence;
+using SequenceDiagramEditor;
 
 public class DiagramElementUI : LayoutElement, IElementUIHost
 {
@@ -27,7 +28,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ErrorReporter.Instance.ReportError(ex, false);
+					ApplicationController.Instance.ReportError(ex, false);
 				}
 			}
 
@@ -37,7 +38,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 			}
 			catch(Exception ex)
 			{
-				ErrorReporter.Instance.ReportError(ex, false);
+				ApplicationController.Instance.ReportError(ex, false);
 			}
 		}
 
@@ -56,7 +57,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ErrorReporter.Instance.ReportError(ex, false);
+					ApplicationController.Instance.ReportError(ex, false);
 				}
 
 				foreach(DiagramElementUI elementUI in subElementUIList)
@@ -70,7 +71,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 					}
 					catch(Exception ex)
 					{
-						ErrorReporter.Instance.ReportError(ex, false);
+						ApplicationController.Instance.ReportError(ex, false);
 					}
 				}
 
@@ -85,7 +86,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ErrorReporter.Instance.ReportError(ex, false);
+					ApplicationController.Instance.ReportError(ex, false);
 				}
 			}
 			else
@@ -104,7 +105,7 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 				}
 				catch(Exception ex)
 				{
-					ErrorReporter.Instance.ReportError(ex, false);
+					ApplicationController.Instance.ReportError(ex, false);
 				}
 			}
 		}

@@ -7,7 +7,7 @@ using Dalriza.SDB;
 /// undo history, and the update event the views follow.
 /// </summary>
 [ElementKind(1)]
-public class DiagramModel : ModelNode
+public class DiagramModel : ModelNode, IClassifierRepository
 {
 	private UndoManager2 m_undo = new UndoManager2();
 	private bool m_modified;
@@ -21,8 +21,14 @@ public class DiagramModel : ModelNode
 	/// </summary>
 	public event ElementLinkEventHandler UpdateClients;
 
+	/// <summary>
+	/// A new model holds its first sequence diagram.
+	/// </summary>
 	public DiagramModel()
 	{
+		aog = "Model";
+		AddChildNode(new ActionItem("Sequence Diagram 1"));
+		m_modified = false;
 	}
 
 	public override string SerializationTypeString
@@ -108,6 +114,51 @@ public class DiagramModel : ModelNode
 		if (modified)
 			m_modified = true;
 	}
+
+	/// <summary>
+	/// The kinds of node a new item can be: a sequence diagram, a classifier, a folder.
+	/// </summary>
+	public static ArrayList GetElementDescriptors()
+	{
+		ArrayList descriptors = new ArrayList();
+		descriptors.Add(new ElementDescriptor(typeof(ActionItem), "Sequence Diagram", "Diagrams", null, "A sequence diagram.", true, true));
+		descriptors.Add(new ElementDescriptor(typeof(ClassDefinition), "Classifier", "Model", null, "A classifier that lifelines are instances of.", false, true));
+		descriptors.Add(new ElementDescriptor(typeof(FolderNode), "Folder", "Model", null, "A folder for diagrams and classifiers.", false, true));
+		return descriptors;
+	}
+
+	#region Classifiers
+	/// <summary>
+	/// The model's classifiers, depth first.
+	/// </summary>
+	public ArrayList GetClassifierList()
+	{
+		ArrayList list = new ArrayList();
+		CollectClassifiers(this, list);
+		return list;
+	}
+
+	private static void CollectClassifiers(ModelNode node, ArrayList list)
+	{
+		foreach (ModelNode child in node.ChildNodes)
+		{
+			if (child is Classifier)
+				list.Add(child);
+			CollectClassifiers(child, list);
+		}
+	}
+
+	/// <summary>
+	/// A new classifier of the name in the node (the model when null).
+	/// </summary>
+	public IClassifier CreateNewClassifier(string name, bool temporary, ModelNode parent)
+	{
+		ClassDefinition classifier = new ClassDefinition(name);
+		classifier.Temporary = temporary;
+		(parent == null ? (ModelNode)this : parent).AddChildNode(classifier);
+		return classifier;
+	}
+	#endregion
 
 	/// <summary>
 	/// The diagrams (nodes that hold one) of the model, depth first.

@@ -121,14 +121,13 @@ public class DiagramPrintController : PrintController
 	}
 
 	/// <summary>
-	/// The bytes of a page's metafile as an enhanced metafile stream.
+	/// A page's picture as a stream (an enhanced metafile, or PNG for bitmap pages).
 	/// </summary>
-	public byte[] SaveMetafile(Image image)
+	public MemoryStream SaveMetafile(Image image)
 	{
-		using (MemoryStream stream = new MemoryStream())
-		{
-			image.Save(stream, m_portableNetworkGraphic ? ImageFormat.Png : ImageFormat.Emf);
-			return stream.ToArray();
-		}
+		MemoryStream stream = new MemoryStream();
+		image.Save(stream, m_portableNetworkGraphic ? ImageFormat.Png : ImageFormat.Emf);
+		stream.Position = 0;
+		return stream;
 	}
 }

@@ -494,6 +494,20 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 		return element == null ? null : element.Classifier;
 	}
 
+	/// <summary>
+	/// Adds a lifeline of a new classifier at the right of the header.
+	/// </summary>
+	public void LinkNewclassifier(IClassifier classifier)
+	{
+		EditContext diagram = SequenceDiagram;
+		if (diagram == null || classifier == null)
+			return;
+		ObjectElement lifeline = new ObjectElement();
+		lifeline.Text = classifier.ClassifierName;
+		lifeline.Classifier = classifier;
+		diagram.AddHeaderElement(lifeline);
+	}
+
 	#region IDiagramElementUI
 	public void LinkStatusChanged(DiagramElementUI elementUI, DiagramLinkAction action)
 	{

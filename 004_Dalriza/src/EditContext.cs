@@ -269,6 +269,32 @@ public class EditContext : DocumentInfoBase
 	#endregion
 
 	/// <summary>
+	/// The classifiers the diagram's lifelines may be instances of.
+	/// </summary>
+	public ArrayList GetDiagramSystemElements()
+	{
+		IClassifierRepository repository = GetClassifierManager();
+		return repository == null ? new ArrayList() : repository.GetClassifierList();
+	}
+
+	/// <summary>
+	/// The classifier with the id, or null.
+	/// </summary>
+	public IClassifier GetLinkedSystemElement(Guid id)
+	{
+		return ModelNode.FindById(id) as IClassifier;
+	}
+
+	/// <summary>
+	/// Where the diagram's classifiers are kept: its model.
+	/// </summary>
+	public IClassifierRepository GetClassifierManager()
+	{
+		ModelNode owner = GetOwner();
+		return owner == null ? null : owner.Model;
+	}
+
+	/// <summary>
 	/// Records an action done on the diagram in the model's undo history.
 	/// </summary>
 	public void AddCommandAction(ActionBase action, bool modified)

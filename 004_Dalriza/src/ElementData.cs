@@ -64,13 +64,81 @@ public abstract class ElementData : DiagramElement
 	}
 
 	private IClassifier m_classifier;
+	private string m_stereotype = string.Empty;
+	private bool m_displayClassifierName = true;
+	private bool m_displayText = true;
+	private Colour m_leftDistance = ElementAppearance.Undefined;
+	private Colour m_rightDistance = ElementAppearance.Undefined;
+
+	/// <summary>
+	/// The lifeline's name (its text).
+	/// </summary>
+	public string Name
+	{
+		get {return Text;}
+		set {Text = value;}
+	}
+
+	public string Stereotype
+	{
+		get {return m_stereotype;}
+		set {m_stereotype = value == null ? string.Empty : value; SetDirty(ModelUpdateEventType.ContentChange);}
+	}
+
+	/// <summary>
+	/// Whether the head shows the classifier's name.
+	/// </summary>
+	public bool DisplayClassifierName
+	{
+		get {return m_displayClassifierName;}
+		set {m_displayClassifierName = value; SetDirty(ModelUpdateEventType.ContentChange);}
+	}
+
+	/// <summary>
+	/// Whether the head shows the lifeline's name.
+	/// </summary>
+	public bool DisplayText
+	{
+		get {return m_displayText;}
+		set {m_displayText = value; SetDirty(ModelUpdateEventType.ContentChange);}
+	}
+
+	/// <summary>
+	/// The room kept left of the lifeline (negative: the default).
+	/// </summary>
+	public Colour LeftDistance
+	{
+		get {return m_leftDistance;}
+		set {m_leftDistance = value; SetDirty(ModelUpdateEventType.StructuralChange);}
+	}
+
+	public Colour RightDistance
+	{
+		get {return m_rightDistance;}
+		set {m_rightDistance = value; SetDirty(ModelUpdateEventType.StructuralChange);}
+	}
+
+	/// <summary>
+	/// Whether a lifeline runs down from the element.
+	/// </summary>
+	public virtual bool IsLifelined
+	{
+		get {return true;}
+	}
 
 	public override void Save(Element2 other)
 	{
 		base.Save(other);
 		ElementData data = other as ElementData;
 		if (data != null)
+		{
 			data.m_classifier = m_classifier;
+			data.m_stereotype = m_stereotype;
+			data.m_displayClassifierName = m_displayClassifierName;
+			data.m_displayText = m_displayText;
+			data.m_leftDistance = m_leftDistance;
+			data.m_rightDistance = m_rightDistance;
+		}
 	}
 
 	public override void Restore(Element2 other)
@@ -78,7 +146,14 @@ public abstract class ElementData : DiagramElement
 		base.Restore(other);
 		ElementData data = other as ElementData;
 		if (data != null)
+		{
 			m_classifier = data.m_classifier;
+			m_stereotype = data.m_stereotype;
+			m_displayClassifierName = data.m_displayClassifierName;
+			m_displayText = data.m_displayText;
+			m_leftDistance = data.m_leftDistance;
+			m_rightDistance = data.m_rightDistance;
+		}
 	}
 
 	public override string ElementName

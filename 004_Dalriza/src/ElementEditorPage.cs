@@ -314,7 +314,7 @@ public partial class ElementEditorPage : ElementEditorBase
 				return false;
 			}
 
-			ElementData otherObject = mDialogRequest.HeaderUI.Appearances.FindNamedElement(name);
+			ElementData otherObject = mDialogRequest.SequenceDiagram.FindElementData(name);
 
 			// Don't complain if it's the same element we're editing.
 			if (otherObject == null || otherObject == (object) element)
@@ -353,7 +353,7 @@ public partial class ElementEditorPage : ElementEditorBase
 		Element2 element, DropTarget spec,
 		EditContext command)
 	{
-		command.Add((DiagramElement) element, spec.NeighboringElement,
+		command.InsertElement((DiagramElement) element, spec.Location,
 			true);
 
 		command.GenerateUpdateEvent();
@@ -477,7 +477,7 @@ public partial class ElementEditorPage : ElementEditorBase
 						IClassifier element = manager.CreateNewClassifier(
 							dialog.GetName(),
 							dialog.IsFirstOptionChecked(),
-							mDialogRequest.SequenceDiagram.Diagram);
+							mDialogRequest.SequenceDiagram.GetOwner().Parent);
 
 						if (element != null)
 						{

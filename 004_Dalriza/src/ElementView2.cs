@@ -54,6 +54,43 @@ public class ElementView2 : Form, IViewContainerHost
 		get {return m_view;}
 	}
 
+	private ArrayList m_nonModifyControls = new ArrayList();
+
+	/// <summary>
+	/// A control of the window whose changes do not change the diagram (a selector).
+	/// </summary>
+	public void RegisterNonModifyControl(Control control)
+	{
+		if (control != null && !m_nonModifyControls.Contains(control))
+			m_nonModifyControls.Add(control);
+	}
+
+	public bool IsNonModifyControl(Control control)
+	{
+		return m_nonModifyControls.Contains(control);
+	}
+
+	/// <summary>
+	/// Holds back the diagram view's updates while settings are loaded into the diagram.
+	/// </summary>
+	public void BeginLoadData()
+	{
+		if (m_node != null)
+			m_node.Diagram.SuspendUpdates();
+	}
+
+	/// <summary>
+	/// Lets the diagram view follow the diagram again, and updates it.
+	/// </summary>
+	public void EndLoadData()
+	{
+		if (m_node != null)
+		{
+			m_node.Diagram.ResumeUpdates();
+			m_view.UpdateDiagram(Dalriza.SDB.ModelUpdateEventType.ContentChange);
+		}
+	}
+
 	/// <summary>
 	/// Follows the links the diagram's elements show (clicks and pointer passing).
 	/// </summary>

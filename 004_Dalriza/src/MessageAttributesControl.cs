@@ -157,7 +157,7 @@ public partial class MessageAttributesControl : System.Windows.Forms.UserControl
 			foreach(ModelNode classifierItem in collection)
 			{
 				// Add URID, Name combination to the list for later access.
-				m_ComboBoxClassifierName.Items.Add(classifierItem.ID, classifierItem.Name);
+				m_ComboBoxClassifierName.Items.Add(classifierItem.Id, classifierItem.Name);
 			}
 		}
 		finally

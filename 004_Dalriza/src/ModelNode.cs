@@ -274,6 +274,23 @@ public abstract class ModelNode
 	}
 	#endregion
 
+	#region Export
+	/// <summary>
+	/// Adds the node's entry to an export's table of contents.
+	/// </summary>
+	public virtual void ExportTOC(DiagramExporter exporter, IDiagramExporter target)
+	{
+		target.AddTOCEntry(m_id, Name, Location, string.Empty);
+	}
+
+	/// <summary>
+	/// Exports the node's diagram (nodes without one export nothing).
+	/// </summary>
+	public virtual void ExportDiagram(DiagramExporter exporter, IDiagramExporter target)
+	{
+	}
+	#endregion
+
 	#region Diagram content
 	/// <summary>
 	/// The diagram this node holds, or null.

@@ -160,6 +160,14 @@ namespace O2S.Components.PDF4NET.Graphics
 		}
 
 		/// <summary>
+		/// Draws a picture in a box, keeping its proportions (the quality is that of the picture).
+		/// </summary>
+		public void DrawImage(Image image, float x, float y, float width, float height, double rotation, KeepAspectRatio keepAspectRatio, long quality)
+		{
+			DrawImage(image, x, y, width, height, rotation, keepAspectRatio);
+		}
+
+		/// <summary>
 		/// Draws a picture in a box, keeping its proportions.
 		/// </summary>
 		public void DrawImage(Image image, float x, float y, float width, float height, double rotation, KeepAspectRatio keepAspectRatio)

@@ -1,0 +1,117 @@
+using System;
+using Dalriza.SDB;
+
+/// <summary>
+/// A classifier of the model: its name, namespace and description, how its lists behave, and
+/// the names used with it.
+/// </summary>
+[ElementKind(21)]
+public class ClassDefinition : Classifier
+{
+	/// <summary>
+	/// A group of message names (kept for the model's stored form).
+	/// </summary>
+	public class MessageGroup
+	{
+		private Guid m_target;
+		private string m_names = string.Empty;
+
+		public Guid Target
+		{
+			get {return m_target;}
+			set {m_target = value;}
+		}
+
+		public string Names
+		{
+			get {return m_names;}
+			set {m_names = value == null ? string.Empty : value;}
+		}
+	}
+
+	private string m_namespace = string.Empty;
+	private string m_description = string.Empty;
+	private bool m_messagesGlobal;
+	private bool m_ignoreCase;
+	private bool m_stripParameters;
+	private bool m_modified;
+
+	public ClassDefinition()
+	{
+	}
+
+	public ClassDefinition(string name)
+	{
+		aog = name == null ? string.Empty : name;
+	}
+
+	public override string SerializationTypeString
+	{
+		get {return "CLASSIFIER";}
+	}
+
+	public override int SmallImageIndex
+	{
+		get {return 4;}
+	}
+
+	public string Namespace
+	{
+		get {return m_namespace;}
+		set {m_namespace = value == null ? string.Empty : value; Modified = true;}
+	}
+
+	public string Description
+	{
+		get {return m_description;}
+		set {m_description = value == null ? string.Empty : value; Modified = true;}
+	}
+
+	/// <summary>
+	/// Whether the message names are one list for every target (else a list per target).
+	/// </summary>
+	public bool MessagesGlobal
+	{
+		get {return m_messagesGlobal;}
+		set {m_messagesGlobal = value; Modified = true;}
+	}
+
+	public bool IgnoreCase
+	{
+		get {return m_ignoreCase;}
+		set {m_ignoreCase = value; Modified = true;}
+	}
+
+	/// <summary>
+	/// Whether a message's parameters are left out of the names kept.
+	/// </summary>
+	public bool StripParameters
+	{
+		get {return m_stripParameters;}
+		set {m_stripParameters = value; Modified = true;}
+	}
+
+	public bool Modified
+	{
+		get {return m_modified;}
+		set
+		{
+			m_modified = value;
+			if (value)
+				SetDirty(ModelUpdateEventType.ContentChange);
+		}
+	}
+
+	/// <summary>
+	/// While set, the lists are not updated from the diagrams (the classifier's form edits them).
+	/// </summary>
+	public bool MessageUpdatesSuspended {get; set;}
+	public bool StateUpdatesSuspended {get; set;}
+	public bool ActionUpdatesSuspended {get; set;}
+	public bool BlockUpdatesSuspended {get; set;}
+
+	public bool IsDiagram
+	{
+		get {return false;}
+	}
+}
