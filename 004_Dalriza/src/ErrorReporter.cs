@@ -121,13 +121,14 @@ public class ErrorReporter
 	}
 
 	// --------------------------------------------------------------------------
+	/// <summary>Records an error of the program, and shows it in the error dialog when showDialog.</summary>
 	public void ReportError(Exception exception, bool showDialog)
 	{
-		Trace.WriteLine(exception.ToString());
+		ExceptionHandler.LogException(exception);
 
 		if (showDialog)
 		{
-			MessageBox.Show(exception.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error);
+			ExceptionHandler.ShowErrorDialog(Application.ProductName, ExceptionHandler.InfoText, ExceptionHandler.GetStandardExceptionId(exception), exception, false);
 		}
 	}
 
