@@ -2,9 +2,9 @@ using System.Collections;
 
 /// Element which contains other elements.
 [ElementKind(22)]
-public class ContainerElement2 : ModelNode {
+public class ContainerElement : ModelElement {
     private ArrayList elements = new ArrayList();
-    public ContainerElement2() {
+    public ContainerElement() {
     }
 
     /// <summary>
