@@ -156,9 +156,21 @@ public abstract class ModelEditorFormBase : Form
 		}
 	}
 
-	/// <summary>Closes the active view.</summary>
+	/// <summary>Closes the window that has the focus: a tree pane (View shows it again), else the active view.</summary>
 	protected void CloseWindow()
 	{
+		if (DockManager != null)
+		{
+			foreach (DockableControlPane pane in DockManager.ControlPanes)
+			{
+				if (pane.Control.ContainsFocus)
+				{
+					pane.Closed = true;
+					return;
+				}
+			}
+		}
+
 		if (ActiveMdiChild != null)
 		{
 			ActiveMdiChild.Close();
