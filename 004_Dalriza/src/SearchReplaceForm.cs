@@ -296,16 +296,16 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 	{
 		Preferences oPreferenceManager = ErrorReporter.Instance.GetPreferences();
 
-		if (oPreferenceManager.k ("FindAndReplaceFormLocation"))
+		if (oPreferenceManager.Contains("FindAndReplaceFormLocation"))
 		{
-			FormLayout objLayout = (FormLayout)oPreferenceManager.l ("FindAndReplaceFormLocation");
+			FormLayout objLayout = (FormLayout)oPreferenceManager.Get("FindAndReplaceFormLocation");
 			objLayout.RestoreLayout (this); 
 		}
 
 
-		if (oPreferenceManager.k ("FindAndReplaceFormSearchCombo"))
+		if (oPreferenceManager.Contains("FindAndReplaceFormSearchCombo"))
 		{
-			ArrayList items = (ArrayList) oPreferenceManager.l ("FindAndReplaceFormSearchCombo");
+			ArrayList items = (ArrayList) oPreferenceManager.Get("FindAndReplaceFormSearchCombo");
 			m_pStringTextBox.Items.Clear();
 			foreach (string item in items)
 			{
@@ -313,9 +313,9 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 			}
 		}
 
-		if (oPreferenceManager.k ("FindAndReplaceFormReplaceCombo"))
+		if (oPreferenceManager.Contains("FindAndReplaceFormReplaceCombo"))
 		{
-			ArrayList items = (ArrayList) oPreferenceManager.l ("FindAndReplaceFormReplaceCombo");
+			ArrayList items = (ArrayList) oPreferenceManager.Get("FindAndReplaceFormReplaceCombo");
 			m_pReplaceComboEditor.Items.Clear();
 			foreach (string item in items)
 			{
@@ -323,66 +323,66 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 			}
 		}
 
-		if (oPreferenceManager.k ("FindAndReplaceFormSearchElement"))
+		if (oPreferenceManager.Contains("FindAndReplaceFormSearchElement"))
 		{
-			MainForm.SearchElementOptions oSearchElement = (MainForm.SearchElementOptions) oPreferenceManager.l("FindAndReplaceFormSearchElement");
+			MainForm.SearchElementOptions oSearchElement = (MainForm.SearchElementOptions) oPreferenceManager.Get("FindAndReplaceFormSearchElement");
 
 			this.m_pSearchElementCombo.SelectMatchingItem (oSearchElement, 0);
 		}
 
-		if (oPreferenceManager.k ("FindAndReplaceFormMessageLabels"))
+		if (oPreferenceManager.Contains("FindAndReplaceFormMessageLabels"))
 		{
-			this.cbMessageLabels.Checked =  oPreferenceManager.r("FindAndReplaceFormMessageLabels");
+			this.cbMessageLabels.Checked =  oPreferenceManager.GetBoolean("FindAndReplaceFormMessageLabels");
 		}
 
-		if (oPreferenceManager.k ("FindAndReplaceFormClassNames"))
+		if (oPreferenceManager.Contains("FindAndReplaceFormClassNames"))
 		{
-			this.cbComments.Checked =  oPreferenceManager.r("FindAndReplaceFormClassNames");
-		}
-
-
-		if (oPreferenceManager.k ("FindAndReplaceFormTags"))
-		{
-			this.cbStereotypes.Checked =  oPreferenceManager.r("FindAndReplaceFormTags");
+			this.cbComments.Checked =  oPreferenceManager.GetBoolean("FindAndReplaceFormClassNames");
 		}
 
 
-		if (oPreferenceManager.k ("FindAndReplaceFormActionMessages"))
+		if (oPreferenceManager.Contains("FindAndReplaceFormTags"))
 		{
-			this.cbDiagramNames.Checked =  oPreferenceManager.r("FindAndReplaceFormActionMessages");
-		}
-
-		if (oPreferenceManager.k ("FindAndReplaceFormScope"))
-		{
-			this.cbTaggedValues.Checked =  oPreferenceManager.r("FindAndReplaceFormScope");
+			this.cbStereotypes.Checked =  oPreferenceManager.GetBoolean("FindAndReplaceFormTags");
 		}
 
 
-
-		if (oPreferenceManager.k ("FindAndReplaceFormUseRE"))
+		if (oPreferenceManager.Contains("FindAndReplaceFormActionMessages"))
 		{
-			this.cbKeywords.Checked =  oPreferenceManager.r("FindAndReplaceFormUseRE");
+			this.cbDiagramNames.Checked =  oPreferenceManager.GetBoolean("FindAndReplaceFormActionMessages");
 		}
 
-		if (oPreferenceManager.k ("FindAndReplaceFormCaseSense"))
+		if (oPreferenceManager.Contains("FindAndReplaceFormScope"))
 		{
-			this.cbDescriptions.Checked =  oPreferenceManager.r("FindAndReplaceFormCaseSense");
+			this.cbTaggedValues.Checked =  oPreferenceManager.GetBoolean("FindAndReplaceFormScope");
 		}
 
 
-		if (oPreferenceManager.k ("FindAndReplaceFormWholeWord"))
+
+		if (oPreferenceManager.Contains("FindAndReplaceFormUseRE"))
 		{
-			this.cbCaseSensitive.Checked =  oPreferenceManager.r("FindAndReplaceFormWholeWord");
+			this.cbKeywords.Checked =  oPreferenceManager.GetBoolean("FindAndReplaceFormUseRE");
 		}
 
-		if (oPreferenceManager.k ("FindAndReplaceFormRightToLeft"))
+		if (oPreferenceManager.Contains("FindAndReplaceFormCaseSense"))
 		{
-			this.cbWholeWord.Checked =  oPreferenceManager.r("FindAndReplaceFormRightToLeft");
+			this.cbDescriptions.Checked =  oPreferenceManager.GetBoolean("FindAndReplaceFormCaseSense");
 		}
 
-		if (oPreferenceManager.k ("FindAndReplaceFormWrap"))
+
+		if (oPreferenceManager.Contains("FindAndReplaceFormWholeWord"))
 		{
-			this.cbRegularExpressions.Checked =  oPreferenceManager.r("FindAndReplaceFormWrap");
+			this.cbCaseSensitive.Checked =  oPreferenceManager.GetBoolean("FindAndReplaceFormWholeWord");
+		}
+
+		if (oPreferenceManager.Contains("FindAndReplaceFormRightToLeft"))
+		{
+			this.cbWholeWord.Checked =  oPreferenceManager.GetBoolean("FindAndReplaceFormRightToLeft");
+		}
+
+		if (oPreferenceManager.Contains("FindAndReplaceFormWrap"))
+		{
+			this.cbRegularExpressions.Checked =  oPreferenceManager.GetBoolean("FindAndReplaceFormWrap");
 		}
 
 	}
@@ -395,7 +395,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 
 		// save the size/location of our form
 		FormLayout oLayout = new FormLayout(0,this, LayoutDefaults.a(), LayoutDefaults.a(), LayoutDefaults.a());
-		oPreferenceManager.j ("FindAndReplaceFormLocation" , oLayout);
+		oPreferenceManager.Set("FindAndReplaceFormLocation" , oLayout, true);
 
 		// save the recent find items
 		int i =0;
@@ -410,7 +410,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 			}
 		}
 
-		oPreferenceManager.j ("FindAndReplaceFormSearchCombo", arrayItems);
+		oPreferenceManager.Set("FindAndReplaceFormSearchCombo", arrayItems, true);
 
 
 		// save the recent replace items
@@ -426,29 +426,29 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 			}
 		}
 
-		oPreferenceManager.j ("FindAndReplaceFormReplaceCombo", arrayItems);
+		oPreferenceManager.Set("FindAndReplaceFormReplaceCombo", arrayItems, true);
 
 		// Save the search element
 		if (this.m_pSearchElementCombo.IsItemInList)
 		{
-			oPreferenceManager.j ("FindAndReplaceFormSearchElement", (MainForm.SearchElementOptions) this.m_pSearchElementCombo.Value);
+			oPreferenceManager.Set("FindAndReplaceFormSearchElement", (MainForm.SearchElementOptions) this.m_pSearchElementCombo.Value, true);
 		}
 		else
 		{
-			oPreferenceManager.j ("FindAndReplaceFormSearchElement", MainForm.SearchElementOptions.AllElements);
+			oPreferenceManager.Set("FindAndReplaceFormSearchElement", MainForm.SearchElementOptions.AllElements, true);
 		}
 
 		// Save our check boxes
-		oPreferenceManager.j ("FindAndReplaceFormMessageLabels", this.cbMessageLabels.Checked);
-		oPreferenceManager.j ("FindAndReplaceFormClassNames", this.cbComments.Checked);
-		oPreferenceManager.j ("FindAndReplaceFormTags", this.cbStereotypes.Checked);
-		oPreferenceManager.j ("FindAndReplaceFormActionMessages", this.cbDiagramNames.Checked);
-		oPreferenceManager.j ("FindAndReplaceFormScope", this.cbTaggedValues.Checked);
-		oPreferenceManager.j ("FindAndReplaceFormUseRE", this.cbKeywords.Checked);
-		oPreferenceManager.j ("FindAndReplaceFormCaseSense", this.cbDescriptions.Checked);
-		oPreferenceManager.j ("FindAndReplaceFormWholeWord", this.cbCaseSensitive.Checked);
-		oPreferenceManager.j ("FindAndReplaceFormRightToLeft", this.cbWholeWord.Checked);
-		oPreferenceManager.j ("FindAndReplaceFormWrap", this.cbRegularExpressions.Checked);
+		oPreferenceManager.Set("FindAndReplaceFormMessageLabels", this.cbMessageLabels.Checked, true);
+		oPreferenceManager.Set("FindAndReplaceFormClassNames", this.cbComments.Checked, true);
+		oPreferenceManager.Set("FindAndReplaceFormTags", this.cbStereotypes.Checked, true);
+		oPreferenceManager.Set("FindAndReplaceFormActionMessages", this.cbDiagramNames.Checked, true);
+		oPreferenceManager.Set("FindAndReplaceFormScope", this.cbTaggedValues.Checked, true);
+		oPreferenceManager.Set("FindAndReplaceFormUseRE", this.cbKeywords.Checked, true);
+		oPreferenceManager.Set("FindAndReplaceFormCaseSense", this.cbDescriptions.Checked, true);
+		oPreferenceManager.Set("FindAndReplaceFormWholeWord", this.cbCaseSensitive.Checked, true);
+		oPreferenceManager.Set("FindAndReplaceFormRightToLeft", this.cbWholeWord.Checked, true);
+		oPreferenceManager.Set("FindAndReplaceFormWrap", this.cbRegularExpressions.Checked, true);
 
 	}
 
