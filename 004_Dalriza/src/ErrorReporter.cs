@@ -121,13 +121,14 @@ public class ErrorReporter
 	}
 
 	// --------------------------------------------------------------------------
+	/// <summary>Records an error of the program, and shows it in the error dialog when showDialog.</summary>
 	public void ReportError(Exception exception, bool showDialog)
 	{
-		Trace.WriteLine(exception.ToString());
+		ExceptionHandler.LogException(exception);
 
 		if (showDialog)
 		{
-			MessageBox.Show(exception.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error);
+			ExceptionHandler.ShowErrorDialog(Application.ProductName, ExceptionHandler.InfoText, ExceptionHandler.GetStandardExceptionId(exception), exception, false);
 		}
 	}
 
@@ -143,6 +144,15 @@ public class ErrorReporter
 		{
 			ReportError(ex, true);
 		}
+	}
+
+	/// <summary>
+	/// Whether this copy is registered. No registration is installed on this machine and nothing
+	/// in the program installs one: the program runs its unregistered path.
+	/// </summary>
+	public bool IsRegistered()
+	{
+		return false;
 	}
 
 	public Preferences GetPreferences()

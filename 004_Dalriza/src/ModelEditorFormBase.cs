@@ -42,9 +42,11 @@ public abstract class ModelEditorFormBase : Form
 		m_reportTreeView = new ModelTreeView(true);
 		m_statusBar = new UltraStatusBar();
 		m_statusTextManager = new StatusTextManager(m_statusBar);
-		Controls.Add(m_statusBar);
 
 		InitializeComponent();
+
+		// Docked last, laid out first: the status bar spans the window's width.
+		Controls.Add(m_statusBar);
 	}
 
 	/// <summary>Creates the subclass's controls (its designer half).</summary>
@@ -154,9 +156,21 @@ public abstract class ModelEditorFormBase : Form
 		}
 	}
 
-	/// <summary>Closes the active view.</summary>
+	/// <summary>Closes the window that has the focus: a tree pane (View shows it again), else the active view.</summary>
 	protected void CloseWindow()
 	{
+		if (DockManager != null)
+		{
+			foreach (DockableControlPane pane in DockManager.ControlPanes)
+			{
+				if (pane.Control.ContainsFocus)
+				{
+					pane.Closed = true;
+					return;
+				}
+			}
+		}
+
 		if (ActiveMdiChild != null)
 		{
 			ActiveMdiChild.Close();
@@ -211,6 +225,9 @@ public abstract class ModelEditorFormBase : Form
 				break;
 			case Commands.ViewClassifierExplorer:
 				ShowPane(m_reportTreeView);
+				break;
+			case Commands.HelpAbout:
+				SequenceDiagramEditor.ApplicationController.Instance.ShowAbout();
 				break;
 			case Commands.HelpHelp:
 				ShowHelp();
@@ -340,7 +357,7 @@ public abstract class ModelEditorFormBase : Form
 		{
 			m_modelObject = value;
 			m_documentNumber = ++s_documentCount;
-			Text = string.Format("{0} {1}", ModelType.Name, m_documentNumber);
+			Text = string.Format("{0} {1}", PathValidator.StringIsBlank(value.Name) ? ModelType.Name : value.Name, m_documentNumber);
 			m_modelTreeView.LoadModel(value);
 			m_reportTreeView.LoadModel(value);
 		}
