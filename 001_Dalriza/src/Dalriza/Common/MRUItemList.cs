@@ -35,6 +35,12 @@ namespace Dalriza.Common
 			get { return mMaxItems; }
 		}
 
+		/// <summary>A list that may keep no items is turned off.</summary>
+		public bool IsDisabled
+		{
+			get { return mMaxItems <= 0; }
+		}
+
 		/// <summary>Gets the entry at the index (0 is the newest).</summary>
 		public MRUListItem GetItem(int index)
 		{
