@@ -1,0 +1,99 @@
+using System;
+using System.Collections;
+using System.Data;
+using Dalriza.Record;
+using Xunit;
+
+namespace Dalriza.Tests.Library
+{
+	public class RecordTableTests
+	{
+		public class TaskRecord : DataRecord2
+		{
+			public TaskRecord(DataRow row) : base(row) { }
+			protected override void InitializeDatabaseTable() { }
+			public override object RecordId
+			{
+				get { return DataRow != null && DataRow.RowState != DataRowState.Deleted && DataRow.RowState != DataRowState.Detached ? DataRow["Id"] : null; }
+				set { }
+			}
+		}
+
+		private class Database : IDatabase
+		{
+			public int DirtyCount;
+			private DatabaseStrategy strategy = new DatabaseStrategy();
+			public DatabaseStrategy Strategy { get { return strategy; } }
+			public void SetDirty() { DirtyCount++; }
+		}
+
+		private static DataTable MakeTable()
+		{
+			DataTable table = new DataTable("Tasks");
+			table.Columns.Add("Id", typeof(int));
+			table.Columns.Add("Name", typeof(string));
+			table.Columns.Add(StringTable.NORMAL_DATABASE_COLUMN_ORDINAL, typeof(int));
+			table.PrimaryKey = new DataColumn[] { table.Columns["Id"] };
+			table.Rows.Add(1, "a", 0);
+			table.Rows.Add(2, "b", 1);
+			table.Rows.Add(3, "b", 2);
+			return table;
+		}
+
+		private static ArrayList Ids(DataRecord3[] records)
+		{
+			ArrayList ids = new ArrayList();
+			foreach (DataRecord3 record in records)
+				ids.Add(record.RecordId);
+			ids.Sort();
+			return ids;
+		}
+
+		[Fact]
+		public void TheTableFindsRecordsByKeyAndColumnAndKeepsItsIndexesOnChanges()
+		{
+			Database database = new Database();
+			DataTable table = MakeTable();
+			RecordTable records = new RecordTable(database, table, Guid.NewGuid(), null, "Id", typeof(TaskRecord));
+			records.AddIndex("Name");
+			RecordSelectCriteria byB = new RecordSelectCriteria(new RecordSelectFilter("Name", RecordSelectFilter.EqualOperator, "b"));
+			ArrayList changed = new ArrayList();
+			records.RecordChanged += delegate(object sender, RecordChangedEventArgs e) { changed.Add(e.Action); };
+
+			Assert.Equal("a", records.GetBaseRecordWithId(1)["Name"]);
+			Assert.Same(records.GetBaseRecordWithId(2), records.GetBaseRecordWithId(2));
+			Assert.Null(records.GetBaseRecordWithId(9));
+			Assert.Null(records.GetBaseRecordWithId(null));
+			Assert.NotNull(records.GetMatchingIndex(byB));
+			Assert.Equal(new object[] { 2, 3 }, Ids(records.SelectBase(byB)).ToArray());
+
+			table.Rows.Add(4, "b", 3);
+			table.Rows.Find(2)["Name"] = "c";
+			table.Rows.Find(3).Delete();
+			Assert.Equal(new object[] { 4 }, Ids(records.SelectBase(byB)).ToArray());
+			Assert.Equal("b", records.GetBaseRecordWithId(4)["Name"]);
+			Assert.Null(records.GetBaseRecordWithId(3));
+			Assert.Equal(3, records.SelectBase(null).Length);
+			Assert.Equal(new object[] { DataRowAction.Add, DataRowAction.Change, DataRowAction.Delete }, changed.ToArray());
+			Assert.Equal(3, database.DirtyCount);
+		}
+
+		[Fact]
+		public void ThePriorityManagersOrdinalChangeUndoesAndRedoes()
+		{
+			Database database = new Database();
+			RecordTable records = new RecordTable(database, MakeTable(), Guid.NewGuid(), null, "Id", typeof(TaskRecord));
+			DataRecord3 task = records.GetBaseRecordWithId(2);
+			RecordPriorityManager manager = new RecordPriorityManager();
+			UndoManager2 undo = new UndoManager2();
+
+			DataChangeSet step = manager.SetOrdinal(task, 7, true);
+			undo.Record(step);
+			Assert.Equal(7, task.GetOrdinal());
+			undo.Undo();
+			Assert.Equal(1, task.GetOrdinal());
+			undo.Redo();
+			Assert.Equal(7, task.GetOrdinal());
+		}
+	}
+}
