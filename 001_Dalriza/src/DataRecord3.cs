@@ -273,6 +273,9 @@ public abstract class DataRecord3 : IComparable
 	/// <summary>A record shown in a tree: it has an outline level, children and an expansion state.</summary>
 	public abstract class TreeRecord : DataRecord3
 	{
+		/// <summary>The name the tree shows and edits.</summary>
+		public abstract string Name { get; set; }
+
 		public abstract int OutlineLevel { get; }
 
 		public abstract bool HasChildren { get; }

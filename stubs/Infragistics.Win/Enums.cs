@@ -19,7 +19,7 @@ namespace Infragistics.Win
 	public enum EmbeddableElementDisplayStyle { Default = 0, Standard, Office2000, OfficeXP, Office2003, VisualStudio2005 }
 
 	[Flags]
-	public enum EmbeddableEditorArea { Default = 0, Text = 1, Display = 2, Button = 4, MaskLiteral = 8, Custom = 16, All = Text | Display | Button | MaskLiteral | Custom }
+	public enum EmbeddableEditorArea { Default = 0, Text = 1, Display = 2, Button = 4, MaskLiteral = 8, Custom = 16, All = Text | Display | Button | MaskLiteral | Custom, Value = 32 }
 
 	public enum UIElementInputType { MouseDown, MouseUp, MouseMove, MouseHover, MouseEnter, MouseLeave, MouseWheel, MouseDoubleClick }
 
