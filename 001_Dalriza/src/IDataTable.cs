@@ -14,6 +14,7 @@ public interface IDataTable
 	DataColumn GetDataColumn(int index);
 	DataColumn GetOrdinalColumn();
 	long TableRevision { get; }
+	event RecordChangedHandler RecordChanged;
 	DataRow FindRowByPrimaryKey(DataTable table, object id);
 	IRecordIndex GetMatchingIndex(Dalriza.Record.RecordSelectCriteria criteria);
 }

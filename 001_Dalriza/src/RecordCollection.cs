@@ -11,11 +11,37 @@ public class RecordCollection : RecordCollectionBase
 	private IDataTable table;
 	private RecordSelectCriteria criteria;
 	private long revision = -1;
+	private DataRecord3 deleting;
 
 	public RecordCollection(IDataTable table, RecordSelectCriteria criteria)
 	{
 		this.table = table;
 		this.criteria = criteria;
+		if (table != null)
+			table.RecordChanged += new RecordChangedHandler(OnTableRecordChanged);
+	}
+
+	/// <summary>Stops following the table's changes.</summary>
+	public void Detach()
+	{
+		if (table != null)
+			table.RecordChanged -= new RecordChangedHandler(OnTableRecordChanged);
+	}
+
+	/// <summary>A record of the table changed: the records are read again, and the change reported.</summary>
+	private void OnTableRecordChanged(object sender, RecordChangedEventArgs e)
+	{
+		InvalidateCache();
+		// A delete is reported before the row goes: the record is left out until the next change.
+		deleting = e.Action == System.Data.DataRowAction.Delete ? e.Record : null;
+		ListChangedType type = ListChangedType.Reset;
+		if (e.Action == System.Data.DataRowAction.Add)
+			type = ListChangedType.ItemAdded;
+		else if (e.Action == System.Data.DataRowAction.Delete)
+			type = ListChangedType.ItemDeleted;
+		else if (e.Action == System.Data.DataRowAction.Change)
+			type = ListChangedType.ItemChanged;
+		OnListChanged(new ListChangedEventArgs(type, -1));
 	}
 
 	public event ListChangedEventHandler ListChanged;
@@ -54,6 +80,8 @@ public class RecordCollection : RecordCollectionBase
 	{
 		foreach (DataRecord3 record in table.SelectBase(criteria))
 		{
+			if (deleting != null && record.Matches(deleting))
+				continue;
 			Records.Add(record);
 			AssociateRecord(record);
 		}

@@ -215,6 +215,14 @@ namespace Infragistics.Win.UltraWinEditors
 		{
 		}
 
+		/// <summary>A key an override has handled (a type-ahead search of its own) is not searched again by the combo box.</summary>
+		protected override void OnKeyPress(KeyPressEventArgs e)
+		{
+			if (e.Handled)
+				return;
+			base.OnKeyPress(e);
+		}
+
 		protected override void OnSelectedIndexChanged(EventArgs e)
 		{
 			base.OnSelectedIndexChanged(e);

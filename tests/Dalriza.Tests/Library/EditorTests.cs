@@ -1,0 +1,117 @@
+using System;
+using System.Collections;
+using System.Data;
+using System.Windows.Forms;
+using Infragistics.Win;
+using Infragistics.Win.UltraWinTree;
+using Xunit;
+
+namespace Dalriza.Tests.Library
+{
+	public class EditorTests
+	{
+		private class TypingCombo : TypeAheadComboEditor
+		{
+			public void Type(char c)
+			{
+				OnKeyPress(new KeyPressEventArgs(c));
+			}
+		}
+
+		[Fact]
+		public void TheTypeAheadComboSelectsTheItemTheTypedLettersStart()
+		{
+			using (Form form = new Form())
+			using (TypingCombo combo = new TypingCombo())
+			{
+				form.Controls.Add(combo);
+				form.CreateControl();
+				combo.DropDownStyle = DropDownStyle.DropDownList;
+				combo.Items.Add(1, "Apple");
+				combo.Items.Add(2, "Banana");
+				combo.Items.Add(3, "Blueberry");
+				int changes = 0;
+				combo.SelectionChanged += delegate { changes++; };
+
+				combo.Type('b');
+				Assert.Equal(2, combo.SelectedDataValue);
+				int afterFirst = changes;
+				Assert.True(afterFirst > 0);
+				combo.Type('l');
+				Assert.Equal(3, combo.SelectedDataValue);
+				Assert.True(changes > afterFirst);
+				int afterSecond = changes;
+				combo.Type('x');
+				Assert.Equal(3, combo.SelectedDataValue);
+				Assert.Equal(afterSecond, changes);
+
+				Assert.True(combo.SelectMatchingItem(1, 0));
+				Assert.Equal("Apple", combo.SelectedItem.DisplayText);
+				combo.RemoveMatchingItems(1);
+				Assert.Equal(2, combo.Items.Count);
+			}
+		}
+
+		private class Host : SelectionHost
+		{
+			public ArrayList Selected = new ArrayList();
+			public void SetSelectedMasterId(MasterSelection selection) { Selected.Add(selection.RecordId); }
+			public void SetSelectedMasterId(MasterSelection selection, bool notify) { Selected.Add(selection.RecordId); }
+			public void RestoreClientFocus() { }
+		}
+
+		private class Database : IDatabase
+		{
+			private DatabaseStrategy strategy = new DatabaseStrategy();
+			public DatabaseStrategy Strategy { get { return strategy; } }
+			public void SetDirty() { }
+		}
+
+		private static ArrayList Texts(UltraTree tree)
+		{
+			ArrayList texts = new ArrayList();
+			foreach (UltraTreeNode node in tree.Nodes)
+				texts.Add(node.Text);
+			return texts;
+		}
+
+		[Fact]
+		public void TheMasterTreeBinderKeepsTheTreeAndComboInStepWithTheRecords()
+		{
+			DataTable table = new DataTable("Masters");
+			table.Columns.Add("Id", typeof(int));
+			table.Columns.Add("Name", typeof(string));
+			table.PrimaryKey = new DataColumn[] { table.Columns["Id"] };
+			table.Rows.Add(1, "First");
+			table.Rows.Add(2, "Second");
+			RecordTable records = new RecordTable(new Database(), table, Guid.NewGuid(), null, "Id", typeof(RecordTableTests.TaskRecord));
+			RecordCollection collection = new RecordCollection(records, null);
+
+			using (Form form = new Form())
+			using (UltraTree tree = new UltraTree())
+			using (TypeAheadComboEditor combo = new TypeAheadComboEditor())
+			{
+				form.Controls.Add(tree);
+				form.Controls.Add(combo);
+				form.CreateControl();
+				Host host = new Host();
+				MasterTreeBinder binder = new MasterTreeBinder("Masters", host, collection, 5, null, tree, combo, "Name");
+				binder.AddSpecialEntry("All", 0, false);
+				binder.Refresh();
+				Assert.Equal(new object[] { "All" }, Texts(tree).ToArray());
+				Assert.Equal(2, tree.Nodes[0].Nodes.Count);
+				Assert.Equal(3, combo.Items.Count);
+
+				table.Rows.Add(3, "Third");
+				Assert.Equal(3, tree.Nodes[0].Nodes.Count);
+				Assert.Equal(4, combo.Items.Count);
+				table.Rows.Find(1).Delete();
+				Assert.Equal(2, tree.Nodes[0].Nodes.Count);
+				Assert.Equal(3, combo.Items.Count);
+				Assert.True(binder.HasRecordId(3));
+				Assert.False(binder.HasRecordId(1));
+				binder.Detach();
+			}
+		}
+	}
+}
