@@ -156,12 +156,13 @@ public abstract class DataRecord3 : IComparable
 		return priority;
 	}
 
-	/// <summary>Sets the priority; returns the step that undoes it, when asked for (here: none).</summary>
+	/// <summary>Sets the priority; returns the step that undoes it (a PriorityUndo), when asked for.</summary>
 	public virtual DataChangeSet SetPriority(int value, bool createHistory)
 	{
+		DataChangeSet step = createHistory ? new PriorityUndo(string.Empty, this) : null;
 		priority = value;
 		NotifyChanged();
-		return null;
+		return step;
 	}
 
 	/// <summary>Whether the record counts as done (its priority no longer ranks).</summary>

@@ -79,7 +79,7 @@ namespace Dalriza.Tests.Library
 		}
 
 		[Fact]
-		public void ThePriorityManagersOrdinalChangeUndoesAndRedoes()
+		public void ThePriorityManagersPriorityAndOrdinalChangeUndoesAndRedoes()
 		{
 			Database database = new Database();
 			RecordTable records = new RecordTable(database, MakeTable(), Guid.NewGuid(), null, "Id", typeof(TaskRecord));
@@ -87,12 +87,15 @@ namespace Dalriza.Tests.Library
 			RecordPriorityManager manager = new RecordPriorityManager();
 			UndoManager2 undo = new UndoManager2();
 
-			DataChangeSet step = manager.SetOrdinal(task, 7, true);
-			undo.Record(step);
+			task.SetPriority(100, false);
+			undo.Record(manager.SetPriority(task, 102, 7, true));
+			Assert.Equal(102, task.GetPriority());
 			Assert.Equal(7, task.GetOrdinal());
 			undo.Undo();
+			Assert.Equal(100, task.GetPriority());
 			Assert.Equal(1, task.GetOrdinal());
 			undo.Redo();
+			Assert.Equal(102, task.GetPriority());
 			Assert.Equal(7, task.GetOrdinal());
 		}
 	}
