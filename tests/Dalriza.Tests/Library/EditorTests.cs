@@ -113,5 +113,28 @@ namespace Dalriza.Tests.Library
 				binder.Detach();
 			}
 		}
+
+		[Fact]
+		public void TheAutoCompleteComboSuggestsTheItemsHoldingTheTypedText()
+		{
+			using (Form form = new Form())
+			using (AutoCompleteComboEditor combo = new AutoCompleteComboEditor())
+			{
+				form.Controls.Add(combo);
+				combo.Items.Add(1, "Banana");
+				combo.Items.Add(2, "Ananas");
+				combo.Items.Add(3, "Cherry");
+				form.Show();
+				combo.Focus();
+				Application.DoEvents();
+				Assert.True(combo.ContainsFocus);
+
+				combo.Text = "nan";
+				Assert.True(DropDownManager.IsDroppedDown(combo));
+				combo.Text = "zz";
+				Assert.False(DropDownManager.IsDroppedDown(combo));
+				form.Close();
+			}
+		}
 	}
 }
