@@ -29,32 +29,12 @@ namespace Infragistics.Win.CalcEngine
 
 		public object Value { get { return this.value; } }
 
-		public bool IsNull { get { return this.value == null || this.value is DBNull; } }
-
+		/// <summary>True when the value is a formula error.</summary>
 		public bool IsError { get { return this.value is UltraCalcErrorValue; } }
-
-		public bool IsReference { get { return this.value is IUltraCalcReference; } }
-
-		public IUltraCalcReference ToReference() { return this.value as IUltraCalcReference; }
-
-		public UltraCalcErrorValue ToErrorValue() { return this.value as UltraCalcErrorValue; }
-
-		public object GetResolvedValue()
-		{
-			IUltraCalcReference reference = this.value as IUltraCalcReference;
-			return reference != null && reference.Value != null ? reference.Value.GetResolvedValue() : this.value;
-		}
-
-		public double ToDouble() { return Convert.ToDouble(this.GetResolvedValue(), System.Globalization.CultureInfo.InvariantCulture); }
-		public decimal ToDecimal() { return Convert.ToDecimal(this.GetResolvedValue(), System.Globalization.CultureInfo.InvariantCulture); }
-		public int ToInt32() { return Convert.ToInt32(this.GetResolvedValue(), System.Globalization.CultureInfo.InvariantCulture); }
-		public bool ToBoolean() { return Convert.ToBoolean(this.GetResolvedValue(), System.Globalization.CultureInfo.InvariantCulture); }
-		public DateTime ToDateTime() { return Convert.ToDateTime(this.GetResolvedValue(), System.Globalization.CultureInfo.InvariantCulture); }
 
 		public override string ToString()
 		{
-			object v = this.GetResolvedValue();
-			return v == null ? string.Empty : v.ToString();
+			return this.value == null ? string.Empty : this.value.ToString();
 		}
 	}
 
@@ -92,10 +72,8 @@ namespace Infragistics.Win.CalcEngine
 	public partial interface IUltraCalcFormula
 	{
 		string FormulaString { get; }
-		IUltraCalcReference BaseReference { get; }
 		bool HasSyntaxError { get; }
 		string SyntaxError { get; }
-		IUltraCalcReferenceCollection References { get; }
 	}
 
 	public partial interface IUltraCalcReferenceCollection : IEnumerable
@@ -107,7 +85,6 @@ namespace Infragistics.Win.CalcEngine
 	{
 		string AbsoluteName { get; }
 		string ElementName { get; }
-		string NormalizedAbsoluteName { get; }
 		object Context { get; }
 		IUltraCalcReference Parent { get; }
 		UltraCalcValue Value { get; set; }
@@ -120,8 +97,6 @@ namespace Infragistics.Win.CalcEngine
 		IUltraCalcReference CreateReference(string referenceString);
 		IUltraCalcReference ResolveReference(IUltraCalcReference reference, ResolveReferenceType referenceType);
 		IUltraCalcReferenceCollection ScopedReferences(RefParser scopeRP);
-		bool ContainsReference(IUltraCalcReference inReference);
-		bool IsSubsetReference(IUltraCalcReference inReference);
 	}
 
 	/// <summary>The formula engine a control hands its formulas to.</summary>
@@ -132,16 +107,6 @@ namespace Infragistics.Win.CalcEngine
 		void RemoveFormula(IUltraCalcFormula formula);
 		void AddReference(IUltraCalcReference reference);
 		void RemoveReference(IUltraCalcReference reference);
-		void NotifyValueChanged(IUltraCalcReference reference);
-		void RowsCollectionReferenceSorted(IUltraCalcReference reference);
-		void RowsCollectionReferenceResynched(IUltraCalcReference reference);
-		void RowsCollectionVisibilityChanged(IUltraCalcReference reference);
-		void AddRowReference(IUltraCalcReference reference);
-		void RemoveRowReference(IUltraCalcReference reference);
-		bool InProgress { get; }
-		void EnsureCalculated(IUltraCalcReference reference, bool wait);
-		void DirtyAllFormulas();
-		void ReInitialize();
 		object PerformAction(UltraCalcAction action, object data);
 		void AddParticipant(IUltraCalcParticipant participant);
 		void RemoveParticipant(IUltraCalcParticipant participant);
@@ -168,8 +133,6 @@ namespace Infragistics.Win.CalcEngine
 	/// <summary>Converts values between a formula and the owner's data.</summary>
 	public partial interface IFormulaValueConverter
 	{
-		object ConvertValue(IUltraCalcReference reference, object value);
-		object ConvertValueToData(IUltraCalcReference reference, object value);
 	}
 
 	public partial class UltraCalcReferenceEventArgs : EventArgs
@@ -417,8 +380,6 @@ namespace Infragistics.Win.CalcEngine
 			}
 		}
 
-		public virtual string NormalizedAbsoluteName { get { return this.AbsoluteName.ToLowerInvariant(); } }
-
 		public virtual RefParser ParsedReference
 		{
 			get
@@ -515,21 +476,6 @@ namespace Infragistics.Win.CalcEngine
 		public virtual IUltraCalcReference FindItem(string name, int index, bool isRelative) { return null; }
 		public virtual IUltraCalcReference FindAll(string name) { return null; }
 		public virtual IUltraCalcReference FindSummaryItem(string name) { return null; }
-
-		/// <summary>True when the other reference is this one or below it.</summary>
-		public virtual bool ContainsReference(IUltraCalcReference inReference)
-		{
-			if (inReference == null)
-				return false;
-			string mine = this.NormalizedAbsoluteName;
-			string theirs = inReference.NormalizedAbsoluteName;
-			return theirs == mine || theirs.StartsWith(mine + "/", StringComparison.Ordinal);
-		}
-
-		public virtual bool IsSubsetReference(IUltraCalcReference inReference)
-		{
-			return this.ContainsReference(inReference);
-		}
 
 		public override string ToString()
 		{

@@ -373,7 +373,6 @@ namespace Infragistics.Win
 		bool IsSingleSelect { get; }
 		bool CanItemBeNavigatedTo(ISelectableItem item, bool shiftKeyDown, bool ctlKeyDown);
 		bool ProcessKeyBoardItem(ISelectableItem item, bool shiftKeyDown, bool ctlKeyDown, bool forceToggle);
-		bool OnMouseMessage(ISelectableItem item, ref MouseMessageInfo msginfo);
 	}
 
 	/// <summary>Hands out the selection strategy for each kind of item.</summary>
@@ -416,25 +415,6 @@ namespace Infragistics.Win
 				return this.manager.SelectRange(item, !ctlKeyDown);
 			if (this.IsMultiSelect && ctlKeyDown)
 				return true;
-			this.manager.SetPivotItem(item, false);
-			return this.manager.SelectItem(item, true);
-		}
-
-		/// <summary>A left click activates the item and selects it as the strategy allows.</summary>
-		public virtual bool OnMouseMessage(ISelectableItem item, ref MouseMessageInfo msginfo)
-		{
-			if (item == null || this.manager == null)
-				return false;
-			if (!this.manager.ActivateItem(item))
-				return false;
-			if (!item.IsSelectable || (!this.IsMultiSelect && !this.IsSingleSelect))
-				return true;
-			bool ctl = (Control.ModifierKeys & Keys.Control) != 0;
-			bool shift = (Control.ModifierKeys & Keys.Shift) != 0;
-			if (this.IsMultiSelect && shift)
-				return this.manager.SelectRange(item, !ctl);
-			if (this.IsMultiSelect && ctl)
-				return item.IsSelected ? this.manager.UnselectItem(item, false) : this.manager.SelectItem(item, false);
 			this.manager.SetPivotItem(item, false);
 			return this.manager.SelectItem(item, true);
 		}
