@@ -55,27 +55,6 @@ namespace Infragistics.Shared
 			return null;
 		}
 
-		/// <summary>The first change in the chain that happened on the given object.</summary>
-		public PropChangeInfo FindSource(object source)
-		{
-			for (PropChangeInfo info = this; info != null; info = info.trigger)
-			{
-				if (info.source == source)
-					return info;
-			}
-			return null;
-		}
-
-		/// <summary>The first change in the chain that happened on an object of the given type.</summary>
-		public PropChangeInfo FindTrigger(Type sourceType)
-		{
-			for (PropChangeInfo info = this; info != null; info = info.trigger)
-			{
-				if (info.source != null && sourceType.IsInstanceOfType(info.source))
-					return info;
-			}
-			return null;
-		}
 	}
 
 	[Serializable]
@@ -150,9 +129,6 @@ namespace Infragistics.Shared
 			remove { this.subObjectPropChanged = (SubObjectPropChangeEventHandler)Delegate.Remove(this.subObjectPropChanged, value); }
 		}
 
-		/// <summary>True when something listens to this object's changes.</summary>
-		protected bool HasListeners { get { return this.subObjectPropChanged != null; } }
-
 		/// <summary>The handler to hook to a sub-object's SubObjectPropChanged: it passes the change on
 		/// to OnSubObjectPropChanged. The same instance every time, so that it can be unhooked.</summary>
 		protected SubObjectPropChangeEventHandler SubObjectPropChangeHandler
@@ -199,11 +175,6 @@ namespace Infragistics.Shared
 		public bool ShouldSerializeTag()
 		{
 			return this.tagValue != null;
-		}
-
-		public void ResetTag()
-		{
-			this.Tag = null;
 		}
 
 		/// <summary>Writes the tag as the "Tag" entry when it can be serialized.</summary>

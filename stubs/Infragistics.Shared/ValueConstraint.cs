@@ -29,7 +29,6 @@ namespace Infragistics.Shared
 		private int maxLength, minLength;
 		private string regexPattern;
 		private Type validateAsType = typeof(object);
-		private bool allowNull = true;
 
 		public ValueConstraint() { }
 
@@ -44,7 +43,6 @@ namespace Infragistics.Shared
 		public int MinLength { get { return this.minLength; } set { this.minLength = value; } }
 		public string RegexPattern { get { return this.regexPattern; } set { this.regexPattern = value; } }
 		public Type ValidateAsType { get { return this.validateAsType; } set { this.validateAsType = value ?? typeof(object); } }
-		public bool AllowNull { get { return this.allowNull; } set { this.allowNull = value; } }
 
 		public bool HasEnumeration { get { return this.enumeration != null && this.enumeration.ItemCount > 0; } }
 		public bool HasMaxLength { get { return this.maxLength > 0; } }
@@ -67,7 +65,6 @@ namespace Infragistics.Shared
 			if ((flags & ValueConstraintFlags.MaxLength) != 0 && source.HasMaxLength) this.maxLength = source.maxLength;
 			if ((flags & ValueConstraintFlags.MinLength) != 0 && source.HasMinLength) this.minLength = source.minLength;
 			if ((flags & ValueConstraintFlags.RegexPattern) != 0 && source.HasRegexPattern) this.regexPattern = source.regexPattern;
-			if ((flags & ValueConstraintFlags.Nullable) != 0 && !source.allowNull) this.allowNull = false;
 		}
 
 		public void Merge(ValueConstraint source)
@@ -98,48 +95,6 @@ namespace Infragistics.Shared
 			this.maxLength = this.minLength = 0;
 			this.regexPattern = null;
 			this.validateAsType = typeof(object);
-			this.allowNull = true;
-		}
-
-		/// <summary>True when the value meets every constraint; errorMessage says which one it breaks.</summary>
-		public bool Validate(object value, ref string errorMessage)
-		{
-			errorMessage = null;
-			if (value == null || value is DBNull)
-			{
-				if (!this.allowNull)
-				{
-					errorMessage = "Nullable";
-					return false;
-				}
-				return true;
-			}
-			string text = value.ToString();
-			if (this.HasMaxLength && text.Length > this.maxLength) { errorMessage = "MaxLength"; return false; }
-			if (this.HasMinLength && text.Length < this.minLength) { errorMessage = "MinLength"; return false; }
-			if (this.HasRegexPattern && !Regex.IsMatch(text, "^(?:" + this.regexPattern + ")$")) { errorMessage = "RegexPattern"; return false; }
-			if (this.HasEnumeration)
-			{
-				int index = -1;
-				this.enumeration.GetText(value, ref index);
-				if (index < 0) { errorMessage = "Enumeration"; return false; }
-			}
-			IComparable comparable = value as IComparable;
-			if (comparable != null)
-			{
-				if (this.maxInclusive != null && Compare(comparable, this.maxInclusive) > 0) { errorMessage = "MaxInclusive"; return false; }
-				if (this.maxExclusive != null && Compare(comparable, this.maxExclusive) >= 0) { errorMessage = "MaxExclusive"; return false; }
-				if (this.minInclusive != null && Compare(comparable, this.minInclusive) < 0) { errorMessage = "MinInclusive"; return false; }
-				if (this.minExclusive != null && Compare(comparable, this.minExclusive) <= 0) { errorMessage = "MinExclusive"; return false; }
-			}
-			return true;
-		}
-
-		private static int Compare(IComparable value, object bound)
-		{
-			if (bound.GetType() != value.GetType() && bound is IConvertible)
-				bound = Convert.ChangeType(bound, value.GetType(), System.Globalization.CultureInfo.InvariantCulture);
-			return value.CompareTo(bound);
 		}
 
 		public object Clone()

@@ -168,8 +168,6 @@ namespace Infragistics.Win.Layout
 
 		public object GetConstraint(ILayoutItem item) { return this.constraints[item]; }
 
-		public void SetConstraint(ILayoutItem item, object constraint) { this.constraints[item] = constraint; }
-
 		public IEnumerator GetEnumerator() { return this.items.GetEnumerator(); }
 	}
 
@@ -224,7 +222,6 @@ namespace Infragistics.Win.Layout
 		public bool Exists(ILayoutItem item) { return this.dimensions.ContainsKey(item); }
 
 		public int[] ColumnWidths { get { return this.columnWidths; } }
-		public int[] RowHeights { get { return this.rowHeights; } }
 
 		internal void Add(ILayoutItem item, GridBagLayoutItemDimensions dims)
 		{
@@ -248,9 +245,6 @@ namespace Infragistics.Win.Layout
 	{
 		private int[] columnWidths = new int[0];
 		private int[] rowHeights = new int[0];
-
-		public bool ExpandToFitWidth { get; set; }
-		public bool ExpandToFitHeight { get; set; }
 
 		public int[] ColumnWidths { get { return this.columnWidths; } }
 		public int[] RowHeights { get { return this.rowHeights; } }
@@ -370,14 +364,11 @@ namespace Infragistics.Win.Layout
 			int extra = available - Sum(sizes, 0, sizes.Length);
 			if (extra <= 0 || sizes.Length == 0)
 				return;
-			if (horizontal ? !this.ExpandToFitWidth : !this.ExpandToFitHeight)
-			{
-				bool anyWeight = false;
-				foreach (Placed p in placed)
-					anyWeight |= (horizontal ? p.Constraint.WeightX : p.Constraint.WeightY) > 0;
-				if (!anyWeight)
-					return;
-			}
+			bool anyWeight = false;
+			foreach (Placed p in placed)
+				anyWeight |= (horizontal ? p.Constraint.WeightX : p.Constraint.WeightY) > 0;
+			if (!anyWeight)
+				return;
 			double[] weights = new double[sizes.Length];
 			double total = 0;
 			foreach (Placed p in placed)

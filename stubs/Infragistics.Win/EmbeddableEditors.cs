@@ -648,7 +648,6 @@ namespace Infragistics.Win
 	public partial class EmbeddableEditorButtonBase : EditorWithText
 	{
 		private readonly ArrayList buttonsRight = new ArrayList();
-		private readonly ArrayList buttonsLeft = new ArrayList();
 
 		public EmbeddableEditorButtonBase() { }
 
@@ -657,8 +656,6 @@ namespace Infragistics.Win
 		public event UltraWinEditors.EditorButtonEventHandler EditorButtonClick;
 
 		public IList ButtonsRight { get { return this.buttonsRight; } }
-
-		public IList ButtonsLeft { get { return this.buttonsLeft; } }
 
 		public ButtonDisplayStyle ButtonDisplayStyle { get; set; }
 

@@ -86,18 +86,6 @@ namespace Infragistics.Win
 			return false;
 		}
 
-		/// <summary>The mappings that the key triggers in the state, in order.</summary>
-		public KeyActionMappingBase[] GetActionMappings(Keys keyData, long currentState)
-		{
-			ArrayList found = new ArrayList();
-			foreach (KeyActionMappingBase mapping in this.mappings)
-			{
-				if (mapping.Matches(keyData, currentState))
-					found.Add(mapping);
-			}
-			return (KeyActionMappingBase[])found.ToArray(typeof(KeyActionMappingBase));
-		}
-
 		public IEnumerator GetEnumerator() { return this.mappings.GetEnumerator(); }
 	}
 }

@@ -839,8 +839,6 @@ namespace Infragistics.Win
 
 		protected internal virtual bool OnPreMouseDown(ref MouseMessageInfo msgInfo) { return false; }
 
-		/// <summary>The element the mouse was last over.</summary>
-		public UIElement LastElementEntered { get; set; }
 	}
 
 	/// <summary>A control of the suite, as its control element knows it.</summary>
@@ -900,18 +898,6 @@ namespace Infragistics.Win
 		public ToolTipInfo() { }
 
 		public string ToolTipText { get; set; }
-		public string Title { get; set; }
-		public Point Location { get; set; }
-		public bool Enabled { get; set; }
-		public int AutoPopDelay { get; set; }
-		public int InitialDelay { get; set; }
-
-		public void Reset()
-		{
-			this.ToolTipText = null;
-			this.Title = null;
-			this.Location = Point.Empty;
-		}
 	}
 
 	/// <summary>Something the user can select (row, cell, column).</summary>

@@ -140,8 +140,6 @@ namespace Infragistics.Win
 				this.Invalidate();
 		}
 
-		public bool IsUpdatingBase { get { return this.updateCount > 0; } }
-
 		/// <summary>At design time, True when a click at the point goes to the control.</summary>
 		protected virtual bool IsPointDesignTimeActive(Point pt)
 		{

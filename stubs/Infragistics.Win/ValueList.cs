@@ -539,7 +539,7 @@ namespace Infragistics.Win
 
 		/// <summary>The index of the first item whose data value equals the value, comparing across
 		/// numeric types and with text for values of other types.</summary>
-		public int FindByValue(object dataValue)
+		private int FindByValue(object dataValue)
 		{
 			int count = this.ItemCount;
 			for (int i = 0; i < count; i++)
