@@ -161,6 +161,22 @@ Public Class UltraCombo
 
 #End Region
 
+#Region "Drawing"
+
+	''' <summary>
+	''' Draws the combo as a plain box showing its text: the display text of the selected value.
+	''' </summary>
+	Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+		MyBase.OnPaint(e)
+		Dim box As Rectangle = Me.ClientRectangle
+		e.Graphics.FillRectangle(SystemBrushes.Window, box)
+		e.Graphics.DrawRectangle(SystemPens.ControlDark, box.X, box.Y, box.Width - 1, box.Height - 1)
+		box.Inflate(-1 - Me.Padding.Width, -1 - Me.Padding.Height)
+		TextRenderer.DrawText(e.Graphics, Me.Text, Me.Font, box, SystemColors.WindowText, TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
+	End Sub
+
+#End Region
+
 	Private paddingValue As Size = New Size(1, 1)
 
 	''' <summary>

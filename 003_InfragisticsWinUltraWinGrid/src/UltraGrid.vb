@@ -311,6 +311,76 @@ Public Class UltraGrid
 
 #End Region
 
+#Region "Drawing"
+
+	''' <summary>
+	''' Draws the grid as a plain table: the column headers of the first band in their visible
+	''' order, the rows that are shown (not hidden, not filtered out) with their cell texts, and a
+	''' line for each of the band's summary values shown at the bottom, under its source column.
+	''' </summary>
+	Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+		MyBase.OnPaint(e)
+		If Me.DisplayLayout Is Nothing OrElse Me.DisplayLayout.Bands.Count = 0 Then
+			Return
+		End If
+
+		Dim g As Graphics = e.Graphics
+		Dim band As UltraGridBand = Me.DisplayLayout.Bands(0)
+		Dim rowHeight As Integer = Me.Font.Height + 4
+		g.FillRectangle(SystemBrushes.Window, Me.ClientRectangle)
+
+		Dim columns As New List(Of UltraGridColumn)
+		For i As Integer = 0 To band.Columns.Count - 1
+			If Not band.Columns(i).Hidden AndAlso Not band.Columns(i).IsChaptered Then
+				columns.Add(band.Columns(i))
+			End If
+		Next
+		columns.Sort(Function(a, b) If(a.Header.VisiblePosition <> b.Header.VisiblePosition, a.Header.VisiblePosition.CompareTo(b.Header.VisiblePosition), a.Index.CompareTo(b.Index)))
+
+		Dim y As Integer = 0
+		Me.DrawTableLine(g, y, rowHeight, columns, Nothing, Nothing)
+		y += rowHeight
+		For i As Integer = 0 To Me.Rows.Count - 1
+			If Not Me.Rows(i).HiddenResolved Then
+				Me.DrawTableLine(g, y, rowHeight, columns, Me.Rows(i), Nothing)
+				y += rowHeight
+			End If
+		Next
+		For i As Integer = 0 To Me.Rows.SummaryValues.Count - 1
+			If (Me.Rows.SummaryValues(i).SummarySettings.SummaryDisplayAreaResolved And SummaryDisplayAreas.Bottom) <> SummaryDisplayAreas.None Then
+				Me.DrawTableLine(g, y, rowHeight, columns, Nothing, Me.Rows.SummaryValues(i))
+				y += rowHeight
+			End If
+		Next
+	End Sub
+
+	''' <summary>
+	''' Draws one line of the table: the header captions (no row, no summary), the row's cell
+	''' texts, or the summary's text under its source column.
+	''' </summary>
+	Private Sub DrawTableLine(ByVal g As Graphics, ByVal y As Integer, ByVal height As Integer, ByVal columns As List(Of UltraGridColumn), ByVal row As UltraGridRow, ByVal summary As SummaryValue)
+		Dim x As Integer = 0
+		For Each column As UltraGridColumn In columns
+			Dim cellRect As New Rectangle(x, y, column.Width, height)
+			Dim text As String
+			If Not row Is Nothing Then
+				text = row.GetCellText(column)
+			ElseIf Not summary Is Nothing Then
+				text = If(summary.SummarySettings.SourceColumn Is column, summary.SummaryText, String.Empty)
+			Else
+				text = column.Header.Caption
+			End If
+			If row Is Nothing Then
+				g.FillRectangle(SystemBrushes.Control, cellRect)
+			End If
+			g.DrawRectangle(SystemPens.ControlDark, cellRect)
+			TextRenderer.DrawText(g, text, Me.Font, Rectangle.Inflate(cellRect, -2, 0), SystemColors.ControlText, TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
+			x += column.Width
+		Next
+	End Sub
+
+#End Region
+
 #Region "Actions"
 
 	''' <summary>
