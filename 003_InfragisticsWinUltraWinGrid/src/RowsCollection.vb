@@ -114,6 +114,10 @@ Public Class RowsCollection
 					Me.summaryValuesValue.OnDataChanged()
 				End If
 		End Select
+		' The grid draws the rows again.
+		If Not Me.Layout Is Nothing Then
+			Me.Layout.DirtyGridElement()
+		End If
 	End Sub
 
 	Private Sub HookList(ByVal list As IList)

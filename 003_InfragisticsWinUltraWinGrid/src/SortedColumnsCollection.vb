@@ -100,12 +100,13 @@ Public Class SortedColumnsCollection
 	End Sub
 
 	''' <summary>
-	''' The sort changed: the rows sort themselves again when next read.
+	''' The sort changed: the rows sort themselves again when next read, and are drawn again.
 	''' </summary>
 	Friend Sub OnSortChanged()
 		Me.BumpSortVersion()
 		If Not Me.bandValue.Layout Is Nothing Then
 			Me.bandValue.Layout.BumpGrandVerifyVersion()
+			Me.bandValue.Layout.DirtyGridElement()
 		End If
 	End Sub
 

@@ -167,6 +167,11 @@ Public Class UltraCombo
 	''' Draws the combo as a plain box showing its text: the display text of the selected value.
 	''' </summary>
 	Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+		' As in the drop-down: from the first paint on, a new text invalidates the control.
+		If Me.FirstDraw Then
+			Me.ResetFirstDrawFlag()
+			Me.DisplayLayout.GetColScrollRegions(True).DirtyMetrics()
+		End If
 		MyBase.OnPaint(e)
 		Dim box As Rectangle = Me.ClientRectangle
 		e.Graphics.FillRectangle(SystemBrushes.Window, box)

@@ -319,6 +319,12 @@ Public Class UltraGrid
 	''' line for each of the band's summary values shown at the bottom, under its source column.
 	''' </summary>
 	Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+		' As in the drop-down: from the first paint on, dirtying the grid element invalidates
+		' the control, so changes of the rows are drawn.
+		If Me.FirstDraw Then
+			Me.ResetFirstDrawFlag()
+			Me.DisplayLayout.GetColScrollRegions(True).DirtyMetrics()
+		End If
 		MyBase.OnPaint(e)
 		If Me.DisplayLayout Is Nothing OrElse Me.DisplayLayout.Bands.Count = 0 Then
 			Return
@@ -374,7 +380,8 @@ Public Class UltraGrid
 				g.FillRectangle(SystemBrushes.Control, cellRect)
 			End If
 			g.DrawRectangle(SystemPens.ControlDark, cellRect)
-			TextRenderer.DrawText(g, text, Me.Font, Rectangle.Inflate(cellRect, -2, 0), SystemColors.ControlText, TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
+			' A summary's text may run on past its column; a cell's text is cut short.
+			TextRenderer.DrawText(g, text, Me.Font, Rectangle.Inflate(cellRect, -2, 0), SystemColors.ControlText, TextFormatFlags.SingleLine Or TextFormatFlags.VerticalCenter Or If(summary Is Nothing, TextFormatFlags.EndEllipsis, TextFormatFlags.NoClipping))
 			x += column.Width
 		Next
 	End Sub
