@@ -326,7 +326,7 @@ Public Class UltraGrid
 			Me.DisplayLayout.GetColScrollRegions(True).DirtyMetrics()
 		End If
 		MyBase.OnPaint(e)
-		If Me.DisplayLayout Is Nothing OrElse Me.DisplayLayout.Bands.Count = 0 Then
+		If Me.DisplayLayout.Bands.Count = 0 Then
 			Return
 		End If
 
