@@ -839,6 +839,8 @@ namespace Infragistics.Win
 
 		protected internal virtual bool OnPreMouseDown(ref MouseMessageInfo msgInfo) { return false; }
 
+		/// <summary>The element the mouse was last over.</summary>
+		public UIElement LastElementEntered { get; set; }
 	}
 
 	/// <summary>A control of the suite, as its control element knows it.</summary>
