@@ -16,8 +16,6 @@ Imports System.Collections
 #End Region
 
 Partial Public Class UltraGridColumn
-    Inherits Infragistics.Shared.KeyedSubObjectBase
-    Implements IEditType, Infragistics.Win.CalcEngine.IFormulaProvider
 
 #Region "Private Variables"
 
@@ -28,9 +26,7 @@ Partial Public Class UltraGridColumn
 
     ' Added ShowInkButton property.
     ' 
-    Private _showInkButton As ShowInkButton
 
-    Private _showCalculatingText As DefaultableBoolean
 
     ' Added CalcManager and formula support for UltraGridColumn. Paired with an IFormulaProvider
     ' interface which the UltraGridSummaryValue and other formula-enabled objects implement.
@@ -43,11 +39,8 @@ Partial Public Class UltraGridColumn
     ' Formula Error Related
     '
 
-    Private _mergedCellStyle As MergedCellStyle
 
-    Private _mergedCellEvaluationType As MergedCellEvaluationType
 
-    Private _mergedCellContentArea As MergedCellContentArea
 
     Private _mergedCellEvaluator As IMergedCellEvaluator
 
@@ -56,23 +49,18 @@ Partial Public Class UltraGridColumn
 
     ' Added FilterExtensions property on ColumnFilter.
     '
-    Private _filterEvaluationTrigger As FilterEvaluationTrigger
 
     ' Added FilterExtensions property on ColumnFilter.
     '
-    Private _filterOperandStyle As FilterOperandStyle
 
     ' Added FilterExtensions property on ColumnFilter.
     '
-    Private _filterOperatorDefaultValue As FilterOperatorDefaultValue
 
     ' Added FilterExtensions property on ColumnFilter.
     '
-    Private _filterOperatorDropDownItems As FilterOperatorDropDownItems
 
     ' Added FilterExtensions property on ColumnFilter.
     '
-    Private _filterOperatorLocation As FilterOperatorLocation
 
     ' Added FilterCellAppearance property on the column object and the layout so this
     ' appearance can be applied to the filter cell in the filter row. This appearance
@@ -508,7 +496,7 @@ Partial Public Class UltraGridColumn
             ' so SubObjectPropChangeHandler is subscribed once per holder.
             If Me.formulaErrorAppearanceHolder Is Nothing Then
                 Me.formulaErrorAppearanceHolder = New AppearanceHolder()
-                AddHandler Me.formulaErrorAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.formulaErrorAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' The collection is re-pointed on every access so the holder resolves against the
@@ -531,7 +519,7 @@ Partial Public Class UltraGridColumn
 
                 If Me.formulaErrorAppearanceHolder Is Nothing Then
                     Me.formulaErrorAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.formulaErrorAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.formulaErrorAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.Layout Is Nothing Then
@@ -586,7 +574,7 @@ Partial Public Class UltraGridColumn
             ' the same pattern as FormulaErrorAppearance.
             If Me.mergedCellAppearanceHolder Is Nothing Then
                 Me.mergedCellAppearanceHolder = New AppearanceHolder()
-                AddHandler Me.mergedCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.mergedCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' The collection is re-pointed on every access so the holder follows the current
@@ -606,7 +594,7 @@ Partial Public Class UltraGridColumn
 
                 If Me.mergedCellAppearanceHolder Is Nothing Then
                     Me.mergedCellAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.mergedCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.mergedCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.Layout Is Nothing Then
@@ -1057,7 +1045,7 @@ Partial Public Class UltraGridColumn
             ' the same pattern as the other appearance properties.
             If Me.filterCellAppearanceHolder Is Nothing Then
                 Me.filterCellAppearanceHolder = New AppearanceHolder()
-                AddHandler Me.filterCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.filterCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' The collection is re-pointed on every access so the holder follows the current
@@ -1077,7 +1065,7 @@ Partial Public Class UltraGridColumn
 
                 If Me.filterCellAppearanceHolder Is Nothing Then
                     Me.filterCellAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.filterCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.filterCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.Layout Is Nothing Then

@@ -15,19 +15,11 @@ Imports System.Text.RegularExpressions
 Imports System.Text
 
 Partial Public Class UltraGridColumn
-	Inherits Infragistics.Shared.KeyedSubObjectBase
-	Implements System.Runtime.Serialization.ISerializable,
-			   IValueListsCollectionProvider,
-			   Infragistics.Win.Layout.ILayoutItem,
-			   Infragistics.Win.Layout.IGridBagConstraint,
-			   IEditType,
-			   CalcEngine.IFormulaProvider
 
 #Region "Private Vars"
 
 	Private _propertyDescriptor As PropertyDescriptor
 	Private _index As Integer
-	Friend _width As Integer
 	Private _level As Integer
 	Private _format As String
 	Private _formatInfo As IFormatProvider
@@ -355,7 +347,7 @@ Partial Public Class UltraGridColumn
 		Me.cachedIsChaptered = Not Me._propertyDescriptor Is Nothing AndAlso GetType(System.Collections.IList).IsAssignableFrom(Me._propertyDescriptor.PropertyType) AndAlso _
 			Not GetType(System.Array).IsAssignableFrom(Me._propertyDescriptor.PropertyType)
 
-		Me.shouldCheckForImageCellValue = True
+		Me._shouldCheckForImageCellValue = True
 
 		' Image checking stays on for ValuePropertyDescriptor, Object-typed and Image-typed
 		' properties. For any other declared type it is switched off.
@@ -366,7 +358,7 @@ Partial Public Class UltraGridColumn
 				GetType(System.Drawing.Image) IsNot type AndAlso _
 				Not type.IsSubclassOf(GetType(System.Drawing.Image)) Then
 
-				Me.shouldCheckForImageCellValue = False
+				Me._shouldCheckForImageCellValue = False
 			End If
 		End If
 
@@ -375,7 +367,7 @@ Partial Public Class UltraGridColumn
 		If Me.IsChaptered Then
 			' Use ChapteredColumnType as the data type for chaptered columns.
 			' 
-			Me.dataType = GetType(ChapteredColumnType)
+			Me._dataType = GetType(ChapteredColumnType)
 
 
 			Dim childBand As UltraGridBand = If(Not Me._band Is Nothing AndAlso Not Me.Layout Is Nothing, _
@@ -431,7 +423,7 @@ Partial Public Class UltraGridColumn
 			End If
 
 		Else
-			Me.dataType = Me._propertyDescriptor.PropertyType
+			Me._dataType = Me._propertyDescriptor.PropertyType
 
 			Me.DirtyDefaultEditor()
 
@@ -712,7 +704,7 @@ Partial Public Class UltraGridColumn
 		Get
 			If Me.cellAppearanceHolder Is Nothing Then
 				Me.cellAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			' The holder is re-pointed at the layout's appearance collection on every read, so
@@ -733,7 +725,7 @@ Partial Public Class UltraGridColumn
 
 				If Me.cellAppearanceHolder Is Nothing Then
 					Me.cellAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.Layout Is Nothing Then
@@ -753,7 +745,7 @@ Partial Public Class UltraGridColumn
 		Get
 			If Me.cellButtonAppearanceHolder Is Nothing Then
 				Me.cellButtonAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.cellButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.cellButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.Layout Is Nothing Then
@@ -770,7 +762,7 @@ Partial Public Class UltraGridColumn
 
 				If Me.cellButtonAppearanceHolder Is Nothing Then
 					Me.cellButtonAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.cellButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.cellButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.Layout Is Nothing Then
@@ -926,7 +918,7 @@ Partial Public Class UltraGridColumn
 				' Unsubscribing from the old list means only the current list can raise
 				' changes into this column.
 				If Not Me.Constraint.Enumeration Is Nothing AndAlso TypeOf Me.Constraint.Enumeration Is Infragistics.Win.ValueList Then
-					RemoveHandler DirectCast(Me.Constraint.Enumeration, Infragistics.Win.ValueList).SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					RemoveHandler DirectCast(Me.Constraint.Enumeration, Infragistics.Win.ValueList).SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Me.Constraint.Enumeration = Value
@@ -937,7 +929,7 @@ Partial Public Class UltraGridColumn
 				End If
 
 				If Not newValList Is Nothing Then
-					AddHandler newValList.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler newValList.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				DirtyDefaultEditor()
@@ -1101,6 +1093,12 @@ Partial Public Class UltraGridColumn
 			End If
 		End Set
 	End Property
+
+	' MinDate and MaxDate read as the widest dates when MinValue or MaxValue holds no DateTime.
+	Private Sub SetMinDateMaxDateDefault(ByRef minDate As DateTime, ByRef maxDate As DateTime)
+		minDate = DateTime.MinValue
+		maxDate = DateTime.MaxValue
+	End Sub
 
 #End Region
 

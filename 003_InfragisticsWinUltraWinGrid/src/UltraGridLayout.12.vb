@@ -18,7 +18,6 @@ Imports Infragistics.Win
 ''' Layout object for UltraGrid.
 ''' </summary>
 Partial Public Class UltraGridLayout
-    Inherits KeyedSubObjectBase
 
 #Region "Private Vars"
 
@@ -32,7 +31,7 @@ Partial Public Class UltraGridLayout
     ''' the active row scroll region when needed.
     ''' </summary>
     Friend Function PerformPageUpDownHelper(ByVal action As UltraGridAction, ByVal startRow As UltraGridRow) As UltraGridRow
-        Dim scrollRegion As RowScrollRegion = grid.ActiveRowScrollRegion
+        Dim scrollRegion As RowScrollRegion = _grid.ActiveRowScrollRegion
         Dim cellNavigation As Boolean = UltraGridAction.PageUpCell = action OrElse UltraGridAction.PageDownCell = action
 
         ' With no start row, navigation begins at the first visible row of the first band.
@@ -326,7 +325,7 @@ Partial Public Class UltraGridLayout
 
             ' Filtering applies only when the layout's grid is a drop down. Other grids get
             ' the full property list.
-            If Not props Is Nothing AndAlso Not layout Is Nothing AndAlso TypeOf layout.grid Is UltraDropDownBase Then
+            If Not props Is Nothing AndAlso Not layout Is Nothing AndAlso TypeOf layout._grid Is UltraDropDownBase Then
                 Dim count As Integer = 0
                 Dim i As Integer
                 For i = 0 To props.Count - 1
@@ -610,7 +609,7 @@ Public Class LayoutsCollection
 
         Dim retVal As Integer
 
-        AddHandler layout.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+        AddHandler layout.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
         retVal = Me.InternalAdd(layout)
 
@@ -704,7 +703,7 @@ Public Class LayoutsCollection
     End Property
 
 
-    Public Function Add() As UltraGridLayout
+    Public Overloads Function Add() As UltraGridLayout
 
         Dim layout As New UltraGridLayout()
 
@@ -804,7 +803,7 @@ Public Class LayoutsCollection
 
         ' Listen to the property change.
         '
-        AddHandler layout.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+        AddHandler layout.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
         Me.InternalInsert(index, layout)
     End Sub
@@ -843,7 +842,7 @@ Public Class LayoutsCollection
 
         ' Unhook
         '
-        RemoveHandler layout.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+        RemoveHandler layout.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
         Me.InternalRemove(layout)
     End Sub
@@ -866,7 +865,7 @@ Public Class LayoutsCollection
         If Not layout Is Nothing Then
             ' Unhook
             '
-            RemoveHandler layout.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+            RemoveHandler layout.SubObjectPropChanged, Me.SubObjectPropChangeHandler
         End If
     End Sub
 
@@ -894,7 +893,7 @@ Public Class LayoutsCollection
         For i = 0 To Me.Count - 1
             ' Unhook
             '
-            RemoveHandler Me(i).SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+            RemoveHandler Me(i).SubObjectPropChanged, Me.SubObjectPropChangeHandler
         Next
 
         Me.InternalClear()

@@ -10,8 +10,6 @@ Imports System.Runtime.Serialization.Formatters.Soap
 #End Region 'Imports
 
 Partial Public Class UltraGridLayout
-    Inherits KeyedSubObjectBase
-    Implements ISelectionStrategyProvider
 
     Private _scrollbars As Scrollbars
     Private _viewStyle As ViewStyle
@@ -24,7 +22,6 @@ Partial Public Class UltraGridLayout
     Private _tabNavigation As TabNavigation
     Private _rows As RowsCollection
     Private _bandCardViewVersion As Integer
-    Private rowScrollRegions As RowScrollRegionsCollection
     Private _valuelists As ValueListsCollection
     Private _viewStyleImpl As ViewStyleBase
 
@@ -185,7 +182,7 @@ Partial Public Class UltraGridLayout
             ' handler, so its property changes propagate through this layout.
             If Me.overrideObj Is Nothing Then
                 Me.overrideObj = New UltraGridOverride(Me)
-                AddHandler Me.overrideObj.SubObjectPropChanged, AddressOf MyBase.SubObjectPropChangeHandler
+                AddHandler Me.overrideObj.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
             End If
 
             Return Me.overrideObj
@@ -246,7 +243,7 @@ Partial Public Class UltraGridLayout
             If Me._valuelists Is Nothing Then
                 Me._valuelists = New ValueListsCollection(Me.Appearances)
 
-                AddHandler Me._valuelists.SubObjectPropChanged, AddressOf MyBase.SubObjectPropChangeHandler
+                AddHandler Me._valuelists.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
             End If
 
             Return Me._valuelists
@@ -283,7 +280,7 @@ Partial Public Class UltraGridLayout
             If Me._groupByBox Is Nothing Then
                 Me._groupByBox = New GroupByBox(Me)
 
-                AddHandler Me._groupByBox.SubObjectPropChanged, AddressOf MyBase.SubObjectPropChangeHandler
+                AddHandler Me._groupByBox.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
             End If
 
             Return Me._groupByBox
@@ -317,7 +314,7 @@ Partial Public Class UltraGridLayout
             If Me._addNewBox Is Nothing Then
                 Me._addNewBox = New AddNewBox(Me)
 
-                AddHandler Me._addNewBox.SubObjectPropChanged, AddressOf MyBase.SubObjectPropChangeHandler
+                AddHandler Me._addNewBox.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
             End If
 
             Return Me._addNewBox
@@ -441,7 +438,7 @@ Partial Public Class UltraGridLayout
         ' remove scroll regions which no longer can be allocated
         Dim i As Integer
         For i = currentCount To newLimit + 1 Step -1
-            Me.rowScrollRegions.RemoveAt(i - 1)
+            Me._rowScrollRegions.RemoveAt(i - 1)
         Next i
     End Sub
 
@@ -833,9 +830,9 @@ Partial Public Class UltraGridLayout
 
     Friend Sub EnsureScrollRegionsFilled()
         ' Nothing happens when no row scroll regions have been allocated yet.
-        If Not Me.rowScrollRegions Is Nothing Then
-            For i As Integer = 0 To Me.rowScrollRegions.Count - 1
-                Me.rowScrollRegions(i).EnsureScrollRegionFilled()
+        If Not Me._rowScrollRegions Is Nothing Then
+            For i As Integer = 0 To Me._rowScrollRegions.Count - 1
+                Me._rowScrollRegions(i).EnsureScrollRegionFilled()
             Next
         End If
     End Sub

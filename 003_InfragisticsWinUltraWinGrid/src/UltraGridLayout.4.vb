@@ -7,13 +7,8 @@ Imports Infragistics.Shared
 #End Region
 
 Partial Public Class UltraGridLayout
-    Inherits Infragistics.Shared.KeyedSubObjectBase
-    Implements System.ICloneable, ISelectionStrategyProvider, ISerializable, IImageListProvider, ISupportPresets
 
 #Region "Data Members"
-
-    Private grid As UltraGridBase
-    Private bandCollection As BandsCollection
 
     ''' <summary>
     ''' This counter is raised whenever cell child elements must be rebuilt. Each raise also
@@ -339,7 +334,7 @@ Partial Public Class UltraGridLayout
             ' already be set when the property is read.
             Return If(Me.HasOverride AndAlso Me.overrideObj.ShouldSerializeHeaderClickAction(), _
                 Me.overrideObj.HeaderClickAction, _
-                Me.grid.HeaderClickActionDefault)
+                Me._grid.HeaderClickActionDefault)
         End Get
     End Property
 
@@ -512,7 +507,7 @@ Partial Public Class UltraGridLayout
 
             ' Cell tips are shown by default only when the grid is an UltraGrid. Any other
             ' UltraGridBase hides them unless an override says otherwise.
-            Return If(TypeOf Me.grid Is UltraGrid, TipStyle.Show, TipStyle.Hide)
+            Return If(TypeOf Me._grid Is UltraGrid, TipStyle.Show, TipStyle.Hide)
         End Get
     End Property
 
@@ -580,9 +575,9 @@ Partial Public Class UltraGridLayout
 
     Friend Sub BumpSummariesVersion()
         ' Bands that are Nothing or have no summaries are skipped. Unlike ClearGroupByColumns,
-        ' this reads the field directly without checking it, so bandCollection must be
+        ' this reads the field directly without checking it, so _bands must be
         ' non-Nothing here.
-        For Each band As UltraGridBand In Me.bandCollection
+        For Each band As UltraGridBand In Me._bands
             If Not band Is Nothing AndAlso band.HasSummaries Then
                 band.Summaries.BumpSummariesVersion()
             End If

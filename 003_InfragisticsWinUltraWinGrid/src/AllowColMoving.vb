@@ -1,0 +1,7 @@
+''' <summary>
+''' AllowColMoving: where a column can be moved to.
+''' </summary>
+Public Enum AllowColMoving
+	[Default]
+	WithinBand
+End Enum

@@ -1,0 +1,6 @@
+''' <summary>
+''' DataErrorSource: the operation that caused a data error.
+''' </summary>
+Public Enum DataErrorSource
+	RowDelete
+End Enum

@@ -1,0 +1,6 @@
+''' <summary>
+''' DragType: how a dragged item is shown.
+''' </summary>
+Public Enum DragType
+	Bitmap
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' FilterLogicalOperator: how a column filter combines its conditions.
+''' </summary>
+Public Enum FilterLogicalOperator
+	[And]
+	[Or]
+End Enum

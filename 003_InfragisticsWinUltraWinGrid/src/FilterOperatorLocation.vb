@@ -1,0 +1,9 @@
+''' <summary>
+''' FilterOperatorLocation: where a filter row cell shows its operator.
+''' </summary>
+Public Enum FilterOperatorLocation
+	[Default]
+	WithOperand
+	AboveOperand
+	Hidden
+End Enum

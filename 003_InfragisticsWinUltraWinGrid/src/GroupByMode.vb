@@ -1,0 +1,7 @@
+''' <summary>
+''' GroupByMode: what rows are grouped by.
+''' </summary>
+Public Enum GroupByMode
+	[Default]
+	Value
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' ScrollBounds: how far the rows can be scrolled.
+''' </summary>
+Public Enum ScrollBounds
+	ScrollToLastItem
+	ScrollToFill
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' ScrollStyle: when the rows follow the scroll thumb.
+''' </summary>
+Public Enum ScrollStyle
+	Deferred
+	Immediate
+End Enum

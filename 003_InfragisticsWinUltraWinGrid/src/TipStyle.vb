@@ -1,0 +1,8 @@
+''' <summary>
+''' TipStyle: whether tool tips are shown.
+''' </summary>
+Public Enum TipStyle
+	[Default]
+	Show
+	Hide
+End Enum
