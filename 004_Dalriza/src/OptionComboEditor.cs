@@ -3,17 +3,99 @@ using System.Windows.Forms;
 using Infragistics.Win;
 
 /// <summary>
-/// The combo editor of the edit pages and dialogs: a type-ahead combo whose list holds value
-/// and text pairs (lifeline names, classifiers, search options), with the helpers the pages use
-/// to fill it, select in it and read it.
+/// The combo editor of the edit pages and dialogs: its list holds value and text pairs
+/// (lifeline names, classifiers, search options); the pages fill it, select in it by value or
+/// position, and read the selected value or the typed text.
 /// </summary>
-public class OptionComboEditor : TypeAheadComboEditor
+public class OptionComboEditor : ComboBox
 {
+	private ValueList m_valueList = new ValueList();
 	private bool m_autoSelectFirstItem;
 	private Control m_companion;
+	private ValueListSortStyle m_sortStyle = ValueListSortStyle.None;
+	private bool m_filling;
+
+	/// <summary>
+	/// The selection changed (by the user or by the page).
+	/// </summary>
+	public event EventHandler SelectionChanged;
 
 	public OptionComboEditor()
 	{
+		m_valueList.ListChanged += new ValueListChangedEventHandler(ItemsChanged);
+	}
+
+	#region List
+	/// <summary>
+	/// The value and text pairs of the list.
+	/// </summary>
+	public new ValueListItemsCollection Items
+	{
+		get {return m_valueList.ValueListItems;}
+	}
+
+	/// <summary>
+	/// Shows the list's items in the drop-down, in the list's order or sorted by text.
+	/// </summary>
+	private void ItemsChanged(object sender, EventArgs e)
+	{
+		object selected = SelectedDataValue;
+		m_filling = true;
+		try
+		{
+			base.Items.Clear();
+			ValueListItem[] items = Items.ToArray();
+			if (m_sortStyle != ValueListSortStyle.None)
+			{
+				Array.Sort(items, delegate(ValueListItem a, ValueListItem b)
+				{
+					int order = string.Compare(a.DisplayText, b.DisplayText, StringComparison.CurrentCultureIgnoreCase);
+					return m_sortStyle == ValueListSortStyle.Descending ? -order : order;
+				});
+			}
+			foreach (ValueListItem item in items)
+				base.Items.Add(new Entry(item));
+		}
+		finally
+		{
+			m_filling = false;
+		}
+		if (selected != null)
+			SelectMatchingItem(selected, -1);
+	}
+
+	/// <summary>
+	/// A list item as the drop-down shows it (its text).
+	/// </summary>
+	private class Entry
+	{
+		public readonly ValueListItem Item;
+
+		public Entry(ValueListItem item)
+		{
+			Item = item;
+		}
+
+		public override string ToString()
+		{
+			return Item.DisplayText != null ? Item.DisplayText : (Item.DataValue == null ? string.Empty : Item.DataValue.ToString());
+		}
+	}
+
+	public ValueListSortStyle SortStyle
+	{
+		get {return m_sortStyle;}
+		set
+		{
+			m_sortStyle = value;
+			ItemsChanged(this, EventArgs.Empty);
+		}
+	}
+
+	public new Infragistics.Win.DropDownStyle DropDownStyle
+	{
+		get {return base.DropDownStyle == ComboBoxStyle.DropDownList ? Infragistics.Win.DropDownStyle.DropDownList : Infragistics.Win.DropDownStyle.DropDown;}
+		set {base.DropDownStyle = value == Infragistics.Win.DropDownStyle.DropDownList ? ComboBoxStyle.DropDownList : ComboBoxStyle.DropDown;}
 	}
 
 	/// <summary>
@@ -26,16 +108,33 @@ public class OptionComboEditor : TypeAheadComboEditor
 	}
 
 	/// <summary>
-	/// The data value of the selected item, or null.
+	/// Empties the list.
 	/// </summary>
-	public object SelectedItemValue
+	public void ResetItems()
 	{
-		get {return SelectedDataValue;}
+		Items.Clear();
 	}
 
-	public object GetSelectedValue()
+	/// <summary>
+	/// Shows the list again after its items changed (selecting the first one when asked).
+	/// </summary>
+	public void RefreshItems()
 	{
-		return SelectedDataValue;
+		ItemsChanged(this, EventArgs.Empty);
+		if (m_autoSelectFirstItem && SelectedIndex < 0 && base.Items.Count > 0)
+			SelectItemAt(0);
+	}
+
+	/// <summary>
+	/// Removes every item whose value is the value.
+	/// </summary>
+	public void RemoveMatchingItems(object value)
+	{
+		for (int i = Items.Count - 1; i >= 0; i--)
+		{
+			if (object.Equals(Items[i].DataValue, value))
+				Items.RemoveAt(i);
+		}
 	}
 
 	/// <summary>
@@ -53,57 +152,147 @@ public class OptionComboEditor : TypeAheadComboEditor
 			return false;
 		}
 	}
+	#endregion
 
-	public void SetText(string text)
+	#region Selection
+	/// <summary>
+	/// The selected item, or null.
+	/// </summary>
+	public new ValueListItem SelectedItem
 	{
-		ApplyText(text);
+		get
+		{
+			Entry entry = base.SelectedItem as Entry;
+			return entry == null ? null : entry.Item;
+		}
+		set
+		{
+			int index = -1;
+			for (int i = 0; i < base.Items.Count && value != null; i++)
+			{
+				if (((Entry)base.Items[i]).Item == value)
+					index = i;
+			}
+			SelectedIndex = index;
+		}
 	}
 
 	/// <summary>
-	/// Clears the value and the selection.
+	/// The value of the selected item, else the typed text (null when empty).
 	/// </summary>
+	public object Value
+	{
+		get
+		{
+			ValueListItem item = SelectedItem;
+			if (item != null)
+				return item.DataValue;
+			return Text.Length == 0 ? null : Text;
+		}
+		set
+		{
+			if (value == null)
+			{
+				SelectedIndex = -1;
+				Text = string.Empty;
+			}
+			else if (!SelectMatchingItem(value, -1))
+			{
+				Text = value.ToString();
+			}
+		}
+	}
+
+	public object SelectedDataValue
+	{
+		get
+		{
+			ValueListItem item = SelectedItem;
+			return item == null ? null : item.DataValue;
+		}
+	}
+
+	public object SelectedItemValue
+	{
+		get {return SelectedDataValue;}
+	}
+
+	public object GetSelectedValue()
+	{
+		return SelectedDataValue;
+	}
+
+	public void SelectItemAt(int index)
+	{
+		SelectedIndex = index >= 0 && index < base.Items.Count ? index : -1;
+	}
+
+	/// <summary>
+	/// Selects the item with the value; else the item at the backup position (none for -1).
+	/// True when an item with the value was found.
+	/// </summary>
+	public bool SelectMatchingItem(object value, int backupIndex)
+	{
+		for (int i = 0; i < base.Items.Count; i++)
+		{
+			if (object.Equals(((Entry)base.Items[i]).Item.DataValue, value))
+			{
+				SelectItemAt(i);
+				return true;
+			}
+		}
+		if (backupIndex >= 0 && backupIndex < base.Items.Count)
+			SelectItemAt(backupIndex);
+		return false;
+	}
+
 	public void ClearValue()
 	{
-		SelectedItem = null;
-		Value = null;
+		SelectedIndex = -1;
 	}
 
 	public void ResetSelection()
 	{
-		SelectedItem = null;
+		SelectedIndex = -1;
 	}
 
 	public void ClearSelection()
 	{
-		SelectedItem = null;
+		SelectionLength = 0;
 	}
 
 	/// <summary>
-	/// Empties the list and the text.
+	/// Empties the list, the selection and the text.
 	/// </summary>
 	public void Reset()
 	{
 		Items.Clear();
-		ClearValue();
-		ClearText();
+		SelectedIndex = -1;
+		Text = string.Empty;
 	}
 
-	/// <summary>
-	/// Empties the list.
-	/// </summary>
-	public void ResetItems()
+	public void ClearText()
 	{
-		Items.Clear();
+		Text = string.Empty;
 	}
 
-	/// <summary>
-	/// Shows the list again after its items changed (selecting the first one when asked).
-	/// </summary>
-	public void RefreshItems()
+	public void SetText(string text)
 	{
-		if (m_autoSelectFirstItem && SelectedItem == null && Items.Count > 0)
-			SelectItemAt(0);
+		Text = text == null ? string.Empty : text;
 	}
+
+	public int TextLength
+	{
+		get {return Text.Length;}
+	}
+
+	protected override void OnSelectedIndexChanged(EventArgs e)
+	{
+		base.OnSelectedIndexChanged(e);
+		if (!m_filling && SelectionChanged != null)
+			SelectionChanged(this, e);
+	}
+	#endregion
 
 	/// <summary>
 	/// The control that goes with this one (its label, or the other end of a pair of combos).

@@ -1,0 +1,132 @@
+using System;
+using System.Collections;
+using System.Drawing;
+using Xunit;
+
+namespace Dalriza.Tests.App
+{
+	/// <summary>
+	/// A diagram built from model calls is laid out through its views and painted.
+	/// </summary>
+	public class DiagramLayoutTests
+	{
+		private ObjectElement m_client;
+		private ObjectElement m_server;
+		private CallMessage m_call;
+		private ActionElement m_action;
+		private NoteElement2 m_note;
+		private TimerSet m_timer;
+
+		private EditContext BuildDiagram()
+		{
+			DiagramModel model = new DiagramModel();
+			ActionItem node = new ActionItem("Order");
+			model.AddChildNode(node);
+			EditContext diagram = node.Diagram;
+
+			m_client = new ObjectElement();
+			m_client.Text = "Client";
+			m_server = new ObjectElement();
+			m_server.Text = "Server";
+			diagram.AddHeaderElement(m_client);
+			diagram.AddHeaderElement(m_server);
+
+			m_call = new CallMessage();
+			m_call.Text = "placeOrder";
+			m_call.Source = m_client;
+			m_call.Destination = m_server;
+			m_action = new ActionElement();
+			m_action.Name = "check stock";
+			m_action.Source = m_server;
+			m_note = new NoteElement2();
+			m_note.Text = "stock is reserved";
+			m_timer = new TimerSet();
+			m_timer.Name = "timeout";
+			m_timer.Source = m_client;
+
+			diagram.AddBodyElement(m_call);
+			diagram.AddBodyElement(m_action);
+			diagram.AddBodyElement(m_note);
+			diagram.AddBodyElement(m_timer);
+			return diagram;
+		}
+
+		[Fact]
+		public void ElementsStandInOrderAndTheMessageSpansItsLifelines()
+		{
+			EditContext diagram = BuildDiagram();
+			using (DiagramView2 view = new DiagramView2())
+			{
+				view.Size = new Size(600, 400);
+				view.Diagram = diagram;
+
+				ArrayList views = view.BodyUI.SubElementUIs;
+				Element2[] order = new Element2[] {m_call, m_action, m_note, m_timer};
+				Assert.Equal(order.Length, views.Count);
+				int previousBottom = int.MinValue;
+				for (int i = 0; i < order.Length; i++)
+				{
+					DiagramElementUI elementView = (DiagramElementUI)views[i];
+					Assert.Same(order[i], elementView.Element);
+					Assert.True(elementView.IsDisplayable, order[i].GetType().Name + " is shown");
+					Assert.True(elementView.DiagramRectangle.Height > 0, order[i].GetType().Name + " takes room");
+					Assert.True(elementView.DiagramRectangle.Top >= previousBottom, order[i].GetType().Name + " stands below the element before it");
+					previousBottom = elementView.DiagramRectangle.Bottom;
+				}
+
+				Lifeline2 client = view.BodyUI.FindLifeline(m_client);
+				Lifeline2 server = view.BodyUI.FindLifeline(m_server);
+				Assert.True(server.Location.X > client.Location.X, "the lifelines stand left to right");
+				Rectangle message = view.GetMatchingElementUI(m_call).DiagramRectangle;
+				Assert.Equal(client.Location.X, message.Left);
+				Assert.Equal(server.Location.X, message.Right);
+				Assert.True(client.Bottom >= previousBottom, "the lifelines run down past the last element");
+			}
+		}
+
+		[Fact]
+		public void TheDiagramIsPaintedToABitmap()
+		{
+			EditContext diagram = BuildDiagram();
+			using (DiagramView2 view = new DiagramView2())
+			{
+				view.Size = new Size(600, 400);
+				view.Diagram = diagram;
+				Rectangle extent = view.DiagramExtent;
+				using (Bitmap bitmap = new Bitmap(extent.Width, extent.Height))
+				{
+					using (Graphics graphics = Graphics.FromImage(bitmap))
+						view.RenderDiagram(graphics);
+
+					int dark = 0;
+					for (int x = 0; x < bitmap.Width; x++)
+					{
+						for (int y = 0; y < bitmap.Height; y++)
+						{
+							if (bitmap.GetPixel(x, y).GetBrightness() < 0.5f)
+								dark++;
+						}
+					}
+					Assert.True(dark > 200, "the diagram's lines and texts are painted (" + dark + " dark pixels)");
+
+					// The message's line runs between its lifelines at its guideline.
+					DiagramElementUI message = view.GetMatchingElementUI(m_call);
+					Rectangle area = message.DiagramRectangle;
+					int y0 = message.Bounds.Top;
+					bool lineFound = false;
+					for (int y = area.Top; y <= area.Bottom && !lineFound; y++)
+					{
+						int run = 0;
+						for (int x = area.Left + 2; x < area.Right - 2; x++)
+						{
+							if (bitmap.GetPixel(x, y).GetBrightness() < 0.5f)
+								run++;
+						}
+						lineFound = run >= area.Width * 3 / 4;
+					}
+					Assert.True(lineFound, "a line runs from one lifeline to the other");
+				}
+			}
+		}
+	}
+}
