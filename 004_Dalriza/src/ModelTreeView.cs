@@ -9,6 +9,8 @@ using System.Windows.Forms;
 public class ModelTreeView : TreeView
 {
 	private bool m_showClassifiers;
+	private ModelNode m_root;
+	private DiagramModel m_model;
 	private Hashtable m_treeNodes = new Hashtable();
 
 	public event EventHandler<TreeNodeEventArgs> NodeSelected;
@@ -21,17 +23,39 @@ public class ModelTreeView : TreeView
 		HideSelection = false;
 	}
 
-	/// <summary>Shows the nodes of the model under its root.</summary>
+	/// <summary>Shows the nodes of the model under its root, and follows the model's changes.</summary>
 	public void LoadModel(ModelNode root)
+	{
+		SetModel(root as DiagramModel);
+		m_root = root;
+		FillTree();
+	}
+
+	private void SetModel(DiagramModel model)
+	{
+		if (m_model != null)
+		{
+			m_model.RemoveUpdateClient(new ElementLinkEventHandler(OnModelUpdate));
+		}
+
+		m_model = model;
+
+		if (m_model != null)
+		{
+			m_model.AddUpdateClient(new ElementLinkEventHandler(OnModelUpdate));
+		}
+	}
+
+	private void FillTree()
 	{
 		BeginUpdate();
 		try
 		{
 			Nodes.Clear();
 			m_treeNodes.Clear();
-			if (root != null)
+			if (m_root != null)
 			{
-				Nodes.Add(CreateTreeNode(root));
+				Nodes.Add(CreateTreeNode(m_root));
 				Nodes[0].Expand();
 			}
 		}
@@ -39,6 +63,27 @@ public class ModelTreeView : TreeView
 		{
 			EndUpdate();
 		}
+	}
+
+	/// <summary>The model changed: the tree shows it again, as expanded and selected as it was.</summary>
+	private void OnModelUpdate(object sender, ElementEventArgs e)
+	{
+		object expansion = SaveNodeExpansionState();
+		ModelNode selected = (SelectedNode != null) ? (ModelNode)SelectedNode.Tag : null;
+
+		FillTree();
+		RestoreNodeExpansionState(expansion);
+		SetActiveNode(selected, false);
+	}
+
+	protected override void Dispose(bool disposing)
+	{
+		if (disposing)
+		{
+			SetModel(null);
+		}
+
+		base.Dispose(disposing);
 	}
 
 	private TreeNode CreateTreeNode(ModelNode node)

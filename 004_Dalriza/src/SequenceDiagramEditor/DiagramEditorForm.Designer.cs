@@ -47,6 +47,23 @@ namespace SequenceDiagramEditor
 			windowMenu.SharedProps.Caption = "&Window";
 			PopupMenuTool helpMenu = new PopupMenuTool("HelpMenu");
 			helpMenu.SharedProps.Caption = "&Help";
+			PopupMenuTool editMenu = new PopupMenuTool("EditMenu");
+			editMenu.SharedProps.Caption = "&Edit";
+			ButtonTool fileNewItem = new ButtonTool("FileNewItem");
+			fileNewItem.SharedProps.Caption = "&New Item...";
+			fileNewItem.SharedProps.Shortcut = Shortcut.CtrlN;
+			ButtonTool fileNewFolder = new ButtonTool("FileNewFolder");
+			fileNewFolder.SharedProps.Caption = "New &Folder...";
+			ButtonTool fileNewSequenceDiagram = new ButtonTool("FileNewSequenceDiagram");
+			fileNewSequenceDiagram.SharedProps.Caption = "New Se&quence Diagram...";
+			ButtonTool fileNewClassifier = new ButtonTool("FileNewClassifier");
+			fileNewClassifier.SharedProps.Caption = "New C&lassifier...";
+			ButtonTool editUndo = new ButtonTool("EditUndo");
+			editUndo.SharedProps.Caption = "&Undo";
+			editUndo.SharedProps.Shortcut = Shortcut.CtrlZ;
+			ButtonTool editRedo = new ButtonTool("EditRedo");
+			editRedo.SharedProps.Caption = "&Redo";
+			editRedo.SharedProps.Shortcut = Shortcut.CtrlY;
 			ButtonTool fileOpen = new ButtonTool("FileOpen");
 			fileOpen.SharedProps.Caption = "&Open...";
 			fileOpen.SharedProps.Shortcut = Shortcut.CtrlO;
@@ -75,19 +92,22 @@ namespace SequenceDiagramEditor
 			ButtonTool helpAbout = new ButtonTool("HelpAbout");
 			helpAbout.SharedProps.Caption = "&About";
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
-				fileMenu, viewMenu, windowMenu, helpMenu,
+				fileMenu, editMenu, viewMenu, windowMenu, helpMenu,
+				fileNewItem, fileNewFolder, fileNewSequenceDiagram, fileNewClassifier,
 				fileOpen, fileSave, fileClose, fileExit,
+				editUndo, editRedo,
 				viewDiagramExplorer, viewClassifierExplorer,
 				windowNewApplicationWindow, cascadeWindows,
 				helpHelp, helpContents, helpIndex, helpAbout});
-			fileMenu.Tools.AddToolRange(new string[] { "FileOpen", "FileSave", "FileClose", "FileExit" });
+			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FileClose", "FileExit" });
+			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo" });
 			viewMenu.Tools.AddToolRange(new string[] { "ViewDiagramExplorer", "ViewClassifierExplorer" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
 			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpAbout" });
 			UltraToolbar mainMenu = new UltraToolbar("MainMenu");
 			mainMenu.IsMainMenuBar = true;
 			this.m_toolbarsManager.Toolbars.AddRange(new UltraToolbar[] { mainMenu });
-			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "ViewMenu", "WindowMenu", "HelpMenu" });
+			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "WindowMenu", "HelpMenu" });
 			this.m_toolbarsManager.DockWithinContainer = this;
 			this.m_toolbarsManager.ToolClick += new ToolClickEventHandler(this.m_toolbarsManager_ToolClick);
 			//

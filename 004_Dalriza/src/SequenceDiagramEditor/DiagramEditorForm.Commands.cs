@@ -1,0 +1,81 @@
+using System;
+
+using Dalriza.SDB;
+
+namespace SequenceDiagramEditor
+{
+	public partial class DiagramEditorForm
+	{
+		// --------------------------------------------------------------------------
+		/// <summary>
+		/// Runs the window's own commands (new items, undo, redo); the others go to the base.
+		/// </summary>
+		protected override void ExecuteCommand(long commandId)
+		{
+			switch ((Commands)commandId)
+			{
+				case Commands.FileNewItem:
+					CreateNodeFromDialog(SelectedFolder, null, true);
+					break;
+				case Commands.FileNewFolder:
+					CreateNodeFromDialog(SelectedFolder, typeof(FolderNode), true);
+					break;
+				case Commands.FileNewSequenceDiagram:
+					CreateNodeFromDialog(SelectedFolder, typeof(ActionItem), true);
+					break;
+				case Commands.FileNewClassifier:
+					CreateNodeFromDialog(SelectedFolder, typeof(ClassDefinition), true);
+					break;
+				case Commands.EditUndo:
+					if (ModelObject.UndoManager.Undo() != null)
+					{
+						ModelObject.FireUpdateEvent(null, ModelUpdateEventType.ContentChange, 0);
+					}
+					break;
+				case Commands.EditRedo:
+					if (ModelObject.UndoManager.Redo() != null)
+					{
+						ModelObject.FireUpdateEvent(null, ModelUpdateEventType.ContentChange, 0);
+					}
+					break;
+				default:
+					base.ExecuteCommand(commandId);
+					break;
+			}
+		} // ExecuteCommand
+
+		// --------------------------------------------------------------------------
+		/// <summary>
+		/// The window follows its model's changes (Dispose removes the same handler).
+		/// </summary>
+		protected override void OnLoad(EventArgs e)
+		{
+			if (ModelObject != null)
+			{
+				ModelObject.AddUpdateClient(new ElementLinkEventHandler(ModelTreeView_NodeSelected));
+			}
+
+			base.OnLoad(e);
+		} // OnLoad
+
+		// --------------------------------------------------------------------------
+		/// <summary>
+		/// Where a new item goes: the folder selected in the model tree (or holding the selected
+		/// item); null (the model) when none is.
+		/// </summary>
+		private ModelNode SelectedFolder
+		{
+			get
+			{
+				ModelNode node = SelectedNode;
+
+				while ((node != null) && !node.IsFolder)
+				{
+					node = node.Parent;
+				}
+
+				return node;
+			}
+		} // SelectedFolder
+	} // DiagramEditorForm
+} // SequenceDiagramEditor

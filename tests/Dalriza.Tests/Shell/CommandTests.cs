@@ -1,0 +1,117 @@
+using System;
+using System.Windows.Forms;
+using Microsoft.Win32;
+using SequenceDiagramEditor;
+using Xunit;
+
+namespace Dalriza.Tests.Shell
+{
+	public class CommandTests : IDisposable
+	{
+		private readonly string m_keyPath = @"Software\Dalriza\Tests\" + Guid.NewGuid().ToString("N");
+
+		public CommandTests()
+		{
+			ErrorReporter.RegistryKeyPath = m_keyPath;
+			TheRegistryDataManager settings = new TheRegistryDataManager(m_keyPath);
+			settings.SetValue("LineSize", 1);
+			settings.SetValue("SettingsInitialized", true);
+			settings.SetValue("ShowStartupDialog", false);
+			settings.SetValue("CreateNewModelOnStartup", true);
+		}
+
+		public void Dispose()
+		{
+			Registry.CurrentUser.DeleteSubKeyTree(m_keyPath, false);
+		}
+
+		private static ToolStripItem FindMenuItem(ToolStripItemCollection items, string key)
+		{
+			foreach (ToolStripItem item in items)
+			{
+				if (item.Name == key)
+				{
+					return item;
+				}
+
+				ToolStripMenuItem menuItem = item as ToolStripMenuItem;
+				ToolStripItem found = (menuItem != null) ? FindMenuItem(menuItem.DropDownItems, key) : null;
+				if (found != null)
+				{
+					return found;
+				}
+			}
+
+			return null;
+		}
+
+		[Fact]
+		public void TheNewSequenceDiagramCommandAddsTheNamedDiagramToTheModelAndOpensIt()
+		{
+			bool ran = false;
+			bool acceptsAnEmptyName = true;
+			ModelNode added = null;
+			int views = 0;
+			string selectedInTree = null;
+
+			EventHandler idle = delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					NewItemDialog dialog = form as NewItemDialog;
+					if ((dialog != null) && dialog.Visible)
+					{
+						Button ok = null;
+						foreach (Control control in dialog.Controls)
+						{
+							if ((control is Button) && (((Button)control).DialogResult == DialogResult.OK))
+							{
+								ok = (Button)control;
+							}
+						}
+						dialog.NameText = string.Empty;
+						acceptsAnEmptyName = ok.Enabled;
+						dialog.NameText = "Orders";
+						ok.PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						FindMenuItem(window.MainMenuStrip.Items, "FileNewSequenceDiagram").PerformClick();
+
+						foreach (ModelNode child in window.ModelObject.ChildNodes)
+						{
+							if (child.Name == "Orders")
+							{
+								added = child;
+							}
+						}
+						views = window.MdiChildren.Length;
+						selectedInTree = window.ModelTreeView.SelectedNode.Text;
+						window.Close();
+						return;
+					}
+				}
+			};
+
+			Application.Idle += idle;
+			try
+			{
+				new ApplicationController().Run();
+			}
+			finally
+			{
+				Application.Idle -= idle;
+			}
+
+			Assert.True(ran);
+			Assert.False(acceptsAnEmptyName);
+			Assert.IsType<ActionItem>(added);
+			Assert.Equal(2, views);
+			Assert.Equal("Orders", selectedInTree);
+		}
+	}
+}
