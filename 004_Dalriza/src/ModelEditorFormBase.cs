@@ -127,12 +127,49 @@ public abstract class ModelEditorFormBase : Form
 	{
 		base.OnMdiChildActivate(e);
 
-		ModelNode node = null;
-		if (ActiveMdiChild != null)
+		ViewActivationProcessing(ActiveViewNode);
+	}
+
+	/// <summary>The node whose view is active; null when no view is.</summary>
+	protected ModelNode ActiveViewNode
+	{
+		get
 		{
-			node = m_viewNodes[ActiveMdiChild] as ModelNode;
+			Form view = ActiveMdiChild;
+
+			if (view == null)
+			{
+				return null;
+			}
+
+			ModelNode node = m_viewNodes[view] as ModelNode;
+			return (node != null) ? node : FindViewNode(m_modelObject, view);
 		}
-		ViewActivationProcessing(node);
+	}
+
+	/// <summary>The node the model keeps the view for (a view the subclass opened itself).</summary>
+	private ModelNode FindViewNode(ModelNode node, Form view)
+	{
+		if (node == null)
+		{
+			return null;
+		}
+
+		if (m_modelObject.GetViewForNode(node) == view)
+		{
+			return node;
+		}
+
+		foreach (ModelNode child in node.ChildNodes)
+		{
+			ModelNode found = FindViewNode(child, view);
+			if (found != null)
+			{
+				return found;
+			}
+		}
+
+		return null;
 	}
 
 	/// <summary>
@@ -192,7 +229,7 @@ public abstract class ModelEditorFormBase : Form
 	/// <summary>A view closed: the selection commands follow the active view.</summary>
 	protected void OnCloseWindow(object sender, EventArgs e)
 	{
-		ModelNode node = (ActiveMdiChild != null) ? m_viewNodes[ActiveMdiChild] as ModelNode : null;
+		ModelNode node = ActiveViewNode;
 		EnableSelectionMenuItems(node, node, node);
 	}
 
