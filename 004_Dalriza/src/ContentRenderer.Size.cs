@@ -16,6 +16,16 @@ public partial class ContentRenderer
 		m_minimumRequiredSize = new Size(-1, -1);
 	}
 
+	/// <summary>
+	/// Places the text at the area it is given (its view's place).
+	/// </summary>
+	public override void SetClippingRectangle(Rectangle clip)
+	{
+		base.SetClippingRectangle(clip);
+		if (!clip.IsEmpty)
+			SetSize(new Rectangle(clip.Location, this.Rectangle.Size));
+	}
+
 	public void SetBounds(Rectangle bounds)
 	{
 		SetSize(bounds);

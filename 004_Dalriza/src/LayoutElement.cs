@@ -251,14 +251,14 @@ public class LayoutElement
 	}
 
 	/// <summary>
-	/// The area the view may paint in (empty for no limit).
+	/// The area the view lays its content out in: the one given, else its own bounds.
 	/// </summary>
 	public Rectangle ClipInfo
 	{
-		get {return m_clip;}
+		get {return m_clip.IsEmpty ? diagramRectangle : m_clip;}
 	}
 
-	public void SetClippingRectangle(Rectangle clip)
+	public virtual void SetClippingRectangle(Rectangle clip)
 	{
 		m_clip = clip;
 	}

@@ -82,7 +82,15 @@ public class LifelineNodeItem:GuidelinedElementUI
 	/// </summary>
 	protected Rectangle LifelineBox
 	{
-		get {return ClipInfo.IsEmpty ? DiagramRectangle : ClipInfo;}
+		get
+		{
+			BodyElementUI body = ((FlowElementUI)this).ElementModel();
+			if (_lifeline == null || body == null)
+				return DiagramRectangle;
+			int availLeft, availRight;
+			body.GetRouteExtents(this, _lifeline, base.ElementModel(), out availLeft, out availRight, false);
+			return new Rectangle(_lifeline.Location.X - availLeft, DiagramRectangle.Top, availLeft + availRight, DiagramRectangle.Height);
+		}
 	}
 
 	/// <summary>
@@ -106,6 +114,25 @@ public class LifelineNodeItem:GuidelinedElementUI
 		if (box.Width > 0)
 			left = System.Math.Max(box.Left, System.Math.Min(left, box.Right - width));
 		return left;
+	}
+
+	/// <summary>
+	/// Finds the state's lifeline and makes the view of its name.
+	/// </summary>
+	public override void Update(Dalriza.SDB.ModelUpdateEventType updateType)
+	{
+		base.Update(updateType);
+		LifelineDefinition state = ElementModel;
+		BodyElementUI body = ((FlowElementUI)this).ElementModel();
+		_lifeline = (state == null || body == null) ? null : body.FindLifeline(state.Source);
+		if (_stringBuilder == null || updateType >= Dalriza.SDB.ModelUpdateEventType.ModelChange)
+			_stringBuilder = Diagram == null ? null : Diagram.CreateElementUI(string.Empty, this) as ContentRenderer;
+		if (_stringBuilder != null)
+		{
+			_stringBuilder.Update(updateType);
+			_stringBuilder.Text = state == null ? string.Empty : state.Name;
+		}
+		contentComputed = false;
 	}
 
 	public override Size MinimumRequiredSize()

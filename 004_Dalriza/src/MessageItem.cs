@@ -50,6 +50,42 @@ public class MessageItem:GuidelinedElementUI
 		
 	}
 
+	/// <summary>
+	/// Finds the lifelines the message runs between and makes the view of its name.
+	/// </summary>
+	public override void Update(Dalriza.SDB.ModelUpdateEventType updateType)
+	{
+		base.Update(updateType);
+		MessageDefinition element = ElementModel;
+		BodyElementUI body = ((FlowElementUI)this).ElementModel();
+		_lifeline = (element == null || body == null) ? null : body.FindLifeline(element.Source);
+		_lifeline2 = (element == null || body == null) ? null : body.FindLifeline(element.Destination);
+		if (_primitive == null || updateType >= Dalriza.SDB.ModelUpdateEventType.ModelChange)
+			_primitive = Diagram == null ? null : Diagram.CreateElementUI(string.Empty, this) as ContentRenderer;
+		if (_primitive != null)
+		{
+			_primitive.Update(updateType);
+			_primitive.Text = element == null ? string.Empty : element.Name;
+		}
+		contentComputed = false;
+	}
+
+	/// <summary>
+	/// The name stands centred between the two lifelines.
+	/// </summary>
+	public override Rectangle ComputeContentRectangle(Rectangle parent)
+	{
+		contentComputed = true;
+		if (_lifeline == null || _lifeline2 == null || _primitive == null)
+			return Rectangle.Empty;
+		int left = System.Math.Min(_lifeline.Location.X, _lifeline2.Location.X);
+		int right = System.Math.Max(_lifeline.Location.X, _lifeline2.Location.X);
+		Rectangle text = _primitive.Layout(ResolvedAppearance.StateColors, -1);
+		_contentSize = text.Size;
+		int width = System.Math.Max(text.Width, right - left);
+		return new Rectangle(new Point(left + (right - left - width) / 2, 0), new Size(width, text.Height));
+	}
+
 	public override Size MinimumRequiredSize()
 	{
 

@@ -8,7 +8,7 @@ using Dalriza.SDB.Diagram;
 /// and diagrams (ActionItem). A diagram node holds its diagram (Content); the members that reach
 /// into a diagram answer for it and are empty on other nodes.
 /// </summary>
-public abstract class ModelNode
+public abstract partial class ModelNode
 {
 	private static Hashtable s_nodesById = new Hashtable();
 
