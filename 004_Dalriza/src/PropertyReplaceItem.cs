@@ -1,3 +1,4 @@
+using System.Collections;
 using System.Reflection;
 
 using Dalriza.Common;
@@ -6,6 +7,7 @@ public class PropertyReplaceItem : IReplaceable
 {
 	private object m_object;
 	private PropertyInfo m_pi;
+	private Stack m_undoValues = new Stack();
 
 	public PropertyReplaceItem(object o, PropertyInfo pi)
 	{
@@ -22,5 +24,27 @@ public class PropertyReplaceItem : IReplaceable
 	public virtual bool CanReplace
 	{
 		get { return (m_object != null && m_pi != null); }
+	}
+
+	/// <summary>
+	/// Sets the property to the replaced text, keeping the value it had for undo.
+	/// </summary>
+	public virtual void Replace(string text)
+	{
+		m_undoValues.Push(m_pi.GetValue(m_object, null));
+		m_pi.SetValue(m_object, text, null);
+	}
+
+	public virtual bool CanUndo()
+	{
+		return m_undoValues.Count > 0;
+	}
+
+	/// <summary>
+	/// Gives the property back the value it had before the last replace.
+	/// </summary>
+	public virtual void Undo()
+	{
+		m_pi.SetValue(m_object, m_undoValues.Pop(), null);
 	}
 }

@@ -39,6 +39,28 @@ public class ReplaceMatch {
     }
   
     /// =======================================================================
+    /// Replace the matched text with the replacement (which may name the
+    /// groups of the match, e.g. $1) in the object the match was found in,
+    /// and have the manager adjust the other matches of the set.
+    /// =======================================================================
+    public virtual void Replace(string replacement) {
+        if (Replaced || !CanReplace) {
+            return;
+        }
+        string replacementText = Regex.Replace(Match.Value, replacement);
+        string replacedText = Text.Substring(0, StartIndex) + replacementText + Text.Substring(StartIndex + Length);
+        Provider.Replace(replacedText);
+        undoText = Text;
+        Replaced = true;
+        int len = replacedText.Length - Text.Length;
+        Length = replacementText.Length;
+        Text = replacedText;
+        if (Manager != null) {
+            Manager.ReplacePerformed(this, Text, len);
+        }
+    }
+
+    /// =======================================================================
     /// Undo a replace.  This method restores the original text and has the
     /// manager notify the other matches of the set so that their offsets
     /// are adjusted.

@@ -41,17 +41,96 @@ public class SearchQuery
 				{
 					results.AddMatch(o);
 				}
-				o.e(pText);
-				o.a(pDiagram);
-				o.b(pElement);
-				o.c(pType);
-				o.d(pAttribute);
-				o.a (pParentModel);
-				o.a (pOwner);
-				o.a (p);
+				o.Text = pText;
+				o.BeforeText = pDiagram;
+				o.Group = pElement;
+				o.ElementName = pType;
+				o.Source = pAttribute;
+				o.MatchObject = pParentModel;
+				o.MatchUserData = pOwner;
+				o.Provider = p;
 				m_results.Add(o);
 			}
 		}
+	}
+
+	/// <summary>
+	/// Whether a node of the model is searched, by the kind of element the search is for.
+	/// </summary>
+	public bool IsInScope(ModelNode node)
+	{
+		if (m_fAllDiagrams)
+			return node is ModelElement && !(node is Classifier);
+		if (m_fSequenceDiagrams)
+			return node is ActionItem;
+		if (m_fClassifiers)
+			return node is Classifier;
+		return true;
+	}
+
+	/// <summary>
+	/// Adds the matches in a node of the model: its name and description, and the elements of
+	/// its diagram (names, stereotypes, documentation, the text of notes).
+	/// </summary>
+	public void SearchNode(ModelNode node)
+	{
+		if (m_fSearchDiagramNames)
+			AddPropertyMatches(node, "Name", node, node.ObjectType, node, node);
+		if (m_fSearchDescriptions)
+			AddPropertyMatches(node, "Description", node, node.ObjectType, node, node);
+
+		EditContext diagram = node.Content;
+		if (diagram != null)
+		{
+			if (m_fSearchDescriptions)
+			{
+				AddPropertyMatches(diagram, "Title", node, node.ObjectType, node, diagram);
+				AddPropertyMatches(diagram, "Description", node, node.ObjectType, node, diagram);
+			}
+			SearchElement(diagram.Header, node);
+			SearchElement(diagram.Body, node);
+		}
+	}
+
+	private void SearchElement(Element2 element, ModelNode node)
+	{
+		DiagramElement diagramElement = element as DiagramElement;
+		string type = (diagramElement != null) ? diagramElement.ElementTypeName : element.GetType().Name;
+		bool named = FindStringProperty(element, "Name") != null;
+
+		if (m_fSearchNames)
+			AddPropertyMatches(element, "Name", node, type, node, element);
+		if (m_fSearchComments && !named)
+			AddPropertyMatches(element, "Text", node, type, node, element);
+		if (m_fSearchStereotypes)
+			AddPropertyMatches(element, "Stereotype", node, type, node, element);
+		if (m_fSearchDescriptions)
+			AddPropertyMatches(element, "Documentation", node, type, node, element);
+
+		foreach (Element2 child in element.SubElements)
+			SearchElement(child, node);
+	}
+
+	/// <summary>
+	/// Adds the matches in a text property of an object; a match replaces through the property.
+	/// </summary>
+	private void AddPropertyMatches(object owner, string property, ModelNode node, string type, ModelNode parentModel, object element)
+	{
+		System.Reflection.PropertyInfo pi = FindStringProperty(owner, property);
+		if (pi == null)
+			return;
+		string elementName = (owner is Element2) ? ((Element2)owner).GetElementName() : node.Name;
+		AddMatches((string)pi.GetValue(owner, null), node.Name, elementName, type, property, parentModel, element, new PropertyReplaceItem(owner, pi));
+	}
+
+	private static System.Reflection.PropertyInfo FindStringProperty(object owner, string property)
+	{
+		foreach (System.Reflection.PropertyInfo pi in owner.GetType().GetProperties())
+		{
+			if (pi.Name == property && pi.PropertyType == typeof(string) && pi.CanRead && pi.CanWrite && pi.GetIndexParameters().Length == 0)
+				return pi;
+		}
+		return null;
 	}
 
 	#region Properties

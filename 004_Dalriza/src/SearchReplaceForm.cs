@@ -11,6 +11,7 @@ using Dalriza.WinForm;
 
 using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
+using MainForm = Dalriza.SDB.MainForm;
 
 /// <summary>
 /// Find and replace dialog for the diagram model.
@@ -154,7 +155,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 				{
 					ListViewItem lvItem = new ListViewItem(
 						new string[]{
-										oResult.b(),
+										oResult.BeforeText,
 										oResult.Group,
 										oResult.ElementName,
 										oResult.Source,
@@ -205,14 +206,14 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 			ReplaceMatch oPatternMatch = (ReplaceMatch)lvAttributes.SelectedItems[0].Tag;
 			m_pPreviewTextBox.Text = oPatternMatch.Text;
 			int i = oPatternMatch.Text.Length;
-			if(oPatternMatch.a() < i)
+			if(oPatternMatch.StartIndex < i)
 			{
-				m_pPreviewTextBox.SelectionStart = oPatternMatch.a();
-				m_pPreviewTextBox.SelectionLength = Math.Min(oPatternMatch.b(), i-oPatternMatch.a());
+				m_pPreviewTextBox.SelectionStart = oPatternMatch.StartIndex;
+				m_pPreviewTextBox.SelectionLength = Math.Min(oPatternMatch.Length, i-oPatternMatch.StartIndex);
 				m_pPreviewTextBox.ScrollToCaret();
 			}
 
-			if(oPatternMatch.b() && !oPatternMatch.a())
+			if(oPatternMatch.CanReplace && !oPatternMatch.Replaced)
 			{
 				m_pReplaceButton.Enabled = true;
 			}
@@ -248,7 +249,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 			oPatternMatch.UndoReplace();
 			SelectMatchItem   (oPatternMatch);
 
-			m_pDiagramModel.a ((ModelElement)null, ModelUpdateEventType.ContentChange, null);
+			m_pDiagramModel.FireUpdateEvent ((ModelElement)null, ModelUpdateEventType.ContentChange, 0);
 		}
 
 		btUndo.Enabled = (m_pReplaceActions.Count > 0);
@@ -272,7 +273,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 
 	protected ReplaceMatch ReplaceCurrent(ReplaceMatch pCurrentMatch)
 	{
-		if(pCurrentMatch != null && pCurrentMatch.b() && !pCurrentMatch.a())
+		if(pCurrentMatch != null && pCurrentMatch.CanReplace && !pCurrentMatch.Replaced)
 		{
 			string strReplace = m_pReplaceComboEditor.Text;
 			AddReplaceHistory(strReplace);
@@ -285,10 +286,32 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 	
 			PushUndo(pCurrentMatch);
 
-			m_pDiagramModel.a ((ModelElement)null, ModelUpdateEventType.ContentChange, null);
+			m_pDiagramModel.FireUpdateEvent ((ModelElement)null, ModelUpdateEventType.ContentChange, 0);
 		}
 		
 		return FindNextOccurance(false);
+	}
+
+	/// <summary>
+	/// Selects the next match after the selected one that is not replaced yet; with fWrap the
+	/// search goes on from the top of the list.
+	/// </summary>
+	/// <returns>The match selected, or null when there is none.</returns>
+	protected ReplaceMatch FindNextOccurance(bool fWrap)
+	{
+		int count = lvAttributes.Items.Count;
+		int start = (lvAttributes.SelectedIndices.Count > 0) ? lvAttributes.SelectedIndices[0] + 1 : 0;
+		int end = fWrap ? start + count : count;
+		for (int i = start; i < end; i++)
+		{
+			ReplaceMatch oPatternMatch = (ReplaceMatch)lvAttributes.Items[i % count].Tag;
+			if (!oPatternMatch.Replaced)
+			{
+				SelectItem(i % count, true);
+				return oPatternMatch;
+			}
+		}
+		return null;
 	}
 
 
@@ -394,7 +417,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 		Preferences oPreferenceManager = ErrorReporter.Instance.GetPreferences();
 
 		// save the size/location of our form
-		FormLayout oLayout = new FormLayout(0,this, LayoutDefaults.a(), LayoutDefaults.a(), LayoutDefaults.a());
+		FormLayout oLayout = new FormLayout(0,this, false, Location, Size);
 		oPreferenceManager.Set("FindAndReplaceFormLocation" , oLayout, true);
 
 		// save the recent find items
@@ -636,7 +659,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 			{
 				if (this.m_pCurrentForm is IFindTarget)
 				{
-					((IFindTarget)this.m_pCurrentForm).SelectFindObject(pCurrentMatch.a(), pCurrentMatch.a());
+					((IFindTarget)this.m_pCurrentForm).SelectFindObject(pCurrentMatch.MatchObject, pCurrentMatch.MatchUserData);
 				}
 			}
 		}
@@ -652,9 +675,9 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 		// add any replacements that could be undone to the parent model
 		foreach (ReplaceMatch r in m_pReplaceActions)
 		{
-			if (r.a() != null && r.a() is ModelElement)
+			if (r.MatchObject != null && r.MatchObject is ModelElement)
 			{
-				((ModelElement)r.a()).AddUndoReplaceAction(r);
+				((ModelElement)r.MatchObject).AddUndoReplaceAction(r);
 			}
 		}
 		this.Close();
@@ -716,6 +739,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 	private System.Windows.Forms.Label lbResultsCaption;
 	private System.Windows.Forms.ListView lvAttributes;
 	private System.Windows.Forms.Label m_pPreviewCaption;
+	private System.Windows.Forms.TextBox m_pPreviewTextBox;
 	private Infragistics.Win.Misc.UltraButton m_pFindButton;
 	private Infragistics.Win.Misc.UltraButton m_pReplaceButton;
 	private Infragistics.Win.Misc.UltraButton btClose;
@@ -733,6 +757,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 	private System.ComponentModel.Container components = null;
 	private System.Windows.Forms.Form	m_pCurrentForm;
 	private ModelNode					m_pCurrentModel;
+	private DiagramModel				m_pDiagramModel;
 	private bool						m_fNeedToUpdateResults;
 	private SearchQuery					m_pMatchResult;
 	private int[]						m_pidDefaultColumnWidths;

@@ -399,6 +399,9 @@ public interface IReplaceable
     {
         get;
     }
+    void Replace(string text);
+    bool CanUndo();
+    void Undo();
 };
 public interface IScenarioBraceLocator
 {
