@@ -21,6 +21,21 @@ public class BraceElementView : GuidelinedElementUI, IScenarioBraceLocator
     {
     }
 
+    /// <summary>
+    /// Makes the view of the scenario's name.
+    /// </summary>
+    public override void Update(ModelUpdateEventType updateType)
+    {
+        base.Update(updateType);
+        if (Column != null && (m_guideContent == null || updateType >= ModelUpdateEventType.ModelChange))
+            m_guideContent = Column.CreateElementUI(string.Empty, this) as ContentRenderer;
+        if (m_guideContent != null)
+        {
+            m_guideContent.Update(updateType);
+            m_guideContent.Text = ElementModel == null ? string.Empty : ElementModel.Name;
+        }
+    }
+
     public int GetScenarioBraceEndLocation()
     {
         return Location.Top + GetHeightTopToGuideline();

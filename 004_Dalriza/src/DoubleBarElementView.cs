@@ -21,6 +21,13 @@ public class DoubleBarElementView : FlowElementUI, IBarElement
     public override void Update(ModelUpdateEventType updateType)
     {
         base.Update(updateType);
+        if (Column != null && (m_guideContent == null || updateType >= ModelUpdateEventType.ModelChange))
+            m_guideContent = Column.CreateElementUI(string.Empty, this) as ContentRenderer;
+        if (m_guideContent != null)
+        {
+            m_guideContent.Update(updateType);
+            m_guideContent.Text = Element == null ? string.Empty : Element.Text;
+        }
     }
 
     public int GetScenarioBraceEndLocation()

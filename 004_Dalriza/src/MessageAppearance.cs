@@ -1,9 +1,9 @@
 using System;
 
 /// <summary>
-/// The appearance of a message or value line.
+/// The appearance of a value lane and its line.
 /// </summary>
 [Serializable]
-public class MessageAppearance : ElementBase.Appearance2
+public class MessageAppearance : ElementData.ElementAppearance
 {
 }

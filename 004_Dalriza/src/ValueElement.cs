@@ -4,9 +4,9 @@ using Dalriza.SDB;
 using Dalriza.SDB.Sequence;
 
 /// <summary>
-/// A value shown on a lifeline, with the room it takes.
+/// A value lane in the header, with the room it takes in the body.
 /// </summary>
-public class ValueElement : ElementBase
+public class ValueElement : ElementData
 {
 	private Colour m_expandAmount = ElementData.ElementAppearance.NoId;
 	private Colour m_shrinkAmount = ElementData.ElementAppearance.NoId;
