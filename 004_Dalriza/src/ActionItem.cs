@@ -7,7 +7,7 @@ using Dalriza.SDB;
 /// header of lifelines and its body).
 /// </summary>
 [ElementKind(20)]
-public class ActionItem : ModelElement
+public partial class ActionItem : ModelElement
 {
 	private EditContext m_diagram;
 

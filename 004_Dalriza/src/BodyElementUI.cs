@@ -10,7 +10,7 @@ using Dalriza.SDB.Sequence;
 /// each lifelined header element, and the guidelines the messages stand on; it lays the flow
 /// elements out from top to bottom in their order and paints them layer by layer.
 /// </summary>
-public class BodyElementUI : DiagramElementUI
+public partial class BodyElementUI : DiagramElementUI
 {
 	/// <summary>Space above the first element and below the last.</summary>
 	public static readonly Colour DefaultBodyMargin = Colour.Create(0.125, Colour.INCH);

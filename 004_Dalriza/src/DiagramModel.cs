@@ -7,7 +7,7 @@ using Dalriza.SDB;
 /// undo history, and the update event the views follow.
 /// </summary>
 [ElementKind(1)]
-public class DiagramModel : ModelNode, IClassifierRepository
+public partial class DiagramModel : ModelNode, IClassifierRepository
 {
 	private UndoManager2 m_undo = new UndoManager2();
 	private bool m_modified;

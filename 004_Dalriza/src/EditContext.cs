@@ -10,7 +10,7 @@ using Dalriza.SDB;
 /// elements that run between them), with its title, description and display settings.
 /// Edit pages and commands work on it.
 /// </summary>
-public class EditContext : DocumentInfoBase
+public partial class EditContext : DocumentInfoBase
 {
 	private SequenceHeader m_header;
 	private SequenceBody m_body;

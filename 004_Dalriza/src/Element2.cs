@@ -8,7 +8,7 @@ using Dalriza.SDB.Sequence;
 /// the diagram that holds it, its id, text and appearance, dirty notification, and the
 /// Save/Restore pair that copies its state onto another element of its kind.
 /// </summary>
-public abstract class Element2 : IDirtyable
+public abstract partial class Element2 : IDirtyable
 {
 	protected ArrayList _subElements = null;
 	private Element2 m_parent;

@@ -7,7 +7,7 @@ using Dalriza.SDB.Sequence;
 /// The header of a sequence diagram: its lifelines (ElementData) from left to right, the two
 /// environment markers at its edges, and how the lifelines are spaced.
 /// </summary>
-public class SequenceHeader : DiagramElement
+public partial class SequenceHeader : DiagramElement
 {
 	public enum HeaderLayoutAlgorithm
 	{
