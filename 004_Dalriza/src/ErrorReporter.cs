@@ -27,7 +27,7 @@ public class ErrorReporter
 	private static ErrorReporter s_instance;
 
 	private TheRegistryDataManager m_registryDataManager;
-	private MRUItemList m_modelMRUList;
+	private MRUItemList m_fileMRUList;
 	private ArrayList m_modelLoaders = new ArrayList();
 	private ArrayList m_modelSavers = new ArrayList();
 	private ArrayList m_modelForms = new ArrayList();
@@ -52,7 +52,7 @@ public class ErrorReporter
 	{
 		s_instance = this;
 		m_registryDataManager = new TheRegistryDataManager(RegistryKeyPath);
-		m_modelMRUList = new MRUItemList(MaxModelMRUItems);
+		m_fileMRUList = new MRUItemList(MaxModelMRUItems);
 	}
 
 	public static ErrorReporter Instance
@@ -232,7 +232,7 @@ public class ErrorReporter
 			return false;
 		}
 
-		ModelMRUList.Insert(Path.GetFileNameWithoutExtension(path), path, null, false);
+		FileMRUList.Insert(Path.GetFileNameWithoutExtension(path), path, null, false);
 		return true;
 	}
 
@@ -244,7 +244,7 @@ public class ErrorReporter
 			new BinaryFormatter().Serialize(stream, model);
 		}
 
-		ModelMRUList.Insert(Path.GetFileNameWithoutExtension(path), path, null, false);
+		FileMRUList.Insert(Path.GetFileNameWithoutExtension(path), path, null, false);
 	}
 
 	/// <summary>When nothing else opened at start: a new, empty model.</summary>
@@ -346,11 +346,12 @@ public class ErrorReporter
 		}
 	}
 
-	public MRUItemList ModelMRUList
+	/// <summary>The recently used model files; the application keeps (and saves) its own.</summary>
+	public virtual MRUItemList FileMRUList
 	{
 		get
 		{
-			return m_modelMRUList;
+			return m_fileMRUList;
 		}
 	}
 

@@ -10,60 +10,6 @@ namespace SequenceDiagramEditor
     public sealed partial class ApplicationController
     {
         // --------------------------------------------------------------------------
-        private bool LoadModel()
-        {
-            using (OpenFileDialog dialog = new OpenFileDialog())
-            {
-                dialog.InitialDirectory = ModelDocumentFolderPath;
-
-                if (dialog.ShowDialog() != DialogResult.OK)
-                {
-                    return false;
-                }
-
-                return LoadModelFromFile(dialog.FileName, typeof(DiagramModel), null);
-            }
-        } // LoadModel
-
-        // --------------------------------------------------------------------------
-        private void SaveModel()
-        {
-            ModelEditorFormBase form = Form.ActiveForm as ModelEditorFormBase;
-
-            if ((form == null) || (form.ModelObject == null))
-            {
-                return;
-            }
-
-            using (SaveFileDialog dialog = new SaveFileDialog())
-            {
-                dialog.InitialDirectory = ModelDocumentFolderPath;
-
-                if (dialog.ShowDialog() == DialogResult.OK)
-                {
-                    SaveModelToFile(form.ModelObject, dialog.FileName);
-                }
-            }
-        } // SaveModel
-
-        // --------------------------------------------------------------------------
-        /// <summary>
-        /// The application framework's custom action: this application has none.
-        /// </summary>
-        private void RunCustomAction()
-        {
-        } // RunCustomAction
-
-        // --------------------------------------------------------------------------
-        /// <summary>
-        /// The check before the main form: the application is ready to manage models.
-        /// </summary>
-        private bool RunCustomCheck()
-        {
-            return AllowModelManagement;
-        } // RunCustomCheck
-
-        // --------------------------------------------------------------------------
         /// <summary>
         /// The about box; an unregistered copy says so in it.
         /// </summary>

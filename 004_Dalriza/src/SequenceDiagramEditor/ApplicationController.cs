@@ -333,7 +333,7 @@ namespace SequenceDiagramEditor
             }
         } // Instance
 
-        public MRUItemList FileMRUList
+        public override MRUItemList FileMRUList
         {
             get
             {
@@ -430,7 +430,7 @@ namespace SequenceDiagramEditor
         {
             get
             {
-                return !ModelMRUList.IsDisabled && (ModelMRUList.Count == 1);
+                return !FileMRUList.IsDisabled && (FileMRUList.Count == 1);
             }
         } // HasSingleRecent
         #endregion
