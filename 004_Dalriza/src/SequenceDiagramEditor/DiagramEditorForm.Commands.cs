@@ -8,7 +8,7 @@ namespace SequenceDiagramEditor
 	{
 		// --------------------------------------------------------------------------
 		/// <summary>
-		/// Runs the window's own commands (new items, undo, redo); the others go to the base.
+		/// Runs the window's own commands (new items, find and replace, undo, redo); the others go to the base.
 		/// </summary>
 		protected override void ExecuteCommand(long commandId)
 		{
@@ -25,6 +25,12 @@ namespace SequenceDiagramEditor
 					break;
 				case Commands.FileNewClassifier:
 					CreateNodeFromDialog(SelectedFolder, typeof(ClassDefinition), true);
+					break;
+				case Commands.EditFind:
+				case Commands.EditReplace:
+					SearchReplaceForm searchForm = new SearchReplaceForm();
+					searchForm.Initialize(this, ModelObject, (ActiveViewNode != null) ? ActiveViewNode : ModelObject);
+					searchForm.Show(this);
 					break;
 				case Commands.EditUndo:
 					if (ModelObject.UndoManager.Undo() != null)

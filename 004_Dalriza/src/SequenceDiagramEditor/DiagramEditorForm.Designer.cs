@@ -64,6 +64,12 @@ namespace SequenceDiagramEditor
 			ButtonTool editRedo = new ButtonTool("EditRedo");
 			editRedo.SharedProps.Caption = "&Redo";
 			editRedo.SharedProps.Shortcut = Shortcut.CtrlY;
+			ButtonTool editFind = new ButtonTool("EditFind");
+			editFind.SharedProps.Caption = "&Find...";
+			editFind.SharedProps.Shortcut = Shortcut.CtrlF;
+			ButtonTool editReplace = new ButtonTool("EditReplace");
+			editReplace.SharedProps.Caption = "R&eplace...";
+			editReplace.SharedProps.Shortcut = Shortcut.CtrlH;
 			ButtonTool fileOpen = new ButtonTool("FileOpen");
 			fileOpen.SharedProps.Caption = "&Open...";
 			fileOpen.SharedProps.Shortcut = Shortcut.CtrlO;
@@ -95,12 +101,12 @@ namespace SequenceDiagramEditor
 				fileMenu, editMenu, viewMenu, windowMenu, helpMenu,
 				fileNewItem, fileNewFolder, fileNewSequenceDiagram, fileNewClassifier,
 				fileOpen, fileSave, fileClose, fileExit,
-				editUndo, editRedo,
+				editUndo, editRedo, editFind, editReplace,
 				viewDiagramExplorer, viewClassifierExplorer,
 				windowNewApplicationWindow, cascadeWindows,
 				helpHelp, helpContents, helpIndex, helpAbout});
 			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FileClose", "FileExit" });
-			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo" });
+			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditFind", "EditReplace" });
 			viewMenu.Tools.AddToolRange(new string[] { "ViewDiagramExplorer", "ViewClassifierExplorer" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
 			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpAbout" });
