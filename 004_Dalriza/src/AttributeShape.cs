@@ -66,6 +66,50 @@ public class AttributeShape : FlowElementUI
         }
     }
 
+    /// <summary>
+    /// Finds the attribute's lifeline and makes the views of its text and label.
+    /// </summary>
+    public override void Update(Dalriza.SDB.ModelUpdateEventType updateType)
+    {
+        base.Update(updateType);
+        Attribute2 attribute = ElementModel;
+        BodyElementUI body = ((FlowElementUI)this).ElementModel();
+        lifeline = (attribute == null || body == null) ? null : body.FindLifeline(attribute.Source);
+        if (Diagram != null && (contentRenderer == null || updateType >= Dalriza.SDB.ModelUpdateEventType.ModelChange))
+            contentRenderer = Diagram.CreateElementUI(string.Empty, this) as ContentRenderer;
+        if (contentRenderer != null)
+        {
+            contentRenderer.Update(updateType);
+            contentRenderer.Text = attribute == null ? string.Empty : attribute.Name;
+        }
+    }
+
+    /// <summary>
+    /// The attribute's text stands in a box centred on its lifeline.
+    /// </summary>
+    public override Rectangle ComputeContentRectangle(Rectangle parent)
+    {
+        if (lifeline == null || contentRenderer == null)
+            return Rectangle.Empty;
+        ContentLayout format = ResolvedAppearance.TextFormat.Clone();
+        if (format.BoxStyle == Dalriza.SDB.TextBoxStyle.None)
+            format.BoxStyle = Dalriza.SDB.TextBoxStyle.RoundedRectangle;
+        if (format.Border.IsNull)
+            format.Border = new LineStyle(Color.Black, 1f);
+        contentSize = contentRenderer.Layout(format, -1).Size;
+        int left = lifeline.Location.X - contentSize.Width / 2;
+        referenceOrigin = new Point(lifeline.Location.X - 4, 0);
+        return new Rectangle(left, 0, contentSize.Width, contentSize.Height);
+    }
+
+    public override void PositionElements()
+    {
+        base.PositionElements();
+        if (contentRenderer != null)
+            contentRenderer.MoveTo(DiagramRectangle.Location);
+        referenceOrigin = new Point(referenceOrigin.X, DiagramRectangle.Top);
+    }
+
     public override Size MinimumRequiredSize()
     {
         return Size.Empty;

@@ -1,5 +1,6 @@
 using System.Drawing;
 using System.Drawing.Drawing2D;
+using Dalriza.SDB;
 using Dalriza.SDB.Diagram;
 
 public class OperationShape : GuidelinedElementUI
@@ -115,6 +116,46 @@ public class OperationShape : GuidelinedElementUI
                 LayoutElement.DrawSelectionFrame(g, labelView.Bounds, DiagramElementUI.DefaultMargin, DiagramElementUI.DropIndicatorColor);
             }
         }
+    }
+
+    /// <summary>
+    /// Finds the block's lifeline and makes the view of its label.
+    /// </summary>
+    public override void Update(Dalriza.SDB.ModelUpdateEventType updateType)
+    {
+        base.Update(updateType);
+        BlockStart block = ElementModel;
+        BodyElementUI body = ((FlowElementUI)this).ElementModel();
+        lifeline = (block == null || body == null) ? null : body.FindLifeline(block.Source);
+        if (Diagram != null && (labelView == null || updateType >= Dalriza.SDB.ModelUpdateEventType.ModelChange))
+            labelView = Diagram.CreateElementUI(ResourceLookup.GetString("TXTND001"), this) as ElementView;
+        if (labelView != null)
+            labelView.Text = block == null ? string.Empty : block.Text;
+        segmentBottom = -1;
+    }
+
+    /// <summary>
+    /// The label stands beside the lifeline (left of it for a block on the outer side).
+    /// </summary>
+    public override Rectangle ComputeContentRectangle(Rectangle parent)
+    {
+        if (lifeline == null || Diagram == null)
+            return Rectangle.Empty;
+        ContentLayout format = ResolvedAppearance.LabelStyle.Format;
+        textSize = labelView == null ? Size.Empty : labelView.Position(format.TextFormat, -1, -1, -1, -1, false, HAlign.Near).Size;
+        int gap = Diagram.PerformDUScaling(DU.Six, false);
+        int height = System.Math.Max(textSize.Height, Diagram.PerformDUScaling(DU.Six, true));
+        int left = HasTertiaryFlag ? lifeline.Location.X - gap - textSize.Width : lifeline.Location.X + gap;
+        referenceOrigin = new Point(HasTertiaryFlag ? lifeline.Location.X - gap - 8 : lifeline.Location.X + gap, 0);
+        return new Rectangle(left, 0, System.Math.Max(textSize.Width, 8), height + 2);
+    }
+
+    public override void PositionElements()
+    {
+        base.PositionElements();
+        if (labelView != null)
+            labelView.SetSize(new Rectangle(DiagramRectangle.Location, textSize));
+        referenceOrigin = new Point(referenceOrigin.X, DiagramRectangle.Top);
     }
 
     public override Size MinimumRequiredSize()
