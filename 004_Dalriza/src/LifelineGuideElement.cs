@@ -10,8 +10,8 @@ public class LifelineGuideElement : GuidelinedElementUI
 {
     #region public static fields
     // Size of the marker.
-    public static readonly Colour MarkerHeight;
-    public static readonly Colour MarkerWidth;
+    public static readonly Colour MarkerHeight = Colour.Create(0.125, Colour.INCH);
+    public static readonly Colour MarkerWidth = Colour.Create(0.125, Colour.INCH);
     #endregion
 
     #region fields
