@@ -900,18 +900,6 @@ namespace Infragistics.Win
 		public ToolTipInfo() { }
 
 		public string ToolTipText { get; set; }
-		public string Title { get; set; }
-		public Point Location { get; set; }
-		public bool Enabled { get; set; }
-		public int AutoPopDelay { get; set; }
-		public int InitialDelay { get; set; }
-
-		public void Reset()
-		{
-			this.ToolTipText = null;
-			this.Title = null;
-			this.Location = Point.Empty;
-		}
 	}
 
 	/// <summary>Something the user can select (row, cell, column).</summary>
