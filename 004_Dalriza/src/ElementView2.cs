@@ -3,12 +3,14 @@ using System.Collections;
 using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
+using Dalriza.SDB;
+using Dalriza.SDB.Sequence;
 
 /// <summary>
 /// The window (an MDI child tab of the main window) that shows a diagram node: its diagram in a
 /// DiagramView2.
 /// </summary>
-public class ElementView2 : Form, IViewContainerHost
+public class ElementView2 : Form, IViewContainerHost, IFindTarget
 {
 	private ActionItem m_node;
 	private DiagramView2 m_view;
@@ -97,6 +99,105 @@ public class ElementView2 : Form, IViewContainerHost
 	public void RegisterDiagramLinkActionClientHandler(ElementEventHandler handler)
 	{
 		m_view.LinkStatus += handler;
+	}
+
+	/// <summary>
+	/// Selects the view of a diagram element that find found and scrolls it into sight.
+	/// </summary>
+	public void SelectFindObject(ModelNode node, object findObject)
+	{
+		DiagramElement element = findObject as DiagramElement;
+		DiagramElementUI view = element == null ? null : m_view.GetMatchingElementUI(element);
+		m_view.DiagramView.Select(view);
+		if (view != null)
+			m_view.AutoScrollPosition = new Point(view.Bounds.Left, view.Bounds.Top);
+		Activate();
+	}
+
+	/// <summary>
+	/// Runs a command of the main window on the diagram; true when the window ran it.
+	/// </summary>
+	public bool HandleCommand(Commands command)
+	{
+		switch (command)
+		{
+			case Commands.ViewZoom50: m_view.Zoom = 0.5f; return true;
+			case Commands.ViewZoom75: m_view.Zoom = 0.75f; return true;
+			case Commands.ViewZoom100: m_view.Zoom = 1f; return true;
+			case Commands.ViewZoom125: m_view.Zoom = 1.25f; return true;
+			case Commands.ViewZoom150: m_view.Zoom = 1.5f; return true;
+			case Commands.ViewZoom200: m_view.Zoom = 2f; return true;
+			case Commands.ViewZoom400: m_view.Zoom = 4f; return true;
+			case Commands.ViewZoomIn: m_view.Zoom = m_view.Zoom * 1.25f; return true;
+			case Commands.ViewZoomOut: m_view.Zoom = m_view.Zoom / 1.25f; return true;
+			case Commands.EditSelectAll:
+				m_view.DiagramView.Clear();
+				if (m_view.BodyUI != null)
+				{
+					foreach (DiagramElementUI view in m_view.BodyUI.SubElementUIs)
+					{
+						if (view.IsSelectable)
+							m_view.DiagramView.Add(view);
+					}
+				}
+				return true;
+			case Commands.EditDelete:
+			case Commands.EditClear:
+				return DeleteSelection();
+			case Commands.DiagramBringToFront:
+			case Commands.DiagramSendToBack:
+				if (m_node == null)
+					return false;
+				foreach (DiagramElement element in m_view.DiagramView.GetElements())
+				{
+					if (command == Commands.DiagramBringToFront)
+						m_node.Diagram.Body.BringToFront(element);
+					else
+						m_node.Diagram.Body.SendToBack(element);
+				}
+				return true;
+		}
+		return false;
+	}
+
+	/// <summary>
+	/// Deletes the selected elements as one undoable action: body elements from the body,
+	/// lifelines from the header with the body elements that run to them.
+	/// </summary>
+	private bool DeleteSelection()
+	{
+		if (m_node == null)
+			return false;
+		EditContext diagram = m_node.Diagram;
+		SequenceBody body = diagram.Body;
+		ArrayList elements = m_view.DiagramView.GetElements();
+		if (elements.Count == 0)
+			return false;
+		CompositeAction action = new CompositeAction("Delete");
+		ArrayList commands = new ArrayList();
+		foreach (DiagramElement element in elements)
+		{
+			ElementData lifeline = element as ElementData;
+			if (lifeline != null)
+			{
+				body.RemoveRelatedElements(lifeline, commands);
+				diagram.Header.RemoveElement(lifeline);
+				continue;
+			}
+			if (!body.Contains(element))
+				continue;
+			int location = body.GetElementLocation(element);
+			bool deleted = false;
+			object state = body.DeleteElement(element, ref deleted, true);
+			if (deleted)
+				commands.Add(new DeleteCommand(m_node, element, location, state, 10, "Delete"));
+		}
+		foreach (ActionBase command in commands)
+			action.AddAction(command);
+		if (commands.Count > 0)
+			diagram.AddCommandAction(action, true);
+		m_view.DiagramView.Clear();
+		return true;
 	}
 
 	/// <summary>

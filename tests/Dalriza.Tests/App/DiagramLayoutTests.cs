@@ -128,5 +128,25 @@ namespace Dalriza.Tests.App
 				}
 			}
 		}
+
+		[Fact]
+		public void DeletingALifelineFromTheWindowRemovesTheElementsThatRunToIt()
+		{
+			EditContext diagram = BuildDiagram();
+			using (ElementView2 window = new ElementView2((ActionItem)diagram.GetOwner()))
+			{
+				window.DiagramView.Size = new Size(600, 400);
+				window.DiagramView.DiagramView.Select(window.DiagramView.GetMatchingElementUI(m_server));
+
+				Assert.True(window.HandleCommand(Dalriza.SDB.Commands.EditDelete));
+
+				Assert.False(diagram.Header.SubElements.Contains(m_server));
+				Assert.False(diagram.Body.SubElements.Contains(m_call));
+				Assert.False(diagram.Body.SubElements.Contains(m_action));
+				Assert.True(diagram.Body.SubElements.Contains(m_note));
+				Assert.True(diagram.Body.SubElements.Contains(m_timer));
+				Assert.Equal(2, window.DiagramView.BodyUI.SubElementUIs.Count);
+			}
+		}
 	}
 }
