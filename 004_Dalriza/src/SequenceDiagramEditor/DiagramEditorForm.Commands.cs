@@ -8,7 +8,8 @@ namespace SequenceDiagramEditor
 	{
 		// --------------------------------------------------------------------------
 		/// <summary>
-		/// Runs the window's own commands (new items, find and replace, undo, redo); the others go to the base.
+		/// Runs the window's own commands (new items, find and replace, undo, redo); the active diagram view runs
+		/// those it knows (zoom, select all, delete, order), the base the rest.
 		/// </summary>
 		protected override void ExecuteCommand(long commandId)
 		{
@@ -45,7 +46,12 @@ namespace SequenceDiagramEditor
 					}
 					break;
 				default:
-					base.ExecuteCommand(commandId);
+					ElementView2 view = ActiveMdiChild as ElementView2;
+
+					if ((view == null) || !view.HandleCommand((Commands)commandId))
+					{
+						base.ExecuteCommand(commandId);
+					}
 					break;
 			}
 		} // ExecuteCommand

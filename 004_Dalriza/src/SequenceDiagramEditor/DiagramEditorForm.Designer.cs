@@ -70,6 +70,38 @@ namespace SequenceDiagramEditor
 			ButtonTool editReplace = new ButtonTool("EditReplace");
 			editReplace.SharedProps.Caption = "R&eplace...";
 			editReplace.SharedProps.Shortcut = Shortcut.CtrlH;
+			ButtonTool viewZoom50 = new ButtonTool("ViewZoom50");
+			viewZoom50.SharedProps.Caption = "Zoom &50%";
+			ButtonTool viewZoom75 = new ButtonTool("ViewZoom75");
+			viewZoom75.SharedProps.Caption = "Zoom &75%";
+			ButtonTool viewZoom100 = new ButtonTool("ViewZoom100");
+			viewZoom100.SharedProps.Caption = "Zoom &100%";
+			ButtonTool viewZoom125 = new ButtonTool("ViewZoom125");
+			viewZoom125.SharedProps.Caption = "Zoom 12&5%";
+			ButtonTool viewZoom150 = new ButtonTool("ViewZoom150");
+			viewZoom150.SharedProps.Caption = "Zoom 15&0%";
+			ButtonTool viewZoom200 = new ButtonTool("ViewZoom200");
+			viewZoom200.SharedProps.Caption = "Zoom &200%";
+			ButtonTool viewZoom400 = new ButtonTool("ViewZoom400");
+			viewZoom400.SharedProps.Caption = "Zoom &400%";
+			ButtonTool viewZoomIn = new ButtonTool("ViewZoomIn");
+			viewZoomIn.SharedProps.Caption = "Zoom &In";
+			ButtonTool viewZoomOut = new ButtonTool("ViewZoomOut");
+			viewZoomOut.SharedProps.Caption = "Zoom &Out";
+			ButtonTool editSelectAll = new ButtonTool("EditSelectAll");
+			editSelectAll.SharedProps.Caption = "Select &All";
+			ButtonTool editDelete = new ButtonTool("EditDelete");
+			editDelete.SharedProps.Caption = "&Delete";
+			ButtonTool editClear = new ButtonTool("EditClear");
+			editClear.SharedProps.Caption = "Cle&ar";
+			ButtonTool diagramBringToFront = new ButtonTool("DiagramBringToFront");
+			diagramBringToFront.SharedProps.Caption = "Bring to &Front";
+			ButtonTool diagramSendToBack = new ButtonTool("DiagramSendToBack");
+			diagramSendToBack.SharedProps.Caption = "Send to &Back";
+			PopupMenuTool zoomMenu = new PopupMenuTool("ZoomMenu");
+			zoomMenu.SharedProps.Caption = "&Zoom";
+			PopupMenuTool diagramMenu = new PopupMenuTool("DiagramMenu");
+			diagramMenu.SharedProps.Caption = "&Diagram";
 			ButtonTool fileOpen = new ButtonTool("FileOpen");
 			fileOpen.SharedProps.Caption = "&Open...";
 			fileOpen.SharedProps.Shortcut = Shortcut.CtrlO;
@@ -102,18 +134,22 @@ namespace SequenceDiagramEditor
 				fileNewItem, fileNewFolder, fileNewSequenceDiagram, fileNewClassifier,
 				fileOpen, fileSave, fileClose, fileExit,
 				editUndo, editRedo, editFind, editReplace,
+				zoomMenu, diagramMenu,
+				viewZoom50, viewZoom75, viewZoom100, viewZoom125, viewZoom150, viewZoom200, viewZoom400, viewZoomIn, viewZoomOut, editSelectAll, editDelete, editClear, diagramBringToFront, diagramSendToBack,
 				viewDiagramExplorer, viewClassifierExplorer,
 				windowNewApplicationWindow, cascadeWindows,
 				helpHelp, helpContents, helpIndex, helpAbout});
 			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FileClose", "FileExit" });
-			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditFind", "EditReplace" });
-			viewMenu.Tools.AddToolRange(new string[] { "ViewDiagramExplorer", "ViewClassifierExplorer" });
+			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditSelectAll", "EditDelete", "EditClear", "EditFind", "EditReplace" });
+			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
+			diagramMenu.Tools.AddToolRange(new string[] { "DiagramBringToFront", "DiagramSendToBack" });
+			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
 			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpAbout" });
 			UltraToolbar mainMenu = new UltraToolbar("MainMenu");
 			mainMenu.IsMainMenuBar = true;
 			this.m_toolbarsManager.Toolbars.AddRange(new UltraToolbar[] { mainMenu });
-			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "WindowMenu", "HelpMenu" });
+			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "DiagramMenu", "WindowMenu", "HelpMenu" });
 			this.m_toolbarsManager.DockWithinContainer = this;
 			this.m_toolbarsManager.ToolClick += new ToolClickEventHandler(this.m_toolbarsManager_ToolClick);
 			//

@@ -45,6 +45,52 @@ namespace Dalriza.Tests.Shell
 			return null;
 		}
 
+		/// <summary>Runs the program up to its main window, hands the window to act, closes it.</summary>
+		private static bool RunWithTheMainWindow(Action<DiagramEditorForm> act)
+		{
+			bool ran = false;
+			EventHandler idle = delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						act(window);
+						window.Close();
+						return;
+					}
+				}
+			};
+
+			Application.Idle += idle;
+			try
+			{
+				new ApplicationController().Run();
+			}
+			finally
+			{
+				Application.Idle -= idle;
+			}
+
+			return ran;
+		}
+
+		[Fact]
+		public void AZoomCommandOfTheMenuReachesTheActiveDiagramView()
+		{
+			float zoom = 0;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				FindMenuItem(window.MainMenuStrip.Items, "ViewZoom200").PerformClick();
+				zoom = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
+			}));
+
+			Assert.Equal(2f, zoom);
+		}
+
 		[Fact]
 		public void TheNewSequenceDiagramCommandAddsTheNamedDiagramToTheModelAndOpensIt()
 		{
