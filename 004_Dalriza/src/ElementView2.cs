@@ -181,7 +181,12 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			if (lifeline != null)
 			{
 				body.RemoveRelatedElements(lifeline, commands);
-				diagram.Header.RemoveElement(lifeline);
+				int index = diagram.Header.SubElements.IndexOf(lifeline);
+				if (index >= 0)
+				{
+					diagram.Header.RemoveElement(lifeline);
+					commands.Add(new LifelineDeleteCommand(m_node, lifeline, index, "Delete"));
+				}
 				continue;
 			}
 			if (!body.Contains(element))

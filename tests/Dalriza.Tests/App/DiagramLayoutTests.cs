@@ -148,5 +148,28 @@ namespace Dalriza.Tests.App
 				Assert.Equal(2, window.DiagramView.BodyUI.SubElementUIs.Count);
 			}
 		}
+
+		[Fact]
+		public void UndoingTheDeletionBringsTheLifelineAndItsElementsBack()
+		{
+			EditContext diagram = BuildDiagram();
+			ActionItem node = (ActionItem)diagram.GetOwner();
+			DiagramModel model = (DiagramModel)node.Parent;
+			using (ElementView2 window = new ElementView2(node))
+			{
+				window.DiagramView.Size = new Size(600, 400);
+				window.DiagramView.DiagramView.Select(window.DiagramView.GetMatchingElementUI(m_server));
+				Assert.True(window.HandleCommand(Dalriza.SDB.Commands.EditDelete));
+
+				Assert.NotNull(model.UndoManager.Undo());
+				Assert.Equal(new object[] {m_client, m_server}, diagram.Header.SubElements.ToArray());
+				Assert.Equal(new object[] {m_call, m_action, m_note, m_timer}, diagram.Body.SubElements.ToArray());
+				Assert.Same(m_server, m_call.Destination);
+
+				model.UndoManager.Redo();
+				Assert.False(diagram.Header.SubElements.Contains(m_server));
+				Assert.False(diagram.Body.SubElements.Contains(m_call));
+			}
+		}
 	}
 }

@@ -1,0 +1,59 @@
+using Dalriza.SDB;
+
+/// <summary>
+/// Undoable removal of a lifeline from the diagram's header: undo puts it back at its place
+/// among the lifelines; redo removes it again.
+/// </summary>
+public class LifelineDeleteCommand : ActionBase
+{
+	private ModelNode m_document;
+	private ElementData m_lifeline;
+	private int m_index;
+
+	public LifelineDeleteCommand(ModelNode document, ElementData lifeline, int index, string name) : base(name)
+	{
+		m_document = document;
+		m_lifeline = lifeline;
+		m_index = index;
+	}
+
+	public ElementData Lifeline
+	{
+		get {return m_lifeline;}
+	}
+
+	private SequenceHeader Header
+	{
+		get {return m_document == null || m_document.Content == null ? null : m_document.Content.Header;}
+	}
+
+	public override bool CanUndo()
+	{
+		return Header != null;
+	}
+
+	public override bool Undo()
+	{
+		SequenceHeader header = Header;
+		if (header == null || header.SubElements.Contains(m_lifeline))
+			return false;
+		header.SubElements.Insert(System.Math.Min(m_index, header.SubElements.Count), m_lifeline);
+		m_lifeline.Parent = header;
+		header.SetDirty(ModelUpdateEventType.StructuralChange);
+		return true;
+	}
+
+	public override bool CanRedo()
+	{
+		return Header != null;
+	}
+
+	public override bool Redo()
+	{
+		SequenceHeader header = Header;
+		if (header == null || !header.SubElements.Contains(m_lifeline))
+			return false;
+		header.RemoveElement(m_lifeline);
+		return true;
+	}
+}
