@@ -206,6 +206,8 @@ public partial class EditContext : DocumentInfoBase
 			m_header.OModelElements.Insert(index, element);
 			element.Parent = header;
 			SetDirty(ModelUpdateEventType.StructuralChange);
+			if (record)
+				AddCommandAction(new LifelineInsertCommand(GetOwner(), (ElementData)element, index, string.Empty), true);
 			return;
 		}
 		if (location < 0)

@@ -57,3 +57,24 @@ public class LifelineDeleteCommand : ActionBase
 		return true;
 	}
 }
+
+/// <summary>
+/// Undoable insertion of a lifeline into the diagram's header: the removal turned round
+/// (undo takes it out again, redo puts it back at its place).
+/// </summary>
+public class LifelineInsertCommand : LifelineDeleteCommand
+{
+	public LifelineInsertCommand(ModelNode document, ElementData lifeline, int index, string name) : base(document, lifeline, index, name)
+	{
+	}
+
+	public override bool Undo()
+	{
+		return base.Redo();
+	}
+
+	public override bool Redo()
+	{
+		return base.Undo();
+	}
+}

@@ -1,0 +1,67 @@
+using System;
+using Xunit;
+
+namespace Dalriza.Tests.App
+{
+	/// <summary>
+	/// Edits made through a diagram's EditContext with record go into the model's undo history.
+	/// </summary>
+	public class ModelEditTests
+	{
+		private DiagramModel m_model;
+		private EditContext m_diagram;
+		private ObjectElement m_client;
+		private ObjectElement m_server;
+
+		public ModelEditTests()
+		{
+			m_model = new DiagramModel();
+			ActionItem node = new ActionItem("Login");
+			m_model.AddChildNode(node);
+			m_diagram = node.Diagram;
+			m_client = new ObjectElement();
+			m_client.Text = "Client";
+			m_server = new ObjectElement();
+			m_server.Text = "Server";
+			m_diagram.AddHeaderElement(m_client);
+			m_diagram.AddHeaderElement(m_server);
+		}
+
+		[Fact]
+		public void ARecordedMessageIsTakenOutByUndoAndPutBackByRedo()
+		{
+			CallMessage first = new CallMessage();
+			first.Source = m_client;
+			first.Destination = m_server;
+			m_diagram.AddBodyElement(first);
+
+			ReturnMessage reply = new ReturnMessage();
+			reply.Source = m_server;
+			reply.Destination = m_client;
+			m_diagram.InsertElement(reply, -1, true);
+			Assert.Equal(new object[] {first, reply}, m_diagram.Body.SubElements.ToArray());
+
+			Assert.NotNull(m_model.UndoManager.Undo());
+			Assert.Equal(new object[] {first}, m_diagram.Body.SubElements.ToArray());
+
+			Assert.NotNull(m_model.UndoManager.Redo());
+			Assert.Equal(new object[] {first, reply}, m_diagram.Body.SubElements.ToArray());
+		}
+
+		[Fact]
+		public void ARecordedLifelineIsTakenOutByUndoAndPutBackByRedo()
+		{
+			ActorElement user = new ActorElement();
+			user.Text = "User";
+			m_diagram.InsertElement(user, 0, true);
+			Assert.Equal(new object[] {user, m_client, m_server}, m_diagram.Header.SubElements.ToArray());
+
+			Assert.NotNull(m_model.UndoManager.Undo());
+			Assert.Equal(new object[] {m_client, m_server}, m_diagram.Header.SubElements.ToArray());
+
+			Assert.NotNull(m_model.UndoManager.Redo());
+			Assert.Equal(new object[] {user, m_client, m_server}, m_diagram.Header.SubElements.ToArray());
+			Assert.Same(m_diagram.Header, user.Parent);
+		}
+	}
+}
