@@ -222,12 +222,13 @@ public partial class EditContext : DocumentInfoBase
 	}
 
 	/// <summary>
-	/// Puts an element in the place of another (an edit that changes the element's kind).
+	/// Puts an element in the place of another (an edit that changes the element's kind); with record, undoably.
 	/// </summary>
 	public void ReplaceElement(DiagramElement oldElement, DiagramElement newElement, bool record)
 	{
 		DiagramElement container = oldElement.IsHeaderElement ? (DiagramElement)m_header : m_body;
-		container.ReplaceElement(oldElement, newElement);
+		if (container.ReplaceElement(oldElement, newElement) && record)
+			AddCommandAction(new ElementReplaceCommand(container, oldElement, newElement, string.Empty), true);
 	}
 
 	/// <summary>

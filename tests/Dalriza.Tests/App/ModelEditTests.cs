@@ -63,5 +63,29 @@ namespace Dalriza.Tests.App
 			Assert.Equal(new object[] {user, m_client, m_server}, m_diagram.Header.SubElements.ToArray());
 			Assert.Same(m_diagram.Header, user.Parent);
 		}
+
+		[Fact]
+		public void AReplacedElementComesBackByUndo()
+		{
+			CallMessage call = new CallMessage();
+			call.Source = m_client;
+			call.Destination = m_server;
+			ActionElement action = new ActionElement();
+			action.Source = m_server;
+			m_diagram.AddBodyElement(call);
+			m_diagram.AddBodyElement(action);
+
+			CreationMessage creation = new CreationMessage();
+			creation.Source = m_client;
+			creation.Destination = m_server;
+			m_diagram.ReplaceElement(call, creation, true);
+			Assert.Equal(new object[] {creation, action}, m_diagram.Body.SubElements.ToArray());
+
+			Assert.NotNull(m_model.UndoManager.Undo());
+			Assert.Equal(new object[] {call, action}, m_diagram.Body.SubElements.ToArray());
+
+			Assert.NotNull(m_model.UndoManager.Redo());
+			Assert.Equal(new object[] {creation, action}, m_diagram.Body.SubElements.ToArray());
+		}
 	}
 }

@@ -1,0 +1,39 @@
+using Dalriza.SDB;
+
+/// <summary>
+/// Undoable replacement of an element by another in its container (an edit that changes the
+/// element's kind): undo puts the old element back in the new one's place, redo the new one again.
+/// </summary>
+public class ElementReplaceCommand : ActionBase
+{
+	private DiagramElement m_container;
+	private DiagramElement m_oldElement;
+	private DiagramElement m_newElement;
+
+	public ElementReplaceCommand(DiagramElement container, DiagramElement oldElement, DiagramElement newElement, string name) : base(name)
+	{
+		m_container = container;
+		m_oldElement = oldElement;
+		m_newElement = newElement;
+	}
+
+	public override bool CanUndo()
+	{
+		return m_container != null;
+	}
+
+	public override bool Undo()
+	{
+		return m_container.ReplaceElement(m_newElement, m_oldElement);
+	}
+
+	public override bool CanRedo()
+	{
+		return m_container != null;
+	}
+
+	public override bool Redo()
+	{
+		return m_container.ReplaceElement(m_oldElement, m_newElement);
+	}
+}
