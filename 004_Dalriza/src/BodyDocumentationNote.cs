@@ -41,9 +41,9 @@ public class BodyDocumentationNote
 	/// <summary>
 	/// True for the documentation of an element (a scenario's brace), false for the body's own.
 	/// </summary>
-	public bool IsElementDocumentation
+	public bool IsElementDocumentation()
 	{
-		get {return true;}
+		return true;
 	}
 
 	public string DocumentationStatement

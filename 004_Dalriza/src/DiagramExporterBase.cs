@@ -111,17 +111,12 @@ public class DiagramExporterBase : IDiagramExporter
 	}
 
 	/// <summary>
-	/// The part of the diagram a page shows: the page's printable size (without margins),
-	/// divided by the scale.
+	/// The part of the diagram a page shows: the printer's page size (the page's printable size
+	/// without margins, divided by the scale, as the diagram printer computed it) is kept.
 	/// </summary>
-	public virtual Size GetPageSize(PageSettings pageSettings, Size diagramSize, SizeF scale, Size margins)
+	public virtual Size GetPageSize(PageSettings pageSettings, Size pageSize, SizeF scale, Size diagramSize)
 	{
-		Rectangle bounds = pageSettings.Bounds;
-		int width = bounds.Width - pageSettings.Margins.Left - pageSettings.Margins.Right - margins.Width;
-		int height = bounds.Height - pageSettings.Margins.Top - pageSettings.Margins.Bottom - margins.Height;
-		float sx = scale.Width <= 0 ? 1f : scale.Width;
-		float sy = scale.Height <= 0 ? 1f : scale.Height;
-		return new Size(Math.Max(1, (int)(width / sx)), Math.Max(1, (int)(height / sy)));
+		return pageSize;
 	}
 
 	public virtual void SetDiagramPageCount(int horizontalPages, int verticalPages)

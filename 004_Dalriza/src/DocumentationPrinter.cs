@@ -32,26 +32,26 @@ public class DocumentationPrinter : SequenceDiagramPrinter
 		this.forwarder = forwarder;
 		this.window = window;
 
-		this.SetPerformDisplayCorrection(window.PerformDisplayCorrection);
+		this.IsPreview = window.PerformDisplayCorrection;
     }
     #endregion CONSTRUCTOR
 
     #region Graphics
     public override Graphics GetGraphics()
 	{
-		if(Graphics != null)
+		if(CurrentGraphics != null)
 		{
-			return Graphics;
+			return CurrentGraphics;
 		}
 
 		Graphics retValue = this.window.GetMeasurementGraphics();
-		Initialize(retValue);
+		PrepareForPrint(retValue);
 		return retValue;
 	}
 
 	public override void ReleaseGraphics(Graphics graphics)
 	{
-		if(graphics == Graphics)
+		if(graphics == CurrentGraphics)
 		{
 			return; // Do not delete diagram graphics
 		}
@@ -76,15 +76,15 @@ public class DocumentationPrinter : SequenceDiagramPrinter
     public virtual void ExportDiagramHeaderDocumentation(int pageId)
     {
         ArrayList headerDocs = new ArrayList();
-        this.HeaderUI.ElementModel().GetHeaderDocumentation(headerDocs);
+        this.HeaderUI.ElementModel.GetHeaderDocumentation(headerDocs);
         if (headerDocs.Count > 0)
         {
-            window.BeginDiagramHeaderDocumentation(Diagram.GetName(), pageId);
+            window.BeginDiagramHeaderDocumentation(Diagram.GetId(), pageId);
             foreach (NameValuePair doc in headerDocs)
             {
-                window.AddDiagramHeaderDocumentationNote(doc.Name(), doc.Value(), pageId);
+                window.AddDiagramHeaderDocumentationNote(doc.Name, doc.Value, pageId);
             }
-            window.CompleteDiagramHeaderDocumentation(Diagram.GetName());
+            window.CompleteDiagramHeaderDocumentation(Diagram.GetId());
         }
     }
 
@@ -107,7 +107,7 @@ public class DocumentationPrinter : SequenceDiagramPrinter
 
         if (hasDocumentation)
         {
-            window.BeginDiagramDocumentation(Diagram.GetName(), pageId, forwarder.GetUseDefaultMargins());
+            window.BeginDiagramDocumentation(Diagram.GetId(), pageId, forwarder.GetUseDefaultMargins());
             foreach (BodyDocumentationNote doc in bodyDocs)
             {
                 if (doc.DocumentationStatement != null && doc.DocumentationStatement.Length > 0)
@@ -118,7 +118,7 @@ public class DocumentationPrinter : SequenceDiagramPrinter
                     }
                 }
             }
-            window.CompleteDiagramDocumentation(Diagram.GetName());
+            window.CompleteDiagramDocumentation(Diagram.GetId());
         }
     }
     #endregion
@@ -131,8 +131,8 @@ public class DocumentationPrinter : SequenceDiagramPrinter
 		Graphics measurePage = window.GetMeasurementGraphics();
 		try
 		{
-			Initialize(measurePage);
-			this.SetupPenDefaults(measurePage);
+			PrepareForPrint(measurePage);
+			this.SetCurrentGraphics(measurePage);
 
 			PositionElements(this.printDocument);
 
@@ -142,7 +142,7 @@ public class DocumentationPrinter : SequenceDiagramPrinter
 		}
 		finally
 		{
-			base.SetupPenDefaults(null);
+			base.SetCurrentGraphics(null);
             window.ReleaseMeasurementGraphics(measurePage);
 		}
 
@@ -154,7 +154,7 @@ public class DocumentationPrinter : SequenceDiagramPrinter
 		base.QueryPageSettingsHandler(sender, e);
 
 		Size pageSize = GetPageSize(e.PageSettings);
-		pageSize = new Size((int)(pageSize.Width * this.Bounds.Width), (int)(pageSize.Height * this.Bounds.Height));
+		pageSize = new Size((int)(pageSize.Width * this.ScaleFactor.Width), (int)(pageSize.Height * this.ScaleFactor.Height));
 
         int buffer = this.ComputeOffsetForPage(currentPage);
 		window.QueryPageSettings(this.currentPage, e, pageSize, buffer);
@@ -187,12 +187,12 @@ public class DocumentationPrinter : SequenceDiagramPrinter
 	{
 		Size printSize = base.GetPageSize(settings);
 
-		return window.GetPageSize(settings, printSize, this.Graphics, this.Rectangle.Size);
+		return window.GetPageSize(settings, printSize, this.ScaleFactor, this.Rectangle.Size);
 	}
 
 	protected override void DetermineMarginOffsets(Graphics g, PageSettings settings, Rectangle marginBounds, Rectangle printableBounds)
 	{
-		this.MarginOffset = Point.Empty;
+		this.PrintOffset = Point.Empty;
 	}
     #endregion
 

@@ -216,11 +216,7 @@ public class ErrorReporter
 			return false;
 		}
 
-		object model;
-		using (Stream stream = File.OpenRead(path))
-		{
-			model = new BinaryFormatter().Deserialize(stream);
-		}
+		object model = ModelFile.Read(path);
 
 		if ((modelType != null) && !modelType.IsInstanceOfType(model))
 		{
@@ -239,10 +235,7 @@ public class ErrorReporter
 	/// <summary>Writes a model to a file, as LoadModelFromFile reads it.</summary>
 	public void SaveModelToFile(object model, string path)
 	{
-		using (Stream stream = File.Create(path))
-		{
-			new BinaryFormatter().Serialize(stream, model);
-		}
+		ModelFile.Write((ModelNode)model, path);
 
 		FileMRUList.Insert(Path.GetFileNameWithoutExtension(path), path, null, false);
 	}

@@ -199,6 +199,18 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 		this.Rectangle = bounds;
 	}
 
+	/// <summary>
+	/// The diagram is cut into pages: as many columns and rows of pages as its bounds need.
+	/// </summary>
+	protected override int ComputeTotalPageCount(PrintDocument document)
+	{
+		Size pageSize = GetPageSize(document.DefaultPageSettings);
+		int columns = Math.Max(1, (this.Rectangle.Width + pageSize.Width - 1) / Math.Max(1, pageSize.Width));
+		int rows = Math.Max(1, (this.Rectangle.Height + pageSize.Height - 1) / Math.Max(1, pageSize.Height));
+		this.PrintSize = new Size(columns, rows);
+		return columns * rows;
+	}
+
 	protected override bool PrintPage(int currentPage, Graphics g, PageSettings settings, Rectangle marginBounds, Rectangle printBounds)
 	{
 		this.PrintPage(currentPage, g, settings, marginBounds, printBounds, ZLayer.Background);

@@ -134,27 +134,27 @@ public class TextControlDiagramExporter : DiagramExporterBase
 	public override void AddDiagramTitleBeforeDiagram(Guid diagramGUID, string title, ContentLayout run)
 	{
 		m_TextControl.Selection.Start = m_TextControl.Text.Length;
-		object fontFormat = SelectionState.GetFontFormat(m_TextControl.Selection);
+		object fontFormat = SelectionFormatter.Snapshot(m_TextControl.Selection);
 
 		this.ApplyTextFormat(run);
 
 		m_TextControl.Selection.Text = title;
 		m_TextControl.Selection.Text = StringDecoder.DecodeString("P");
 
-		SelectionState.SetFontFormat(m_TextControl.Selection, fontFormat);
+		SelectionFormatter.ApplyFormatting(m_TextControl.Selection, fontFormat);
 	}
 
 	public override void AddDiagramDescriptionBeforeDiagram(Guid diagramGUID, string description, ContentLayout run)
 	{
 		m_TextControl.Selection.Start = m_TextControl.Text.Length;
-		object fontFormat = SelectionState.GetFontFormat(m_TextControl.Selection);
+		object fontFormat = SelectionFormatter.Snapshot(m_TextControl.Selection);
 
 		this.ApplyTextFormat(run);
 
 		m_TextControl.Selection.Text = description;
 		m_TextControl.Selection.Text = StringDecoder.DecodeString("P");
 
-		SelectionState.SetFontFormat(m_TextControl.Selection, fontFormat);
+		SelectionFormatter.ApplyFormatting(m_TextControl.Selection, fontFormat);
 	}
 
 	public override Graphics GetMeasurementGraphics()

@@ -55,10 +55,20 @@ namespace SequenceDiagramEditor
 
         // --------------------------------------------------------------------------
         /// <summary>
-        /// The check before the main form: the application is ready to manage models.
+        /// The check before the main form: registers the types of the model's nodes and diagram
+        /// elements under the keys a model file names them by (their SerializationTypeString), so
+        /// that models can be read; the application is then ready to manage models.
         /// </summary>
         private bool RunCustomCheck()
         {
+            foreach (Type type in typeof(ModelNode).Assembly.GetTypes())
+            {
+                if (typeof(IModelElement).IsAssignableFrom(type) && type.IsClass && !type.IsAbstract && (type.GetConstructor(Type.EmptyTypes) != null))
+                {
+                    TypeRegistry.RegisterType(((IModelElement)Activator.CreateInstance(type)).SerializationTypeString, type);
+                }
+            }
+
             return AllowModelManagement;
         } // RunCustomCheck
     } // ApplicationController

@@ -1,0 +1,43 @@
+using System;
+
+/// <summary>
+/// A model node writes itself to a model file and reads itself back (001's XmlModelWriter and
+/// XmlModelReader): its id, its name, what the node holds, then its child nodes in order, each
+/// under the type key it is registered with (SerializationTypeString, see TypeRegistry).
+/// </summary>
+public abstract partial class ModelNode : IModelElement
+{
+	public virtual void Write(IModelWriter writer, bool containing)
+	{
+		writer.StartModelElement(this, containing);
+		writer.Write("Id", m_id.ToString());
+		writer.Write("Name", aog);
+		WriteContent(writer);
+		writer.Write("Nodes", "Node", m_children);
+		writer.EndModelElement(containing);
+	}
+
+	public virtual void Read(IXmlReader reader, IModelNode node)
+	{
+		SetId(new Guid(reader.String("Id", node)));
+		aog = reader.String("Name", node);
+		while (m_children.Count > 0)
+			RemoveChildNode(m_children[0]);
+		ReadContent(reader, node);
+
+		IModelNode nodes = reader.GetElement(node, "Nodes");
+		for (IModelNode child = reader.GetFirstChild(nodes); child != null; child = reader.GetNextChild(nodes, child))
+			AddChildNode((ModelNode)reader.ExtractElement(child));
+	}
+
+	/// <summary>
+	/// Writes what the node holds besides its children (a diagram node: its diagram).
+	/// </summary>
+	protected virtual void WriteContent(IModelWriter writer)
+	{
+	}
+
+	protected virtual void ReadContent(IXmlReader reader, IModelNode node)
+	{
+	}
+}

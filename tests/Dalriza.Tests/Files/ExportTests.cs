@@ -1,0 +1,132 @@
+using System;
+using System.Drawing;
+using System.Drawing.Printing;
+using System.IO;
+using System.Text;
+using Xunit;
+
+namespace Dalriza.Tests.Files
+{
+	/// <summary>
+	/// A two-lifeline diagram exported through DiagramExporter.Export into each exporter.
+	/// </summary>
+	public class ExportTests : IDisposable
+	{
+		private readonly string m_folder = Path.Combine(Path.GetTempPath(), "dalriza-export-" + Guid.NewGuid().ToString("N"));
+		private DiagramModel m_model;
+		private ActionItem m_node;
+
+		public ExportTests()
+		{
+			Directory.CreateDirectory(m_folder);
+			m_model = new DiagramModel();
+			m_node = new ActionItem("Ordering");
+			m_model.AddChildNode(m_node);
+			EditContext diagram = m_node.Diagram;
+
+			ObjectElement client = new ObjectElement();
+			client.Text = "Client";
+			client.Documentation = "places orders";
+			ObjectElement server = new ObjectElement();
+			server.Text = "Server";
+			diagram.AddHeaderElement(client);
+			diagram.AddHeaderElement(server);
+
+			CallMessage call = new CallMessage();
+			call.Text = "placeOrder";
+			call.Source = client;
+			call.Destination = server;
+			call.Documentation = "the order goes to the server";
+			diagram.AddBodyElement(call);
+		}
+
+		public void Dispose()
+		{
+			Directory.Delete(m_folder, true);
+		}
+
+		/// <summary>
+		/// Exports the diagram; false where no printer is installed: the diagram is laid out on a
+		/// printer's pages, and with none (no print queue under Mono) the export ends in the printer
+		/// error that the program reports.
+		/// </summary>
+		private bool Export(IDiagramExporter target)
+		{
+			DiagramExporter exporter = new DiagramExporter(m_model);
+			exporter.AddDiagram(m_node.Id);
+			exporter.SetIncludeTableOfContents(true);
+			exporter.SetIncludeDiagrams(true);
+			exporter.SetExportDocument(target);
+			if (PrinterSettings.InstalledPrinters.Count == 0)
+			{
+				Assert.Throws<InvalidPrinterException>(() => exporter.Export());
+				return false;
+			}
+			Assert.True(exporter.Export());
+			return true;
+		}
+
+		[Fact]
+		public void PdfHoldsTheDiagramPagesAndNames()
+		{
+			string path = Path.Combine(m_folder, "diagram.pdf");
+			using (PdfDiagramExporter pdf = new PdfDiagramExporter())
+			{
+				if (!Export(pdf))
+					return;
+				Assert.True(pdf.GetDocument().PageCount >= 1);
+				pdf.GetDocument().Save(path);
+			}
+
+			string text = Encoding.GetEncoding("ISO-8859-1").GetString(File.ReadAllBytes(path));
+			Assert.StartsWith("%PDF-", text);
+			Assert.Contains("/Type /Page", text);
+			Assert.Contains("Ordering", text);
+			Assert.Contains("(Client)", text);
+			Assert.Contains("(placeOrder)", text);
+			Assert.Contains("/Subtype /Image", text);
+		}
+
+		[Fact]
+		public void RtfHoldsTheElementNamesAndTheDocumentationTable()
+		{
+			string rtf;
+			using (TextControlDiagramExporter textExporter = new TextControlDiagramExporter())
+			{
+				if (!Export(textExporter))
+					return;
+				rtf = textExporter.Output;
+			}
+
+			Assert.StartsWith("{\\rtf", rtf);
+			Assert.Contains("Client", rtf);
+			Assert.Contains("places orders", rtf);
+			Assert.Contains("placeOrder", rtf);
+			Assert.Contains("\\trowd", rtf);
+			Assert.Contains("\\pict", rtf);
+		}
+
+		[Fact]
+		public void PngPagesAreWrittenAndNotBlank()
+		{
+			using (PngPageExporter png = new PngPageExporter(m_folder))
+			{
+				if (!Export(png))
+					return;
+			}
+
+			string[] pages = Directory.GetFiles(m_folder, "*.png");
+			Assert.NotEmpty(pages);
+			Assert.Contains("Ordering Page 1.png", Path.GetFileName(pages[0]));
+			using (Bitmap page = new Bitmap(pages[0]))
+			{
+				int dark = 0;
+				for (int x = 0; x < page.Width; x += 2)
+					for (int y = 0; y < page.Height; y += 2)
+						if (page.GetPixel(x, y).GetBrightness() < 0.5f)
+							dark++;
+				Assert.True(dark > 50, "the page shows the diagram (" + dark + " dark pixels)");
+			}
+		}
+	}
+}

@@ -1,0 +1,98 @@
+using System;
+using System.IO;
+using System.Reflection;
+using System.Xml;
+using SequenceDiagramEditor;
+using Xunit;
+
+namespace Dalriza.Tests.Files
+{
+	/// <summary>
+	/// A model saved to a file and opened again, as the controller's save and open commands do.
+	/// </summary>
+	public class ModelFileTests : IDisposable
+	{
+		private readonly string m_folder = Path.Combine(Path.GetTempPath(), "dalriza-model-" + Guid.NewGuid().ToString("N"));
+
+		public ModelFileTests()
+		{
+			Directory.CreateDirectory(m_folder);
+			// The start registers the model's types (the controller's check before the main form).
+			typeof(ApplicationController).GetMethod("RunCustomCheck", BindingFlags.NonPublic | BindingFlags.Instance)
+				.Invoke(new ApplicationController(), null);
+		}
+
+		public void Dispose()
+		{
+			Directory.Delete(m_folder, true);
+		}
+
+		[Fact]
+		public void ASavedModelOpensAgainEqual()
+		{
+			DiagramModel model = new DiagramModel();
+			ActionItem node = (ActionItem)model.ChildNodes[0];
+			node.Name = "Ordering";
+			EditContext diagram = node.Diagram;
+			diagram.Title = "Placing an order";
+			ObjectElement client = new ObjectElement();
+			client.Text = "Client";
+			client.Documentation = "places orders";
+			ObjectElement server = new ObjectElement();
+			server.Text = "Server";
+			diagram.AddHeaderElement(client);
+			diagram.AddHeaderElement(server);
+			CallMessage call = new CallMessage();
+			call.Text = "placeOrder";
+			call.Source = client;
+			call.Destination = server;
+			ActionElement action = new ActionElement();
+			action.Name = "check stock";
+			action.Source = server;
+			diagram.AddBodyElement(call);
+			diagram.AddBodyElement(action);
+			model.AddChildNode(new ActionItem("Shipping"));
+
+			string path = Path.Combine(m_folder, "orders.sdx");
+			ModelFile.Write(model, path);
+			DiagramModel opened = (DiagramModel)ModelFile.Read(path);
+
+			Assert.False(opened.IsModified);
+			Assert.Equal(2, opened.ChildNodes.Count);
+			Assert.Equal("Shipping", opened.ChildNodes[1].Name);
+			ActionItem openedNode = (ActionItem)opened.ChildNodes[0];
+			Assert.Equal("Ordering", openedNode.Name);
+			Assert.Equal(node.Id, openedNode.Id);
+			EditContext openedDiagram = openedNode.Diagram;
+			Assert.Equal("Placing an order", openedDiagram.Title);
+
+			Assert.Equal(2, openedDiagram.Header.SubElements.Count);
+			ObjectElement openedClient = (ObjectElement)openedDiagram.Header.SubElements[0];
+			ObjectElement openedServer = (ObjectElement)openedDiagram.Header.SubElements[1];
+			Assert.Equal("Client", openedClient.Text);
+			Assert.Equal("places orders", openedClient.Documentation);
+			Assert.Equal("Server", openedServer.Text);
+
+			Assert.Equal(2, openedDiagram.Body.SubElements.Count);
+			CallMessage openedCall = Assert.IsType<CallMessage>(openedDiagram.Body.SubElements[0]);
+			ActionElement openedAction = Assert.IsType<ActionElement>(openedDiagram.Body.SubElements[1]);
+			Assert.Equal("placeOrder", openedCall.Text);
+			Assert.Same(openedClient, openedCall.Source);
+			Assert.Same(openedServer, openedCall.Destination);
+			Assert.Equal("check stock", openedAction.Name);
+			Assert.Same(openedServer, openedAction.Source);
+		}
+
+		[Fact]
+		public void AFileThatIsNotAModelIsRefused()
+		{
+			string text = Path.Combine(m_folder, "notes.txt");
+			File.WriteAllText(text, "not a model");
+			Assert.Throws<XmlException>(() => ModelFile.Read(text));
+
+			string other = Path.Combine(m_folder, "page.xml");
+			File.WriteAllText(other, "<html><body>not a model</body></html>");
+			Assert.Throws<UnknownTypeException>(() => ModelFile.Read(other));
+		}
+	}
+}
