@@ -10,6 +10,6 @@ public class LocalizedText
 	/// <summary>Formats the text of the key (its default text) with the arguments.</summary>
 	public static string Format(string key, string defaultText, object[] args)
 	{
-		return string.Format(StringDecoder.DecodeString(defaultText), args);
+		return string.Format(defaultText, args);
 	}
 }

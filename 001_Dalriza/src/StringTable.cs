@@ -1,6 +1,7 @@
 /// <summary>
 /// Stands in for the program's table of hidden strings, which the first commit calls but does not hold: each call
-/// hands its text on to StringDecoder.DecodeString; the named entries are keys that stand for their own text.
+/// returns its text unchanged (the program's own StringDecoder is 004's and out of this part's reach); the named
+/// entries are keys that stand for their own text.
 /// </summary>
 public static class StringTable
 {
@@ -19,21 +20,21 @@ public static class StringTable
 	public const string StoreWriter_NotInt16 = "StoreWriter_NotInt16";
 	public const string NORMAL_DATABASE_COLUMN_ORDINAL = "NORMAL_DATABASE_COLUMN_ORDINAL";
 
-	/// <summary>Hands the text on to StringDecoder.DecodeString.</summary>
+	/// <summary>Returns the text unchanged.</summary>
 	public static string GetString(string text)
 	{
-		return StringDecoder.DecodeString(text);
+		return text;
 	}
 
-	/// <summary>Hands the text on to StringDecoder.DecodeString.</summary>
+	/// <summary>Returns the text unchanged.</summary>
 	public static string Get(string text)
 	{
-		return StringDecoder.DecodeString(text);
+		return text;
 	}
 
-	/// <summary>Hands the text on to StringDecoder.DecodeString.</summary>
+	/// <summary>Returns the text unchanged.</summary>
 	public static string a(string text)
 	{
-		return StringDecoder.DecodeString(text);
+		return text;
 	}
 }
