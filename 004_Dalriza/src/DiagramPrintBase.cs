@@ -183,7 +183,7 @@ public class DiagramPrintBase : IDiagramView, IDisposable
 		else if (printDocument != null)
 		{
 			System.Drawing.Graphics printerGraphics =
-				printDocument.PrinterSettings.CreateMeasurementGraphics();
+				CreateMeasurementGraphics();
 			this.PrepareForPrint(printerGraphics);
 			return printerGraphics;
 		}
@@ -197,6 +197,26 @@ public class DiagramPrintBase : IDiagramView, IDisposable
 	{
 		if (g == mGraphics) return;
 		g.Dispose();
+	}
+	
+	/// <summary>
+	/// The printer's measurement graphics; where the runtime cannot make one (Mono has no
+	/// PrinterSettings.CreateMeasurementGraphics), a graphics at the printer's resolution.
+	/// </summary>
+	private System.Drawing.Graphics CreateMeasurementGraphics()
+	{
+		try
+		{
+			return printDocument.PrinterSettings.CreateMeasurementGraphics();
+		}
+		catch (NotImplementedException)
+		{
+			Bitmap bitmap = new Bitmap(1, 1);
+			PrinterResolution resolution = printDocument.DefaultPageSettings.PrinterResolution;
+			if (resolution.X > 0 && resolution.Y > 0)
+				bitmap.SetResolution(resolution.X, resolution.Y);
+			return System.Drawing.Graphics.FromImage(bitmap);
+		}
 	}
 	
 	protected void PrepareForPrint(System.Drawing.Graphics pGraphics)
@@ -264,7 +284,7 @@ public class DiagramPrintBase : IDiagramView, IDisposable
 		Update(ModelUpdateEventType.ModelChange);
 
 		System.Drawing.Graphics printGraphics =
-			printDocument.PrinterSettings.CreateMeasurementGraphics();
+			CreateMeasurementGraphics();
 		try
 		{
 			PrepareForPrint(printGraphics);
