@@ -59,7 +59,7 @@ public partial class PngExportDialog : Form
     exporter.SetExportAllPages(false);
     exporter.SetPageMargins(this.PageMargins);
     exporter.SetIncludeTableOfContents(false);
-    exporter.SetScaleOption(Dalriza.DefaultableBoolean.False);
+    exporter.SetScaleOption(DefaultableBoolean.False);
     exporter.SetCenterOption(CheckStateConverter.ToDefaultableBoolean(this.FooterCheckState));
     exporter.SetOrientationOption(CheckStateConverter.ToDefaultableBoolean(this.HeaderCheckState));
     exporter.SetIncludeDiagrams(this.IncludeDescription);
@@ -156,7 +156,7 @@ public partial class PngExportDialog : Form
     Preferences preferences = SettingsRegistry.GetPreferences();
     ArrayList diagramIds = new ArrayList();
     foreach (ModelNode node in this._diagramIds)
-      diagramIds.Add((object) node.GetId());
+      diagramIds.Add((object) node.Id);
     bool changed = true;
     if (preferences.Contains("Printing.SelectedDiagramIds"))
     {
@@ -221,7 +221,7 @@ public partial class PngExportDialog : Form
     this.lbDiagrams.BeginUpdate();
     this.lbDiagrams.Items.Clear();
     foreach (ModelNode node in this._diagramIds)
-      this.lbDiagrams.Items.Add((object) node.GetLabel(false));
+      this.lbDiagrams.Items.Add((object) node.Name);
     this.lbDiagrams.EndUpdate();
     this.tv.RefreshTree();
     this.btnRemoveDiagram.Enabled = false;
@@ -313,7 +313,7 @@ public partial class PngExportDialog : Form
         }
         if (!Directory.Exists(path))
         {
-          DialogResult dialogResult = DrawingHelpers.ShowMessage("The folder \"" + path + "\" does not exist. Do you want to create it?", StringDecoder.DecodeString("\u00137;=?z\u001F\"*5(."), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1);
+          DialogResult dialogResult = DialogService.Show("The folder \"" + path + "\" does not exist. Do you want to create it?", StringDecoder.DecodeString("\u00137;=?z\u001F\"*5(."), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1);
           if (dialogResult == DialogResult.No)
           {
             this.txtOutputFolder.Focus();

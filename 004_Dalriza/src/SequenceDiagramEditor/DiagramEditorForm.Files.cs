@@ -33,17 +33,23 @@ namespace SequenceDiagramEditor
 					PrintDiagram(new DiagramPrinter(), true);
 					return true;
 				case Commands.FileExportToPDF:
-					ExportDiagrams(new PdfDiagramExporter(), "PDF (*.pdf)|*.pdf");
+					ExportDiagrams(CreateExporter(), new PdfDiagramExporter(), "PDF (*.pdf)|*.pdf");
 					return true;
 				case Commands.FileExportToRTF:
-					ExportDiagrams(new TextControlDiagramExporter(), "RTF (*.rtf)|*.rtf");
+					ExportDiagrams(CreateExporter(), new TextControlDiagramExporter(), "RTF (*.rtf)|*.rtf");
 					return true;
 				case Commands.FileExportToImage:
-					using (FolderBrowserDialog dialog = new FolderBrowserDialog())
+					using (PngExportDialog dialog = new PngExportDialog(ModelObject))
 					{
 						if (dialog.ShowDialog(this) == DialogResult.OK)
 						{
-							ExportDiagrams(new PngPageExporter(dialog.SelectedPath), null);
+							DiagramExporter exporter = new DiagramExporter(ModelObject);
+							foreach (ModelNode node in dialog.GetSelectedItems())
+							{
+								exporter.AddDiagram(node.Id);
+							}
+							dialog.ApplyPrintOptions(exporter);
+							ExportDiagrams(exporter, new PngPageExporter(dialog.FolderPath), null);
 						}
 					}
 					return true;
@@ -146,10 +152,31 @@ namespace SequenceDiagramEditor
 
 		// --------------------------------------------------------------------------
 		/// <summary>
-		/// Exports the active diagram (or all diagrams of the model) through DiagramExporter into
-		/// the exporter; a file exporter's result is saved where the save dialog says.
+		/// An export of the active diagram (or of all diagrams of the model), with the table of
+		/// contents and the diagrams' documentation.
 		/// </summary>
-		private void ExportDiagrams(IDiagramExporter target, string filter)
+		private DiagramExporter CreateExporter()
+		{
+			DiagramExporter exporter = new DiagramExporter(ModelObject);
+			if (ActiveDiagramNode != null)
+			{
+				exporter.AddDiagram(ActiveDiagramNode.Id);
+			}
+			else
+			{
+				AddDiagrams(exporter, ModelObject);
+			}
+			exporter.SetIncludeTableOfContents(true);
+			exporter.SetIncludeDiagrams(true);
+			return exporter;
+		} // CreateExporter
+
+		// --------------------------------------------------------------------------
+		/// <summary>
+		/// Exports through DiagramExporter into the exporter; a file exporter's result is saved
+		/// where the save dialog says. With no printer, the printer error.
+		/// </summary>
+		private void ExportDiagrams(DiagramExporter exporter, IDiagramExporter target, string filter)
 		{
 			string path = null;
 
@@ -167,19 +194,7 @@ namespace SequenceDiagramEditor
 				}
 			}
 
-			DiagramExporter exporter = new DiagramExporter(ModelObject);
-			if (ActiveDiagramNode != null)
-			{
-				exporter.AddDiagram(ActiveDiagramNode.Id);
-			}
-			else
-			{
-				AddDiagrams(exporter, ModelObject);
-			}
-			exporter.SetIncludeTableOfContents(true);
-			exporter.SetIncludeDiagrams(true);
 			exporter.SetExportDocument(target);
-
 			try
 			{
 				if (exporter.Export() && (path != null))
