@@ -31,8 +31,8 @@ public partial class EditContext : IModelElement
 
 	public void Read(IXmlReader reader, IModelNode node)
 	{
-		m_title = reader.String("Title", node);
-		m_description = reader.String("Description", node);
+		m_title = Text(reader.String("Title", node));
+		m_description = Text(reader.String("Description", node));
 		m_showTitle = XmlConvert.ToBoolean(reader.String("ShowTitle", node));
 		m_showDescription = XmlConvert.ToBoolean(reader.String("ShowDescription", node));
 		m_noteLevel = (NoteDisplayLevel)Enum.Parse(typeof(NoteDisplayLevel), reader.String("NoteLevel", node));
@@ -45,5 +45,13 @@ public partial class EditContext : IModelElement
 			AddBodyElement((ElementBase)reader.ExtractElement(child));
 
 		Element2.ResolveReferences(this);
+	}
+
+	/// <summary>
+	/// An empty value reads back as no text (null): it is the empty text.
+	/// </summary>
+	private static string Text(string value)
+	{
+		return value == null ? string.Empty : value;
 	}
 }

@@ -42,6 +42,8 @@ public abstract partial class Element2 : IModelElement
 			if (property == null || !IsStored(property))
 				continue;
 			string text = reader.String(child.Name, node);
+			if (text == null)
+				text = string.Empty;
 			if (typeof(Element2).IsAssignableFrom(property.PropertyType))
 			{
 				if (s_references == null)

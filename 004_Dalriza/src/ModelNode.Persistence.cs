@@ -20,7 +20,8 @@ public abstract partial class ModelNode : IModelElement
 	public virtual void Read(IXmlReader reader, IModelNode node)
 	{
 		SetId(new Guid(reader.String("Id", node)));
-		aog = reader.String("Name", node);
+		string name = reader.String("Name", node);
+		aog = name == null ? string.Empty : name;
 		while (m_children.Count > 0)
 			RemoveChildNode(m_children[0]);
 		ReadContent(reader, node);

@@ -65,6 +65,8 @@ namespace Dalriza.Tests.Files
 			Assert.Equal(node.Id, openedNode.Id);
 			EditContext openedDiagram = openedNode.Diagram;
 			Assert.Equal("Placing an order", openedDiagram.Title);
+			Assert.Equal(string.Empty, openedDiagram.Description);
+			Assert.Equal(string.Empty, ((ActionItem)opened.ChildNodes[1]).Diagram.Title);
 
 			Assert.Equal(2, openedDiagram.Header.SubElements.Count);
 			ObjectElement openedClient = (ObjectElement)openedDiagram.Header.SubElements[0];
