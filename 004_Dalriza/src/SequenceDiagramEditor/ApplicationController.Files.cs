@@ -29,6 +29,15 @@ namespace SequenceDiagramEditor
         {
             ModelEditorFormBase form = Form.ActiveForm as ModelEditorFormBase;
 
+            // Without a window manager (Xvfb) no form is active: the model window with the focus.
+            foreach (Form modelForm in ModelForms)
+            {
+                if ((form == null) && modelForm.ContainsFocus)
+                {
+                    form = modelForm as ModelEditorFormBase;
+                }
+            }
+
             if ((form == null) || (form.ModelObject == null))
             {
                 return;
