@@ -49,7 +49,7 @@ namespace Dalriza.Tests.Shell
 		private static bool RunWithTheMainWindow(Action<DiagramEditorForm> act)
 		{
 			bool ran = false;
-			EventHandler idle = delegate
+			EventHandler step = delegate
 			{
 				foreach (Form form in Application.OpenForms)
 				{
@@ -64,15 +64,7 @@ namespace Dalriza.Tests.Shell
 				}
 			};
 
-			Application.Idle += idle;
-			try
-			{
-				new ApplicationController().Run();
-			}
-			finally
-			{
-				Application.Idle -= idle;
-			}
+			ProgramDriver.Run(step);
 
 			return ran;
 		}
@@ -95,12 +87,13 @@ namespace Dalriza.Tests.Shell
 		public void TheNewSequenceDiagramCommandAddsTheNamedDiagramToTheModelAndOpensIt()
 		{
 			bool ran = false;
+			bool commandDone = false;
 			bool acceptsAnEmptyName = true;
 			ModelNode added = null;
 			int views = 0;
 			string selectedInTree = null;
 
-			EventHandler idle = delegate
+			EventHandler step = delegate
 			{
 				foreach (Form form in Application.OpenForms)
 				{
@@ -125,9 +118,19 @@ namespace Dalriza.Tests.Shell
 					DiagramEditorForm window = form as DiagramEditorForm;
 					if ((window != null) && window.Visible && !ran)
 					{
+						// The command's dialog is modal: click later, so that this step returns and the
+						// next steps answer the dialog.
 						ran = true;
-						FindMenuItem(window.MainMenuStrip.Items, "FileNewSequenceDiagram").PerformClick();
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							FindMenuItem(window.MainMenuStrip.Items, "FileNewSequenceDiagram").PerformClick();
+							commandDone = true;
+						}));
+						return;
+					}
 
+					if ((window != null) && commandDone)
+					{
 						foreach (ModelNode child in window.ModelObject.ChildNodes)
 						{
 							if (child.Name == "Orders")
@@ -143,15 +146,7 @@ namespace Dalriza.Tests.Shell
 				}
 			};
 
-			Application.Idle += idle;
-			try
-			{
-				new ApplicationController().Run();
-			}
-			finally
-			{
-				Application.Idle -= idle;
-			}
+			ProgramDriver.Run(step);
 
 			Assert.True(ran);
 			Assert.False(acceptsAnEmptyName);

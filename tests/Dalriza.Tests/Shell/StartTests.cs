@@ -28,7 +28,7 @@ namespace Dalriza.Tests.Shell
 		{
 			DiagramEditorForm window = null;
 			bool dialogShown = false;
-			EventHandler idle = delegate
+			EventHandler step = delegate
 			{
 				foreach (Form form in Application.OpenForms)
 				{
@@ -55,15 +55,7 @@ namespace Dalriza.Tests.Shell
 				}
 			};
 
-			Application.Idle += idle;
-			try
-			{
-				new ApplicationController().Run();
-			}
-			finally
-			{
-				Application.Idle -= idle;
-			}
+			ProgramDriver.Run(step);
 
 			startDialogShown = dialogShown;
 			return window;
