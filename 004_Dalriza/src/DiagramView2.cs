@@ -361,8 +361,36 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 			if (item.Element != null)
 				elements.Add(item.Element);
 		}
-		if (elements.Count > 0)
+		if (elements.Count > 0 && copy)
 			diagram.Body.PasteElements(target.Location, diagram.Body, elements, copy, true);
+		else if (elements.Count > 0)
+			MoveFlowElements(target.Location, elements);
+	}
+
+	/// <summary>
+	/// Moves body elements to an insertion position (the paste rules place it as if they were taken out
+	/// first), as one undoable action: undo takes them from there and puts each back where it stood.
+	/// </summary>
+	public void MoveFlowElements(int location, ArrayList elements)
+	{
+		EditContext diagram = SequenceDiagram;
+		SequenceBody body = diagram.Body;
+		CompositeAction action = new CompositeAction("Move");
+		SequenceElementList moved = new SequenceElementList(diagram);
+		int removed = 0;
+		foreach (DiagramElement element in body.SubElements)
+		{
+			if (!elements.Contains(element))
+				continue;
+			action.AddAction(new DeleteCommand(diagram.GetOwner(), element, body.GetElementLocation(element) - removed, null, 10, "Move"));
+			removed += element.TotalInsertionPositions;
+			moved.AddElement((Element2)element);
+		}
+		if (moved.Elements.Count == 0)
+			return;
+		body.PasteElements(location, body, moved.Elements, false, false);
+		action.AddAction(new InsertCommand(diagram, diagram.GetOwner(), moved, new DropTarget(body.GetElementLocation((DiagramElement)moved.Elements[0]), InsertionPositionArea.Body), 10, "Move"));
+		diagram.AddCommandAction(action, true);
 	}
 
 	/// <summary>

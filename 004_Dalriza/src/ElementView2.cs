@@ -144,6 +144,11 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			case Commands.EditDelete:
 			case Commands.EditClear:
 				return DeleteSelection();
+			case Commands.EditCut:
+			case Commands.EditCopy:
+				return CopySelection(command == Commands.EditCut);
+			case Commands.EditPaste:
+				return PasteClipboard();
 			case Commands.DiagramBringToFront:
 			case Commands.DiagramSendToBack:
 				if (m_node == null)
@@ -157,7 +162,135 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				}
 				return true;
 		}
-		return false;
+		ElementBase newElement = CreateElement(command);
+		if (newElement == null || m_node == null)
+			return false;
+		InsertAtSelection(newElement);
+		return true;
+	}
+
+	/// <summary>
+	/// A new element of the kind a SequenceDiagramAdd command names, or null for other commands.
+	/// </summary>
+	private static ElementBase CreateElement(Commands command)
+	{
+		switch (command)
+		{
+			case Commands.SequenceDiagramAddMessage: return new MessageDefinition();
+			case Commands.SequenceDiagramAddCallMessage: return new CallMessage();
+			case Commands.SequenceDiagramAddAsynchronousMessage:
+				CallMessage message = new CallMessage();
+				message.IsAsynchronous = true;
+				return message;
+			case Commands.SequenceDiagramAddReturnMessage: return new ReturnMessage();
+			case Commands.SequenceDiagramAddCreateMessage: return new CreationMessage();
+			case Commands.SequenceDiagramAddDestroyMessage: return new DestructionMessage();
+			case Commands.SequenceDiagramAddDestroyElement: return new EndMessage();
+			case Commands.SequenceDiagramAddAction: return new ActionElement();
+			case Commands.SequenceDiagramAddState: return new Attribute2();
+			case Commands.SequenceDiagramAddSteadyState: return new BarElement();
+			case Commands.SequenceDiagramAddFlowNote: return new NoteElement2();
+			case Commands.SequenceDiagramFreeNoteInsert: return new FreeNote();
+			case Commands.SequenceDiagramAddSubDiagram: return new ReferenceMarkerModel();
+			case Commands.SequenceDiagramAddBlock: return new BlockStart();
+			case Commands.SequenceDiagramAddBlockEnd: return new BlockEnd();
+			case Commands.SequenceDiagramAddScenarioStart: return new DocumentedElement();
+			case Commands.SequenceDiagramAddTimerStart: return new TimerSet();
+			case Commands.SequenceDiagramAddTimerStop: return new TimerReset();
+			case Commands.SequenceDiagramAddTimerExpiration: return new TimerSignal();
+		}
+		return null;
+	}
+
+	/// <summary>
+	/// Puts a new element into the body after the selection (at the end when no body element is
+	/// selected), undoably, on the selected lifeline (or the selected element's) and the one right of it,
+	/// and selects its view.
+	/// </summary>
+	private void InsertAtSelection(ElementBase element)
+	{
+		EditContext diagram = m_node.Diagram;
+		ArrayList lifelines = diagram.Header.SubElements;
+		ElementData source = null;
+		foreach (DiagramElement selected in m_view.DiagramView.GetElements())
+		{
+			if (selected is ElementData)
+				source = (ElementData)selected;
+			else if (selected is ElementBase && ((ElementBase)selected).Source != null)
+				source = ((ElementBase)selected).Source;
+		}
+		if (source == null && lifelines.Count > 0)
+			source = (ElementData)lifelines[0];
+		if (source != null)
+		{
+			int index = lifelines.IndexOf(source);
+			element.Source = source;
+			element.Destination = (ElementData)lifelines[index + 1 < lifelines.Count ? index + 1 : Math.Max(0, index - 1)];
+		}
+		diagram.InsertElement(element, SelectionEnd(), true);
+		m_view.DiagramView.Select(m_view.GetMatchingElementUI(element));
+	}
+
+	/// <summary>
+	/// The insertion position right after the last selected body element, or -1 (the end).
+	/// </summary>
+	private int SelectionEnd()
+	{
+		SequenceBody body = m_node.Diagram.Body;
+		int location = -1;
+		foreach (DiagramElement selected in m_view.DiagramView.GetElements())
+		{
+			if (body.Contains(selected))
+				location = Math.Max(location, body.GetElementLocation(selected) + selected.TotalInsertionPositions);
+		}
+		return location;
+	}
+
+	private ArrayList m_clipboard = new ArrayList();
+	private bool m_clipboardCut;
+
+	/// <summary>
+	/// Keeps the selected body elements for a paste; a cut marks them (the view hatches them) and
+	/// the paste moves them.
+	/// </summary>
+	private bool CopySelection(bool cut)
+	{
+		if (m_node == null)
+			return false;
+		m_clipboard.Clear();
+		foreach (DiagramElement element in m_view.DiagramView.GetElements())
+		{
+			if (m_node.Diagram.Body.Contains(element))
+				m_clipboard.Add(element);
+		}
+		m_clipboardCut = cut;
+		m_view.CutElements.Clear();
+		if (cut)
+			m_view.CutElements.AddRange(m_clipboard);
+		m_view.Invalidate();
+		return m_clipboard.Count > 0;
+	}
+
+	/// <summary>
+	/// Pastes the kept elements after the selection: copies of copied elements, the cut elements
+	/// themselves (moved there; later pastes copy them).
+	/// </summary>
+	private bool PasteClipboard()
+	{
+		if (m_node == null || m_clipboard.Count == 0)
+			return false;
+		SequenceBody body = m_node.Diagram.Body;
+		int location = SelectionEnd();
+		if (location < 0)
+			location = body.GetInsertionPositions();
+		if (m_clipboardCut)
+			m_view.MoveFlowElements(location, m_clipboard);
+		else
+			body.PasteElements(location, body, m_clipboard, true, true);
+		m_clipboardCut = false;
+		m_view.CutElements.Clear();
+		m_view.Invalidate();
+		return true;
 	}
 
 	/// <summary>
