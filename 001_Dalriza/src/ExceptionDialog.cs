@@ -30,12 +30,17 @@ public class ExceptionDialog : Form {
         this.exception = exception;
         this.applicationName = applicationName;
         this.organizationName = organizationName;
-        this.introLabel.Text = this.introLabel.Text.Replace(StringTable.Get(""), this.organizationName).Replace(StringTable.Get(""), this.applicationName);
-        this.detailsLabel.Text = this.detailsLabel.Text.Replace(StringTable.Get(""), this.organizationName).Replace(StringTable.Get(""), this.applicationName);
-        this.titleLabel.Text = this.titleLabel.Text.Replace(StringTable.Get(""), this.organizationName).Replace(StringTable.Get(""), this.applicationName);
-        this.descriptionLabel.Text = this.descriptionLabel.Text.Replace(StringTable.Get(""), this.organizationName).Replace(StringTable.Get(""), this.applicationName);
-        this.reportLinkLabel.Text = this.reportLinkLabel.Text.Replace(StringTable.Get(""), this.organizationName).Replace(StringTable.Get(""), this.applicationName);
+        this.introLabel.Text = ReplaceToken(ReplaceToken(this.introLabel.Text, StringTable.Get(""), this.organizationName), StringTable.Get(""), this.applicationName);
+        this.detailsLabel.Text = ReplaceToken(ReplaceToken(this.detailsLabel.Text, StringTable.Get(""), this.organizationName), StringTable.Get(""), this.applicationName);
+        this.titleLabel.Text = ReplaceToken(ReplaceToken(this.titleLabel.Text, StringTable.Get(""), this.organizationName), StringTable.Get(""), this.applicationName);
+        this.descriptionLabel.Text = ReplaceToken(ReplaceToken(this.descriptionLabel.Text, StringTable.Get(""), this.organizationName), StringTable.Get(""), this.applicationName);
+        this.reportLinkLabel.Text = ReplaceToken(ReplaceToken(this.reportLinkLabel.Text, StringTable.Get(""), this.organizationName), StringTable.Get(""), this.applicationName);
         this.report = this.CreateExceptionReport(errorCode, exception, context);
+    }
+
+    /// <summary>Puts the value in the place of the token; a text without a token (an empty one) stays.</summary>
+    private static string ReplaceToken(string text, string token, string value) {
+        return (token.Length == 0) ? text : text.Replace(token, value);
     }
 
     protected virtual string CreateExceptionReport(int errorCode, Exception exception, string context) {
