@@ -1,0 +1,115 @@
+using System;
+using System.Reflection;
+using System.Windows.Forms;
+using Microsoft.Win32;
+using SequenceDiagramEditor;
+using Xunit;
+
+namespace Dalriza.Tests.Find
+{
+	/// <summary>
+	/// Find from the main window's menu: going to a match opens its diagram and selects the element.
+	/// </summary>
+	public class FindFromTheMenuTests : IDisposable
+	{
+		private readonly string m_keyPath = @"Software\Dalriza\Tests\" + Guid.NewGuid().ToString("N");
+
+		public FindFromTheMenuTests()
+		{
+			ErrorReporter.RegistryKeyPath = m_keyPath;
+			TheRegistryDataManager settings = new TheRegistryDataManager(m_keyPath);
+			settings.SetValue("LineSize", 1);
+			settings.SetValue("SettingsInitialized", true);
+			settings.SetValue("ShowStartupDialog", false);
+			settings.SetValue("CreateNewModelOnStartup", true);
+		}
+
+		public void Dispose()
+		{
+			Registry.CurrentUser.DeleteSubKeyTree(m_keyPath, false);
+		}
+
+		private static ToolStripItem FindMenuItem(ToolStripItemCollection items, string key)
+		{
+			foreach (ToolStripItem item in items)
+			{
+				if (item.Name == key)
+				{
+					return item;
+				}
+				ToolStripMenuItem menuItem = item as ToolStripMenuItem;
+				ToolStripItem found = (menuItem != null) ? FindMenuItem(menuItem.DropDownItems, key) : null;
+				if (found != null)
+				{
+					return found;
+				}
+			}
+			return null;
+		}
+
+		private static T Field<T>(object owner, string name)
+		{
+			return (T)owner.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(owner);
+		}
+
+		[Fact]
+		public void GoingToAMatchOpensItsDiagramAndSelectsTheElement()
+		{
+			bool ran = false;
+			bool selected = false;
+			int matches = 0;
+			EventHandler step = delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window == null) || !window.Visible || ran)
+					{
+						continue;
+					}
+					ran = true;
+
+					ActionItem node = (ActionItem)window.ModelObject.ChildNodes[0];
+					ObjectElement client = new ObjectElement();
+					client.Text = "Client";
+					node.Diagram.AddHeaderElement(client);
+					ActionElement action = new ActionElement();
+					action.Name = "check order";
+					action.Source = client;
+					node.Diagram.AddBodyElement(action);
+					window.ModelObject.FireUpdateEvent(null, Dalriza.SDB.ModelUpdateEventType.StructuralChange, 0);
+					Application.DoEvents();
+
+					FindMenuItem(window.MainMenuStrip.Items, "EditFind").PerformClick();
+					SearchReplaceForm search = null;
+					foreach (Form open in Application.OpenForms)
+					{
+						if (open is SearchReplaceForm)
+						{
+							search = (SearchReplaceForm)open;
+						}
+					}
+					Field<OptionComboEditor>(search, "m_pStringTextBox").Text = "order";
+					Field<Button>(search, "m_pFindButton").PerformClick();
+					matches = Field<ListView>(search, "lvAttributes").Items.Count;
+					Field<Button>(search, "btFind").PerformClick();
+					Application.DoEvents();
+
+					ElementView2 view = (ElementView2)window.ActiveMdiChild;
+					DiagramElementUI actionView = view.DiagramView.GetMatchingElementUI(action);
+					selected = (actionView != null) && view.DiagramView.DiagramView.Contains(actionView);
+
+					search.Close();
+					window.Close();
+					return;
+				}
+			};
+
+			Dalriza.Tests.Shell.ProgramDriver.Run(step);
+
+			Assert.True(ran);
+			Assert.Equal(1, matches);
+			Assert.True(selected);
+		}
+	}
+}
