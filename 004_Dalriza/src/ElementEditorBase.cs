@@ -67,6 +67,14 @@ public class ElementEditorBase : ControlPage
         return true;
     }
 
+    /// <summary>
+    /// True when the page edits the element view's kind of element.
+    /// </summary>
+    public bool CanEdit(DiagramElementUI element, long itemType)
+    {
+        return element != null && IsCompatibleElementType(element, itemType);
+    }
+
     public virtual void PreparePageFromPreviousElement(DiagramElementUI activeElement)
     {
         ResetPage();

@@ -33,7 +33,28 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		m_view.Dock = DockStyle.Fill;
 		m_view.AutoScroll = true;
 		Controls.Add(m_view);
+		m_view.MouseDoubleClick += new MouseEventHandler(View_MouseDoubleClick);
 		SetNode(node);
+	}
+
+	private void View_MouseDoubleClick(object sender, MouseEventArgs e)
+	{
+		DiagramElementUI hit = m_view.GetElementUIAtPoint(m_view.ConvertClientToLogical(e.Location));
+		if (hit != null)
+			EditElement(hit);
+	}
+
+	/// <summary>
+	/// Opens the element's edit page; true when the element has one.
+	/// </summary>
+	public bool EditElement(DiagramElementUI element)
+	{
+		ElementEditorBase page = m_node == null ? null : ElementEditForm.CreatePage(m_view, element);
+		if (page == null)
+			return false;
+		using (ElementEditForm form = new ElementEditForm(page, m_node.Diagram, element))
+			form.ShowDialog(this);
+		return true;
 	}
 
 	public void SetNode(ActionItem node)
@@ -149,6 +170,9 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				return CopySelection(command == Commands.EditCut);
 			case Commands.EditPaste:
 				return PasteClipboard();
+			case Commands.ViewInputForm:
+				ArrayList selected = m_view.DiagramView.GetElements();
+				return selected.Count == 1 && EditElement(m_view.GetMatchingElementUI((DiagramElement)selected[0]));
 			case Commands.DiagramBringToFront:
 			case Commands.DiagramSendToBack:
 				if (m_node == null)

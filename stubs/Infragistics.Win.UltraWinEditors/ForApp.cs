@@ -3,7 +3,15 @@
 // call; a text box shows and takes the text.
 namespace Infragistics.Win.UltraWinEditors
 {
-	public partial class UltraTextEditor : System.Windows.Forms.TextBox
+	public partial class UltraTextEditor : System.Windows.Forms.TextBox, System.ComponentModel.ISupportInitialize
 	{
+		// The designer code brackets its settings with these; a text box needs nothing done.
+		public void BeginInit()
+		{
+		}
+
+		public void EndInit()
+		{
+		}
 	}
 }

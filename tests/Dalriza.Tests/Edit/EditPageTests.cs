@@ -1,0 +1,73 @@
+using System;
+using System.Drawing;
+using System.Windows.Forms;
+using Xunit;
+
+namespace Dalriza.Tests.Edit
+{
+	/// <summary>
+	/// Opening an element shows its edit page (ElementEditForm through the page's LoadElementUI and the
+	/// view's LoadInputForm); OK hands the page's values to the element through HandleEnterRequest.
+	/// </summary>
+	public class EditPageTests
+	{
+		private static Control Find(Control parent, string name)
+		{
+			Control[] found = parent.Controls.Find(name, true);
+			Assert.True(found.Length == 1, name + " is on the page");
+			return found[0];
+		}
+
+		[Fact]
+		public void EachElementOpensItsPageAndAChangeTypedThereReachesTheElement()
+		{
+			DiagramModel model = new DiagramModel();
+			ActionItem node = new ActionItem("Order");
+			model.AddChildNode(node);
+			EditContext diagram = node.Diagram;
+			ObjectElement client = new ObjectElement();
+			client.Text = "Client";
+			ObjectElement server = new ObjectElement();
+			server.Text = "Server";
+			diagram.AddHeaderElement(client);
+			diagram.AddHeaderElement(server);
+			CallMessage call = new CallMessage();
+			call.Source = client;
+			call.Destination = server;
+			ActionElement action = new ActionElement();
+			action.Name = "check stock";
+			action.Source = server;
+			NoteElement2 note = new NoteElement2();
+			TimerSet timer = new TimerSet();
+			timer.Source = client;
+			diagram.AddBodyElement(call);
+			diagram.AddBodyElement(action);
+			diagram.AddBodyElement(note);
+			diagram.AddBodyElement(timer);
+
+			using (ElementView2 window = new ElementView2(node))
+			{
+				window.DiagramView.Size = new Size(600, 400);
+				Type[] pages = new Type[] {typeof(ElementEditorPage), typeof(MessagePropertiesPage), typeof(ActionEditorPanel), typeof(NoteInputForm), typeof(TimerEditPanel)};
+				DiagramElement[] elements = new DiagramElement[] {client, call, action, note, timer};
+				for (int i = 0; i < elements.Length; i++)
+				{
+					using (ElementEditorBase page = ElementEditForm.CreatePage(window.DiagramView, window.DiagramView.GetMatchingElementUI(elements[i])))
+						Assert.IsType(pages[i], page);
+				}
+
+				DiagramElementUI actionView = window.DiagramView.GetMatchingElementUI(action);
+				ElementEditorBase actionPage = ElementEditForm.CreatePage(window.DiagramView, actionView);
+				Assert.Equal("check stock", Find(actionPage, "destinationEdit").Text);
+				Find(actionPage, "destinationEdit").Text = "reserve stock";
+				using (ElementEditForm form = new ElementEditForm(actionPage, diagram, actionView))
+					Assert.True(form.ApplyChanges());
+
+				Assert.Equal("reserve stock", action.Name);
+				Assert.NotNull(window.DiagramView.GetMatchingElementUI(action));
+				Assert.NotNull(model.UndoManager.Undo());
+				Assert.Equal("check stock", action.Name);
+			}
+		}
+	}
+}
