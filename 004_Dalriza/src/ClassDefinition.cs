@@ -34,7 +34,6 @@ public class ClassDefinition : Classifier
 	private bool m_messagesGlobal;
 	private bool m_ignoreCase;
 	private bool m_stripParameters;
-	private bool m_modified;
 
 	public ClassDefinition()
 	{
@@ -58,13 +57,13 @@ public class ClassDefinition : Classifier
 	public string Namespace
 	{
 		get {return m_namespace;}
-		set {m_namespace = value == null ? string.Empty : value; Modified = true;}
+		set {m_namespace = value == null ? string.Empty : value; SetModified();}
 	}
 
 	public string Description
 	{
 		get {return m_description;}
-		set {m_description = value == null ? string.Empty : value; Modified = true;}
+		set {m_description = value == null ? string.Empty : value; SetModified();}
 	}
 
 	/// <summary>
@@ -73,13 +72,13 @@ public class ClassDefinition : Classifier
 	public bool MessagesGlobal
 	{
 		get {return m_messagesGlobal;}
-		set {m_messagesGlobal = value; Modified = true;}
+		set {m_messagesGlobal = value; SetModified();}
 	}
 
 	public bool IgnoreCase
 	{
 		get {return m_ignoreCase;}
-		set {m_ignoreCase = value; Modified = true;}
+		set {m_ignoreCase = value; SetModified();}
 	}
 
 	/// <summary>
@@ -88,18 +87,19 @@ public class ClassDefinition : Classifier
 	public bool StripParameters
 	{
 		get {return m_stripParameters;}
-		set {m_stripParameters = value; Modified = true;}
+		set {m_stripParameters = value; SetModified();}
 	}
 
-	public bool Modified
+	/// <summary>
+	/// The classifier changed (its editor window shows it again).
+	/// </summary>
+	public event EventHandler Modified;
+
+	private void SetModified()
 	{
-		get {return m_modified;}
-		set
-		{
-			m_modified = value;
-			if (value)
-				SetDirty(ModelUpdateEventType.ContentChange);
-		}
+		SetDirty(ModelUpdateEventType.ContentChange);
+		if (Modified != null)
+			Modified(this, EventArgs.Empty);
 	}
 
 	/// <summary>
@@ -109,9 +109,4 @@ public class ClassDefinition : Classifier
 	public bool StateUpdatesSuspended {get; set;}
 	public bool ActionUpdatesSuspended {get; set;}
 	public bool BlockUpdatesSuspended {get; set;}
-
-	public bool IsDiagram
-	{
-		get {return false;}
-	}
 }

@@ -7,7 +7,7 @@ using Dalriza.SDB;
 /// lifelines (messages and their attributes per target classifier, states, actions, block texts,
 /// timers), which the edit pages offer.
 /// </summary>
-public abstract class Classifier : ModelElement, IClassifier
+public abstract partial class Classifier : ModelElement, IClassifier
 {
 	private Hashtable m_messageNames = new Hashtable();
 	private Hashtable m_attributeNames = new Hashtable();
@@ -88,10 +88,10 @@ public abstract class Classifier : ModelElement, IClassifier
 	/// The message names kept for a target classifier (Guid.Empty: any target); with combined,
 	/// every target's names.
 	/// </summary>
-	public ArrayList GetMessageNames(Guid targetId, bool combined)
+	public string[] GetMessageNames(Guid targetId, bool combined)
 	{
 		if (!combined)
-			return new ArrayList(ListOf(m_messageNames, targetId));
+			return ToArray(ListOf(m_messageNames, targetId));
 		ArrayList all = new ArrayList();
 		foreach (ArrayList names in m_messageNames.Values)
 		{
@@ -101,7 +101,7 @@ public abstract class Classifier : ModelElement, IClassifier
 					all.Add(name);
 			}
 		}
-		return all;
+		return ToArray(all);
 	}
 
 	/// <summary>

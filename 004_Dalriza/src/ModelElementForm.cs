@@ -8,7 +8,6 @@ using Infragistics.Win.UltraWinToolbars;
 using Dalriza.Common;
 using Dalriza.Model;
 using Dalriza.SDB;
-using Preferences = Dalriza.Model.Preferences;
 
 
 
@@ -69,13 +68,13 @@ public partial class ModelElementForm : EditorFormBase
 		base.OnClosed(e);
 		if ( m_message != null && ((Classifier)m_message).Model != null )
 		{
-			((Classifier)m_message).Model.SetEditor( m_message, null );
+			((Classifier)m_message).Model.SetViewForNode( m_message, null );
 		}
 	}
 
 	protected void PopulateClassifierCombo()
 	{
-		object tag = m_cboFrom.SelectedItem();
+		object tag = m_cboFrom.SelectedDataValue;
 		m_disableMessageChange = true;
 		try
 		{
@@ -119,9 +118,9 @@ public partial class ModelElementForm : EditorFormBase
 	protected override FormLayout GetFormLayout()
 	{
 		Preferences prefs = ErrorReporter.Instance.GetPreferences();
-		if ( prefs.ExistsPreference( "Message Layout" ) )
+		if ( prefs.Contains( "Message Layout" ) )
 		{
-			FormLayout layout = (FormLayout)prefs.GetPreference( "Message Layout" );
+			FormLayout layout = (FormLayout)prefs.Get( "Message Layout" );
 			return layout;
 		}
 		return null;
@@ -133,8 +132,8 @@ public partial class ModelElementForm : EditorFormBase
 		if ( m_form1DockingArea != null )
 		{
 			Preferences prefs = ErrorReporter.Instance.GetPreferences();
-			FormLayout layout = new FormLayout( 0, this, m_form1DockingArea.GetDimension(), m_form1DockingArea.GetDimension(), m_form1DockingArea.GetDimension() );
-			prefs.SetPreferenceObject( "Message Layout", layout );
+			FormLayout layout = new FormLayout( 0, this, false, Location, Size );
+			prefs.Set( "Message Layout", layout, true );
 		}
 	}
 
@@ -183,7 +182,7 @@ public partial class ModelElementForm : EditorFormBase
 		}
 		if ( ((Classifier)m_message).Model != null )
 		{
-			((Classifier)m_message).Model.SetDiagramFilter( null, ModelUpdateEventType.ContentChange, null );
+			((Classifier)m_message).Model.FireUpdateEvent( null, ModelUpdateEventType.ContentChange, 0 );
 		}
 	}
 
@@ -222,9 +221,9 @@ public partial class ModelElementForm : EditorFormBase
 			return;
 		}
 		m_detailsMessageHash[ m_msgFromId ] = m_txtDetailsMessage.Text;
-		if ( m_cboFrom.SelectedItem() != null )
+		if ( m_cboFrom.SelectedDataValue != null )
 		{
-			Guid itemId = (Guid)m_cboFrom.SelectedItem();
+			Guid itemId = (Guid)m_cboFrom.SelectedDataValue;
 			BeginUpdateFormData( true );
 			try
 			{

@@ -1,0 +1,4 @@
+/// <summary>
+/// Handles the deletion of an element of the model.
+/// </summary>
+public delegate void ModelEventHandler(object sender, ModelDeletedEventArgs e);

@@ -1,0 +1,67 @@
+using System;
+using System.Reflection;
+using System.Windows.Forms;
+using Microsoft.Win32;
+using SequenceDiagramEditor;
+using Xunit;
+
+namespace Dalriza.Tests.Find
+{
+	/// <summary>
+	/// The classifier's editor window shows a classifier's name, messages and attributes and
+	/// writes what is typed back when it closes.
+	/// </summary>
+	public class ClassifierEditorTests : IDisposable
+	{
+		private readonly string m_keyPath = @"Software\Dalriza\Tests\" + Guid.NewGuid().ToString("N");
+
+		public ClassifierEditorTests()
+		{
+			ErrorReporter.RegistryKeyPath = m_keyPath;
+			new ApplicationController();
+		}
+
+		public void Dispose()
+		{
+			Registry.CurrentUser.DeleteSubKeyTree(m_keyPath, false);
+		}
+
+		private static T Field<T>(object owner, string name)
+		{
+			return (T)owner.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(owner);
+		}
+
+		[Fact]
+		public void TheEditorShowsTheClassifierAndWritesTheChangesBack()
+		{
+			DiagramModel model = new DiagramModel();
+			ClassDefinition classifier = new ClassDefinition("Server");
+			model.AddChildNode(classifier);
+			classifier.AddMessageName("placeOrder", null);
+			classifier.AddMessageAttributeName("amount", null);
+
+			using (ModelElementForm form = new ModelElementForm(classifier))
+			{
+				form.Show();
+				Application.DoEvents();
+				Assert.Same(form, model.GetViewForNode(classifier));
+				Assert.Equal("Server", Field<TextBox>(form, "m_txtName").Text);
+				Assert.Equal("placeOrder\n", Field<TextBox>(form, "m_txtDetailsMessage").Text);
+				TextBox attributes = Field<TextBox>(Field<ClassifierAttributesPage>(form, "m_fmrMessageDescription"), "m_txtAttributes");
+				Assert.Equal("amount", attributes.Text);
+				Assert.Equal(7, Field<ActiproSoftware.UIStudio.TabStrip.TabStrip>(form, "m_editorTabStrip").TabPages.Count);
+
+				Field<TextBox>(form, "m_txtName").Text = "OrderServer";
+				Field<TextBox>(form, "m_txtDetailsMessage").Text = "placeOrder\ncancelOrder";
+				attributes.Text = "amount\ncurrency";
+				Assert.True(form.IsDirty);
+				form.Close();
+			}
+
+			Assert.Equal("OrderServer", classifier.Name);
+			Assert.Equal(new string[] {"placeOrder", "cancelOrder"}, classifier.GetMessageNames(null));
+			Assert.Equal(new string[] {"amount", "currency"}, classifier.GetMessageAttributeNames(null));
+			Assert.Null(model.GetViewForNode(classifier));
+		}
+	}
+}
