@@ -475,4 +475,16 @@ public partial class BodyElementUI : DiagramElementUI
 	{
 		get {return true;}
 	}
+
+	/// <summary>
+	/// A point above the middle of a shown element is an insertion position before it (the body's
+	/// elements run downwards, as within a flow element).
+	/// </summary>
+	protected override bool DoesElementUIContainIPPoint(DiagramElementUI elementUI, Point point, bool checkForFreeElements)
+	{
+		if (!elementUI.IsDisplayable)
+			return false;
+		Rectangle area = elementUI.DiagramRectangle;
+		return point.Y < (area.Top + area.Bottom) / 2;
+	}
 }
