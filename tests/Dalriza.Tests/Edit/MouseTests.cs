@@ -1,0 +1,74 @@
+using System;
+using System.Drawing;
+using System.Reflection;
+using System.Windows.Forms;
+using Xunit;
+
+namespace Dalriza.Tests.Edit
+{
+	/// <summary>
+	/// The diagram view's mouse: a click selects an element's view, a drag moves a body element
+	/// (DiagramElementUI.GetDragEffect -> FlowDragTool -> the view's drop), undoably.
+	/// </summary>
+	public class MouseTests
+	{
+		private static void Mouse(Control control, string handler, Point point)
+		{
+			MethodInfo method = typeof(Control).GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic);
+			method.Invoke(control, new object[] {new MouseEventArgs(MouseButtons.Left, 1, point.X, point.Y, 0)});
+		}
+
+		private static Point Centre(DiagramView2 view, DiagramElement element)
+		{
+			Rectangle area = view.GetMatchingElementUI(element).DiagramRectangle;
+			return view.ConvertLogicalToClient(new Point(area.Left + area.Width / 2, area.Top + area.Height / 2));
+		}
+
+		[Fact]
+		public void AClickSelectsAndADragMovesTheElementUndoably()
+		{
+			DiagramModel model = new DiagramModel();
+			ActionItem node = new ActionItem("Order");
+			model.AddChildNode(node);
+			EditContext diagram = node.Diagram;
+			ObjectElement client = new ObjectElement();
+			client.Text = "Client";
+			ObjectElement server = new ObjectElement();
+			server.Text = "Server";
+			diagram.AddHeaderElement(client);
+			diagram.AddHeaderElement(server);
+			CallMessage call = new CallMessage();
+			call.Text = "placeOrder";
+			call.Source = client;
+			call.Destination = server;
+			ActionElement action = new ActionElement();
+			action.Name = "check stock";
+			action.Source = server;
+			NoteElement2 note = new NoteElement2();
+			note.Text = "stock is reserved";
+			diagram.AddBodyElement(call);
+			diagram.AddBodyElement(action);
+			diagram.AddBodyElement(note);
+
+			using (ElementView2 window = new ElementView2(node))
+			{
+				DiagramView2 view = window.DiagramView;
+				view.Size = new Size(600, 400);
+				Point from = Centre(view, note);
+				Mouse(view, "OnMouseDown", from);
+				Assert.Equal(new object[] {note}, view.DiagramView.GetElements().ToArray());
+
+				Rectangle target = view.GetMatchingElementUI(call).DiagramRectangle;
+				Point to = view.ConvertLogicalToClient(new Point(target.Left + target.Width / 2, target.Top + 1));
+				Mouse(view, "OnMouseMove", new Point(from.X, from.Y - 10));
+				Mouse(view, "OnMouseMove", to);
+				Mouse(view, "OnMouseUp", to);
+
+				Assert.Equal(new object[] {note, call, action}, diagram.Body.SubElements.ToArray());
+				Assert.True(view.GetMatchingElementUI(note).DiagramRectangle.Bottom <= view.GetMatchingElementUI(call).DiagramRectangle.Top, "the note is drawn above the message");
+				Assert.NotNull(model.UndoManager.Undo());
+				Assert.Equal(new object[] {call, action, note}, diagram.Body.SubElements.ToArray());
+			}
+		}
+	}
+}
