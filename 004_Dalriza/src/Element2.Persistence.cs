@@ -17,7 +17,7 @@ public abstract partial class Element2 : IModelElement
 	{
 		writer.StartModelElement(this, containing);
 		writer.Write("Id", m_elementId.ToString());
-		foreach (PropertyInfo property in GetStoredProperties())
+		foreach (PropertyInfo property in GetStoredProperties(GetType()))
 		{
 			object value = property.GetValue(this, null);
 			if (typeof(Element2).IsAssignableFrom(property.PropertyType))
@@ -69,10 +69,13 @@ public abstract partial class Element2 : IModelElement
 		s_references = null;
 	}
 
-	private ArrayList GetStoredProperties()
+	/// <summary>
+	/// The public read/write properties of a type that a model file holds.
+	/// </summary>
+	internal static ArrayList GetStoredProperties(Type type)
 	{
 		ArrayList properties = new ArrayList();
-		foreach (PropertyInfo property in GetType().GetProperties(BindingFlags.Public | BindingFlags.Instance))
+		foreach (PropertyInfo property in type.GetProperties(BindingFlags.Public | BindingFlags.Instance))
 		{
 			if (IsStored(property))
 				properties.Add(property);
@@ -80,7 +83,7 @@ public abstract partial class Element2 : IModelElement
 		return properties;
 	}
 
-	private static bool IsStored(PropertyInfo property)
+	internal static bool IsStored(PropertyInfo property)
 	{
 		if (!property.CanRead || !property.CanWrite || property.GetSetMethod() == null || property.GetIndexParameters().Length > 0)
 			return false;

@@ -52,14 +52,22 @@ namespace Dalriza.Tests.Files
 			diagram.AddBodyElement(call);
 			diagram.AddBodyElement(action);
 			model.AddChildNode(new ActionItem("Shipping"));
+			ClassDefinition shop = new ClassDefinition("Shop");
+			shop.Description = "sells things";
+			shop.IgnoreCase = true;
+			model.AddChildNode(shop);
 
 			string path = Path.Combine(m_folder, "orders.sdx");
 			ModelFile.Write(model, path);
 			DiagramModel opened = (DiagramModel)ModelFile.Read(path);
 
 			Assert.False(opened.IsModified);
-			Assert.Equal(2, opened.ChildNodes.Count);
+			Assert.Equal(3, opened.ChildNodes.Count);
 			Assert.Equal("Shipping", opened.ChildNodes[1].Name);
+			ClassDefinition openedShop = Assert.IsType<ClassDefinition>(opened.ChildNodes[2]);
+			Assert.Equal("Shop", openedShop.Name);
+			Assert.Equal("sells things", openedShop.Description);
+			Assert.True(openedShop.IgnoreCase);
 			ActionItem openedNode = (ActionItem)opened.ChildNodes[0];
 			Assert.Equal("Ordering", openedNode.Name);
 			Assert.Equal(node.Id, openedNode.Id);
