@@ -222,4 +222,15 @@ public class EndpointElement : GuidelinedElementUI
 	{
 		get {return 21L;}
 	}
+
+	/// <summary>
+	/// Shows the message in its edit page.
+	/// </summary>
+	public override void LoadInputForm(ControlPage form, long itemType)
+	{
+		MessagePropertiesPage page = form as MessagePropertiesPage;
+		MessageBase message = Element as MessageBase;
+		if (page != null && message != null)
+			page.ShowMessage(message);
+	}
 }

@@ -32,6 +32,7 @@ namespace Dalriza.Tests.Edit
 			diagram.AddHeaderElement(client);
 			diagram.AddHeaderElement(server);
 			CallMessage call = new CallMessage();
+			call.Name = "placeOrder";
 			call.Source = client;
 			call.Destination = server;
 			ActionElement action = new ActionElement();
@@ -55,6 +56,9 @@ namespace Dalriza.Tests.Edit
 					using (ElementEditorBase page = ElementEditForm.CreatePage(window.DiagramView, window.DiagramView.GetMatchingElementUI(elements[i])))
 						Assert.IsType(pages[i], page);
 				}
+
+				using (ElementEditorBase messagePage = ElementEditForm.CreatePage(window.DiagramView, window.DiagramView.GetMatchingElementUI(call)))
+					Assert.Equal("placeOrder", Find(messagePage, "nameBox").Text);
 
 				DiagramElementUI actionView = window.DiagramView.GetMatchingElementUI(action);
 				ElementEditorBase actionPage = ElementEditForm.CreatePage(window.DiagramView, actionView);
