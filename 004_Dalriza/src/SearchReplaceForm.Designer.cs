@@ -76,6 +76,7 @@ public partial class SearchReplaceForm
 		this.m_pStringTextBox.Location = new Point(100, 36);
 		this.m_pStringTextBox.Size = new Size(300, 21);
 		this.m_pStringTextBox.TextChanged += new EventHandler(this.m_pStringTextBox_TextChanged);
+		this.m_pStringTextBox.TabIndex = 0;
 		//
 		// m_pReplaceWithCaption, m_pReplaceComboEditor
 		//
@@ -91,13 +92,13 @@ public partial class SearchReplaceForm
 		this.groupBox1.Location = new Point(8, 94);
 		this.groupBox1.Size = new Size(260, 112);
 		this.groupBox1.Text = "Search";
-		SetCheckBox(this.cbMessageLabels, "&Names", 8, 18, true);
-		SetCheckBox(this.cbComments, "&Comments", 8, 40, true);
-		SetCheckBox(this.cbStereotypes, "&Stereotypes", 8, 62, true);
-		SetCheckBox(this.cbDiagramNames, "&Diagram names", 8, 84, true);
-		SetCheckBox(this.cbTaggedValues, "&Tagged values", 130, 18, false);
-		SetCheckBox(this.cbKeywords, "&Keywords", 130, 40, false);
-		SetCheckBox(this.cbDescriptions, "D&escriptions", 130, 62, true);
+		SetCheckBox(this.cbMessageLabels, "&Names", 8, 18, 128, true);
+		SetCheckBox(this.cbComments, "&Comments", 8, 40, 128, true);
+		SetCheckBox(this.cbStereotypes, "&Stereotypes", 8, 62, 128, true);
+		SetCheckBox(this.cbDiagramNames, "&Diagram names", 8, 84, 128, true);
+		SetCheckBox(this.cbTaggedValues, "&Tagged values", 140, 18, 112, false);
+		SetCheckBox(this.cbKeywords, "&Keywords", 140, 40, 112, false);
+		SetCheckBox(this.cbDescriptions, "D&escriptions", 140, 62, 112, true);
 		this.groupBox1.Controls.AddRange(new Control[] { this.cbMessageLabels, this.cbComments, this.cbStereotypes, this.cbDiagramNames, this.cbTaggedValues, this.cbKeywords, this.cbDescriptions });
 		//
 		// groupBox2: how it is matched
@@ -105,9 +106,9 @@ public partial class SearchReplaceForm
 		this.groupBox2.Location = new Point(276, 94);
 		this.groupBox2.Size = new Size(200, 112);
 		this.groupBox2.Text = "Options";
-		SetCheckBox(this.cbCaseSensitive, "Match c&ase", 8, 18, false);
-		SetCheckBox(this.cbWholeWord, "Match &whole word", 8, 40, false);
-		SetCheckBox(this.cbRegularExpressions, "Use &regular expressions", 8, 62, false);
+		SetCheckBox(this.cbCaseSensitive, "Match c&ase", 8, 18, 184, false);
+		SetCheckBox(this.cbWholeWord, "Match &whole word", 8, 40, 184, false);
+		SetCheckBox(this.cbRegularExpressions, "Use &regular expressions", 8, 62, 184, false);
 		this.groupBox2.Controls.AddRange(new Control[] { this.cbCaseSensitive, this.cbWholeWord, this.cbRegularExpressions });
 		//
 		// lbResultsCaption, lvAttributes: the matches
@@ -184,10 +185,10 @@ public partial class SearchReplaceForm
 	}
 	#endregion
 
-	private static void SetCheckBox(CheckBox checkBox, string text, int x, int y, bool check)
+	private static void SetCheckBox(CheckBox checkBox, string text, int x, int y, int width, bool check)
 	{
 		checkBox.Location = new Point(x, y);
-		checkBox.Size = new Size(120, 20);
+		checkBox.Size = new Size(width, 20);
 		checkBox.Text = text;
 		checkBox.Checked = check;
 	}
