@@ -22,4 +22,14 @@ public class DataTipContext : LifelineElementUI
 	{
 		get {return 3;}
 	}
+
+	/// <summary>
+	/// Shows the lifeline in its edit page.
+	/// </summary>
+	public override void LoadInputForm(ControlPage form, long itemType)
+	{
+		ElementEditorPage page = form as ElementEditorPage;
+		if (page != null && Element is ClassElement)
+			page.LoadElementFields((ClassElement)Element);
+	}
 }

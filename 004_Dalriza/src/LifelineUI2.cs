@@ -11,4 +11,14 @@ public class LifelineUI2 : LifelineElementUI
 	{
 		get {return 1;}
 	}
+
+	/// <summary>
+	/// Shows the lifeline in its edit page.
+	/// </summary>
+	public override void LoadInputForm(ControlPage form, long itemType)
+	{
+		ElementEditorPage page = form as ElementEditorPage;
+		if (page != null && Element is ObjectElement)
+			page.LoadElementFields((ObjectElement)Element);
+	}
 }

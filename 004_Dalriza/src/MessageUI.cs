@@ -18,4 +18,14 @@ public class MessageUI : LifelineElementUI
 	{
 		get {return 2;}
 	}
+
+	/// <summary>
+	/// Shows the lifeline in its edit page.
+	/// </summary>
+	public override void LoadInputForm(ControlPage form, long itemType)
+	{
+		ElementEditorPage page = form as ElementEditorPage;
+		if (page != null && Element is ActorElement)
+			page.LoadElementFields((ActorElement)Element);
+	}
 }

@@ -57,6 +57,8 @@ namespace Dalriza.Tests.Edit
 						Assert.IsType(pages[i], page);
 				}
 
+				using (ElementEditorBase lifelinePage = ElementEditForm.CreatePage(window.DiagramView, window.DiagramView.GetMatchingElementUI(client)))
+					Assert.Equal("Client", Find(lifelinePage, "mElementName").Text);
 				using (ElementEditorBase messagePage = ElementEditForm.CreatePage(window.DiagramView, window.DiagramView.GetMatchingElementUI(call)))
 					Assert.Equal("placeOrder", Find(messagePage, "nameBox").Text);
 
