@@ -142,5 +142,25 @@ namespace Dalriza.Tests.Edit
 				Assert.Equal(new object[] {m_call, m_action, m_note}, Body.ToArray());
 			}
 		}
+
+		[Fact]
+		public void BringToFrontAndSendToBackReorderFreeNotes()
+		{
+			using (ElementView2 window = OpenDiagram())
+			{
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramFreeNoteInsert));
+				FreeNote first = (FreeNote)window.DiagramView.DiagramView.GetElements()[0];
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramFreeNoteInsert));
+				FreeNote second = (FreeNote)window.DiagramView.DiagramView.GetElements()[0];
+				Assert.True(Body.IndexOf(first) < Body.IndexOf(second));
+
+				Select(window, first);
+				Assert.True(window.HandleCommand(Commands.DiagramBringToFront));
+				Assert.True(Body.IndexOf(first) > Body.IndexOf(second));
+				Select(window, first);
+				Assert.True(window.HandleCommand(Commands.DiagramSendToBack));
+				Assert.Same(first, Body[0]);
+			}
+		}
 	}
 }
