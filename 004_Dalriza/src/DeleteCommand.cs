@@ -42,7 +42,8 @@ public class DeleteCommand : ActionBase
 			return false;
 		body.InsertElementAtLocation(m_location, m_element);
 		body.RestoreDeleteDependencies(m_element, m_dependencies);
-		return true;
+		// One step: the undo manager goes on undoing (redoing) while a step returns true.
+		return false;
 	}
 
 	public override bool CanRedo()
@@ -57,6 +58,6 @@ public class DeleteCommand : ActionBase
 			return false;
 		bool deleted = false;
 		m_dependencies = body.DeleteElement(m_element, ref deleted, true);
-		return deleted;
+		return false;
 	}
 }

@@ -27,7 +27,9 @@ public class ElementEditCommand : ActionBase
 
 	public override bool Undo()
 	{
-		return Swap();
+		Swap();
+		// One step: the undo manager goes on undoing (redoing) while a step returns true.
+		return false;
 	}
 
 	public override bool CanRedo()
@@ -37,7 +39,8 @@ public class ElementEditCommand : ActionBase
 
 	public override bool Redo()
 	{
-		return Swap();
+		Swap();
+		return false;
 	}
 
 	private bool Swap()

@@ -24,7 +24,9 @@ public class ElementReplaceCommand : ActionBase
 
 	public override bool Undo()
 	{
-		return m_container.ReplaceElement(m_newElement, m_oldElement);
+		m_container.ReplaceElement(m_newElement, m_oldElement);
+		// One step: the undo manager goes on undoing (redoing) while a step returns true.
+		return false;
 	}
 
 	public override bool CanRedo()
@@ -34,6 +36,7 @@ public class ElementReplaceCommand : ActionBase
 
 	public override bool Redo()
 	{
-		return m_container.ReplaceElement(m_oldElement, m_newElement);
+		m_container.ReplaceElement(m_oldElement, m_newElement);
+		return false;
 	}
 }

@@ -51,7 +51,8 @@ public class InsertCommand : ActionBase
 			bool deleted = false;
 			body.DeleteElement(element, ref deleted, false);
 		}
-		return true;
+		// One step: the undo manager goes on undoing (redoing) while a step returns true.
+		return false;
 	}
 
 	public override bool CanRedo()
@@ -70,6 +71,6 @@ public class InsertCommand : ActionBase
 			body.InsertElementAtLocation(location, element);
 			location += element.TotalInsertionPositions;
 		}
-		return true;
+		return false;
 	}
 }

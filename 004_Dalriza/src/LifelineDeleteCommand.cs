@@ -40,7 +40,8 @@ public class LifelineDeleteCommand : ActionBase
 		header.SubElements.Insert(System.Math.Min(m_index, header.SubElements.Count), m_lifeline);
 		m_lifeline.Parent = header;
 		header.SetDirty(ModelUpdateEventType.StructuralChange);
-		return true;
+		// One step: the undo manager goes on undoing (redoing) while a step returns true.
+		return false;
 	}
 
 	public override bool CanRedo()
@@ -54,7 +55,7 @@ public class LifelineDeleteCommand : ActionBase
 		if (header == null || !header.SubElements.Contains(m_lifeline))
 			return false;
 		header.RemoveElement(m_lifeline);
-		return true;
+		return false;
 	}
 }
 

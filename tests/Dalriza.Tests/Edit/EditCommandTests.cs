@@ -162,5 +162,28 @@ namespace Dalriza.Tests.Edit
 				Assert.Same(first, Body[0]);
 			}
 		}
+
+		[Fact]
+		public void UndoAndRedoGoOneStepAtATime()
+		{
+			using (ElementView2 window = OpenDiagram())
+			{
+				Select(window, m_call);
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramAddAction));
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramAddFlowNote));
+				object[] added = Body.ToArray();
+				Assert.Equal(5, added.Length);
+
+				Undo();
+				Assert.Equal(4, Body.Count);
+				Assert.Same(added[1], Body[1]);
+				Undo();
+				Assert.Equal(new object[] {m_call, m_action, m_note}, Body.ToArray());
+				Redo();
+				Assert.Equal(4, Body.Count);
+				Redo();
+				Assert.Equal(added, Body.ToArray());
+			}
+		}
 	}
 }
