@@ -11,6 +11,15 @@ using Dalriza.SDB.Sequence;
 public class MessageBase : ElementBase
 {
 	/// <summary>
+	/// A message's name is its text (what its view shows and its page edits).
+	/// </summary>
+	public override string Name
+	{
+		get {return Text;}
+		set {Text = value;}
+	}
+
+	/// <summary>
 	/// The appearance of a message's line and its end points.
 	/// </summary>
 	[Serializable]

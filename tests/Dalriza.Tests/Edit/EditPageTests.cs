@@ -32,7 +32,7 @@ namespace Dalriza.Tests.Edit
 			diagram.AddHeaderElement(client);
 			diagram.AddHeaderElement(server);
 			CallMessage call = new CallMessage();
-			call.Name = "placeOrder";
+			call.Text = "placeOrder";
 			call.Source = client;
 			call.Destination = server;
 			ActionElement action = new ActionElement();
