@@ -142,5 +142,48 @@ namespace Dalriza.Tests.Edit
 				Assert.Equal(new object[] {m_call, m_action, m_note}, Body.ToArray());
 			}
 		}
+
+		[Fact]
+		public void BringToFrontAndSendToBackReorderFreeNotes()
+		{
+			using (ElementView2 window = OpenDiagram())
+			{
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramFreeNoteInsert));
+				FreeNote first = (FreeNote)window.DiagramView.DiagramView.GetElements()[0];
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramFreeNoteInsert));
+				FreeNote second = (FreeNote)window.DiagramView.DiagramView.GetElements()[0];
+				Assert.True(Body.IndexOf(first) < Body.IndexOf(second));
+
+				Select(window, first);
+				Assert.True(window.HandleCommand(Commands.DiagramBringToFront));
+				Assert.True(Body.IndexOf(first) > Body.IndexOf(second));
+				Select(window, first);
+				Assert.True(window.HandleCommand(Commands.DiagramSendToBack));
+				Assert.Same(first, Body[0]);
+			}
+		}
+
+		[Fact]
+		public void UndoAndRedoGoOneStepAtATime()
+		{
+			using (ElementView2 window = OpenDiagram())
+			{
+				Select(window, m_call);
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramAddAction));
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramAddFlowNote));
+				object[] added = Body.ToArray();
+				Assert.Equal(5, added.Length);
+
+				Undo();
+				Assert.Equal(4, Body.Count);
+				Assert.Same(added[1], Body[1]);
+				Undo();
+				Assert.Equal(new object[] {m_call, m_action, m_note}, Body.ToArray());
+				Redo();
+				Assert.Equal(4, Body.Count);
+				Redo();
+				Assert.Equal(added, Body.ToArray());
+			}
+		}
 	}
 }
