@@ -6,7 +6,7 @@ Imports CalcReference = Infragistics.Win.CalcEngine
 ' column's cells, whose values the formula calculates.
 '
 Friend Class ColumnReference
-    Inherits FormulaRefBase
+    Inherits BandFormulaRefBase
 
     Private m_column As UltraGridColumn = Nothing
 
@@ -27,46 +27,9 @@ Friend Class ColumnReference
         End Get
     End Property
 
-    Public Overrides ReadOnly Property ElementName() As String
-        Get
-            Return Me.m_column.FormulaHolder.ReferenceName
-        End Get
-    End Property
-
-    Public Overrides ReadOnly Property BaseParent() As CalcReference.RefBase
-        Get
-            Return Me.m_column.Band.CalcReference
-        End Get
-    End Property
-
     Public Overrides ReadOnly Property IsDisposedReference() As Boolean
         Get
             Return Not Me.m_column.IsStillValid
-        End Get
-    End Property
-
-    Public Overrides ReadOnly Property IsEnumerable() As Boolean
-        Get
-            Return True
-        End Get
-    End Property
-
-    ' Names in the column's formula are looked up in its band.
-    Public Overrides Function FindItem(ByVal name As String) As CalcReference.IUltraCalcReference
-        Return Me.m_column.Band.CalcReference.FindItem(name)
-    End Function
-
-    Public Overrides Function FindSummaryItem(ByVal name As String) As CalcReference.IUltraCalcReference
-        Return Me.m_column.Band.CalcReference.FindSummaryItem(name)
-    End Function
-
-    Public Overrides Function FindAll(ByVal name As String) As CalcReference.IUltraCalcReference
-        Return Me.FindItem(name)
-    End Function
-
-    Public Overrides ReadOnly Property References() As CalcReference.IUltraCalcReferenceCollection
-        Get
-            Return Me.ScopedReferences(Me.ParsedReference)
         End Get
     End Property
 

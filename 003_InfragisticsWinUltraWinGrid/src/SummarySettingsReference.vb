@@ -6,7 +6,7 @@ Imports CalcReference = Infragistics.Win.CalcEngine
 ' summary's values (one for each rows collection), which the formula calculates.
 '
 Friend Class SummarySettingsReference
-    Inherits FormulaRefBase
+    Inherits BandFormulaRefBase
 
     Private m_summary As SummarySettings = Nothing
 
@@ -27,46 +27,9 @@ Friend Class SummarySettingsReference
         End Get
     End Property
 
-    Public Overrides ReadOnly Property ElementName() As String
-        Get
-            Return Me.m_summary.FormulaHolder.ReferenceName
-        End Get
-    End Property
-
-    Public Overrides ReadOnly Property BaseParent() As CalcReference.RefBase
-        Get
-            Return Me.m_summary.Band.CalcReference
-        End Get
-    End Property
-
     Public Overrides ReadOnly Property IsDisposedReference() As Boolean
         Get
             Return Me.m_summary.Disposed OrElse Me.m_summary.Band Is Nothing
-        End Get
-    End Property
-
-    Public Overrides ReadOnly Property IsEnumerable() As Boolean
-        Get
-            Return True
-        End Get
-    End Property
-
-    ' Names in the summary's formula are looked up in its band.
-    Public Overrides Function FindItem(ByVal name As String) As CalcReference.IUltraCalcReference
-        Return Me.m_summary.Band.CalcReference.FindItem(name)
-    End Function
-
-    Public Overrides Function FindSummaryItem(ByVal name As String) As CalcReference.IUltraCalcReference
-        Return Me.m_summary.Band.CalcReference.FindSummaryItem(name)
-    End Function
-
-    Public Overrides Function FindAll(ByVal name As String) As CalcReference.IUltraCalcReference
-        Return Me.FindItem(name)
-    End Function
-
-    Public Overrides ReadOnly Property References() As CalcReference.IUltraCalcReferenceCollection
-        Get
-            Return Me.ScopedReferences(Me.ParsedReference)
         End Get
     End Property
 
