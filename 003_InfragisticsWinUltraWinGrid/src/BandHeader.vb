@@ -26,27 +26,11 @@ Public Class BandHeader
 	''' The accessibility object of the band header.
 	''' </summary>
 	Public Class BandHeaderAccessibleObject
-		Inherits AccessibleObjectWrapper
-
-		Private ReadOnly item As BandHeader
+		Inherits HeaderBase.HeaderAccessibleObject
 
 		Public Sub New(ByVal item As BandHeader, ByVal parent As HeadersCollection.HeadersAccessibleObject)
-			Me.item = item
+			MyBase.New(item, parent)
 		End Sub
-
-		Public Overrides ReadOnly Property Role() As AccessibleRole
-			Get
-				Return AccessibleRole.ColumnHeader
-			End Get
-		End Property
-
-		Public Overrides Property Name() As String
-			Get
-				Return Me.item.Caption
-			End Get
-			Set(ByVal value As String)
-			End Set
-		End Property
 	End Class
 
 	Friend ReadOnly Property OverallExtent() As Integer

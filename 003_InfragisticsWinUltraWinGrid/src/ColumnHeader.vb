@@ -75,27 +75,11 @@ Public Class ColumnHeader
 	''' The accessibility object of the column header.
 	''' </summary>
 	Public Class ColumnHeaderAccessibleObject
-		Inherits AccessibleObjectWrapper
-
-		Private ReadOnly item As ColumnHeader
+		Inherits HeaderBase.HeaderAccessibleObject
 
 		Public Sub New(ByVal item As ColumnHeader, ByVal parent As HeadersCollection.HeadersAccessibleObject)
-			Me.item = item
+			MyBase.New(item, parent)
 		End Sub
-
-		Public Overrides ReadOnly Property Role() As AccessibleRole
-			Get
-				Return AccessibleRole.ColumnHeader
-			End Get
-		End Property
-
-		Public Overrides Property Name() As String
-			Get
-				Return Me.item.Caption
-			End Get
-			Set(ByVal value As String)
-			End Set
-		End Property
 	End Class
 
 	''' <summary>

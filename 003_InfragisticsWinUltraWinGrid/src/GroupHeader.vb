@@ -32,27 +32,11 @@ Public Class GroupHeader
 	''' The accessibility object of the group header.
 	''' </summary>
 	Public Class GroupHeaderAccessibleObject
-		Inherits AccessibleObjectWrapper
-
-		Private ReadOnly item As GroupHeader
+		Inherits HeaderBase.HeaderAccessibleObject
 
 		Public Sub New(ByVal item As GroupHeader, ByVal parent As HeadersCollection.HeadersAccessibleObject)
-			Me.item = item
+			MyBase.New(item, parent)
 		End Sub
-
-		Public Overrides ReadOnly Property Role() As AccessibleRole
-			Get
-				Return AccessibleRole.ColumnHeader
-			End Get
-		End Property
-
-		Public Overrides Property Name() As String
-			Get
-				Return Me.item.Caption
-			End Get
-			Set(ByVal value As String)
-			End Set
-		End Property
 	End Class
 
 	Friend ReadOnly Property FixedResolved() As Boolean

@@ -54,6 +54,33 @@ Public MustInherit Class HeaderBase
 		Me.visiblePositionValue = value
 	End Sub
 
+	''' <summary>
+	''' The accessibility object of a header: a column header whose name is the caption.
+	''' </summary>
+	Public Class HeaderAccessibleObject
+		Inherits AccessibleObjectWrapper
+
+		Private ReadOnly item As HeaderBase
+
+		Public Sub New(ByVal item As HeaderBase, ByVal parent As HeadersCollection.HeadersAccessibleObject)
+			Me.item = item
+		End Sub
+
+		Public Overrides ReadOnly Property Role() As AccessibleRole
+			Get
+				Return AccessibleRole.ColumnHeader
+			End Get
+		End Property
+
+		Public Overrides Property Name() As String
+			Get
+				Return Me.item.Caption
+			End Get
+			Set(ByVal value As String)
+			End Set
+		End Property
+	End Class
+
 	Friend Sub CopyHeaderSettings(ByVal source As HeaderBase)
 		Me.captionValue = source.captionValue
 		Me.visiblePositionValue = source.visiblePositionValue
