@@ -4,8 +4,7 @@
 ''' </summary>
 <Serializable()> _
 Public Class BandsCollection
-	Inherits KeyedSubObjectsCollectionBase
-	Implements System.Runtime.Serialization.ISerializable
+	Inherits SerializedItemsCollectionBase(Of UltraGridBand)
 
 	<NonSerialized()> Private layoutValue As UltraGridLayout
 
@@ -17,17 +16,7 @@ Public Class BandsCollection
 	''' Deserialization constructor: the saved bands, in their order.
 	''' </summary>
 	Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
-		For Each entry As System.Runtime.Serialization.SerializationEntry In info
-			If TypeOf entry.Value Is UltraGridBand Then
-				MyBase.InternalAdd(entry.Value)
-			End If
-		Next
-	End Sub
-
-	Private Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-		For i As Integer = 0 To Me.Count - 1
-			info.AddValue(i.ToString(), Me(i))
-		Next
+		MyBase.New(info, context)
 	End Sub
 
 	''' <summary>
