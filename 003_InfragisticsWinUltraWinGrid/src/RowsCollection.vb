@@ -293,13 +293,7 @@ Public Class RowsCollection
 	''' </summary>
 	Public ReadOnly Property VisibleRowCount() As Integer
 		Get
-			Dim count As Integer = 0
-			For i As Integer = 0 To Me.Count - 1
-				If Not Me(i).HiddenResolved Then
-					count += 1
-				End If
-			Next
-			Return count
+			Return Me.CountRows(Function(row As UltraGridRow) Not row.HiddenResolved)
 		End Get
 	End Property
 
@@ -308,15 +302,19 @@ Public Class RowsCollection
 	''' </summary>
 	Public ReadOnly Property FilteredInRowCount() As Integer
 		Get
-			Dim count As Integer = 0
-			For i As Integer = 0 To Me.Count - 1
-				If Not Me(i).IsFilteredOut Then
-					count += 1
-				End If
-			Next
-			Return count
+			Return Me.CountRows(Function(row As UltraGridRow) Not row.IsFilteredOut)
 		End Get
 	End Property
+
+	Private Function CountRows(ByVal test As Func(Of UltraGridRow, Boolean)) As Integer
+		Dim count As Integer = 0
+		For i As Integer = 0 To Me.Count - 1
+			If test(Me(i)) Then
+				count += 1
+			End If
+		Next
+		Return count
+	End Function
 
 	Friend Function GetFirstVisibleRow() As UltraGridRow
 		For i As Integer = 0 To Me.Count - 1
