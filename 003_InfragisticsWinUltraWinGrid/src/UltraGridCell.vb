@@ -161,9 +161,18 @@ Public Class UltraGridCell
 		End Get
 	End Property
 
+	''' <summary>
+	''' The grid that shows the cell; Nothing without a layout or in a drop-down.
+	''' </summary>
+	Private ReadOnly Property OwnerGrid() As UltraGrid
+		Get
+			Return If(Me.Layout Is Nothing, Nothing, TryCast(Me.Layout.Grid, UltraGrid))
+		End Get
+	End Property
+
 	Friend ReadOnly Property IsActiveCell() As Boolean
 		Get
-			Dim grid As UltraGrid = If(Me.Layout Is Nothing, Nothing, TryCast(Me.Layout.Grid, UltraGrid))
+			Dim grid As UltraGrid = Me.OwnerGrid
 			Return Not grid Is Nothing AndAlso grid.ActiveCell Is Me
 		End Get
 	End Property
@@ -172,7 +181,7 @@ Public Class UltraGridCell
 	''' Makes the cell the grid's active cell.
 	''' </summary>
 	Public Sub Activate()
-		Dim grid As UltraGrid = If(Me.Layout Is Nothing, Nothing, TryCast(Me.Layout.Grid, UltraGrid))
+		Dim grid As UltraGrid = Me.OwnerGrid
 		If Not grid Is Nothing Then
 			grid.ActiveCell = Me
 			Me.OnActiveStateChanged(True)
@@ -189,7 +198,7 @@ Public Class UltraGridCell
 	End Sub
 
 	Friend Overridable Sub CellChangeHelper(ByVal sender As Object, ByVal ev As EventArgs)
-		Dim grid As UltraGrid = If(Me.Layout Is Nothing, Nothing, TryCast(Me.Layout.Grid, UltraGrid))
+		Dim grid As UltraGrid = Me.OwnerGrid
 		If Not grid Is Nothing Then
 			grid.FireEvent(GridEventIds.CellChange, New CellEventArgs(Me))
 		End If
