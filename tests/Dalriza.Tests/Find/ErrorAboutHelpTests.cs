@@ -61,6 +61,52 @@ namespace Dalriza.Tests.Find
 		}
 
 		[Fact]
+		public void AnUnhandledErrorInTheRunningProgramShowsTheErrorDialog()
+		{
+			TheRegistryDataManager settings = new TheRegistryDataManager(m_keyPath);
+			settings.SetValue("LineSize", 1);
+			settings.SetValue("SettingsInitialized", true);
+			settings.SetValue("ShowStartupDialog", false);
+			settings.SetValue("CreateNewModelOnStartup", true);
+
+			ArrayList dialogs = new ArrayList();
+			bool thrown = false;
+			EventHandler step = delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if ((form is ExceptionDialog) && form.Visible && !dialogs.Contains(form))
+					{
+						dialogs.Add(form);
+						form.Close();
+						return;
+					}
+				}
+				foreach (Form form in Application.OpenForms)
+				{
+					if ((form is DiagramEditorForm) && form.Visible)
+					{
+						if (!thrown)
+						{
+							thrown = true;
+							// what Windows Forms does with an error that no code of the program caught
+							form.BeginInvoke(new MethodInvoker(delegate { Application.OnThreadException(new InvalidOperationException("an error of the program")); }));
+						}
+						else if (dialogs.Count > 0)
+						{
+							form.Close();
+						}
+						return;
+					}
+				}
+			};
+			Dalriza.Tests.Shell.ProgramDriver.Run(step);
+
+			Assert.True(thrown);
+			Assert.Equal(1, dialogs.Count);
+		}
+
+		[Fact]
 		public void TheControllerShowsTheFirstErrorAndOnlyRecordsTheLaterOnes()
 		{
 			ApplicationController controller = new ApplicationController();
