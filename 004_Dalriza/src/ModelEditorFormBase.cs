@@ -174,12 +174,13 @@ public abstract class ModelEditorFormBase : Form
 
 	/// <summary>
 	/// The selection changed: the commands that work on a node are enabled when a node other than
-	/// the model itself is selected.
+	/// the model itself is selected, or an element in the active diagram view.
 	/// </summary>
 	protected void EnableSelectionMenuItems(ModelNode selectedNode, ModelNode activeNode, ModelNode contextNode)
 	{
 		m_selectedNode = selectedNode;
-		bool enable = (selectedNode != null) && (selectedNode != m_modelObject);
+		ElementView2 view = ActiveMdiChild as ElementView2;
+		bool enable = ((selectedNode != null) && (selectedNode != m_modelObject)) || ((view != null) && (view.DiagramView.DiagramView.Count > 0));
 
 		if (ToolbarsManager != null)
 		{

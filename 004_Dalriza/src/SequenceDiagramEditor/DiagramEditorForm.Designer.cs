@@ -98,6 +98,55 @@ namespace SequenceDiagramEditor
 			diagramBringToFront.SharedProps.Caption = "Bring to &Front";
 			ButtonTool diagramSendToBack = new ButtonTool("DiagramSendToBack");
 			diagramSendToBack.SharedProps.Caption = "Send to &Back";
+			ButtonTool editCut = new ButtonTool("EditCut");
+			editCut.SharedProps.Caption = "Cu&t";
+			editCut.SharedProps.Shortcut = Shortcut.CtrlX;
+			ButtonTool editCopy = new ButtonTool("EditCopy");
+			editCopy.SharedProps.Caption = "&Copy";
+			editCopy.SharedProps.Shortcut = Shortcut.CtrlC;
+			ButtonTool editPaste = new ButtonTool("EditPaste");
+			editPaste.SharedProps.Caption = "&Paste";
+			editPaste.SharedProps.Shortcut = Shortcut.CtrlV;
+			ButtonTool viewInputForm = new ButtonTool("ViewInputForm");
+			viewInputForm.SharedProps.Caption = "Propert&ies...";
+			ButtonTool diagramAddMessage = new ButtonTool("SequenceDiagramAddMessage");
+			diagramAddMessage.SharedProps.Caption = "&Message";
+			ButtonTool diagramAddCallMessage = new ButtonTool("SequenceDiagramAddCallMessage");
+			diagramAddCallMessage.SharedProps.Caption = "&Call Message";
+			ButtonTool diagramAddAsynchronousMessage = new ButtonTool("SequenceDiagramAddAsynchronousMessage");
+			diagramAddAsynchronousMessage.SharedProps.Caption = "As&ynchronous Message";
+			ButtonTool diagramAddReturnMessage = new ButtonTool("SequenceDiagramAddReturnMessage");
+			diagramAddReturnMessage.SharedProps.Caption = "&Return Message";
+			ButtonTool diagramAddCreateMessage = new ButtonTool("SequenceDiagramAddCreateMessage");
+			diagramAddCreateMessage.SharedProps.Caption = "Create Messa&ge";
+			ButtonTool diagramAddDestroyMessage = new ButtonTool("SequenceDiagramAddDestroyMessage");
+			diagramAddDestroyMessage.SharedProps.Caption = "&Destroy Message";
+			ButtonTool diagramAddDestroyElement = new ButtonTool("SequenceDiagramAddDestroyElement");
+			diagramAddDestroyElement.SharedProps.Caption = "Destroy E&lement";
+			ButtonTool diagramAddAction = new ButtonTool("SequenceDiagramAddAction");
+			diagramAddAction.SharedProps.Caption = "&Action";
+			ButtonTool diagramAddState = new ButtonTool("SequenceDiagramAddState");
+			diagramAddState.SharedProps.Caption = "&State";
+			ButtonTool diagramAddSteadyState = new ButtonTool("SequenceDiagramAddSteadyState");
+			diagramAddSteadyState.SharedProps.Caption = "Steady State";
+			ButtonTool diagramAddFlowNote = new ButtonTool("SequenceDiagramAddFlowNote");
+			diagramAddFlowNote.SharedProps.Caption = "&Note";
+			ButtonTool diagramFreeNoteInsert = new ButtonTool("SequenceDiagramFreeNoteInsert");
+			diagramFreeNoteInsert.SharedProps.Caption = "Free N&ote";
+			ButtonTool diagramAddSubDiagram = new ButtonTool("SequenceDiagramAddSubDiagram");
+			diagramAddSubDiagram.SharedProps.Caption = "S&ub Diagram";
+			ButtonTool diagramAddBlock = new ButtonTool("SequenceDiagramAddBlock");
+			diagramAddBlock.SharedProps.Caption = "Bloc&k";
+			ButtonTool diagramAddBlockEnd = new ButtonTool("SequenceDiagramAddBlockEnd");
+			diagramAddBlockEnd.SharedProps.Caption = "Block &End";
+			ButtonTool diagramAddScenarioStart = new ButtonTool("SequenceDiagramAddScenarioStart");
+			diagramAddScenarioStart.SharedProps.Caption = "Scenar&io Start";
+			ButtonTool diagramAddTimerStart = new ButtonTool("SequenceDiagramAddTimerStart");
+			diagramAddTimerStart.SharedProps.Caption = "&Timer Start";
+			ButtonTool diagramAddTimerStop = new ButtonTool("SequenceDiagramAddTimerStop");
+			diagramAddTimerStop.SharedProps.Caption = "Timer Sto&p";
+			ButtonTool diagramAddTimerExpiration = new ButtonTool("SequenceDiagramAddTimerExpiration");
+			diagramAddTimerExpiration.SharedProps.Caption = "Timer E&xpiration";
 			PopupMenuTool zoomMenu = new PopupMenuTool("ZoomMenu");
 			zoomMenu.SharedProps.Caption = "&Zoom";
 			PopupMenuTool diagramMenu = new PopupMenuTool("DiagramMenu");
@@ -136,13 +185,15 @@ namespace SequenceDiagramEditor
 				editUndo, editRedo, editFind, editReplace,
 				zoomMenu, diagramMenu,
 				viewZoom50, viewZoom75, viewZoom100, viewZoom125, viewZoom150, viewZoom200, viewZoom400, viewZoomIn, viewZoomOut, editSelectAll, editDelete, editClear, diagramBringToFront, diagramSendToBack,
+				editCut, editCopy, editPaste, viewInputForm,
+				diagramAddMessage, diagramAddCallMessage, diagramAddAsynchronousMessage, diagramAddReturnMessage, diagramAddCreateMessage, diagramAddDestroyMessage, diagramAddDestroyElement, diagramAddAction, diagramAddState, diagramAddSteadyState, diagramAddFlowNote, diagramFreeNoteInsert, diagramAddSubDiagram, diagramAddBlock, diagramAddBlockEnd, diagramAddScenarioStart, diagramAddTimerStart, diagramAddTimerStop, diagramAddTimerExpiration,
 				viewDiagramExplorer, viewClassifierExplorer,
 				windowNewApplicationWindow, cascadeWindows,
 				helpHelp, helpContents, helpIndex, helpAbout});
 			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FileClose", "FileExit" });
-			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditSelectAll", "EditDelete", "EditClear", "EditFind", "EditReplace" });
+			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
-			diagramMenu.Tools.AddToolRange(new string[] { "DiagramBringToFront", "DiagramSendToBack" });
+			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
 			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
 			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpAbout" });

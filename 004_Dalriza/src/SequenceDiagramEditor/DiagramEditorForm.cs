@@ -240,6 +240,11 @@ namespace SequenceDiagramEditor
 			{
 				((IViewContainerHost)newViewForm).RegisterDiagramLinkActionClientHandler(new ElementEventHandler(HandleDiagramLink));
 			}
+
+			if (newViewForm is ElementView2)
+			{
+				((ElementView2)newViewForm).DiagramView.DiagramView.Changed += delegate { EnableSelectionMenuItems(SelectedNode, SelectedNode, SelectedNode); };
+			}
 		} // RegisterViewContainer
 
 		// --------------------------------------------------------------------------

@@ -1,0 +1,94 @@
+using System;
+using System.Collections;
+using System.Windows.Forms;
+using Dalriza.Tests.Shell;
+using Microsoft.Win32;
+using SequenceDiagramEditor;
+using Xunit;
+
+namespace Dalriza.Tests.Edit
+{
+	/// <summary>
+	/// The main window's menus reach the diagram's add commands (the tool's key names the command).
+	/// </summary>
+	public class MenuTests : IDisposable
+	{
+		private readonly string m_keyPath = @"Software\Dalriza\Tests\" + Guid.NewGuid().ToString("N");
+
+		public MenuTests()
+		{
+			ErrorReporter.RegistryKeyPath = m_keyPath;
+			TheRegistryDataManager settings = new TheRegistryDataManager(m_keyPath);
+			settings.SetValue("LineSize", 1);
+			settings.SetValue("SettingsInitialized", true);
+			settings.SetValue("ShowStartupDialog", false);
+			settings.SetValue("CreateNewModelOnStartup", true);
+		}
+
+		public void Dispose()
+		{
+			Registry.CurrentUser.DeleteSubKeyTree(m_keyPath, false);
+		}
+
+		private static ToolStripMenuItem FindMenuItem(ToolStripItemCollection items, string key)
+		{
+			foreach (ToolStripItem item in items)
+			{
+				ToolStripMenuItem menuItem = item as ToolStripMenuItem;
+				if (menuItem == null)
+				{
+					continue;
+				}
+				if (menuItem.Name == key)
+				{
+					return menuItem;
+				}
+				ToolStripMenuItem found = FindMenuItem(menuItem.DropDownItems, key);
+				if (found != null)
+				{
+					return found;
+				}
+			}
+
+			return null;
+		}
+
+		[Fact]
+		public void TheDiagramMenusActionToolInsertsAnActionAndCutFollowsTheViewsSelection()
+		{
+			bool ran = false;
+			ArrayList before = null;
+			ArrayList after = null;
+			bool cutEnabled = false;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						ElementView2 view = (ElementView2)window.ActiveMdiChild;
+						before = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+						FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
+						FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+						after = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+						cutEnabled = FindMenuItem(window.MainMenuStrip.Items, "EditCut").Enabled;
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(ran);
+			Assert.Equal(before.Count + 1, after.Count);
+			foreach (object element in before)
+			{
+				after.Remove(element);
+			}
+			Assert.IsType<ActionElement>(after[0]);
+			Assert.True(cutEnabled, "the new action is selected in the view: Cut is enabled");
+		}
+	}
+}
