@@ -46,6 +46,11 @@ namespace SequenceDiagramEditor
 					}
 					break;
 				default:
+					if (RunFileCommand((Commands)commandId))
+					{
+						break;
+					}
+
 					ElementView2 view = ActiveMdiChild as ElementView2;
 
 					if ((view == null) || !view.HandleCommand((Commands)commandId))

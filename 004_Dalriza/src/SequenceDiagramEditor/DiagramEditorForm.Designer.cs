@@ -157,6 +157,20 @@ namespace SequenceDiagramEditor
 			ButtonTool fileSave = new ButtonTool("FileSave");
 			fileSave.SharedProps.Caption = "&Save...";
 			fileSave.SharedProps.Shortcut = Shortcut.CtrlS;
+			ButtonTool filePageSetup = new ButtonTool("FilePageSetup");
+			filePageSetup.SharedProps.Caption = "Page Set&up...";
+			ButtonTool filePrint = new ButtonTool("FilePrint");
+			filePrint.SharedProps.Caption = "&Print...";
+			ButtonTool filePrintPreview = new ButtonTool("FilePrintPreview");
+			filePrintPreview.SharedProps.Caption = "Print Pre&view";
+			ButtonTool filePrintDocumentation = new ButtonTool("FilePrintDocumentation");
+			filePrintDocumentation.SharedProps.Caption = "Print &Documentation...";
+			ButtonTool fileExportToPDF = new ButtonTool("FileExportToPDF");
+			fileExportToPDF.SharedProps.Caption = "Export to &PDF...";
+			ButtonTool fileExportToRTF = new ButtonTool("FileExportToRTF");
+			fileExportToRTF.SharedProps.Caption = "Export to &RTF...";
+			ButtonTool fileExportToImage = new ButtonTool("FileExportToImage");
+			fileExportToImage.SharedProps.Caption = "Export to &Images...";
 			ButtonTool fileClose = new ButtonTool("FileClose");
 			fileClose.SharedProps.Caption = "&Close";
 			ButtonTool fileExit = new ButtonTool("FileExit");
@@ -181,7 +195,7 @@ namespace SequenceDiagramEditor
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
 				fileMenu, editMenu, viewMenu, windowMenu, helpMenu,
 				fileNewItem, fileNewFolder, fileNewSequenceDiagram, fileNewClassifier,
-				fileOpen, fileSave, fileClose, fileExit,
+				fileOpen, fileSave, filePageSetup, filePrint, filePrintPreview, filePrintDocumentation, fileExportToPDF, fileExportToRTF, fileExportToImage, fileClose, fileExit,
 				editUndo, editRedo, editFind, editReplace,
 				zoomMenu, diagramMenu,
 				viewZoom50, viewZoom75, viewZoom100, viewZoom125, viewZoom150, viewZoom200, viewZoom400, viewZoomIn, viewZoomOut, editSelectAll, editDelete, editClear, diagramBringToFront, diagramSendToBack,
@@ -190,7 +204,7 @@ namespace SequenceDiagramEditor
 				viewDiagramExplorer, viewClassifierExplorer,
 				windowNewApplicationWindow, cascadeWindows,
 				helpHelp, helpContents, helpIndex, helpAbout});
-			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FileClose", "FileExit" });
+			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileExit" });
 			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
 			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
