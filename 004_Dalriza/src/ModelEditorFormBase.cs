@@ -264,6 +264,12 @@ public abstract class ModelEditorFormBase : Form
 			case Commands.ViewClassifierExplorer:
 				ShowPane(m_reportTreeView);
 				break;
+			case Commands.HelpSendFeedback:
+				using (FeedbackForm form = new FeedbackForm())
+				{
+					form.ShowDialog(this);
+				}
+				break;
 			case Commands.HelpAbout:
 				SequenceDiagramEditor.ApplicationController.Instance.ShowAbout();
 				break;

@@ -190,6 +190,8 @@ namespace SequenceDiagramEditor
 			helpContents.SharedProps.Caption = "&Contents";
 			ButtonTool helpIndex = new ButtonTool("HelpIndex");
 			helpIndex.SharedProps.Caption = "&Index";
+			ButtonTool helpSendFeedback = new ButtonTool("HelpSendFeedback");
+			helpSendFeedback.SharedProps.Caption = "Send &Feedback...";
 			ButtonTool helpAbout = new ButtonTool("HelpAbout");
 			helpAbout.SharedProps.Caption = "&About";
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
@@ -203,14 +205,14 @@ namespace SequenceDiagramEditor
 				diagramAddMessage, diagramAddCallMessage, diagramAddAsynchronousMessage, diagramAddReturnMessage, diagramAddCreateMessage, diagramAddDestroyMessage, diagramAddDestroyElement, diagramAddAction, diagramAddState, diagramAddSteadyState, diagramAddFlowNote, diagramFreeNoteInsert, diagramAddSubDiagram, diagramAddBlock, diagramAddBlockEnd, diagramAddScenarioStart, diagramAddTimerStart, diagramAddTimerStop, diagramAddTimerExpiration,
 				viewDiagramExplorer, viewClassifierExplorer,
 				windowNewApplicationWindow, cascadeWindows,
-				helpHelp, helpContents, helpIndex, helpAbout});
+				helpHelp, helpContents, helpIndex, helpSendFeedback, helpAbout});
 			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileExit" });
 			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
 			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
 			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
-			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpAbout" });
+			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpSendFeedback", "HelpAbout" });
 			UltraToolbar mainMenu = new UltraToolbar("MainMenu");
 			mainMenu.IsMainMenuBar = true;
 			this.m_toolbarsManager.Toolbars.AddRange(new UltraToolbar[] { mainMenu });

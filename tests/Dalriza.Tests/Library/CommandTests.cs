@@ -1,4 +1,6 @@
+using System;
 using System.Collections;
+using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using Dalriza.Command;
 using Infragistics.Win.UltraWinToolbars;
@@ -10,6 +12,7 @@ namespace Dalriza.Tests.Library
 	{
 		private const long RefreshId = 9001;
 		private const long ChordId = 9002;
+		private const long UnhandledId = 9004;
 
 		private class Handler : CommandHandler
 		{
@@ -135,6 +138,78 @@ namespace Dalriza.Tests.Library
 			ShortcutKey loaded = (ShortcutKey)router.ActiveScheme.GetShortcuts(9003)[0];
 			Assert.Equal(Keys.F9, loaded.KeyShortcut);
 			router.ActivateScheme(router.BaseScheme.GetName());
+		}
+
+		[DllImport("libX11")]
+		private static extern IntPtr XOpenDisplay(IntPtr name);
+
+		[DllImport("libX11")]
+		private static extern IntPtr XDefaultRootWindow(IntPtr display);
+
+		[DllImport("libX11")]
+		private static extern IntPtr XInternAtom(IntPtr display, string name, bool onlyIfExists);
+
+		[DllImport("libX11")]
+		private static extern int XChangeProperty(IntPtr display, IntPtr window, IntPtr property, IntPtr type, int format, int mode, ref IntPtr data, int count);
+
+		[DllImport("libX11")]
+		private static extern int XCloseDisplay(IntPtr display);
+
+		/// <summary>Makes the form X's active window, as a window manager would (Xvfb runs none).</summary>
+		private static void MakeActive(Form form)
+		{
+			IntPtr display = XOpenDisplay(IntPtr.Zero);
+			IntPtr window = form.Handle;
+			XChangeProperty(display, XDefaultRootWindow(display), XInternAtom(display, "_NET_ACTIVE_WINDOW", false), XInternAtom(display, "WINDOW", false), 32, 0, ref window, 1);
+			XCloseDisplay(display);
+		}
+
+		[Fact]
+		public void WhenIdleTheRouterDisablesTheActiveFormsToolsThatNoHandlerTakes()
+		{
+			CommandRouter router = CommandRouter.GetInstance();
+			router.AddCommand("Refresh", RefreshId, "");
+			router.AddCommand("Unhandled", UnhandledId, "");
+
+			using (Form form = new Form())
+			using (UltraToolbarsManager manager = new UltraToolbarsManager())
+			{
+				UltraToolbar menu = new UltraToolbar("Main");
+				menu.IsMainMenuBar = true;
+				manager.Toolbars.Add(menu);
+				foreach (string key in new string[] { "Refresh", "Unhandled" })
+				{
+					manager.Tools.Add(new ButtonTool(key));
+					menu.Tools.Add(manager.Tools[key]);
+				}
+				manager.DockWithinContainer = form;
+				router.RegisterToolbarsManagerWithHandler(manager, new Handler());
+				router.RegisterTool(RefreshId, manager, "Refresh");
+				router.RegisterTool(UnhandledId, manager, "Unhandled");
+
+				// the router refreshes when the message loop goes idle; the loop ends once it has
+				bool active = false;
+				Timer timer = new Timer();
+				timer.Interval = 50;
+				DateTime end = DateTime.Now.AddSeconds(5);
+				timer.Tick += delegate
+				{
+					active |= (Form.ActiveForm == form);
+					if (!manager.Tools["Unhandled"].SharedProps.Enabled || (DateTime.Now > end))
+					{
+						timer.Stop();
+						form.Close();
+					}
+				};
+				form.Shown += delegate { MakeActive(form); timer.Start(); };
+				Application.Run(form);
+				timer.Dispose();
+
+				Assert.True(active);
+				Assert.False(manager.Tools["Unhandled"].SharedProps.Enabled);
+				Assert.True(manager.Tools["Refresh"].SharedProps.Enabled);
+				router.UnregisterToolbarsManager(manager);
+			}
 		}
 	}
 }

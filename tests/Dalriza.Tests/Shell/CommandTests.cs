@@ -1,4 +1,6 @@
 using System;
+using System.Diagnostics;
+using System.IO;
 using System.Windows.Forms;
 using Microsoft.Win32;
 using SequenceDiagramEditor;
@@ -153,6 +155,63 @@ namespace Dalriza.Tests.Shell
 			Assert.IsType<ActionItem>(added);
 			Assert.Equal(2, views);
 			Assert.Equal("Orders", selectedInTree);
+		}
+
+		[Fact]
+		public void SendFeedbackOfTheHelpMenuOpensTheFeedbackFormWhichSendsItsReport()
+		{
+			bool ran = false;
+			bool sent = false;
+			string report = null;
+			StringWriter written = new StringWriter();
+			TextWriterTraceListener listener = new TextWriterTraceListener(written);
+			Trace.Listeners.Add(listener);
+
+			EventHandler step = delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					FeedbackForm feedback = form as FeedbackForm;
+					if ((feedback != null) && feedback.Visible && !sent)
+					{
+						sent = true;
+						report = feedback.GetFeedbackReport();
+						foreach (Control control in feedback.Controls)
+						{
+							if ((control is Button) && (((Button)control).DialogResult == DialogResult.OK))
+							{
+								((Button)control).PerformClick();
+							}
+						}
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						// the form is modal: click later, so that the next steps answer it
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							FindMenuItem(window.MainMenuStrip.Items, "HelpSendFeedback").PerformClick();
+							window.Close();
+						}));
+						return;
+					}
+				}
+			};
+
+			try
+			{
+				ProgramDriver.Run(step);
+			}
+			finally
+			{
+				Trace.Listeners.Remove(listener);
+			}
+
+			Assert.True(sent);
+			Assert.Contains(report, written.ToString());
 		}
 	}
 }
