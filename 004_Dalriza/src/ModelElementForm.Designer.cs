@@ -84,8 +84,8 @@ public partial class ModelElementForm
 		this.m_txtName = AddTextBox(this.m_tabDefinition, "&Name:", 8, 24, false);
 		this.m_txtNamespace = AddTextBox(this.m_tabDefinition, "Names&pace:", 36, 24, false);
 		this.m_txtDescription = AddTextBox(this.m_tabDefinition, "&Description:", 64, 80, true);
-		this.m_chkList = AddCheckBox(this.m_tabDefinition, "&Ignore the case of names", 154);
-		this.m_chkDiagram = AddCheckBox(this.m_tabDefinition, "&Strip the parameters of messages", 178);
+		this.m_chkList = AddCheckBox(this.m_tabDefinition, "&Ignore the case of names", 168);
+		this.m_chkDiagram = AddCheckBox(this.m_tabDefinition, "&Strip the parameters of messages", 192);
 		//
 		// m_tabDetails: the message names, for every sender or per sender
 		//

@@ -221,6 +221,10 @@ namespace SequenceDiagramEditor
 				{
 					newChildForm = new ElementFormView((ContainerElement)node);
 				}
+				else if (node is ClassDefinition)
+				{
+					newChildForm = new ModelElementForm((ClassDefinition)node);
+				}
 
 				if (newChildForm != null)
 				{
@@ -295,6 +299,11 @@ namespace SequenceDiagramEditor
 				}
 
 				return newChildForm;
+			}
+
+			if (obj is ClassDefinition)
+			{
+				return base.ActivateChild(obj);
 			}
 
 			return base.ActivateChild(obj.Parent);

@@ -63,5 +63,55 @@ namespace Dalriza.Tests.Find
 			Assert.Equal(new string[] {"amount", "currency"}, classifier.GetMessageAttributeNames(null));
 			Assert.Null(model.GetViewForNode(classifier));
 		}
+
+		private static TreeNode FindTreeNode(TreeNodeCollection nodes, object tag)
+		{
+			foreach (TreeNode node in nodes)
+			{
+				TreeNode found = (node.Tag == tag) ? node : FindTreeNode(node.Nodes, tag);
+				if (found != null)
+				{
+					return found;
+				}
+			}
+
+			return null;
+		}
+
+		[Fact]
+		public void ADoubleClickOnAClassifierInTheClassifierTreeOpensItsEditorAsATab()
+		{
+			TheRegistryDataManager settings = new TheRegistryDataManager(m_keyPath);
+			settings.SetValue("LineSize", 1);
+			settings.SetValue("SettingsInitialized", true);
+			settings.SetValue("ShowStartupDialog", false);
+			settings.SetValue("CreateNewModelOnStartup", true);
+
+			Form opened = null;
+			Form[] tabs = null;
+			EventHandler step = delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && (opened == null))
+					{
+						ClassDefinition classifier = new ClassDefinition("Server");
+						window.ModelObject.AddChildNode(classifier);
+						window.ModelObject.FireUpdateEvent(null, Dalriza.SDB.ModelUpdateEventType.StructuralChange, 0);
+						TreeNode node = FindTreeNode(window.ReportTreeView.Nodes, classifier);
+						typeof(TreeView).GetMethod("OnNodeMouseDoubleClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(window.ReportTreeView, new object[] { new TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 2, 0, 0) });
+						opened = window.ModelObject.GetViewForNode(classifier);
+						tabs = window.MdiChildren;
+						window.Close();
+						return;
+					}
+				}
+			};
+			Dalriza.Tests.Shell.ProgramDriver.Run(step);
+
+			Assert.IsType<ModelElementForm>(opened);
+			Assert.Contains(opened, tabs);
+		}
 	}
 }
