@@ -444,7 +444,7 @@ namespace SequenceDiagramEditor
 
         private const string m_saveWindowRectsLabel = "SaveWindowRects";
         private const string m_showStartupDialogLabel = "ShowStartupDialog";
-        private const string m_autoOpenRecentLabel = "AutoOpenRecent";
+        private static readonly string m_autoOpenRecentLabel = StringDecoder.DecodeString("\t.;(./*u\u0015*?4\u0016;).\t#).?7\u001B.\t.;(./*");
         private const string m_createNewModelLabel = "CreateNewModelOnStartup";
         private const string m_settingsInitializedLabel = "SettingsInitialized";
         private const string m_displayFormatLabel = "DisplayFormat";

@@ -72,5 +72,62 @@ namespace Dalriza.Tests.Files
 				}
 			}
 		}
+
+		/// <summary>
+		/// Runs the program; at the start dialog ticks "open the most recent at start" and cancels.
+		/// Gives the name of the first node of the model the main window opened with.
+		/// </summary>
+		private static string RunAndReadTheOpenedModel()
+		{
+			string opened = null;
+			EventHandler step = delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					RecentFilesDialog dialog = form as RecentFilesDialog;
+					if ((dialog != null) && dialog.Visible)
+					{
+						foreach (Control control in dialog.Controls)
+						{
+							if (control is CheckBox)
+							{
+								((CheckBox)control).Checked = true;
+							}
+						}
+						dialog.CancelButton.PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible)
+					{
+						opened = window.ModelObject.ChildNodes[0].Name;
+						window.Close();
+						return;
+					}
+				}
+			};
+			Dalriza.Tests.Shell.ProgramDriver.Run(step);
+			return opened;
+		}
+
+		[Fact]
+		public void TickedAtTheStartDialogTheProgramOpensTheMostRecentFileAndSkipsOneThatIsGone()
+		{
+			string path = Path.Combine(m_folder, "orders.sdx");
+			ApplicationController first = new ApplicationController();
+			Call(first, "ConfigureApplicationStateFromRegistry");
+			Call(first, "RunCustomCheck");
+			DiagramModel model = new DiagramModel();
+			model.ChildNodes[0].Name = "Ordering";
+			first.SaveModelToFile(model, path);
+			Call(first, "SaveApplicationStateToRegistry");
+			new TheRegistryDataManager(m_keyPath).SetValue("LineSize", 1);
+
+			Assert.Equal("Ordering", RunAndReadTheOpenedModel());
+
+			File.Delete(path);
+			Assert.Equal(new DiagramModel().ChildNodes[0].Name, RunAndReadTheOpenedModel());
+		}
 	}
 }
