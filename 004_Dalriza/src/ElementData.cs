@@ -64,6 +64,7 @@ public abstract class ElementData : DiagramElement
 	}
 
 	private IClassifier m_classifier;
+	private string m_name = string.Empty;
 	private string m_stereotype = string.Empty;
 	private bool m_displayClassifierName = true;
 	private bool m_displayText = true;
@@ -71,12 +72,12 @@ public abstract class ElementData : DiagramElement
 	private Colour m_rightDistance = ElementAppearance.Undefined;
 
 	/// <summary>
-	/// The lifeline's name (its text).
+	/// The lifeline's name (its head shows it; its text is the value shown beside).
 	/// </summary>
 	public string Name
 	{
-		get {return Text;}
-		set {Text = value;}
+		get {return m_name;}
+		set {m_name = value == null ? string.Empty : value; SetDirty(ModelUpdateEventType.ContentChange);}
 	}
 
 	public string Stereotype
@@ -133,6 +134,7 @@ public abstract class ElementData : DiagramElement
 		if (data != null)
 		{
 			data.m_classifier = m_classifier;
+			data.m_name = m_name;
 			data.m_stereotype = m_stereotype;
 			data.m_displayClassifierName = m_displayClassifierName;
 			data.m_displayText = m_displayText;
@@ -148,6 +150,7 @@ public abstract class ElementData : DiagramElement
 		if (data != null)
 		{
 			m_classifier = data.m_classifier;
+			m_name = data.m_name;
 			m_stereotype = data.m_stereotype;
 			m_displayClassifierName = data.m_displayClassifierName;
 			m_displayText = data.m_displayText;
@@ -158,6 +161,11 @@ public abstract class ElementData : DiagramElement
 
 	public override string ElementName
 	{
-		get {return Text;}
+		get {return m_name;}
+	}
+
+	public override string GetElementName()
+	{
+		return m_name;
 	}
 }

@@ -19,6 +19,7 @@ public class ElementEditForm : Form
 	private ElementEditorBase m_page;
 	private DiagramElementUI m_element;
 	private EditContext m_diagram;
+	private long m_itemType;
 
 	/// <summary>
 	/// The page that edits the element view (its element shown in it), or null when none does.
@@ -42,11 +43,20 @@ public class ElementEditForm : Form
 	}
 
 	public ElementEditForm(ElementEditorBase page, EditContext diagram, DiagramElementUI element)
+		: this(page, diagram, element, element.ItemType)
+	{
+	}
+
+	/// <summary>
+	/// With no element, the page's values make a new element of the item type (the page creates and inserts it).
+	/// </summary>
+	public ElementEditForm(ElementEditorBase page, EditContext diagram, DiagramElementUI element, long itemType)
 	{
 		m_page = page;
 		m_diagram = diagram;
 		m_element = element;
-		Text = element.Element == null ? string.Empty : element.Element.GetElementName();
+		m_itemType = itemType;
+		Text = (element == null || element.Element == null) ? string.Empty : element.Element.GetElementName();
 		FormBorderStyle = FormBorderStyle.FixedDialog;
 		StartPosition = FormStartPosition.CenterParent;
 		MinimizeBox = false;
@@ -80,7 +90,7 @@ public class ElementEditForm : Form
 	public bool ApplyChanges()
 	{
 		bool created;
-		return m_page.HandleEnterRequest(m_diagram, m_element, DropTarget.None, m_element.ItemType, out created);
+		return m_page.HandleEnterRequest(m_diagram, m_element, DropTarget.None, m_itemType, out created);
 	}
 
 	protected override void OnFormClosing(FormClosingEventArgs e)

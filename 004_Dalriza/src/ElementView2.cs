@@ -57,7 +57,23 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		return true;
 	}
 
-	public void SetNode(ActionItem node)
+	/// <summary>
+	/// Opens the lifeline page with no lifeline: OK adds an object lifeline with what was typed to the diagram's header.
+	/// </summary>
+	public bool AddLifeline()
+	{
+		if (m_node == null)
+			return false;
+		ElementEditorPage page = new ElementEditorPage();
+		page.DiagramView = m_view;
+		page.GetFirstTabStop();
+		page.ResetPage();
+		using (ElementEditForm form = new ElementEditForm(page, m_node.Diagram, null, new LifelineUI2().ItemType))
+			form.ShowDialog(this);
+		return true;
+	}
+
+		public void SetNode(ActionItem node)
 	{
 		m_node = node;
 		Text = node == null ? string.Empty : node.Name;
@@ -172,6 +188,8 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				return PasteClipboard();
 			case Commands.ViewInputForm:
 				ArrayList selected = m_view.DiagramView.GetElements();
+				if (selected.Count == 0)
+					return AddLifeline();
 				return selected.Count == 1 && EditElement(m_view.GetMatchingElementUI((DiagramElement)selected[0]));
 			case Commands.DiagramBringToFront:
 			case Commands.DiagramSendToBack:

@@ -108,7 +108,7 @@ namespace SequenceDiagramEditor
 			editPaste.SharedProps.Caption = "&Paste";
 			editPaste.SharedProps.Shortcut = Shortcut.CtrlV;
 			ButtonTool viewInputForm = new ButtonTool("ViewInputForm");
-			viewInputForm.SharedProps.Caption = "Propert&ies...";
+			viewInputForm.SharedProps.Caption = "&Input Form...";
 			ButtonTool diagramAddMessage = new ButtonTool("SequenceDiagramAddMessage");
 			diagramAddMessage.SharedProps.Caption = "&Message";
 			ButtonTool diagramAddCallMessage = new ButtonTool("SequenceDiagramAddCallMessage");

@@ -25,9 +25,9 @@ namespace Dalriza.Tests.App
 			EditContext diagram = node.Diagram;
 
 			m_client = new ObjectElement();
-			m_client.Text = "Client";
+			m_client.Name = "Client";
 			m_server = new ObjectElement();
-			m_server.Text = "Server";
+			m_server.Name = "Server";
 			diagram.AddHeaderElement(m_client);
 			diagram.AddHeaderElement(m_server);
 

@@ -20,9 +20,9 @@ namespace Dalriza.Tests.App
 			m_model.AddChildNode(node);
 			m_diagram = node.Diagram;
 			m_client = new ObjectElement();
-			m_client.Text = "Client";
+			m_client.Name = "Client";
 			m_server = new ObjectElement();
-			m_server.Text = "Server";
+			m_server.Name = "Server";
 			m_diagram.AddHeaderElement(m_client);
 			m_diagram.AddHeaderElement(m_server);
 		}

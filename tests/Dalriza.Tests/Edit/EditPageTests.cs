@@ -26,9 +26,9 @@ namespace Dalriza.Tests.Edit
 			model.AddChildNode(node);
 			EditContext diagram = node.Diagram;
 			ObjectElement client = new ObjectElement();
-			client.Text = "Client";
+			client.Name = "Client";
 			ObjectElement server = new ObjectElement();
-			server.Text = "Server";
+			server.Name = "Server";
 			diagram.AddHeaderElement(client);
 			diagram.AddHeaderElement(server);
 			CallMessage call = new CallMessage();

@@ -90,5 +90,52 @@ namespace Dalriza.Tests.Edit
 			Assert.IsType<ActionElement>(after[0]);
 			Assert.True(cutEnabled, "the new action is selected in the view: Cut is enabled");
 		}
+
+		[Fact]
+		public void TheInputFormWithNothingSelectedAddsALifelineNamedAsTypedAndUndoTakesItOut()
+		{
+			bool ran = false;
+			bool typed = false;
+			ArrayList added = null;
+			int afterUndo = -1;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && !typed)
+					{
+						typed = true;
+						input.Controls.Find("mElementName", true)[0].Text = "Customer";
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						// the input form is modal: click later, so that the next steps fill it in
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							added = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
+							FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+							afterUndo = view.MainDiagram.Diagram.Header.SubElements.Count;
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(typed);
+			Assert.Equal(1, added.Count);
+			Assert.IsType<ObjectElement>(added[0]);
+			Assert.Equal("Customer", ((ObjectElement)added[0]).Name);
+			Assert.Equal(0, afterUndo);
+		}
 	}
 }

@@ -25,10 +25,10 @@ namespace Dalriza.Tests.Files
 			EditContext diagram = m_node.Diagram;
 
 			ObjectElement client = new ObjectElement();
-			client.Text = "Client";
+			client.Name = "Client";
 			client.Documentation = "places orders";
 			ObjectElement server = new ObjectElement();
-			server.Text = "Server";
+			server.Name = "Server";
 			diagram.AddHeaderElement(client);
 			diagram.AddHeaderElement(server);
 

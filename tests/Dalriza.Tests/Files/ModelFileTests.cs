@@ -36,10 +36,10 @@ namespace Dalriza.Tests.Files
 			EditContext diagram = node.Diagram;
 			diagram.Title = "Placing an order";
 			ObjectElement client = new ObjectElement();
-			client.Text = "Client";
+			client.Name = "Client";
 			client.Documentation = "places orders";
 			ObjectElement server = new ObjectElement();
-			server.Text = "Server";
+			server.Name = "Server";
 			diagram.AddHeaderElement(client);
 			diagram.AddHeaderElement(server);
 			CallMessage call = new CallMessage();
@@ -79,9 +79,9 @@ namespace Dalriza.Tests.Files
 			Assert.Equal(2, openedDiagram.Header.SubElements.Count);
 			ObjectElement openedClient = (ObjectElement)openedDiagram.Header.SubElements[0];
 			ObjectElement openedServer = (ObjectElement)openedDiagram.Header.SubElements[1];
-			Assert.Equal("Client", openedClient.Text);
+			Assert.Equal("Client", openedClient.Name);
 			Assert.Equal("places orders", openedClient.Documentation);
-			Assert.Equal("Server", openedServer.Text);
+			Assert.Equal("Server", openedServer.Name);
 
 			Assert.Equal(2, openedDiagram.Body.SubElements.Count);
 			CallMessage openedCall = Assert.IsType<CallMessage>(openedDiagram.Body.SubElements[0]);

@@ -71,7 +71,7 @@ namespace Dalriza.Tests.Find
 
 					ActionItem node = (ActionItem)window.ModelObject.ChildNodes[0];
 					ObjectElement client = new ObjectElement();
-					client.Text = "Client";
+					client.Name = "Client";
 					node.Diagram.AddHeaderElement(client);
 					ActionElement action = new ActionElement();
 					action.Name = "check order";

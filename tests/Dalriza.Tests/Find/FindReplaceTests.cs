@@ -31,9 +31,9 @@ namespace Dalriza.Tests.Find
 			m_model.AddChildNode(m_node);
 			EditContext diagram = m_node.Diagram;
 			m_client = new ObjectElement();
-			m_client.Text = "Client";
+			m_client.Name = "Client";
 			ObjectElement server = new ObjectElement();
-			server.Text = "Server";
+			server.Name = "Server";
 			diagram.AddHeaderElement(m_client);
 			diagram.AddHeaderElement(server);
 			m_call = new CallMessage();
