@@ -58,6 +58,17 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 	}
 
 	/// <summary>
+	/// Puts the body's elements back in an order (undo and redo of bring to front / send to back).
+	/// </summary>
+	private void SetOrder(SequenceBody body, ArrayList order)
+	{
+		body.SubElements.Clear();
+		body.SubElements.AddRange(order);
+		body.SetDirty(ModelUpdateEventType.StructuralChange);
+		m_node.Diagram.GenerateUpdateEvent();
+	}
+
+	/// <summary>
 	/// Opens the lifeline page with no lifeline: OK adds an object lifeline with what was typed to the diagram's header.
 	/// </summary>
 	public bool AddLifeline()
@@ -195,13 +206,18 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			case Commands.DiagramSendToBack:
 				if (m_node == null)
 					return false;
+				SequenceBody body = m_node.Diagram.Body;
+				ArrayList before = new ArrayList(body.SubElements);
 				foreach (DiagramElement element in m_view.DiagramView.GetElements())
 				{
 					if (command == Commands.DiagramBringToFront)
-						m_node.Diagram.Body.BringToFront(element);
+						body.BringToFront(element);
 					else
-						m_node.Diagram.Body.SendToBack(element);
+						body.SendToBack(element);
 				}
+				ArrayList after = new ArrayList(body.SubElements);
+				m_node.Diagram.AddCommandAction(new Dalriza.Command.DelegateCommandAction(command.ToString(),
+					delegate { SetOrder(body, before); return false; }, delegate { SetOrder(body, after); return false; }), true);
 				return true;
 		}
 		ElementBase newElement = CreateElement(command);

@@ -144,7 +144,7 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
-		public void BringToFrontAndSendToBackReorderFreeNotes()
+		public void BringToFrontAndSendToBackReorderFreeNotesUndoably()
 		{
 			using (ElementView2 window = OpenDiagram())
 			{
@@ -159,6 +159,10 @@ namespace Dalriza.Tests.Edit
 				Assert.True(Body.IndexOf(first) > Body.IndexOf(second));
 				Select(window, first);
 				Assert.True(window.HandleCommand(Commands.DiagramSendToBack));
+				Assert.Same(first, Body[0]);
+				Undo();
+				Assert.True(Body.IndexOf(first) > Body.IndexOf(second));
+				Redo();
 				Assert.Same(first, Body[0]);
 			}
 		}
