@@ -13,7 +13,7 @@ using Dalriza.SDB.Sequence;
 /// them layer by layer, and keeps the selection. Diagram units are hundredths of an inch, one
 /// to a pixel at 100% zoom.
 /// </summary>
-public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
+public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrollable
 {
 	private static readonly ZLayer[] s_paintOrder = new ZLayer[]
 	{
@@ -37,6 +37,7 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 	private Graphics m_measureGraphics;
 
 	public event ElementEventHandler LinkStatus;
+	public event EventHandler ScrollInfoChanged;
 
 	public DiagramView2()
 	{
@@ -181,7 +182,46 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 
 	private void UpdateScrollSize()
 	{
-		AutoScrollMinSize = new Size((int)(m_extent.Width * m_zoom), (int)(m_extent.Height * m_zoom));
+		ScrollTo(m_scroll);
+		if (ScrollInfoChanged != null)
+			ScrollInfoChanged(this, EventArgs.Empty);
+	}
+
+	/// <summary>
+	/// Scrolls the view so that the point (in pixels of the zoomed diagram) is at its top left corner.
+	/// </summary>
+	public void ScrollTo(Point point)
+	{
+		int x = Math.Max(0, Math.Min(point.X, (int)(m_extent.Width * m_zoom) - ClientSize.Width));
+		int y = Math.Max(0, Math.Min(point.Y, (int)(m_extent.Height * m_zoom) - ClientSize.Height));
+		if (m_scroll == new Point(x, y))
+			return;
+		m_scroll = new Point(x, y);
+		Invalidate();
+	}
+
+	/// <summary>
+	/// Sets a scroll bar (the horizontal or the vertical one) to the zoomed diagram's size, the room shown and the position.
+	/// </summary>
+	public void SetScrollInfo(bool horizontal, Infragistics.Win.UltraWinScrollBar.UltraScrollBar scrollBar)
+	{
+		int extent = horizontal ? (int)(m_extent.Width * m_zoom) : (int)(m_extent.Height * m_zoom);
+		int room = Math.Max(1, horizontal ? ClientSize.Width : ClientSize.Height);
+		scrollBar.Minimum = 0;
+		scrollBar.Maximum = Math.Max(extent, room);
+		scrollBar.LargeChange = room;
+		scrollBar.Value = horizontal ? m_scroll.X : m_scroll.Y;
+		scrollBar.Enabled = extent > room;
+	}
+
+	public void PerformHorizontalScroll(ScrollEventArgs e)
+	{
+		ScrollTo(new Point(e.NewValue, m_scroll.Y));
+	}
+
+	public void PerformVerticalScroll(ScrollEventArgs e)
+	{
+		ScrollTo(new Point(m_scroll.X, e.NewValue));
 	}
 	#endregion
 
@@ -192,7 +232,7 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 		GraphicsState state = e.Graphics.Save();
 		try
 		{
-			e.Graphics.TranslateTransform(AutoScrollPosition.X, AutoScrollPosition.Y);
+			e.Graphics.TranslateTransform(-m_scroll.X, -m_scroll.Y);
 			e.Graphics.ScaleTransform(m_zoom, m_zoom);
 			RenderDiagram(e.Graphics);
 			if (m_dropGuide != null && m_dropGuide.Length > 1)
@@ -251,12 +291,12 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 	/// </summary>
 	public Point ConvertClientToLogical(Point point)
 	{
-		return new Point((int)((point.X - AutoScrollPosition.X) / m_zoom), (int)((point.Y - AutoScrollPosition.Y) / m_zoom));
+		return new Point((int)((point.X + m_scroll.X) / m_zoom), (int)((point.Y + m_scroll.Y) / m_zoom));
 	}
 
 	public Point ConvertLogicalToClient(Point point)
 	{
-		return new Point((int)(point.X * m_zoom) + AutoScrollPosition.X, (int)(point.Y * m_zoom) + AutoScrollPosition.Y);
+		return new Point((int)(point.X * m_zoom) - m_scroll.X, (int)(point.Y * m_zoom) - m_scroll.Y);
 	}
 
 	/// <summary>

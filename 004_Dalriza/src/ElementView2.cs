@@ -30,9 +30,9 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 	public ElementView2(ActionItem node)
 	{
 		m_view = new DiagramView2();
-		m_view.Dock = DockStyle.Fill;
-		m_view.AutoScroll = true;
-		Controls.Add(m_view);
+		ScrollHost host = new ScrollHost(m_view);
+		host.Dock = DockStyle.Fill;
+		Controls.Add(host);
 		m_view.MouseDoubleClick += new MouseEventHandler(View_MouseDoubleClick);
 		SetNode(node);
 	}
@@ -158,7 +158,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		DiagramElementUI view = element == null ? null : m_view.GetMatchingElementUI(element);
 		m_view.DiagramView.Select(view);
 		if (view != null)
-			m_view.AutoScrollPosition = new Point(view.Bounds.Left, view.Bounds.Top);
+			m_view.ScrollTo(new Point((int)(view.Bounds.Left * m_view.Zoom), (int)(view.Bounds.Top * m_view.Zoom)));
 		Activate();
 	}
 

@@ -32,6 +32,30 @@ namespace Infragistics.Win.UltraWinScrollBar
 			}
 		}
 
+		public int Minimum
+		{
+			get { return m_bar.Minimum; }
+			set { m_bar.Minimum = value; }
+		}
+
+		public int Maximum
+		{
+			get { return m_bar.Maximum; }
+			set { m_bar.Maximum = value; }
+		}
+
+		public int LargeChange
+		{
+			get { return m_bar.LargeChange; }
+			set { m_bar.LargeChange = value; }
+		}
+
+		public int Value
+		{
+			get { return m_bar.Value; }
+			set { m_bar.Value = value; }
+		}
+
 		/// <summary>With AutoSize the bar keeps the system's thickness across its orientation.</summary>
 		public override Size GetPreferredSize(Size proposedSize)
 		{

@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Drawing;
+using System.Reflection;
 using System.Windows.Forms;
 using Infragistics.Win.UltraWinScrollBar;
 using Xunit;
@@ -53,6 +54,49 @@ namespace Dalriza.Tests.App
 				host.Size = new Size(120, 80);
 				Assert.Equal(host.ClientSize, child.ClientSize);
 				Assert.Equal(1, host.Controls.Count);
+			}
+		}
+
+		[Fact]
+		public void ADiagramWiderThanItsWindowScrollsByTheWindowsBar()
+		{
+			DiagramModel model = new DiagramModel();
+			ActionItem node = new ActionItem("Order");
+			model.AddChildNode(node);
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			ObjectElement server = new ObjectElement();
+			server.Name = "Server";
+			node.Diagram.AddHeaderElement(client);
+			node.Diagram.AddHeaderElement(server);
+
+			using (ElementView2 window = new ElementView2(node))
+			{
+				window.ClientSize = new Size(300, 200);
+				DiagramView2 view = window.DiagramView;
+				view.Zoom = 4f;
+				ScrollHost host = (ScrollHost)view.Parent;
+				UltraScrollBar horizontal = null;
+				foreach (Control control in host.Controls)
+				{
+					UltraScrollBar bar = control as UltraScrollBar;
+					if ((bar != null) && (bar.Orientation == Orientation.Horizontal))
+					{
+						horizontal = bar;
+					}
+				}
+
+				Assert.True(horizontal.Enabled);
+				Assert.True(horizontal.Maximum > view.ClientSize.Width);
+				Assert.Equal(view.ClientSize.Width, horizontal.LargeChange);
+
+				typeof(UltraScrollBar).GetMethod("OnScroll", BindingFlags.Instance | BindingFlags.NonPublic)
+					.Invoke(horizontal, new object[] { new ScrollEventArgs(ScrollEventType.ThumbPosition, 200) });
+				Assert.Equal(new Point(50, 0), view.ConvertClientToLogical(Point.Empty));
+
+				typeof(UltraScrollBar).GetMethod("OnScroll", BindingFlags.Instance | BindingFlags.NonPublic)
+					.Invoke(horizontal, new object[] { new ScrollEventArgs(ScrollEventType.ThumbPosition, 100000) });
+				Assert.Equal(horizontal.Maximum - view.ClientSize.Width, view.ConvertLogicalToClient(Point.Empty).X * -1);
 			}
 		}
 	}
