@@ -22,6 +22,11 @@ public class SimpleElementEditPage : ElementEditorBase
 	
 	private System.ComponentModel.Container components = null;
 
+	public SimpleElementEditPage()
+	{
+		InitializeComponent();
+	}
+
 	public override int GetFirstLabelOffset()
 	{
 		return _label.Left;

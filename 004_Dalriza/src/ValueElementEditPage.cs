@@ -27,6 +27,11 @@ public class ValueElementEditPage : ElementEditorBase
 
 	private System.ComponentModel.Container components = null;
 
+	public ValueElementEditPage()
+	{
+		InitializeComponent();
+	}
+
 	public override int GetFirstLabelOffset()
 	{
 		return _populateEditLabel.Left;

@@ -45,12 +45,21 @@ namespace Dalriza.Tests.Edit
 			diagram.AddBodyElement(action);
 			diagram.AddBodyElement(note);
 			diagram.AddBodyElement(timer);
+			ValueElement value = new ValueElement();
+			diagram.AddHeaderElement(value);
+			SimpleElement simple = new SimpleElement();
+			simple.Source = client;
+			diagram.AddBodyElement(simple);
+			RelationshipDefinition relationship = new RelationshipDefinition();
+			relationship.Source = client;
+			diagram.AddBodyElement(relationship);
 
 			using (ElementView2 window = new ElementView2(node))
 			{
 				window.DiagramView.Size = new Size(600, 400);
-				Type[] pages = new Type[] {typeof(ElementEditorPage), typeof(MessagePropertiesPage), typeof(ActionEditorPanel), typeof(NoteInputForm), typeof(TimerEditPanel)};
-				DiagramElement[] elements = new DiagramElement[] {client, call, action, note, timer};
+				Type[] pages = new Type[] {typeof(ElementEditorPage), typeof(MessagePropertiesPage), typeof(ActionEditorPanel), typeof(NoteInputForm), typeof(TimerEditPanel),
+					typeof(ValueElementEditPage), typeof(SimpleElementEditPage), typeof(RelationshipEditPage)};
+				DiagramElement[] elements = new DiagramElement[] {client, call, action, note, timer, value, simple, relationship};
 				for (int i = 0; i < elements.Length; i++)
 				{
 					using (ElementEditorBase page = ElementEditForm.CreatePage(window.DiagramView, window.DiagramView.GetMatchingElementUI(elements[i])))
