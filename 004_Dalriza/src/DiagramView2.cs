@@ -571,7 +571,7 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrol
 		if (diagram == null || classifier == null)
 			return;
 		ObjectElement lifeline = new ObjectElement();
-		lifeline.Text = classifier.ClassifierName;
+		lifeline.Name = classifier.ClassifierName;
 		lifeline.Classifier = classifier;
 		diagram.AddHeaderElement(lifeline);
 	}

@@ -19,7 +19,7 @@ public partial class ElementEditorPage
 			{
 				mStereotype = new OptionComboEditor();
 				mStereotype.Name = "mStereotype";
-				mStereotype.Location = new System.Drawing.Point(8, 64);
+				mStereotype.Location = new System.Drawing.Point(8, 284);
 				mStereotype.Width = 200;
 				Controls.Add(mStereotype);
 			}

@@ -26,6 +26,7 @@ public partial class ElementEditorPage
 		this.btnElementType.Width = 240;
 		this.btnElementType.Text = "Element Type";
 		this.btnElementType.Click += new System.EventHandler(this.btnElementType_Click);
+		this.mElementType.TextChanged += new System.EventHandler(this.edtSender_TextChanged);
 		this.Controls.Add(this.btnElementType);
 		this.edtAttributes = new Infragistics.Win.UltraWinEditors.UltraTextEditor();
 		this.edtAttributes.Name = "edtAttributes";
@@ -74,6 +75,6 @@ public partial class ElementEditorPage
 		this.pnlInitial.Location = new System.Drawing.Point(8, 276);
 		this.pnlInitial.Size = new System.Drawing.Size(240, 4);
 		this.Controls.Add(this.pnlInitial);
-		this.Size = new System.Drawing.Size(260, 292);
+		this.Size = new System.Drawing.Size(260, 316);
 	}
 }

@@ -47,6 +47,19 @@ public class ValueElement : ElementData
 		}
 	}
 
+	/// <summary>
+	/// A value is named by its text (its page edits the text as the name).
+	/// </summary>
+	public override string ElementName
+	{
+		get {return Text;}
+	}
+
+	public override string GetElementName()
+	{
+		return Text;
+	}
+
 	public override void Save(Element2 other)
 	{
 		base.Save(other);

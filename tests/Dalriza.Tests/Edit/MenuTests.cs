@@ -137,5 +137,69 @@ namespace Dalriza.Tests.Edit
 			Assert.Equal("Customer", ((ObjectElement)added[0]).Name);
 			Assert.Equal(0, afterUndo);
 		}
+
+		[Fact]
+		public void TheLifelinePagesElementTypeButtonMakesANewClassifierWithItsLifeline()
+		{
+			bool ran = false;
+			bool asked = false;
+			bool answered = false;
+			ArrayList header = null;
+			ClassDefinition made = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					MessageOptionsDialog options = form as MessageOptionsDialog;
+					if ((options != null) && options.Visible && !answered)
+					{
+						answered = true;
+						options.SetName("Shop");
+						((Button)options.AcceptButton).PerformClick();
+						return;
+					}
+
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && !asked)
+					{
+						asked = true;
+						input.BeginInvoke(new MethodInvoker(delegate
+						{
+							((Button)input.Controls.Find("btnElementType", true)[0]).PerformClick();
+							input.Close();
+						}));
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							header = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
+							foreach (ModelNode node in window.ModelObject.ChildNodes)
+							{
+								if (node is ClassDefinition)
+								{
+									made = (ClassDefinition)node;
+								}
+							}
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(answered);
+			Assert.Equal("Shop", made.Name);
+			Assert.Equal(1, header.Count);
+			Assert.Equal("Shop", ((ObjectElement)header[0]).Name);
+			Assert.Same(made, ((ObjectElement)header[0]).Classifier);
+		}
 	}
 }
