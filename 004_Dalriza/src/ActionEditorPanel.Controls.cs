@@ -20,6 +20,7 @@ public partial class ActionEditorPanel
 		sourceEdit.Location = new System.Drawing.Point(8, 8);
 		sourceEdit.Width = 200;
 		Controls.Add(sourceEdit);
+		sourceEdit.SelectionChanged += new System.EventHandler(SourceEdit_ValueChanged);
 		destinationEdit = new OptionComboEditor();
 		destinationEdit.Name = "destinationEdit";
 		destinationEdit.Location = new System.Drawing.Point(8, 36);

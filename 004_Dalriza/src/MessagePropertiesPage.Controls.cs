@@ -27,6 +27,10 @@ public partial class MessagePropertiesPage
 		destinationBox.Location = new System.Drawing.Point(8, 36);
 		destinationBox.Width = 200;
 		Controls.Add(destinationBox);
+		sourceBox.SelectedIndexChanged += new System.EventHandler(sourceBox_SelectedIndexChanged);
+		sourceBox.TextChanged += new System.EventHandler(sourceBox_TextChanged);
+		destinationBox.SelectedIndexChanged += new System.EventHandler(destinationBox_SelectedIndexChanged);
+		destinationBox.TextChanged += new System.EventHandler(destinationBox_TextChanged);
 		nameBox = new OptionComboEditor();
 		nameBox.Name = "nameBox";
 		nameBox.Location = new System.Drawing.Point(8, 64);

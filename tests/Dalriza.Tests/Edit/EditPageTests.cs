@@ -29,6 +29,11 @@ namespace Dalriza.Tests.Edit
 			client.Name = "Client";
 			ObjectElement server = new ObjectElement();
 			server.Name = "Server";
+			ClassDefinition serverClass = new ClassDefinition("OrderServer");
+			model.AddChildNode(serverClass);
+			serverClass.AddMessageName("placeOrder", null);
+			serverClass.AddMessageName("cancelOrder", null);
+			server.Classifier = serverClass;
 			diagram.AddHeaderElement(client);
 			diagram.AddHeaderElement(server);
 			CallMessage call = new CallMessage();
@@ -70,6 +75,13 @@ namespace Dalriza.Tests.Edit
 					Assert.Equal("Client", Find(lifelinePage, "mElementName").Text);
 				using (ElementEditorBase messagePage = ElementEditForm.CreatePage(window.DiagramView, window.DiagramView.GetMatchingElementUI(call)))
 					Assert.Equal("placeOrder", Find(messagePage, "nameBox").Text);
+				using (MessagePropertiesPage messagePage = (MessagePropertiesPage)ElementEditForm.CreatePage(window.DiagramView, window.DiagramView.GetMatchingElementUI(call)))
+				{
+					// the names offered are the receiving lifeline's classifier's messages
+					Assert.Equal(2, ((OptionComboEditor)Find(messagePage, "nameBox")).Items.Count);
+					Find(messagePage, "destinationBox").Text = "Client";
+					Assert.Equal(1, ((OptionComboEditor)Find(messagePage, "nameBox")).Items.Count); // a blank one: Client has no classifier
+				}
 
 				DiagramElementUI actionView = window.DiagramView.GetMatchingElementUI(action);
 				ElementEditorBase actionPage = ElementEditForm.CreatePage(window.DiagramView, actionView);
