@@ -59,7 +59,7 @@ public class ModelFile
 
 	private class NameDecodingReader : XmlTextReader
 	{
-		public NameDecodingReader(string path) : base(path)
+		public NameDecodingReader(string path) : base(System.IO.File.OpenRead(path))
 		{
 		}
 

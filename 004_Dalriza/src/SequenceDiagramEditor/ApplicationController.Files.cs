@@ -29,10 +29,11 @@ namespace SequenceDiagramEditor
         {
             ModelEditorFormBase form = Form.ActiveForm as ModelEditorFormBase;
 
-            // Without a window manager (Xvfb) no form is active: the model window with the focus.
-            foreach (Form modelForm in ModelForms)
+            // Without a window manager (Xvfb) no form is active: the model window with the focus, or the only one.
+            Form[] modelForms = ModelForms;
+            foreach (Form modelForm in modelForms)
             {
-                if ((form == null) && modelForm.ContainsFocus)
+                if ((form == null) && (modelForm.ContainsFocus || (modelForms.Length == 1)))
                 {
                     form = modelForm as ModelEditorFormBase;
                 }

@@ -57,7 +57,7 @@ namespace Dalriza.Tests.Files
 			shop.IgnoreCase = true;
 			model.AddChildNode(shop);
 
-			string path = Path.Combine(m_folder, "orders.sdx");
+			string path = Path.Combine(m_folder, "orders%41.sdx"); // a path, not a URL: %41 stays as it is
 			ModelFile.Write(model, path);
 			DiagramModel opened = (DiagramModel)ModelFile.Read(path);
 
