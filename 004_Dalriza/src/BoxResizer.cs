@@ -11,6 +11,16 @@ public class BoxResizer : DraggableItem
 	private Size m_dims;
 
 	private BoxConnector m_hTerm;
+
+	public BoxResizer(DiagramView2 viewer, Element2 elem, ContentLayout layout, Size dims, BoxConnector hTerm)
+	{
+		m_viewer = viewer;
+		m_elem = elem;
+		m_layout = layout;
+		m_dims = dims;
+		m_hTerm = hTerm;
+	}
+
 	#region Drag Handling
 	public override bool StartDrag(Point p, bool fControlKey)
 	{

@@ -1,6 +1,7 @@
 using System;
 using System.Drawing;
 using Dalriza.SDB;
+using Dalriza.SDB.Diagram;
 using Dalriza.SDB.Sequence;
 
 /// <summary>
@@ -69,6 +70,21 @@ public class FreeNoteView : FlowElementUI
 		}
 		content.Offset(0, top);
 		DiagramRectangle = content;
+	}
+
+	/// <summary>
+	/// At the note's right or bottom edge the pointer resizes its box (BoxResizer); elsewhere it moves the note.
+	/// </summary>
+	public override IDragDropHandler GetDragEffect(DragContext info, Point p, bool copy)
+	{
+		Rectangle box = DiagramRectangle;
+		bool east = p.X >= box.Right - DefaultMargin;
+		bool south = p.Y >= box.Bottom - DefaultMargin;
+		FreeNote note = Element as FreeNote;
+		if ((!east && !south) || note == null)
+			return base.GetDragEffect(info, p, copy);
+		BoxConnector edge = !south ? BoxConnector.East : (east ? BoxConnector.SouthEast : BoxConnector.South);
+		return new BoxResizer((DiagramView2)info, note, note.AppearanceStyle.TextAppearance, box.Size, edge);
 	}
 
 	public override void PositionElements()

@@ -70,5 +70,36 @@ namespace Dalriza.Tests.Edit
 				Assert.Equal(new object[] {call, action, note}, diagram.Body.SubElements.ToArray());
 			}
 		}
+
+		[Fact]
+		public void DraggingAFreeNotesCornerResizesItsBox()
+		{
+			DiagramModel model = new DiagramModel();
+			ActionItem node = new ActionItem("Order");
+			model.AddChildNode(node);
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			node.Diagram.AddHeaderElement(client);
+			FreeNote note = new FreeNote();
+			note.Text = "to check";
+			node.Diagram.AddBodyElement(note);
+
+			using (ElementView2 window = new ElementView2(node))
+			{
+				DiagramView2 view = window.DiagramView;
+				view.Size = new Size(600, 400);
+				Rectangle before = view.GetMatchingElementUI(note).DiagramRectangle;
+				Point corner = view.ConvertLogicalToClient(new Point(before.Right - 2, before.Bottom - 2));
+				Point to = new Point(corner.X + 30, corner.Y + 20);
+				Mouse(view, "OnMouseDown", corner);
+				Mouse(view, "OnMouseMove", new Point(corner.X + 10, corner.Y + 10));
+				Mouse(view, "OnMouseMove", to);
+				Mouse(view, "OnMouseUp", to);
+
+				Rectangle after = view.GetMatchingElementUI(note).DiagramRectangle;
+				Assert.True(after.Width > before.Width + 30, before + " -> " + after);
+				Assert.True(after.Height > before.Height + 20, before + " -> " + after);
+			}
+		}
 	}
 }
