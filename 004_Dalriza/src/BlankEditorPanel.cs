@@ -8,6 +8,11 @@ public class BlankEditorPanel : ElementEditorBase
 
     private System.ComponentModel.Container components = null;
 
+    public BlankEditorPanel()
+    {
+        InitializeComponent();
+    }
+
     #region Overrides
 
     public override int GetFirstLabelOffset()

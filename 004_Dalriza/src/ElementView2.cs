@@ -45,13 +45,15 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 	}
 
 	/// <summary>
-	/// Opens the element's edit page; true when the element has one.
+	/// Opens the element's edit page (the blank page when no page edits it).
 	/// </summary>
 	public bool EditElement(DiagramElementUI element)
 	{
-		ElementEditorBase page = m_node == null ? null : ElementEditForm.CreatePage(m_view, element);
-		if (page == null)
+		if (m_node == null || element == null)
 			return false;
+		ElementEditorBase page = ElementEditForm.CreatePage(m_view, element);
+		if (page == null)
+			page = new BlankEditorPanel();
 		using (ElementEditForm form = new ElementEditForm(page, m_node.Diagram, element))
 			form.ShowDialog(this);
 		return true;

@@ -201,5 +201,41 @@ namespace Dalriza.Tests.Edit
 			Assert.Equal("Shop", ((ObjectElement)header[0]).Name);
 			Assert.Same(made, ((ObjectElement)header[0]).Classifier);
 		}
+
+		[Fact]
+		public void TheInputFormShowsTheBlankPageForAnElementNoPageEdits()
+		{
+			bool ran = false;
+			object shown = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && (shown == null))
+					{
+						shown = input.Page;
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddSubDiagram").PerformClick();
+							FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.IsType<BlankEditorPanel>(shown);
+		}
 	}
 }
