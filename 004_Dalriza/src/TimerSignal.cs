@@ -1,72 +1,9 @@
-using System;
-using System.Collections;
-using Dalriza.SDB;
-using Dalriza.SDB.Sequence;
-
 /// <summary>
 /// A timer that runs out on a lifeline (Source).
 /// </summary>
-public class TimerSignal : ElementBase
+public class TimerSignal : TimerElement
 {
-	private bool m_option = false;
-
 	public TimerSignal()
 	{
-	}
-
-	/// <summary>
-	/// The timer's option (shown in its edit page).
-	/// </summary>
-	public bool Option
-	{
-		get {return m_option;}
-		set
-		{
-			if (m_option != value)
-			{
-				m_option = value;
-				SetDirty(ModelUpdateEventType.ContentChange);
-			}
-		}
-	}
-
-	public override void Save(Element2 other)
-	{
-		base.Save(other);
-		TimerSignal copy = other as TimerSignal;
-		if (copy != null)
-		{
-			copy.m_option = m_option;
-		}
-	}
-
-	public override void Restore(Element2 other)
-	{
-		base.Restore(other);
-		TimerSignal copy = other as TimerSignal;
-		if (copy != null)
-		{
-			m_option = copy.m_option;
-		}
-	}
-
-	public bool IsOptionSet()
-	{
-		return Option;
-	}
-
-	public void SetOption(bool value)
-	{
-		Option = value;
-	}
-
-	public override bool IsComplete
-	{
-		get {return Source != null;}
-	}
-
-	protected override AppearanceSettings CreateAppearance()
-	{
-		return new TimerAppearance();
 	}
 }
