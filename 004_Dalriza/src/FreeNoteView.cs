@@ -7,36 +7,20 @@ using Dalriza.SDB.Sequence;
 /// <summary>
 /// The view of a freely placed note: its text in a box at the right of the body.
 /// </summary>
-public class FreeNoteView : FlowElementUI
+public class FreeNoteView : TextElementView
 {
-	private ContentRenderer m_text;
-
 	public FreeNoteView()
 	{
-	}
-
-	public override void Update(ModelUpdateEventType updateType)
-	{
-		base.Update(updateType);
-		if (Diagram == null)
-			return;
-		if (m_text == null || updateType >= ModelUpdateEventType.ModelChange)
-			m_text = Diagram.CreateElementUI(string.Empty, this) as ContentRenderer;
-		if (m_text != null)
-		{
-			m_text.Update(updateType);
-			m_text.Text = Element == null ? string.Empty : Element.Text;
-		}
 	}
 
 	/// <summary>
 	/// The text's format: in a box with a border and a light fill.
 	/// </summary>
-	protected virtual ContentLayout TextLayout
+	protected override ContentLayout TextLayout
 	{
 		get
 		{
-			ContentLayout layout = ResolvedAppearance.TextAppearance.Clone();
+			ContentLayout layout = base.TextLayout;
 			layout.BoxStyle = TextBoxStyle.Rectangle;
 			if (layout.Border.IsNull)
 				layout.Border = new LineStyle(Color.Black, 1f);
@@ -46,11 +30,8 @@ public class FreeNoteView : FlowElementUI
 		}
 	}
 
-	public override Rectangle ComputeContentRectangle(Rectangle parent)
+	protected override Rectangle PlaceText(Rectangle parent, Rectangle text)
 	{
-		if (m_text == null)
-			return Rectangle.Empty;
-		Rectangle text = m_text.Layout(TextLayout, -1);
 		return new Rectangle(parent.Right - text.Width - DefaultMargin, 0, text.Width, text.Height);
 	}
 
@@ -85,22 +66,5 @@ public class FreeNoteView : FlowElementUI
 			return base.GetDragEffect(info, p, copy);
 		BoxConnector edge = !south ? BoxConnector.East : (east ? BoxConnector.SouthEast : BoxConnector.South);
 		return new BoxResizer((DiagramView2)info, note, note.AppearanceStyle.TextAppearance, box.Size, edge);
-	}
-
-	public override void PositionElements()
-	{
-		base.PositionElements();
-		if (m_text != null)
-			m_text.MoveTo(DiagramRectangle.Location);
-	}
-
-	public override void Draw(Graphics graphics, Rectangle clippingRect)
-	{
-		base.Draw(graphics, clippingRect);
-		if (m_text == null)
-			return;
-		m_text.Paint(graphics, TextLayout);
-		if (IsSelected)
-			m_text.DrawBorder(graphics, DefaultMargin, DropIndicatorColor);
 	}
 }
