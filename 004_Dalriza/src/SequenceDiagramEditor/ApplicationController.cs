@@ -183,7 +183,7 @@ namespace SequenceDiagramEditor
                 }
             }
 
-            if (TheRegistryDataManager.GetBooleanValue(StringDecoder.DecodeString("\t.;(./*u\u0015*?4\u0016;).\t#).?7\u001B.\t.;(./*")) && (FileMRUList.Count > 0))
+            if (TheRegistryDataManager.GetBooleanValue(m_autoOpenRecentLabel) && (FileMRUList.Count > 0))
             {
                 MRUListItem item = FileMRUList.GetItem(0);
 
