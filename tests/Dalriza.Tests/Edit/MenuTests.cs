@@ -17,40 +17,12 @@ namespace Dalriza.Tests.Edit
 
 		public MenuTests()
 		{
-			ErrorReporter.RegistryKeyPath = m_keyPath;
-			TheRegistryDataManager settings = new TheRegistryDataManager(m_keyPath);
-			settings.SetValue("LineSize", 1);
-			settings.SetValue("SettingsInitialized", true);
-			settings.SetValue("ShowStartupDialog", false);
-			settings.SetValue("CreateNewModelOnStartup", true);
+			ProgramDriver.StartWithANewModel(m_keyPath);
 		}
 
 		public void Dispose()
 		{
 			Registry.CurrentUser.DeleteSubKeyTree(m_keyPath, false);
-		}
-
-		private static ToolStripMenuItem FindMenuItem(ToolStripItemCollection items, string key)
-		{
-			foreach (ToolStripItem item in items)
-			{
-				ToolStripMenuItem menuItem = item as ToolStripMenuItem;
-				if (menuItem == null)
-				{
-					continue;
-				}
-				if (menuItem.Name == key)
-				{
-					return menuItem;
-				}
-				ToolStripMenuItem found = FindMenuItem(menuItem.DropDownItems, key);
-				if (found != null)
-				{
-					return found;
-				}
-			}
-
-			return null;
 		}
 
 		[Fact]
@@ -71,10 +43,10 @@ namespace Dalriza.Tests.Edit
 						ran = true;
 						ElementView2 view = (ElementView2)window.ActiveMdiChild;
 						before = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
-						FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
-						FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
 						after = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
-						cutEnabled = FindMenuItem(window.MainMenuStrip.Items, "EditCut").Enabled;
+						cutEnabled = ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditCut").Enabled;
 						window.Close();
 						return;
 					}
@@ -120,9 +92,9 @@ namespace Dalriza.Tests.Edit
 						window.BeginInvoke(new MethodInvoker(delegate
 						{
 							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
 							added = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
-							FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
 							afterUndo = view.MainDiagram.Diagram.Header.SubElements.Count;
 							window.Close();
 						}));
@@ -179,7 +151,7 @@ namespace Dalriza.Tests.Edit
 						window.BeginInvoke(new MethodInvoker(delegate
 						{
 							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
 							header = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
 							foreach (ModelNode node in window.ModelObject.ChildNodes)
 							{
@@ -226,8 +198,8 @@ namespace Dalriza.Tests.Edit
 						ran = true;
 						window.BeginInvoke(new MethodInvoker(delegate
 						{
-							FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddSubDiagram").PerformClick();
-							FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddSubDiagram").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
 							window.Close();
 						}));
 						return;

@@ -63,11 +63,7 @@ namespace Dalriza.Tests.Find
 		[Fact]
 		public void AnUnhandledErrorInTheRunningProgramShowsTheErrorDialog()
 		{
-			TheRegistryDataManager settings = new TheRegistryDataManager(m_keyPath);
-			settings.SetValue("LineSize", 1);
-			settings.SetValue("SettingsInitialized", true);
-			settings.SetValue("ShowStartupDialog", false);
-			settings.SetValue("CreateNewModelOnStartup", true);
+			Dalriza.Tests.Shell.ProgramDriver.StartWithANewModel(m_keyPath);
 
 			ArrayList dialogs = new ArrayList();
 			bool thrown = false;

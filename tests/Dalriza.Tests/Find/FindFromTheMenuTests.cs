@@ -2,6 +2,7 @@ using System;
 using System.Reflection;
 using System.Windows.Forms;
 using Microsoft.Win32;
+using Dalriza.Tests.Shell;
 using SequenceDiagramEditor;
 using Xunit;
 
@@ -16,35 +17,12 @@ namespace Dalriza.Tests.Find
 
 		public FindFromTheMenuTests()
 		{
-			ErrorReporter.RegistryKeyPath = m_keyPath;
-			TheRegistryDataManager settings = new TheRegistryDataManager(m_keyPath);
-			settings.SetValue("LineSize", 1);
-			settings.SetValue("SettingsInitialized", true);
-			settings.SetValue("ShowStartupDialog", false);
-			settings.SetValue("CreateNewModelOnStartup", true);
+			Dalriza.Tests.Shell.ProgramDriver.StartWithANewModel(m_keyPath);
 		}
 
 		public void Dispose()
 		{
 			Registry.CurrentUser.DeleteSubKeyTree(m_keyPath, false);
-		}
-
-		private static ToolStripItem FindMenuItem(ToolStripItemCollection items, string key)
-		{
-			foreach (ToolStripItem item in items)
-			{
-				if (item.Name == key)
-				{
-					return item;
-				}
-				ToolStripMenuItem menuItem = item as ToolStripMenuItem;
-				ToolStripItem found = (menuItem != null) ? FindMenuItem(menuItem.DropDownItems, key) : null;
-				if (found != null)
-				{
-					return found;
-				}
-			}
-			return null;
 		}
 
 		private static T Field<T>(object owner, string name)
@@ -80,7 +58,7 @@ namespace Dalriza.Tests.Find
 					window.ModelObject.FireUpdateEvent(null, Dalriza.SDB.ModelUpdateEventType.StructuralChange, 0);
 					Application.DoEvents();
 
-					FindMenuItem(window.MainMenuStrip.Items, "EditFind").PerformClick();
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditFind").PerformClick();
 					SearchReplaceForm search = null;
 					foreach (Form open in Application.OpenForms)
 					{

@@ -14,37 +14,12 @@ namespace Dalriza.Tests.Shell
 
 		public CommandTests()
 		{
-			ErrorReporter.RegistryKeyPath = m_keyPath;
-			TheRegistryDataManager settings = new TheRegistryDataManager(m_keyPath);
-			settings.SetValue("LineSize", 1);
-			settings.SetValue("SettingsInitialized", true);
-			settings.SetValue("ShowStartupDialog", false);
-			settings.SetValue("CreateNewModelOnStartup", true);
+			ProgramDriver.StartWithANewModel(m_keyPath);
 		}
 
 		public void Dispose()
 		{
 			Registry.CurrentUser.DeleteSubKeyTree(m_keyPath, false);
-		}
-
-		private static ToolStripItem FindMenuItem(ToolStripItemCollection items, string key)
-		{
-			foreach (ToolStripItem item in items)
-			{
-				if (item.Name == key)
-				{
-					return item;
-				}
-
-				ToolStripMenuItem menuItem = item as ToolStripMenuItem;
-				ToolStripItem found = (menuItem != null) ? FindMenuItem(menuItem.DropDownItems, key) : null;
-				if (found != null)
-				{
-					return found;
-				}
-			}
-
-			return null;
 		}
 
 		/// <summary>Runs the program up to its main window, hands the window to act, closes it.</summary>
@@ -78,7 +53,7 @@ namespace Dalriza.Tests.Shell
 
 			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
-				FindMenuItem(window.MainMenuStrip.Items, "ViewZoom200").PerformClick();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewZoom200").PerformClick();
 				zoom = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
 			}));
 
@@ -125,7 +100,7 @@ namespace Dalriza.Tests.Shell
 						ran = true;
 						window.BeginInvoke(new MethodInvoker(delegate
 						{
-							FindMenuItem(window.MainMenuStrip.Items, "FileNewSequenceDiagram").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileNewSequenceDiagram").PerformClick();
 							commandDone = true;
 						}));
 						return;
@@ -193,7 +168,7 @@ namespace Dalriza.Tests.Shell
 						ran = true;
 						window.BeginInvoke(new MethodInvoker(delegate
 						{
-							FindMenuItem(window.MainMenuStrip.Items, "HelpSendFeedback").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "HelpSendFeedback").PerformClick();
 							window.Close();
 						}));
 						return;

@@ -14,6 +14,45 @@ namespace Dalriza.Tests.Shell
 	{
 		private const int TimeLimitTicks = 600;
 
+		/// <summary>
+		/// Settings under the key path (which the program then reads) that start it straight into a new model.
+		/// </summary>
+		public static void StartWithANewModel(string keyPath)
+		{
+			ErrorReporter.RegistryKeyPath = keyPath;
+			TheRegistryDataManager settings = new TheRegistryDataManager(keyPath);
+			settings.SetValue("LineSize", 1);
+			settings.SetValue("SettingsInitialized", true);
+			settings.SetValue("ShowStartupDialog", false);
+			settings.SetValue("CreateNewModelOnStartup", true);
+		}
+
+		/// <summary>
+		/// The menu item (at any depth) whose name is the key of its tool, or null.
+		/// </summary>
+		public static ToolStripMenuItem FindMenuItem(ToolStripItemCollection items, string key)
+		{
+			foreach (ToolStripItem item in items)
+			{
+				ToolStripMenuItem menuItem = item as ToolStripMenuItem;
+				if (menuItem == null)
+				{
+					continue;
+				}
+				if (menuItem.Name == key)
+				{
+					return menuItem;
+				}
+				ToolStripMenuItem found = FindMenuItem(menuItem.DropDownItems, key);
+				if (found != null)
+				{
+					return found;
+				}
+			}
+
+			return null;
+		}
+
 		public static void Run(EventHandler step)
 		{
 			int ticks = 0;
