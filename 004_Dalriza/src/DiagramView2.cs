@@ -188,12 +188,21 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrol
 	}
 
 	/// <summary>
+	/// The size of the diagram at the zoom, in pixels.
+	/// </summary>
+	private Size ZoomedExtent
+	{
+		get {return new Size((int)(m_extent.Width * m_zoom), (int)(m_extent.Height * m_zoom));}
+	}
+
+	/// <summary>
 	/// Scrolls the view so that the point (in pixels of the zoomed diagram) is at its top left corner.
 	/// </summary>
 	public void ScrollTo(Point point)
 	{
-		int x = Math.Max(0, Math.Min(point.X, (int)(m_extent.Width * m_zoom) - ClientSize.Width));
-		int y = Math.Max(0, Math.Min(point.Y, (int)(m_extent.Height * m_zoom) - ClientSize.Height));
+		Size extent = ZoomedExtent;
+		int x = Math.Max(0, Math.Min(point.X, extent.Width - ClientSize.Width));
+		int y = Math.Max(0, Math.Min(point.Y, extent.Height - ClientSize.Height));
 		if (m_scroll == new Point(x, y))
 			return;
 		m_scroll = new Point(x, y);
@@ -205,7 +214,7 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrol
 	/// </summary>
 	public void SetScrollInfo(bool horizontal, Infragistics.Win.UltraWinScrollBar.UltraScrollBar scrollBar)
 	{
-		int extent = horizontal ? (int)(m_extent.Width * m_zoom) : (int)(m_extent.Height * m_zoom);
+		int extent = horizontal ? ZoomedExtent.Width : ZoomedExtent.Height;
 		int room = Math.Max(1, horizontal ? ClientSize.Width : ClientSize.Height);
 		scrollBar.Minimum = 0;
 		scrollBar.Maximum = Math.Max(extent, room);

@@ -86,7 +86,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		return true;
 	}
 
-		public void SetNode(ActionItem node)
+	public void SetNode(ActionItem node)
 	{
 		m_node = node;
 		Text = node == null ? string.Empty : node.Name;
