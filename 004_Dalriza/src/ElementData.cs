@@ -166,6 +166,6 @@ public abstract class ElementData : DiagramElement
 
 	public override string GetElementName()
 	{
-		return m_name;
+		return ElementName;
 	}
 }

@@ -55,11 +55,6 @@ public class ValueElement : ElementData
 		get {return Text;}
 	}
 
-	public override string GetElementName()
-	{
-		return Text;
-	}
-
 	public override void Save(Element2 other)
 	{
 		base.Save(other);
