@@ -129,10 +129,13 @@ public class MessageBase : ElementBase
 	}
 
 	/// <summary>
-	/// Fills in the end point style from the diagram's styles (the kind of message decides which).
+	/// Fills in the end point style from the diagram's styles (the kind of message decides which):
+	/// an asynchronous message ends in an open arrow head.
 	/// </summary>
 	protected virtual void ResolveSpecificMessageAppearance(EndPointStyle values)
 	{
+		if (m_asynchronous)
+			values.EndStyle = Dalriza.SDB.EndPointStyle.Asynchronous;
 	}
 
 	protected override void ResolveAppearance(AppearanceValues values)

@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Drawing;
 using System.Windows.Forms;
 using Dalriza.Tests.Shell;
 using Microsoft.Win32;
@@ -208,6 +209,89 @@ namespace Dalriza.Tests.Edit
 			});
 
 			Assert.IsType<BlankEditorPanel>(shown);
+		}
+
+		private static int Dark(Bitmap bitmap, int left, int top, int right, int bottom)
+		{
+			int dark = 0;
+			for (int x = left; x <= right; x++)
+			{
+				for (int y = top; y <= bottom; y++)
+				{
+					if (bitmap.GetPixel(x, y).GetBrightness() < 0.3f)
+						dark++;
+				}
+			}
+			return dark;
+		}
+
+		[Fact]
+		public void EachMessageKindFromTheDiagramMenuIsDrawnAsItsKind()
+		{
+			string[] tools = new string[] {"SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage",
+				"SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage"};
+			bool ran = false;
+			int[] line = new int[tools.Length];
+			int[] head = new int[tools.Length];
+			int[] cross = new int[tools.Length];
+			int length = 0;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						ElementView2 view = (ElementView2)window.ActiveMdiChild;
+						foreach (string name in new string[] {"Client", "Server"})
+						{
+							ObjectElement lifeline = new ObjectElement();
+							lifeline.Name = name;
+							view.MainDiagram.Diagram.AddHeaderElement(lifeline);
+						}
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
+						foreach (string tool in tools)
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
+						view.DiagramView.DiagramView.Clear();
+						Rectangle extent = view.DiagramView.DiagramExtent;
+						using (Bitmap bitmap = new Bitmap(extent.Width, extent.Height))
+						{
+							using (Graphics graphics = Graphics.FromImage(bitmap))
+								view.DiagramView.RenderDiagram(graphics);
+							for (int i = 0; i < tools.Length; i++)
+							{
+								// the row of the line: its black pixels, those inside the arrow head, those right of the lifeline (a cross)
+								Rectangle area = view.DiagramView.GetMatchingElementUI((DiagramElement)view.MainDiagram.Diagram.Body.SubElements[i]).DiagramRectangle;
+								length = area.Width - 20;
+								int y = area.Top;
+								for (int row = area.Top; row <= area.Bottom; row++)
+								{
+									if (Dark(bitmap, area.Left + 10, row, area.Right - 10, row) > Dark(bitmap, area.Left + 10, y, area.Right - 10, y))
+										y = row;
+								}
+								line[i] = Dark(bitmap, area.Left + 10, y, area.Right - 10, y);
+								head[i] = Dark(bitmap, area.Right - 5, y - 1, area.Right - 3, y - 1) + Dark(bitmap, area.Right - 5, y + 1, area.Right - 3, y + 1);
+								cross[i] = Dark(bitmap, area.Right + 2, y - 4, area.Right + 4, y + 4);
+							}
+						}
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(ran);
+			bool[] dashed = new bool[] {false, false, true, true, false};
+			bool[] filledHead = new bool[] {true, false, false, false, false};
+			bool[] crossed = new bool[] {false, false, false, false, true};
+			for (int i = 0; i < tools.Length; i++)
+			{
+				Assert.True(dashed[i] == (line[i] < length * 3 / 4), tools[i] + ": dashed " + dashed[i] + " (" + line[i] + " of " + length + ")");
+				Assert.True(filledHead[i] == (head[i] > 2), tools[i] + ": filled head " + filledHead[i] + " (" + head[i] + ")");
+				Assert.True(crossed[i] == (cross[i] > 2), tools[i] + ": a cross at the lifeline " + crossed[i] + " (" + cross[i] + ")");
+			}
 		}
 	}
 }
