@@ -16,6 +16,15 @@ public class DocumentedElement : ElementBase
 	}
 
 	/// <summary>
+	/// A scenario's name is its text, the title its page edits (its brace and its printed documentation show it).
+	/// </summary>
+	public override string Name
+	{
+		get {return Text;}
+		set {Text = value;}
+	}
+
+	/// <summary>
 	/// Whether the scenario creates what it documents.
 	/// </summary>
 	public bool ToCreate

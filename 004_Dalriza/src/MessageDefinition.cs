@@ -11,4 +11,13 @@ public class MessageDefinition : ElementBase
 	public MessageDefinition()
 	{
 	}
+
+	/// <summary>
+	/// A message's name is its text (what its page edits and its view shows).
+	/// </summary>
+	public override string Name
+	{
+		get {return Text;}
+		set {Text = value;}
+	}
 }

@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Drawing;
+using System.Reflection;
 using System.Windows.Forms;
 using Dalriza.Tests.Shell;
 using Microsoft.Win32;
@@ -292,6 +293,82 @@ namespace Dalriza.Tests.Edit
 				Assert.True(filledHead[i] == (head[i] > 2), tools[i] + ": filled head " + filledHead[i] + " (" + head[i] + ")");
 				Assert.True(crossed[i] == (cross[i] > 2), tools[i] + ": a cross at the lifeline " + crossed[i] + " (" + cross[i] + ")");
 			}
+		}
+
+		/// <summary>
+		/// The black pixels the diagram window paints in an element's area.
+		/// </summary>
+		private static int DarkIn(ElementView2 view, DiagramElement element)
+		{
+			Rectangle extent = view.DiagramView.DiagramExtent;
+			Rectangle area = Rectangle.Intersect(extent, view.DiagramView.GetMatchingElementUI(element).DiagramRectangle);
+			using (Bitmap bitmap = new Bitmap(extent.Width, extent.Height))
+			{
+				using (Graphics graphics = Graphics.FromImage(bitmap))
+					view.DiagramView.RenderDiagram(graphics);
+				return area.IsEmpty ? 0 : Dark(bitmap, area.Left, area.Top, area.Right - 1, area.Bottom - 1);
+			}
+		}
+
+		[Fact]
+		public void AMessagesAndAScenariosNameTypedInTheirPagesIsDrawnAndPrinted()
+		{
+			bool ran = false;
+			Form typedIn = null;
+			int[] before = new int[2];
+			int[] after = new int[2];
+			ArrayList notes = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && (input != typedIn))
+					{
+						typedIn = input;
+						if (input.Page is MessageEditPage)
+							input.Controls.Find("TransitionNameEditor", true)[0].Text = "placeOrder";
+						else
+							((Control)typeof(DocumentedElementEditor).GetField("TitleEdit", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(input.Page)).Text = "Ordering";
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							foreach (string name in new string[] {"Client", "Server"})
+							{
+								ObjectElement lifeline = new ObjectElement();
+								lifeline.Name = name;
+								view.MainDiagram.Diagram.AddHeaderElement(lifeline);
+							}
+							string[] tools = new string[] {"SequenceDiagramAddMessage", "SequenceDiagramAddScenarioStart"};
+							for (int i = 0; i < tools.Length; i++)
+							{
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tools[i]).PerformClick();
+								DiagramElement added = (DiagramElement)view.MainDiagram.Diagram.Body.SubElements[i];
+								before[i] = DarkIn(view, added);
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+								view.DiagramView.DiagramView.Clear();
+								after[i] = DarkIn(view, added);
+							}
+							notes = view.DiagramView.BodyUI.GetBodies();
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(after[0] > before[0] + 20, "the message's name is drawn (" + before[0] + ", then " + after[0] + " black pixels)");
+			Assert.True(after[1] > before[1] + 20, "the scenario's title is drawn (" + before[1] + ", then " + after[1] + " black pixels)");
+			Assert.Equal("Ordering", ((BodyDocumentationNote)notes[0]).Title);
 		}
 	}
 }
