@@ -54,6 +54,20 @@ public class ReferenceMarkerElement : FlowElementUI
 		SetElementBoundaries(new Rectangle(0, 0, -1, -1));
 
 		messageReferenceDisplaySize = Size.Empty;
+		if (Diagram != null)
+		{
+			Graphics graphics = Diagram.GetGraphics();
+			messageReferenceDisplaySize = Size.Ceiling(graphics.MeasureString(strMessageReference, Diagram.DefaultDiagramFont));
+			Diagram.ReleaseGraphics(graphics);
+		}
+	}
+
+	/// <summary>
+	/// The marker spans the body, as high as its label.
+	/// </summary>
+	public override Rectangle ComputeContentRectangle(Rectangle parent)
+	{
+		return new Rectangle(parent.Left, 0, parent.Width, messageReferenceDisplaySize.Height);
 	}
 
 	public override Size MinimumRequiredSize()

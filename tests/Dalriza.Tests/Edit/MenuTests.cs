@@ -370,5 +370,48 @@ namespace Dalriza.Tests.Edit
 			Assert.True(after[1] > before[1] + 20, "the scenario's title is drawn (" + before[1] + ", then " + after[1] + " black pixels)");
 			Assert.Equal("Ordering", ((BodyDocumentationNote)notes[0]).Title);
 		}
+
+		[Fact]
+		public void TheSubDiagramFromTheMenuSpansTheBodyAndAClickOnItSelectsIt()
+		{
+			bool ran = false;
+			Rectangle area = Rectangle.Empty;
+			Rectangle body = Rectangle.Empty;
+			ArrayList selected = null;
+			object marker = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						ElementView2 view = (ElementView2)window.ActiveMdiChild;
+						foreach (string name in new string[] {"Client", "Server"})
+						{
+							ObjectElement lifeline = new ObjectElement();
+							lifeline.Name = name;
+							view.MainDiagram.Diagram.AddHeaderElement(lifeline);
+						}
+						foreach (string tool in new string[] {"SequenceDiagramAddCallMessage", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddCallMessage"})
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
+						marker = view.MainDiagram.Diagram.Body.SubElements[1];
+						area = view.DiagramView.GetMatchingElementUI((DiagramElement)marker).DiagramRectangle;
+						body = view.DiagramView.BodyUI.DiagramRectangle;
+						Point point = view.DiagramView.ConvertLogicalToClient(new Point(area.Left + 5, area.Top + area.Height / 2));
+						typeof(Control).GetMethod("OnMouseDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(view.DiagramView,
+							new object[] {new MouseEventArgs(MouseButtons.Left, 1, point.X, point.Y, 0)});
+						selected = view.DiagramView.DiagramView.GetElements();
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(area.Height > 0 && area.Left <= body.Left + 20 && area.Right >= body.Right - 20, "the marker spans the body: " + area + " in " + body);
+			Assert.Equal(new object[] {marker}, selected.ToArray());
+		}
 	}
 }
