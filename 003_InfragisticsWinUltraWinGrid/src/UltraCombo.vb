@@ -2,6 +2,7 @@
 ''' A combo box whose list is a grid: it shows the DisplayMember text of the row whose ValueMember
 ''' value is its Value, and drops the rows down to choose from.
 ''' </summary>
+<LicenseProvider(GetType(UltraLicenseProvider))> _
 Public Class UltraCombo
 	Inherits UltraDropDownBase
 
@@ -13,7 +14,7 @@ Public Class UltraCombo
 	''' Creates an instance.
 	''' </summary>
 	Public Sub New()
-		' The licence is validated like the drop-down's; a missing licence file is swallowed.
+		' The licence is validated like the drop-down's (the provider refuses); a missing licence file is swallowed.
 		Try
 			System.ComponentModel.LicenseManager.Validate(GetType(UltraCombo), Me)
 		Catch ex As System.IO.FileNotFoundException

@@ -3,6 +3,7 @@
 ''' summaries and filters. What the display and the data need lives in the base class and the
 ''' DisplayLayout; this class adds the grid's events, its selection and its active cell.
 ''' </summary>
+<LicenseProvider(GetType(UltraLicenseProvider))> _
 Public Class UltraGrid
 	Inherits UltraGridBase
 
@@ -21,7 +22,7 @@ Public Class UltraGrid
 	''' Creates an instance.
 	''' </summary>
 	Public Sub New()
-		' The licence is validated like the drop-down's; a missing licence file is swallowed.
+		' The licence is validated like the drop-down's (the provider refuses); a missing licence file is swallowed.
 		Try
 			System.ComponentModel.LicenseManager.Validate(GetType(UltraGrid), Me)
 		Catch ex As System.IO.FileNotFoundException
