@@ -27,6 +27,15 @@ Partial Public Class UltraGridColumn
 
 #End Region ' Member Variables
 
+    ''' <summary>
+    ''' This is true whenever the band has no group-by columns, even when the value is Default.
+    ''' Once the band has group-by columns, it is true only for a non-Default value. Band must
+    ''' not be Nothing here.
+    ''' </summary>
+    Private Function ShouldSerializeHiddenWhenGroupBy() As Boolean
+        Return Not Me.Band.HasGroupBySortColumns OrElse (DefaultableBoolean.Default <> Me.HiddenWhenGroupBy)
+    End Function
+
 #Region "ISerializable implementation"
 
     ' Implemented ISerializable.GetObjectData

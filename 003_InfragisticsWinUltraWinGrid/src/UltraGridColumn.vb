@@ -1041,10 +1041,6 @@ End Sub 'ResetHidden
         End Set
     End Property
 
-Protected Friend Function ShouldSerializeHiddenWhenGroupBy() As Boolean
-Return Not (Me._hiddenWhenGroupBy = DefaultableBoolean.Default)
-End Function 'ShouldSerialize
-
 Public Sub ResetHiddenWhenGroupBy()
 ' Goes through the setter, so validation, the fixed-header version bump and the change
 ' notification all apply.

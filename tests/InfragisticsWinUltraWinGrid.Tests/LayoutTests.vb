@@ -51,4 +51,28 @@ Public Class LayoutTests
 		Assert.Equal(10D, grid.Rows.SummaryValues("total").Value)
 	End Sub
 
+	''' <summary>
+	''' A column's HiddenWhenGroupBy is saved while its band is not grouped; once it is, only a
+	''' value other than Default is.
+	''' </summary>
+	<Fact>
+	Public Sub HiddenWhenGroupByIsSavedUnlessTheBandIsGroupedAndItIsDefault()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		grid.DisplayLayout.ViewStyleBand = ViewStyleBand.OutlookGroupBy
+		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+		Dim saved As Func(Of String) = Function()
+											 Dim stream As New MemoryStream()
+											 grid.DisplayLayout.SaveAsXml(stream)
+											 Return Text.Encoding.UTF8.GetString(stream.ToArray())
+										 End Function
+		Assert.Contains("HiddenWhenGroupBy", saved())
+
+		band.Columns("Name").InternalSetIsGroupByColumn(True)
+		band.SortedColumns.Add(band.Columns("Name"), False)
+		Assert.DoesNotContain("HiddenWhenGroupBy", saved())
+
+		band.Columns("Qty").HiddenWhenGroupBy = DefaultableBoolean.True
+		Assert.Contains("HiddenWhenGroupBy", saved())
+	End Sub
+
 End Class
