@@ -315,9 +315,122 @@ Public Class UltraGrid
 #Region "Drawing"
 
 	''' <summary>
+	''' The width of the row selector at the left of each row.
+	''' </summary>
+	Private Const RowSelectorWidth As Integer = 14
+
+	''' <summary>
+	''' The height of a line of the table (the headers, a row, a summary).
+	''' </summary>
+	Private ReadOnly Property LineHeight() As Integer
+		Get
+			Return Me.Font.Height + 4
+		End Get
+	End Property
+
+	''' <summary>
+	''' The columns of the first band that are shown, in their visible order.
+	''' </summary>
+	Private Function GetShownColumns() As List(Of UltraGridColumn)
+		Dim columns As New List(Of UltraGridColumn)
+		If Me.DisplayLayout.Bands.Count = 0 Then
+			Return columns
+		End If
+		Dim band As UltraGridBand = Me.DisplayLayout.Bands(0)
+		For i As Integer = 0 To band.Columns.Count - 1
+			If Not band.Columns(i).Hidden AndAlso Not band.Columns(i).IsChaptered Then
+				columns.Add(band.Columns(i))
+			End If
+		Next
+		columns.Sort(Function(a, b) If(a.Header.VisiblePosition <> b.Header.VisiblePosition, a.Header.VisiblePosition.CompareTo(b.Header.VisiblePosition), a.Index.CompareTo(b.Index)))
+		Return columns
+	End Function
+
+	''' <summary>
+	''' The rows that are shown (not hidden, not filtered out), top to bottom.
+	''' </summary>
+	Private Function GetShownRows() As List(Of UltraGridRow)
+		Dim rows As New List(Of UltraGridRow)
+		For i As Integer = 0 To Me.Rows.Count - 1
+			If Not Me.Rows(i).HiddenResolved Then
+				rows.Add(Me.Rows(i))
+			End If
+		Next
+		Return rows
+	End Function
+
+	''' <summary>
+	''' What is drawn at the point: a column header (column, no row), a row selector (row, no
+	''' column) or a cell (both). Returns False when the point is on none of them.
+	''' </summary>
+	Friend Function HitTest(ByVal point As Point, ByRef row As UltraGridRow, ByRef column As UltraGridColumn) As Boolean
+		row = Nothing
+		column = Nothing
+		If point.Y < 0 OrElse point.X < 0 Then
+			Return False
+		End If
+		Dim line As Integer = point.Y \ Me.LineHeight
+		If line > 0 Then
+			Dim rows As List(Of UltraGridRow) = Me.GetShownRows()
+			If line > rows.Count Then
+				Return False
+			End If
+			row = rows(line - 1)
+		End If
+		If point.X < RowSelectorWidth Then
+			Return Not row Is Nothing
+		End If
+		Dim x As Integer = RowSelectorWidth
+		For Each shown As UltraGridColumn In Me.GetShownColumns()
+			If point.X < x + shown.Width Then
+				column = shown
+				Return True
+			End If
+			x += shown.Width
+		Next
+		Return False
+	End Function
+
+	''' <summary>
+	''' The rectangle the cell of the row under the column is drawn in.
+	''' </summary>
+	Friend Function GetCellRectangle(ByVal row As UltraGridRow, ByVal column As UltraGridColumn) As Rectangle
+		Dim y As Integer = (Me.GetShownRows().IndexOf(row) + 1) * Me.LineHeight
+		Dim x As Integer = RowSelectorWidth
+		For Each shown As UltraGridColumn In Me.GetShownColumns()
+			If shown Is column Then
+				Exit For
+			End If
+			x += shown.Width
+		Next
+		Return New Rectangle(x, y, column.Width, Me.LineHeight)
+	End Function
+
+	''' <summary>
+	''' A click on a column header sorts by its column as the band's HeaderClickAction says; a
+	''' click on a row selector selects the row; a click on a cell activates it.
+	''' </summary>
+	Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+		MyBase.OnMouseDown(e)
+		If e.Button <> MouseButtons.Left Then
+			Return
+		End If
+		Dim row As UltraGridRow = Nothing
+		Dim column As UltraGridColumn = Nothing
+		If Not Me.HitTest(e.Location, row, column) Then
+			Return
+		End If
+		If row Is Nothing Then
+			column.ClickSortIndicator()
+		End If
+		Me.Invalidate()
+	End Sub
+
+	''' <summary>
 	''' Draws the grid as a plain table: the column headers of the first band in their visible
-	''' order, the rows that are shown (not hidden, not filtered out) with their cell texts, and a
-	''' line for each of the band's summary values shown at the bottom, under its source column.
+	''' order (a sorted column's with its sort indicator), the rows that are shown (not hidden,
+	''' not filtered out) with their row selectors and cell texts, and a line for each of the
+	''' band's summary values shown at the bottom, under its source column.
 	''' </summary>
 	Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
 		' As in the drop-down: from the first paint on, dirtying the grid element invalidates
@@ -332,26 +445,17 @@ Public Class UltraGrid
 		End If
 
 		Dim g As Graphics = e.Graphics
-		Dim band As UltraGridBand = Me.DisplayLayout.Bands(0)
-		Dim rowHeight As Integer = Me.Font.Height + 4
+		Dim rowHeight As Integer = Me.LineHeight
 		g.FillRectangle(SystemBrushes.Window, Me.ClientRectangle)
 
-		Dim columns As New List(Of UltraGridColumn)
-		For i As Integer = 0 To band.Columns.Count - 1
-			If Not band.Columns(i).Hidden AndAlso Not band.Columns(i).IsChaptered Then
-				columns.Add(band.Columns(i))
-			End If
-		Next
-		columns.Sort(Function(a, b) If(a.Header.VisiblePosition <> b.Header.VisiblePosition, a.Header.VisiblePosition.CompareTo(b.Header.VisiblePosition), a.Index.CompareTo(b.Index)))
+		Dim columns As List(Of UltraGridColumn) = Me.GetShownColumns()
 
 		Dim y As Integer = 0
 		Me.DrawTableLine(g, y, rowHeight, columns, Nothing, Nothing)
 		y += rowHeight
-		For i As Integer = 0 To Me.Rows.Count - 1
-			If Not Me.Rows(i).HiddenResolved Then
-				Me.DrawTableLine(g, y, rowHeight, columns, Me.Rows(i), Nothing)
-				y += rowHeight
-			End If
+		For Each row As UltraGridRow In Me.GetShownRows()
+			Me.DrawTableLine(g, y, rowHeight, columns, row, Nothing)
+			y += rowHeight
 		Next
 		For i As Integer = 0 To Me.Rows.SummaryValues.Count - 1
 			If (Me.Rows.SummaryValues(i).SummarySettings.SummaryDisplayAreaResolved And SummaryDisplayAreas.Bottom) <> SummaryDisplayAreas.None Then
@@ -362,11 +466,16 @@ Public Class UltraGrid
 	End Sub
 
 	''' <summary>
-	''' Draws one line of the table: the header captions (no row, no summary), the row's cell
-	''' texts, or the summary's text under its source column.
+	''' Draws one line of the table: the header captions (no row, no summary), the row's
+	''' selector and cell texts, or the summary's text under its source column.
 	''' </summary>
 	Private Sub DrawTableLine(ByVal g As Graphics, ByVal y As Integer, ByVal height As Integer, ByVal columns As List(Of UltraGridColumn), ByVal row As UltraGridRow, ByVal summary As SummaryValue)
-		Dim x As Integer = 0
+		If summary Is Nothing Then
+			Dim selectorRect As New Rectangle(0, y, RowSelectorWidth, height)
+			g.FillRectangle(SystemBrushes.Control, selectorRect)
+			g.DrawRectangle(SystemPens.ControlDark, selectorRect)
+		End If
+		Dim x As Integer = RowSelectorWidth
 		For Each column As UltraGridColumn In columns
 			Dim cellRect As New Rectangle(x, y, column.Width, height)
 			Dim text As String
@@ -383,8 +492,30 @@ Public Class UltraGrid
 			g.DrawRectangle(SystemPens.ControlDark, cellRect)
 			' A summary's text may run on past its column; a cell's text is cut short.
 			TextRenderer.DrawText(g, text, Me.Font, Rectangle.Inflate(cellRect, -2, 0), SystemColors.ControlText, TextFormatFlags.SingleLine Or TextFormatFlags.VerticalCenter Or If(summary Is Nothing, TextFormatFlags.EndEllipsis, TextFormatFlags.NoClipping))
+			If row Is Nothing AndAlso summary Is Nothing Then
+				Me.DrawSortIndicator(g, cellRect, column.SortIndicator)
+			End If
 			x += column.Width
 		Next
+	End Sub
+
+	''' <summary>
+	''' Draws a sorted column's indicator at the right of its header: a triangle pointing up
+	''' (ascending) or down (descending).
+	''' </summary>
+	Private Sub DrawSortIndicator(ByVal g As Graphics, ByVal headerRect As Rectangle, ByVal indicator As SortIndicator)
+		If SortIndicator.Ascending <> indicator AndAlso SortIndicator.Descending <> indicator Then
+			Return
+		End If
+		Dim cx As Integer = headerRect.Right - 8
+		Dim cy As Integer = headerRect.Top + headerRect.Height \ 2
+		Dim points() As Point
+		If SortIndicator.Ascending = indicator Then
+			points = New Point() {New Point(cx - 4, cy + 2), New Point(cx + 4, cy + 2), New Point(cx, cy - 3)}
+		Else
+			points = New Point() {New Point(cx - 4, cy - 2), New Point(cx + 4, cy - 2), New Point(cx, cy + 3)}
+		End If
+		g.FillPolygon(SystemBrushes.ControlText, points)
 	End Sub
 
 #End Region

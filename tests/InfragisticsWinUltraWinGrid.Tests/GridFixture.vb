@@ -22,8 +22,8 @@ Friend Module GridFixture
 	''' A grid bound to the data source (the grid gets a binding context of its own, as a form
 	''' would give it).
 	''' </summary>
-	Friend Function BindGrid(ByVal dataSource As Object) As UltraGrid
-		Dim grid As New UltraGrid()
+	Friend Function BindGrid(ByVal dataSource As Object) As UserGrid
+		Dim grid As New UserGrid()
 		grid.BindingContext = New BindingContext()
 		grid.DataSource = dataSource
 		Return grid
@@ -54,3 +54,27 @@ Friend Module GridFixture
 	End Function
 
 End Module
+
+''' <summary>
+''' A grid that takes the mouse and keys a person gives it, through its own handlers.
+''' </summary>
+Friend Class UserGrid
+	Inherits UltraGrid
+
+	''' <summary>
+	''' Presses and releases the left button at the point.
+	''' </summary>
+	Friend Sub ClickAt(ByVal point As Point)
+		Dim e As New MouseEventArgs(MouseButtons.Left, 1, point.X, point.Y, 0)
+		Me.OnMouseDown(e)
+		Me.OnMouseUp(e)
+	End Sub
+
+	''' <summary>
+	''' Clicks the header of the column.
+	''' </summary>
+	Friend Sub ClickHeader(ByVal column As UltraGridColumn)
+		Me.ClickAt(New Point(Me.GetCellRectangle(Me.Rows(0), column).X + 2, 2))
+	End Sub
+
+End Class

@@ -41,4 +41,39 @@ Public Class SortingTests
 		Assert.Equal(New Object() {2, 3, 4, 9}, GridFixture.ColumnValues(grid, "Qty"))
 	End Sub
 
+	''' <summary>
+	''' A click on a header sorts by its column, ascending then descending, and the header shows
+	''' the indicator; with HeaderClickAction Select a click does not sort.
+	''' </summary>
+	<Fact>
+	Public Sub ClickingAHeaderSortsByItsColumnAndShowsTheIndicator()
+		Dim grid As UserGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		grid.Size = New Size(400, 200)
+		Dim qty As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Qty")
+		Dim indicatorPixels As Func(Of Integer) = Function()
+													  Dim header As Rectangle = grid.GetCellRectangle(grid.Rows(0), qty)
+													  Dim count As Integer = 0
+													  Using image As New Bitmap(grid.Width, grid.Height)
+														  grid.DrawToBitmap(image, New Rectangle(Point.Empty, image.Size))
+														  For x As Integer = header.Right - 14 To header.Right - 2
+															  For y As Integer = 2 To header.Height - 3
+																  If image.GetPixel(x, y).GetBrightness() < 0.3F Then count += 1
+															  Next
+														  Next
+													  End Using
+													  Return count
+												  End Function
+		Assert.Equal(0, indicatorPixels())
+
+		grid.ClickHeader(qty)
+		Assert.Equal(New Object() {1, 2, 3, 4}, GridFixture.ColumnValues(grid, "Qty"))
+		Assert.True(indicatorPixels() > 0)
+		grid.ClickHeader(qty)
+		Assert.Equal(New Object() {4, 3, 2, 1}, GridFixture.ColumnValues(grid, "Qty"))
+
+		grid.DisplayLayout.Override.HeaderClickAction = HeaderClickAction.Select
+		grid.ClickHeader(qty)
+		Assert.Equal(SortIndicator.Descending, qty.SortIndicator)
+	End Sub
+
 End Class
