@@ -126,7 +126,7 @@ Public Class ColumnHeader
 	Friend ReadOnly Property Appearance() As AppearanceBase
 
 	Friend Function GetColumn() As UltraGridColumn
-		Return Nothing
+		Return Me.columnValue
 	End Function
 
 	Friend ReadOnly Property Group() As UltraGridGroup

@@ -102,9 +102,21 @@ Public Class RowsCollection
 	Private Sub OnListChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
 		Select Case e.ListChangedType
 			Case ListChangedType.ItemChanged
-				' The row stays; what changed is a value, so the sort and the summaries are
-				' brought up to date.
-				Me.verifiedSortVersion = -1
+				' The row stays; what changed is a value, so the row moves to its sort place and
+				' the summaries are brought up to date.
+				Dim changed As UltraGridRow = Nothing
+				If Not Me.rowsDirty Then
+					For Each row As UltraGridRow In Me.List
+						If row.ListIndex = e.NewIndex Then
+							changed = row
+						End If
+					Next
+				End If
+				If changed Is Nothing Then
+					Me.verifiedSortVersion = -1
+				Else
+					Me.MoveRowToCorrectSortOrder(changed)
+				End If
 				If Not Me.summaryValuesValue Is Nothing Then
 					Me.summaryValuesValue.OnDataChanged()
 				End If
@@ -560,7 +572,22 @@ Public Class RowsCollection
 	Friend Sub MoveFixedRowsToProperLocation()
 	End Sub
 
+	''' <summary>
+	''' Moves the row to where the band's sort puts it among the other rows (list order when
+	''' the band is not sorted).
+	''' </summary>
 	Friend Sub MoveRowToCorrectSortOrder(ByVal row As UltraGridRow)
+		Dim index As Integer = Me.List.IndexOf(row)
+		If index < 0 Then
+			Return
+		End If
+		Me.List.RemoveAt(index)
+		Dim comparer As IComparer = If(Me.bandValue.HasSortedColumns, CType(New RowsSortComparer(Me), IComparer), New ListIndexComparer())
+		Dim position As Integer = 0
+		While position < Me.List.Count AndAlso comparer.Compare(Me.List(position), row) < 0
+			position += 1
+		End While
+		Me.List.Insert(position, row)
 	End Sub
 
 	Friend Shared Sub NotifyCalcManager_ValueChanged(ByVal storedCellValuesRow As Object, Optional ByVal column As UltraGridColumn = Nothing)

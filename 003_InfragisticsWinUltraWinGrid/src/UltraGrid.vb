@@ -162,12 +162,50 @@ Public Class UltraGrid
 		End Get
 	End Property
 
+	''' <summary>
+	''' The grid's state as the key mappings read it: whether there is an active row, an active
+	''' cell, and whether that cell is being edited.
+	''' </summary>
 	Protected Friend Overrides Function GetCurrentState() As Long
-		Return 0
+		Dim state As UltraGridState = 0
+		If Not Me.ActiveRow Is Nothing Then
+			state = state Or UltraGridState.Row
+		End If
+		If Not Me.ActiveCell Is Nothing Then
+			state = state Or UltraGridState.Cell
+			If Me.ActiveCell.IsInEditMode Then
+				state = state Or UltraGridState.InEdit
+			End If
+		End If
+		Return state
 	End Function
 
 	Protected Friend Overrides Function GetKeyActionMappings() As KeyActionMappingsBase
-		Return Nothing
+		Return Me.KeyActionMappings
+	End Function
+
+	''' <summary>
+	''' A key mapped in the grid's current state is performed as its action; any other key goes
+	''' on as the base grid handles it (Tab may move on to the next control).
+	''' </summary>
+	Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
+		Dim state As Long = Me.GetCurrentState()
+		For Each mapping As GridKeyActionMapping In Me.KeyActionMappings
+			If mapping.Matches(e.KeyData, state) Then
+				Me.PerformKeyAction(mapping.ActionCode, e.Shift, e.Control)
+				e.Handled = True
+				Me.Invalidate()
+				Return
+			End If
+		Next
+		Me.OnKeyDownForwarded(e)
+	End Sub
+
+	''' <summary>
+	''' The keys mapped in the current state are the grid's own, not the form's.
+	''' </summary>
+	Protected Overrides Function IsInputKey(ByVal keyData As Keys) As Boolean
+		Return Me.KeyActionMappings.IsKeyMapped(keyData, Me.GetCurrentState()) OrElse MyBase.IsInputKey(keyData)
 	End Function
 
 	Protected Friend Overrides Function OnActiveRowChange(ByVal newActiveRow As UltraGridRow, ByVal scrollIntoView As Boolean) As Boolean
@@ -422,6 +460,14 @@ Public Class UltraGrid
 		End If
 		If row Is Nothing Then
 			column.ClickSortIndicator()
+		ElseIf column Is Nothing Then
+			' A row selector: the row alone is selected (with Ctrl, it is added to the
+			' selection) and becomes the active row.
+			If (Control.ModifierKeys And Keys.Control) = 0 Then
+				Me.ClearAllSelected()
+			End If
+			row.Selected = True
+			Me.ActiveRow = row
 		End If
 		Me.Invalidate()
 	End Sub
@@ -474,7 +520,13 @@ Public Class UltraGrid
 			Dim selectorRect As New Rectangle(0, y, RowSelectorWidth, height)
 			g.FillRectangle(SystemBrushes.Control, selectorRect)
 			g.DrawRectangle(SystemPens.ControlDark, selectorRect)
+			' The active row's selector points at it.
+			If Not row Is Nothing AndAlso row Is Me.ActiveRow Then
+				Dim cy As Integer = y + height \ 2
+				g.FillPolygon(SystemBrushes.ControlText, New Point() {New Point(4, cy - 4), New Point(4, cy + 4), New Point(9, cy)})
+			End If
 		End If
+		Dim selected As Boolean = Not row Is Nothing AndAlso row.Selected
 		Dim x As Integer = RowSelectorWidth
 		For Each column As UltraGridColumn In columns
 			Dim cellRect As New Rectangle(x, y, column.Width, height)
@@ -488,10 +540,12 @@ Public Class UltraGrid
 			End If
 			If row Is Nothing Then
 				g.FillRectangle(SystemBrushes.Control, cellRect)
+			ElseIf selected Then
+				g.FillRectangle(SystemBrushes.Highlight, cellRect)
 			End If
 			g.DrawRectangle(SystemPens.ControlDark, cellRect)
 			' A summary's text may run on past its column; a cell's text is cut short.
-			TextRenderer.DrawText(g, text, Me.Font, Rectangle.Inflate(cellRect, -2, 0), SystemColors.ControlText, TextFormatFlags.SingleLine Or TextFormatFlags.VerticalCenter Or If(summary Is Nothing, TextFormatFlags.EndEllipsis, TextFormatFlags.NoClipping))
+			TextRenderer.DrawText(g, text, Me.Font, Rectangle.Inflate(cellRect, -2, 0), If(selected, SystemColors.HighlightText, SystemColors.ControlText), TextFormatFlags.SingleLine Or TextFormatFlags.VerticalCenter Or If(summary Is Nothing, TextFormatFlags.EndEllipsis, TextFormatFlags.NoClipping))
 			If row Is Nothing AndAlso summary Is Nothing Then
 				Me.DrawSortIndicator(g, cellRect, column.SortIndicator)
 			End If
@@ -541,17 +595,49 @@ Public Class UltraGrid
 
 	Friend ReadOnly Property ActiveCellInternal() As UltraGridCell
 
+	''' <summary>
+	''' Unselects every selected row, cell and column. Returns True: the selection is cleared.
+	''' </summary>
 	Friend Function ClearAllSelected() As Boolean
-		Return Nothing
+		Me.ClearSelectedRows()
+		Me.ClearSelectedCells()
+		If Me.HasSelectedBeenAllocated Then
+			Me.Selected.Columns.Clear()
+		End If
+		Return True
 	End Function
 
+	''' <summary>
+	''' Unselects the selected cells.
+	''' </summary>
 	Friend Sub ClearSelectedCells()
+		If Not Me.HasSelectedBeenAllocated Then
+			Return
+		End If
+		For i As Integer = Me.Selected.Cells.Count - 1 To 0 Step -1
+			Me.Selected.Cells(i).Selected = False
+		Next
+		Me.Selected.Cells.Clear()
 	End Sub
 
+	''' <summary>
+	''' Unselects the selected rows (each row leaves the Selected rows as it is unselected).
+	''' </summary>
 	Friend Sub ClearSelectedRows()
+		If Not Me.HasSelectedBeenAllocated Then
+			Return
+		End If
+		For i As Integer = Me.Selected.Rows.Count - 1 To 0 Step -1
+			Me.Selected.Rows(i).Selected = False
+		Next
 	End Sub
 
-	Friend Sub DeleteSelectedRows(ByVal value1 As Boolean)
+	''' <summary>
+	''' Deletes the selected rows (those the band lets be deleted), asking first when
+	''' displayPrompt is set and the BeforeRowsDeleted event leaves the prompt on.
+	''' </summary>
+	Friend Sub DeleteSelectedRows(ByVal displayPrompt As Boolean)
+		Me.DisplayLayout.DeleteSelectedRows(True, displayPrompt)
 	End Sub
 
 	Friend Sub DragSpanEnd(ByVal spanSizeTooltipPos As Point, ByVal value2 As CellUIElementBase, ByVal header As ColumnHeader, ByVal column As UltraGridColumn)
@@ -584,7 +670,19 @@ Public Class UltraGrid
 
 	Friend ReadOnly Property IsUpdating() As Boolean
 
-	Friend ReadOnly Property KeyActionMappings() As KeyActionMappingsBase
+	Private keyActionMappingsValue As GridKeyActionMappings = Nothing
+
+	''' <summary>
+	''' The grid's key to action mappings (made with the defaults when first asked for).
+	''' </summary>
+	Friend ReadOnly Property KeyActionMappings() As GridKeyActionMappings
+		Get
+			If Me.keyActionMappingsValue Is Nothing Then
+				Me.keyActionMappingsValue = New GridKeyActionMappings()
+			End If
+			Return Me.keyActionMappingsValue
+		End Get
+	End Property
 
 	Friend ReadOnly Property Printing_DontInitializeRows() As Boolean
 

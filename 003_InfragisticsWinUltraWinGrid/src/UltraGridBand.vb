@@ -928,7 +928,18 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property WrapHeaderTextResolved() As Boolean
 
-	Friend ReadOnly Property AllowDelete() As Object
+	''' <summary>
+	''' Whether the band's rows may be deleted: the band's override says, else the layout's
+	''' (True unless set otherwise).
+	''' </summary>
+	Friend ReadOnly Property AllowDelete() As Boolean
+		Get
+			If Me.HasOverride AndAlso Me.overrideValue.ShouldSerializeAllowDelete() Then
+				Return DefaultableBoolean.False <> Me.overrideValue.AllowDelete
+			End If
+			Return Me.Layout Is Nothing OrElse DefaultableBoolean.False <> Me.Layout.AllowDeleteDefault
+		End Get
+	End Property
 
 	Friend ReadOnly Property BorderStyleFilterCellResolved() As Global.Infragistics.Win.UIElementBorderStyle
 

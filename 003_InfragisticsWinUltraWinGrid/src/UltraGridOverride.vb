@@ -31,7 +31,7 @@ Public Class UltraGridOverride
 
 	Public Property AllowColSwapping() As AllowColSwapping
 
-	Public Property AllowDelete() As Object
+	Public Property AllowDelete() As DefaultableBoolean
 
 	Public Property AllowGroupBy() As Object
 
@@ -197,7 +197,7 @@ Public Class UltraGridOverride
 	End Function
 
 	Friend Function ShouldSerializeAllowDelete() As Boolean
-		Return Nothing
+		Return DefaultableBoolean.Default <> Me.AllowDelete
 	End Function
 
 	Friend Function ShouldSerializeAllowGroupBy() As Boolean

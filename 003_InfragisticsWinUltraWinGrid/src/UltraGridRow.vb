@@ -416,12 +416,30 @@ Public Class UltraGridRow
 		End Get
 	End Property
 
+	''' <summary>
+	''' Whether the row is selected; a row of a grid is in (or leaves) the grid's Selected rows,
+	''' and the grid raises AfterSelectChange.
+	''' </summary>
 	Public Property Selected() As Boolean
 		Get
 			Return Me.selectedValue
 		End Get
 		Set(ByVal value As Boolean)
+			If value = Me.selectedValue Then
+				Return
+			End If
 			Me.selectedValue = value
+			Dim grid As UltraGrid = If(Me.Layout Is Nothing, Nothing, TryCast(Me.Layout.Grid, UltraGrid))
+			If grid Is Nothing Then
+				Return
+			End If
+			If value Then
+				grid.Selected.Rows.Add(Me)
+			Else
+				grid.Selected.Rows.Remove(Me)
+			End If
+			grid.FireEvent(GridEventIds.AfterSelectChange, New AfterSelectChangeEventArgs(GetType(UltraGridRow)))
+			grid.Invalidate()
 		End Set
 	End Property
 
@@ -680,7 +698,16 @@ Public Class UltraGridRow
 
 	Friend ReadOnly Property Appearance() As AppearanceBase
 
+	''' <summary>
+	''' Deletes the row's object from the list the row's collection shows (what the list
+	''' refuses is thrown to the caller).
+	''' </summary>
 	Friend Sub DeleteHelper()
+		Dim list As IList = Me.Band.GetList(Me.ParentRow)
+		If list Is Nothing OrElse Me.ListIndex < 0 OrElse Me.ListIndex >= list.Count OrElse Not list(Me.ListIndex) Is Me.ListObject Then
+			Throw New InvalidOperationException()
+		End If
+		list.RemoveAt(Me.ListIndex)
 	End Sub
 
 	Friend ReadOnly Property Fixed() As Boolean

@@ -56,4 +56,30 @@ Public Class DialogTests
 		Assert.False(columns(3).IsBound)
 	End Sub
 
+	<Fact>
+	Public Sub TheCustomFilterDialogsDeleteButtonDeletesTheSelectedCondition()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim qty As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Qty")
+		Dim filter As ColumnFilter = grid.DisplayLayout.Bands(0).ColumnFilters(qty)
+		filter.FilterConditions.Add(FilterComparisionOperator.LessThan, 2)
+		filter.FilterConditions.Add(FilterComparisionOperator.GreaterThan, 3)
+
+		Using dialog As New CustomRowFiltersDialog(grid)
+			Assert.True(dialog.InitializeDialog(qty, filter, grid.Rows))
+			' The person selects the first condition, presses Delete, then OK.
+			AddHandler dialog.Shown, Sub(sender As Object, e As EventArgs)
+										 Dim delete As Button = CType(FindControl(dialog, "deleteButton"), Button)
+										 Assert.False(delete.Enabled)
+										 dialog.Grid.Rows(0).Selected = True
+										 Assert.True(delete.Enabled)
+										 delete.PerformClick()
+										 CType(FindControl(dialog, "okButton"), Button).PerformClick()
+									 End Sub
+			Assert.Equal(DialogResult.OK, dialog.InternalShowDialog())
+		End Using
+
+		Assert.Equal(1, filter.FilterConditions.Count)
+		Assert.Equal(New Object() {"Plum"}, GridFixture.FilteredInValues(grid, "Name"))
+	End Sub
+
 End Class

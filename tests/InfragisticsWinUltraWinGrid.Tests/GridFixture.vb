@@ -71,6 +71,20 @@ Friend Class UserGrid
 	End Sub
 
 	''' <summary>
+	''' Presses and releases the key (with its modifier keys).
+	''' </summary>
+	Friend Sub Press(ByVal keyData As Keys)
+		Me.OnKeyDown(New KeyEventArgs(keyData))
+	End Sub
+
+	''' <summary>
+	''' Clicks the row selector of the row.
+	''' </summary>
+	Friend Sub ClickRowSelector(ByVal row As UltraGridRow)
+		Me.ClickAt(New Point(2, Me.GetCellRectangle(row, row.Band.Columns(0)).Y + 2))
+	End Sub
+
+	''' <summary>
 	''' Clicks the header of the column.
 	''' </summary>
 	Friend Sub ClickHeader(ByVal column As UltraGridColumn)
