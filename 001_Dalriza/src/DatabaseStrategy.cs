@@ -57,6 +57,8 @@ public class DatabaseStrategy
 		ArrayList records = new ArrayList(rows.Length);
 		foreach (DataRow row in rows)
 		{
+			if (criteria != null && !criteria.Matches(row))
+				continue;
 			DataRecord3 record = GetRecord(row);
 			records.Add(record != null ? record : CreateRecord(row, recordClass, mode));
 		}

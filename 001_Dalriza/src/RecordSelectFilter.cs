@@ -1,4 +1,5 @@
 using System;
+using System.Data;
 using System.Globalization;
 
 /// <summary>
@@ -35,10 +36,22 @@ public class RecordSelectFilter
 		get { return value; }
 	}
 
-	/// <summary>Writes the condition as a data table filter expression.</summary>
+	/// <summary>Whether the operator is the one a column index selects by, which no expression spells.</summary>
+	public bool IsEqualOperator
+	{
+		get { return op == EqualOperator; }
+	}
+
+	/// <summary>Whether the row's value equals the filter's, as a column index matches them.</summary>
+	public bool Matches(DataRow row)
+	{
+		return Equals(row[columnName], value);
+	}
+
+	/// <summary>Writes the condition as a data table filter expression, its operator as it is.</summary>
 	public string ToFilterExpression()
 	{
 		string text = value is string ? "'" + ((string)value).Replace("'", "''") + "'" : Convert.ToString(value, CultureInfo.InvariantCulture);
-		return "[" + columnName + "] " + (op == EqualOperator ? "=" : op) + " " + text;
+		return "[" + columnName + "] " + op + " " + text;
 	}
 }

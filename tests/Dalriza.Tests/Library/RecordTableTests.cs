@@ -79,6 +79,18 @@ namespace Dalriza.Tests.Library
 		}
 
 		[Fact]
+		public void WithoutAnIndexTheTableSelectsTheRowsOfEqualValueAndWritesOtherOperatorsAsTheyAre()
+		{
+			RecordTable records = new RecordTable(new Database(), MakeTable(), Guid.NewGuid(), null, "Id", typeof(TaskRecord));
+			RecordSelectCriteria byB = new RecordSelectCriteria(new RecordSelectFilter("Name", RecordSelectFilter.EqualOperator, "b"));
+
+			Assert.Null(records.GetMatchingIndex(byB));
+			Assert.Equal(new object[] { 2, 3 }, Ids(records.SelectBase(byB)).ToArray());
+			byB.GetFilters().Add(new RecordSelectFilter("Id", ">", 2));
+			Assert.Equal(new object[] { 3 }, Ids(records.SelectBase(byB)).ToArray());
+		}
+
+		[Fact]
 		public void ThePriorityManagersPriorityAndOrdinalChangeUndoesAndRedoes()
 		{
 			Database database = new Database();

@@ -1,4 +1,5 @@
 using System.Collections;
+using System.Data;
 using System.Text;
 
 namespace Dalriza.Record
@@ -43,17 +44,28 @@ namespace Dalriza.Record
 			return relations;
 		}
 
-		/// <summary>Writes the filters as a data table filter expression.</summary>
+		/// <summary>Writes the filters as a data table filter expression, but for those of the equality operator (see Matches).</summary>
 		public string ToFilterExpression()
 		{
 			StringBuilder expression = new StringBuilder();
 			foreach (RecordSelectFilter filter in filters)
 			{
+				if (filter.IsEqualOperator)
+					continue;
 				if (expression.Length > 0)
 					expression.Append(" AND ");
 				expression.Append(filter.ToFilterExpression());
 			}
 			return expression.Length > 0 ? expression.ToString() : null;
+		}
+
+		/// <summary>Whether the row's values equal those of every filter of the equality operator.</summary>
+		public bool Matches(DataRow row)
+		{
+			foreach (RecordSelectFilter filter in filters)
+				if (filter.IsEqualOperator && !filter.Matches(row))
+					return false;
+			return true;
 		}
 	}
 }
