@@ -45,7 +45,7 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrol
 			m_factory = printer.ElementFactory;
 		m_background = new DiagramColor(Color.White);
 		m_background.Alpha = Alpha.Opaque;
-		m_defaultFont = new Font("Arial", 8.25f);
+		m_defaultFont = new Font(StringDecoder.DecodeString("\u001B(3;6"), 8.25f);
 		BackColor = Color.White;
 		DoubleBuffered = true;
 		m_selection.Changed += new EventHandler(SelectionChanged);

@@ -10,7 +10,7 @@ public abstract class DocumentInfoBase
 {
 	private ModelNode m_owner;
 	private Size m_size = new Size(850, 1100);
-	private string m_defaultFontName = "Arial";
+	private string m_defaultFontName = StringDecoder.DecodeString("\u001B(3;6");
 	private float m_defaultFontSize = 8.25f;
 	private bool m_modified;
 	private IAppearanceResolver m_appearanceResolver;

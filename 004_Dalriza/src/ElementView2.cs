@@ -366,7 +366,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		ArrayList elements = m_view.DiagramView.GetElements();
 		if (elements.Count == 0)
 			return false;
-		CompositeAction action = new CompositeAction("Delete");
+		CompositeAction action = new CompositeAction(StringDecoder.DecodeString("\u001E?6?.?"));
 		ArrayList commands = new ArrayList();
 		foreach (DiagramElement element in elements)
 		{
@@ -378,7 +378,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				if (index >= 0)
 				{
 					diagram.Header.RemoveElement(lifeline);
-					commands.Add(new LifelineDeleteCommand(m_node, lifeline, index, "Delete"));
+					commands.Add(new LifelineDeleteCommand(m_node, lifeline, index, StringDecoder.DecodeString("\u001E?6?.?")));
 				}
 				continue;
 			}
@@ -388,7 +388,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			bool deleted = false;
 			object state = body.DeleteElement(element, ref deleted, true);
 			if (deleted)
-				commands.Add(new DeleteCommand(m_node, element, location, state, 10, "Delete"));
+				commands.Add(new DeleteCommand(m_node, element, location, state, 10, StringDecoder.DecodeString("\u001E?6?.?")));
 		}
 		foreach (ActionBase command in commands)
 			action.AddAction(command);

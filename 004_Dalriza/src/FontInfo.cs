@@ -92,7 +92,7 @@ public class FontInfo
 	/// </summary>
 	public Font CreateFont(Font defaultFont)
 	{
-		string name = IsNameDefault ? (defaultFont == null ? "Arial" : defaultFont.FontFamily.Name) : m_name;
+		string name = IsNameDefault ? (defaultFont == null ? StringDecoder.DecodeString("\u001B(3;6") : defaultFont.FontFamily.Name) : m_name;
 		float size = IsSizeDefault ? (defaultFont == null ? 8.25f : defaultFont.SizeInPoints) : m_size;
 		FontStyle style = Style;
 		if (defaultFont != null)
