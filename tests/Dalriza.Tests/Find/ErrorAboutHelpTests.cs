@@ -134,6 +134,17 @@ namespace Dalriza.Tests.Find
 		}
 
 		[Fact]
+		public void TheLogoWindowIsItsPictureBox()
+		{
+			using (LogoForm logo = new LogoForm())
+			{
+				logo.Show();
+				PictureBox picture = Assert.IsAssignableFrom<PictureBox>(Assert.Single(logo.Controls));
+				Assert.Equal(logo.ClientRectangle, picture.Bounds);
+			}
+		}
+
+		[Fact]
 		public void HelpThatCannotBeOpenedIsReportedAsAnError()
 		{
 			ApplicationController controller = new ApplicationController();
