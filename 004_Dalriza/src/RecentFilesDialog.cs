@@ -54,12 +54,13 @@ public class RecentFilesDialog : Form
 		CancelButton = m_cancelButton;
 	}
 
-	/// <summary>Lists the items of the list from the given one on.</summary>
+	/// <summary>Lists the items of the list from the given one on; the box shows the saved setting.</summary>
 	public void LoadRecentItems(MRUItemList items, int firstItem)
 	{
 		m_items = items;
 		m_firstItem = firstItem;
 		m_recentList.Items.Clear();
+		m_autoOpenCheckBox.Checked = ErrorReporter.Instance.AutoLoadRecentDocument;
 
 		for (int index = firstItem; index < items.Count; index++)
 		{
@@ -106,6 +107,19 @@ public class RecentFilesDialog : Form
 		{
 			return m_isDirty;
 		}
+	}
+
+	/// <summary>
+	/// Ticked, the next start opens the most recent model instead of showing this dialog
+	/// (unticked, the controller keeps the dialog).
+	/// </summary>
+	protected override void OnFormClosed(FormClosedEventArgs e)
+	{
+		if (AutoOpen)
+		{
+			ErrorReporter.Instance.TheRegistryDataManager.SetValue(Strings.ShowStartupDialog, false);
+		}
+		base.OnFormClosed(e);
 	}
 
 	private void OpenRecent_Click(object sender, EventArgs e)

@@ -74,12 +74,14 @@ namespace Dalriza.Tests.Files
 		}
 
 		/// <summary>
-		/// Runs the program; at the start dialog ticks "open the most recent at start" and cancels.
-		/// Gives the name of the first node of the model the main window opened with.
+		/// Runs the program; at the start dialog (if it shows) notes whether its "open the most
+		/// recent at start" box came ticked, ticks it and cancels. Gives the name of the first
+		/// node of the model the main window opened with.
 		/// </summary>
-		private static string RunAndReadTheOpenedModel()
+		private static string RunAndReadTheOpenedModel(out bool? boxShownTicked)
 		{
 			string opened = null;
+			bool? shown = null;
 			EventHandler step = delegate
 			{
 				foreach (Form form in Application.OpenForms)
@@ -91,6 +93,7 @@ namespace Dalriza.Tests.Files
 						{
 							if (control is CheckBox)
 							{
+								shown = ((CheckBox)control).Checked;
 								((CheckBox)control).Checked = true;
 							}
 						}
@@ -108,11 +111,12 @@ namespace Dalriza.Tests.Files
 				}
 			};
 			Dalriza.Tests.Shell.ProgramDriver.Run(step);
+			boxShownTicked = shown;
 			return opened;
 		}
 
 		[Fact]
-		public void TickedAtTheStartDialogTheProgramOpensTheMostRecentFileAndSkipsOneThatIsGone()
+		public void TickedAtTheStartDialogLaterStartsOpenTheMostRecentFileAndSkipOneThatIsGone()
 		{
 			string path = Path.Combine(m_folder, "orders.sdx");
 			ApplicationController first = new ApplicationController();
@@ -122,12 +126,23 @@ namespace Dalriza.Tests.Files
 			model.ChildNodes[0].Name = "Ordering";
 			first.SaveModelToFile(model, path);
 			Call(first, "SaveApplicationStateToRegistry");
-			new TheRegistryDataManager(m_keyPath).SetValue("LineSize", 1);
+			TheRegistryDataManager settings = new TheRegistryDataManager(m_keyPath);
+			settings.SetValue("LineSize", 1);
+			bool? box;
 
-			Assert.Equal("Ordering", RunAndReadTheOpenedModel());
+			Assert.Equal("Ordering", RunAndReadTheOpenedModel(out box));
+			Assert.Equal(false, box);
+
+			// The next start opens it without the dialog; shown again, the dialog keeps the box ticked.
+			Assert.Equal("Ordering", RunAndReadTheOpenedModel(out box));
+			Assert.Null(box);
+			settings.SetValue("ShowStartupDialog", true);
+			Assert.Equal("Ordering", RunAndReadTheOpenedModel(out box));
+			Assert.Equal(true, box);
 
 			File.Delete(path);
-			Assert.Equal(new DiagramModel().ChildNodes[0].Name, RunAndReadTheOpenedModel());
+			Assert.Equal(new DiagramModel().ChildNodes[0].Name, RunAndReadTheOpenedModel(out box));
+			Assert.Null(box);
 		}
 	}
 }
