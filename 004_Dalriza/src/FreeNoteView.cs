@@ -35,6 +35,13 @@ public class FreeNoteView : TextElementView
 		return new Rectangle(parent.Right - text.Width - DefaultMargin, 0, text.Width, text.Height);
 	}
 
+	public override void LoadInputForm(ControlPage inputForm, long mask)
+	{
+		NoteInputForm page = inputForm as NoteInputForm;
+		if (page != null)
+			page.SetData(Element as FreeNote);
+	}
+
 	/// <summary>
 	/// A free note stands beside its anchor's view (at the body's top right without one).
 	/// </summary>

@@ -1,5 +1,5 @@
 /// <summary>
-/// The edit page of a note: its text.
+/// The edit page of a note, in the flow or free: its text.
 /// </summary>
 public class NoteInputForm : TextEditPage
 {
@@ -10,14 +10,14 @@ public class NoteInputForm : TextEditPage
 	/// <summary>
 	/// Shows the element in the page.
 	/// </summary>
-	public void SetData(NoteElement2 element)
+	public void SetData(ElementBase element)
 	{
 		ShowText(element);
 	}
 
 	protected override bool Edits(Element2 element)
 	{
-		return element is NoteElement2;
+		return element is NoteElement2 || element is FreeNote;
 	}
 
 	protected override Element2 CreateElementFromItemType(long itemType)

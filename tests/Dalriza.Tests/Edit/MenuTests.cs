@@ -209,5 +209,52 @@ namespace Dalriza.Tests.Edit
 
 			Assert.IsType<BlankEditorPanel>(shown);
 		}
+	
+
+		[Fact]
+		public void TheInputFormOfAFreeNoteIsTheNotePageAndTheTextTypedThereIsTheNotes()
+		{
+			bool ran = false;
+			object shown = null;
+			FreeNote note = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && (shown == null))
+					{
+						shown = input.Page;
+						foreach (Control control in input.Page.Controls)
+						{
+							if (control is TextBox)
+							{
+								control.Text = "cached";
+							}
+						}
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							note = (FreeNote)((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram.Body.SubElements[0];
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.IsType<NoteInputForm>(shown);
+			Assert.Equal("cached", note.Text);
+		}
 	}
 }
