@@ -350,7 +350,10 @@ public abstract class DiagramElement : Element2
 					return elementInsertionPointLocation + childLocation + 1;
 				}
 
-				elementInsertionPointLocation += childElement.TotalInsertionPositions + 0;
+				if(childElement.IsFlowElement)
+				{
+					elementInsertionPointLocation += childElement.TotalInsertionPositions + 0;
+				}
 			}
 		}
 

@@ -168,6 +168,26 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
+		public void WithFreeNotesSentToBackAnActionIsAddedRightAfterTheSelection()
+		{
+			using (ElementView2 window = OpenDiagram())
+			{
+				for (int i = 0; i < 2; i++)
+				{
+					Assert.True(window.HandleCommand(Commands.SequenceDiagramFreeNoteInsert));
+					Assert.True(window.HandleCommand(Commands.DiagramSendToBack));
+				}
+				Select(window, m_call);
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramAddAction));
+
+				Assert.IsType<FreeNote>(Body[1]);
+				Assert.Same(m_call, Body[2]);
+				Assert.Same(window.DiagramView.DiagramView.GetElements()[0], Body[3]);
+				Assert.Same(m_action, Body[4]);
+			}
+		}
+
+		[Fact]
 		public void UndoAndRedoGoOneStepAtATime()
 		{
 			using (ElementView2 window = OpenDiagram())
