@@ -39,6 +39,21 @@ public partial class ActionItem : ModelElement
 		get {return m_diagram;}
 	}
 
+	/// <summary>
+	/// A new diagram made from another: copies of its lifelines and, unless header only, of its body,
+	/// whose elements the mapper joins to the copied lifelines.
+	/// </summary>
+	public override void InitializeFromTemplate(object template, bool headerOnly)
+	{
+		ActionItem other = template as ActionItem;
+		if (other == null)
+			return;
+		ElementMapper mapper = new ElementMapper();
+		m_diagram.Header.InitializeFromTemplate(other.Diagram.Header, mapper);
+		if (!headerOnly)
+			m_diagram.Body.InitializeFromTemplate(other.Diagram.Body, mapper);
+	}
+
 	#region Names kept for the diagram
 	private ArrayList m_timerNames = new ArrayList();
 	private Hashtable m_messageAttributes = new Hashtable();

@@ -101,9 +101,9 @@ public abstract partial class ModelNode
 
 	/// <summary>
 	/// Takes over the content of another node of its kind (a new diagram made from an existing
-	/// one); with deep, the other node's children are copied too.
+	/// one); with headerOnly (the new item dialog's first choice), only its header.
 	/// </summary>
-	public virtual void InitializeFromTemplate(object template, bool deep)
+	public virtual void InitializeFromTemplate(object template, bool headerOnly)
 	{
 	}
 

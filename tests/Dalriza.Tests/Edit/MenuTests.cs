@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Reflection;
 using System.Windows.Forms;
 using Dalriza.Tests.Shell;
 using Microsoft.Win32;
@@ -255,6 +256,80 @@ namespace Dalriza.Tests.Edit
 
 			Assert.IsType<NoteInputForm>(shown);
 			Assert.Equal("cached", note.Text);
+		}
+	
+
+		[Fact]
+		public void ANewDiagramFromATemplateStartsWithCopiesOfItsLifelinesAndWithoutHeaderOnlyOfItsBody()
+		{
+			bool ran = false;
+			int dialogs = 0;
+			EditContext template = null;
+			ArrayList made = new ArrayList();
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if (form.Visible && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
+					{
+						// the template chooser: the first diagram
+						((ListBox)form.Controls[0]).SelectedIndex = 0;
+						((Button)form.AcceptButton).PerformClick();
+						return;
+					}
+
+					NewItemDialog dialog = form as NewItemDialog;
+					if ((dialog != null) && dialog.Visible && (dialog.Tag == null))
+					{
+						dialog.Tag = ++dialogs;
+						dialog.BeginInvoke(new MethodInvoker(delegate
+						{
+							BindingFlags field = BindingFlags.NonPublic | BindingFlags.Instance;
+							((Button)typeof(NewItemDialog).GetField("selectTemplateButton", field).GetValue(dialog)).PerformClick();
+							((RadioButton)typeof(NewItemDialog).GetField("secondChoiceRadioButton", field).GetValue(dialog)).Checked = dialogs == 2;
+							((Button)dialog.AcceptButton).PerformClick();
+						}));
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							template = ((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram;
+							ObjectElement client = new ObjectElement();
+							client.Name = "Client";
+							template.AddHeaderElement(client);
+							ActionElement action = new ActionElement();
+							action.Source = client;
+							template.AddBodyElement(action);
+							for (int i = 0; i < 2; i++)
+							{
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileNewSequenceDiagram").PerformClick();
+								made.Add(((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram);
+							}
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.Equal(2, dialogs);
+			foreach (EditContext diagram in made)
+			{
+				Assert.NotSame(template, diagram);
+				ObjectElement lifeline = (ObjectElement)diagram.Header.SubElements[0];
+				Assert.NotSame(template.Header.SubElements[0], lifeline);
+				Assert.Equal("Client", lifeline.Name);
+			}
+			Assert.Equal(0, ((EditContext)made[0]).Body.SubElements.Count);
+			ActionElement copy = (ActionElement)((EditContext)made[1]).Body.SubElements[0];
+			Assert.NotSame(template.Body.SubElements[0], copy);
+			Assert.Same(((EditContext)made[1]).Header.SubElements[0], copy.Source);
 		}
 	}
 }
