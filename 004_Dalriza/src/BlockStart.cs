@@ -135,6 +135,18 @@ public class BlockStart : BlockBegin
 		}
 	}
 
+	/// <summary>
+	/// A block of another kind in whose place this one is put hands on all it holds (its lifeline, text and bars).
+	/// </summary>
+	public override bool InitializeFromCompatibleElement(DiagramElement compatibleElement)
+	{
+		BlockStart block = compatibleElement as BlockStart;
+		if (block == null)
+			return false;
+		block.Save(this);
+		return true;
+	}
+
 	public override void Save(Element2 other)
 	{
 		base.Save(other);

@@ -54,7 +54,12 @@ public class ElementEditorBase : ControlPage
 
         if (hit != null)
         {
-            if (IsCompatibleElementType(hit, itemType))
+            if (itemType != hit.ItemType && IsCompatibleElementType(hit, hit.ItemType))
+            {
+                // another kind asked of an element the page edits (Change Element Type): a new one takes its place
+                ReplaceEditElement(sd, hit, itemType);
+            }
+            else if (IsCompatibleElementType(hit, itemType))
             {
                 return EditElement(sd, hit, itemType);
             }
@@ -105,6 +110,14 @@ public class ElementEditorBase : ControlPage
         }
     }
 
+    /// <summary>
+    /// A new element of the kind the item type names, when the page makes that kind; else null.
+    /// </summary>
+    public Element2 CreateElement(long itemType)
+    {
+        return CreateElementFromItemType(itemType);
+    }
+
     protected virtual bool IsCompatibleElementType(DiagramElementUI test, long itemType)
     {
         return false;
@@ -148,6 +161,7 @@ public class ElementEditorBase : ControlPage
             return;
         }
 
+        ((DiagramElement) element).InitializeFromCompatibleElement((DiagramElement) hit.Element);
         StoreModelInformation(element, sd);
 
         if (ValidateElementReplace(element, hit.Element))

@@ -60,6 +60,61 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 	}
 
 	/// <summary>
+	/// Offers the other kinds that the element's page makes; the page, opened for the kind chosen, puts a new
+	/// element of that kind in the element's place (undoably).
+	/// </summary>
+	public bool ChangeElementType(DiagramElementUI element)
+	{
+		ElementEditorBase page = (m_node == null || element == null) ? null : ElementEditForm.CreatePage(m_view, element);
+		if (page == null)
+			return false;
+		ArrayList itemTypes = new ArrayList();
+		ArrayList kinds = new ArrayList();
+		for (long itemType = 1; itemType <= LastItemType; itemType++)
+		{
+			Element2 kind = page.CreateElement(itemType);
+			if (kind != null && kind.GetType() != element.Element.GetType() && !kinds.Contains(kind.GetType().Name))
+			{
+				itemTypes.Add(itemType);
+				kinds.Add(kind.GetType().Name);
+			}
+		}
+		using (Form chooser = new Form())
+		using (ListBox list = new ListBox())
+		using (Button ok = new Button())
+		using (Button cancel = new Button())
+		{
+			chooser.Text = "Change Element Type";
+			chooser.FormBorderStyle = FormBorderStyle.FixedDialog;
+			chooser.StartPosition = FormStartPosition.CenterParent;
+			chooser.ShowInTaskbar = false;
+			chooser.ClientSize = new Size(216, 184);
+			list.SetBounds(8, 8, 200, 136);
+			list.Items.AddRange(kinds.ToArray());
+			ok.SetBounds(52, 152, 75, 24);
+			ok.Text = "OK";
+			ok.DialogResult = DialogResult.OK;
+			cancel.SetBounds(133, 152, 75, 24);
+			cancel.Text = "Cancel";
+			cancel.DialogResult = DialogResult.Cancel;
+			chooser.Controls.AddRange(new Control[] {list, ok, cancel});
+			chooser.AcceptButton = ok;
+			chooser.CancelButton = cancel;
+			if (chooser.ShowDialog(this) != DialogResult.OK || list.SelectedIndex < 0)
+			{
+				page.Dispose();
+				return true;
+			}
+			using (ElementEditForm form = new ElementEditForm(page, m_node.Diagram, element, (long)itemTypes[list.SelectedIndex]))
+				form.ShowDialog(this);
+		}
+		return true;
+	}
+
+	// The highest item type a page makes an element of (the views' ItemType numbers).
+	private const long LastItemType = 26;
+
+	/// <summary>
 	/// Puts the body's elements back in an order (undo and redo of bring to front / send to back).
 	/// </summary>
 	private void SetOrder(SequenceBody body, ArrayList order)
@@ -204,6 +259,9 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				if (selected.Count == 0)
 					return AddLifeline();
 				return selected.Count == 1 && EditElement(m_view.GetMatchingElementUI((DiagramElement)selected[0]));
+			case Commands.DiagramChangeElementType:
+				ArrayList chosen = m_view.DiagramView.GetElements();
+				return chosen.Count == 1 && ChangeElementType(m_view.GetMatchingElementUI((DiagramElement)chosen[0]));
 			case Commands.DiagramBringToFront:
 			case Commands.DiagramSendToBack:
 				if (m_node == null)

@@ -210,6 +210,10 @@ namespace SequenceDiagramEditor
 			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
 			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
+			ButtonTool diagramChangeElementType = new ButtonTool("DiagramChangeElementType");
+			diagramChangeElementType.SharedProps.Caption = "&Change Element Type...";
+			this.m_toolbarsManager.Tools.Add(diagramChangeElementType);
+			diagramMenu.Tools.AddTool("DiagramChangeElementType");
 			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
 			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpSendFeedback", "HelpAbout" });

@@ -331,5 +331,72 @@ namespace Dalriza.Tests.Edit
 			Assert.NotSame(template.Body.SubElements[0], copy);
 			Assert.Same(((EditContext)made[1]).Header.SubElements[0], copy.Source);
 		}
+	
+
+		[Fact]
+		public void ChangeElementTypeMakesTheSelectedCallAReturnOnTheSameLifelinesAndUndoTakesTheCallBack()
+		{
+			bool ran = false;
+			bool chosen = false;
+			bool applied = false;
+			CallMessage call = new CallMessage();
+			object changed = null;
+			object undone = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if (form.Visible && !chosen && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
+					{
+						chosen = true;
+						((ListBox)form.Controls[0]).SelectedItem = "ReturnMessage";
+						((Button)form.AcceptButton).PerformClick();
+						return;
+					}
+
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && !applied)
+					{
+						applied = true;
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							EditContext diagram = view.MainDiagram.Diagram;
+							foreach (string name in new string[] {"Client", "Server"})
+							{
+								ObjectElement lifeline = new ObjectElement();
+								lifeline.Name = name;
+								diagram.AddHeaderElement(lifeline);
+							}
+							call.Source = (ElementData)diagram.Header.SubElements[0];
+							call.Destination = (ElementData)diagram.Header.SubElements[1];
+							diagram.AddBodyElement(call);
+							view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(call));
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramChangeElementType").PerformClick();
+							changed = diagram.Body.SubElements[0];
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+							undone = diagram.Body.SubElements[0];
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(applied);
+			ReturnMessage reply = Assert.IsType<ReturnMessage>(changed);
+			Assert.Same(call.Source, reply.Source);
+			Assert.Same(call.Destination, reply.Destination);
+			Assert.Same(call, undone);
+		}
 	}
 }
