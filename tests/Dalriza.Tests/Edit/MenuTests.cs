@@ -370,5 +370,193 @@ namespace Dalriza.Tests.Edit
 			Assert.True(after[1] > before[1] + 20, "the scenario's title is drawn (" + before[1] + ", then " + after[1] + " black pixels)");
 			Assert.Equal("Ordering", ((BodyDocumentationNote)notes[0]).Title);
 		}
+	
+
+		[Fact]
+		public void TheInputFormOfAFreeNoteIsTheNotePageAndTheTextTypedThereIsTheNotes()
+		{
+			bool ran = false;
+			object shown = null;
+			FreeNote note = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && (shown == null))
+					{
+						shown = input.Page;
+						foreach (Control control in input.Page.Controls)
+						{
+							if (control is TextBox)
+							{
+								control.Text = "cached";
+							}
+						}
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							note = (FreeNote)((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram.Body.SubElements[0];
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.IsType<NoteInputForm>(shown);
+			Assert.Equal("cached", note.Text);
+		}
+	
+
+		[Fact]
+		public void ANewDiagramFromATemplateStartsWithCopiesOfItsLifelinesAndWithoutHeaderOnlyOfItsBody()
+		{
+			bool ran = false;
+			int dialogs = 0;
+			EditContext template = null;
+			ArrayList made = new ArrayList();
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if (form.Visible && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
+					{
+						// the template chooser: the first diagram
+						((ListBox)form.Controls[0]).SelectedIndex = 0;
+						((Button)form.AcceptButton).PerformClick();
+						return;
+					}
+
+					NewItemDialog dialog = form as NewItemDialog;
+					if ((dialog != null) && dialog.Visible && (dialog.Tag == null))
+					{
+						dialog.Tag = ++dialogs;
+						dialog.BeginInvoke(new MethodInvoker(delegate
+						{
+							BindingFlags field = BindingFlags.NonPublic | BindingFlags.Instance;
+							((Button)typeof(NewItemDialog).GetField("selectTemplateButton", field).GetValue(dialog)).PerformClick();
+							((RadioButton)typeof(NewItemDialog).GetField("secondChoiceRadioButton", field).GetValue(dialog)).Checked = dialogs == 2;
+							((Button)dialog.AcceptButton).PerformClick();
+						}));
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							template = ((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram;
+							ObjectElement client = new ObjectElement();
+							client.Name = "Client";
+							template.AddHeaderElement(client);
+							ActionElement action = new ActionElement();
+							action.Source = client;
+							template.AddBodyElement(action);
+							for (int i = 0; i < 2; i++)
+							{
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileNewSequenceDiagram").PerformClick();
+								made.Add(((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram);
+							}
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.Equal(2, dialogs);
+			foreach (EditContext diagram in made)
+			{
+				Assert.NotSame(template, diagram);
+				ObjectElement lifeline = (ObjectElement)diagram.Header.SubElements[0];
+				Assert.NotSame(template.Header.SubElements[0], lifeline);
+				Assert.Equal("Client", lifeline.Name);
+			}
+			Assert.Equal(0, ((EditContext)made[0]).Body.SubElements.Count);
+			ActionElement copy = (ActionElement)((EditContext)made[1]).Body.SubElements[0];
+			Assert.NotSame(template.Body.SubElements[0], copy);
+			Assert.Same(((EditContext)made[1]).Header.SubElements[0], copy.Source);
+		}
+	
+
+		[Fact]
+		public void ChangeElementTypeMakesTheSelectedCallAReturnOnTheSameLifelinesAndUndoTakesTheCallBack()
+		{
+			bool ran = false;
+			bool chosen = false;
+			bool applied = false;
+			CallMessage call = new CallMessage();
+			object changed = null;
+			object undone = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if (form.Visible && !chosen && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
+					{
+						chosen = true;
+						((ListBox)form.Controls[0]).SelectedItem = "ReturnMessage";
+						((Button)form.AcceptButton).PerformClick();
+						return;
+					}
+
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && !applied)
+					{
+						applied = true;
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							EditContext diagram = view.MainDiagram.Diagram;
+							foreach (string name in new string[] {"Client", "Server"})
+							{
+								ObjectElement lifeline = new ObjectElement();
+								lifeline.Name = name;
+								diagram.AddHeaderElement(lifeline);
+							}
+							call.Source = (ElementData)diagram.Header.SubElements[0];
+							call.Destination = (ElementData)diagram.Header.SubElements[1];
+							diagram.AddBodyElement(call);
+							view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(call));
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramChangeElementType").PerformClick();
+							changed = diagram.Body.SubElements[0];
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+							undone = diagram.Body.SubElements[0];
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(applied);
+			ReturnMessage reply = Assert.IsType<ReturnMessage>(changed);
+			Assert.Same(call.Source, reply.Source);
+			Assert.Same(call.Destination, reply.Destination);
+			Assert.Same(call, undone);
+		}
 	}
 }
