@@ -13,7 +13,7 @@ using Dalriza.SDB.Sequence;
 /// them layer by layer, and keeps the selection. Diagram units are hundredths of an inch, one
 /// to a pixel at 100% zoom.
 /// </summary>
-public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrollable
+public partial class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrollable
 {
 	private static readonly ZLayer[] s_paintOrder = new ZLayer[]
 	{
@@ -49,6 +49,7 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrol
 		BackColor = Color.White;
 		DoubleBuffered = true;
 		m_selection.Changed += new EventHandler(SelectionChanged);
+		CreateControllers();
 	}
 
 	#region Diagram

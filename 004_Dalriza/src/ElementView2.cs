@@ -199,6 +199,8 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				return CopySelection(command == Commands.EditCut);
 			case Commands.EditPaste:
 				return PasteClipboard();
+			case Commands.EditRename:
+				return m_view.RenameSelection();
 			case Commands.ViewInputForm:
 				ArrayList selected = m_view.DiagramView.GetElements();
 				if (selected.Count == 0)

@@ -10,9 +10,9 @@ using Dalriza.SDB.Sequence;
 /// Base of every view of a diagram: it shows one model element (Element) on a view surface
 /// (Diagram: a window or a printer), keeps its place (Bounds), lays itself out
 /// (MinimumRequiredSize, PositionElements) and paints itself with GDI+ (Draw). Views form a tree
-/// (Parent, SubElementUIs) that follows the element tree.
+/// (Parent, SubElementUIs) that follows the element tree. The diagram view's controllers take views as their items.
 /// </summary>
-public class LayoutElement
+public class LayoutElement : IControllerItem
 {
 	protected Rectangle diagramRectangle = Rectangle.Empty;
 	private IDiagramView m_view;
@@ -441,6 +441,16 @@ public class LayoutElement
 	public virtual bool IsClickable
 	{
 		get {return false;}
+	}
+
+	public virtual bool IsDoubleClickable
+	{
+		get {return IsClickable;}
+	}
+
+	public bool Matches(IControllerItem other)
+	{
+		return other == this;
 	}
 
 	/// <summary>

@@ -107,6 +107,9 @@ namespace SequenceDiagramEditor
 			ButtonTool editPaste = new ButtonTool("EditPaste");
 			editPaste.SharedProps.Caption = "&Paste";
 			editPaste.SharedProps.Shortcut = Shortcut.CtrlV;
+			ButtonTool editRename = new ButtonTool("EditRename");
+			editRename.SharedProps.Caption = "Rena&me";
+			editRename.SharedProps.Shortcut = Shortcut.F2;
 			ButtonTool viewInputForm = new ButtonTool("ViewInputForm");
 			viewInputForm.SharedProps.Caption = "&Input Form...";
 			ButtonTool diagramAddMessage = new ButtonTool("SequenceDiagramAddMessage");
@@ -201,13 +204,13 @@ namespace SequenceDiagramEditor
 				editUndo, editRedo, editFind, editReplace,
 				zoomMenu, diagramMenu,
 				viewZoom50, viewZoom75, viewZoom100, viewZoom125, viewZoom150, viewZoom200, viewZoom400, viewZoomIn, viewZoomOut, editSelectAll, editDelete, editClear, diagramBringToFront, diagramSendToBack,
-				editCut, editCopy, editPaste, viewInputForm,
+				editCut, editCopy, editPaste, viewInputForm, editRename,
 				diagramAddMessage, diagramAddCallMessage, diagramAddAsynchronousMessage, diagramAddReturnMessage, diagramAddCreateMessage, diagramAddDestroyMessage, diagramAddDestroyElement, diagramAddAction, diagramAddState, diagramAddSteadyState, diagramAddFlowNote, diagramFreeNoteInsert, diagramAddSubDiagram, diagramAddBlock, diagramAddBlockEnd, diagramAddScenarioStart, diagramAddTimerStart, diagramAddTimerStop, diagramAddTimerExpiration,
 				viewDiagramExplorer, viewClassifierExplorer,
 				windowNewApplicationWindow, cascadeWindows,
 				helpHelp, helpContents, helpIndex, helpSendFeedback, helpAbout});
 			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileExit" });
-			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "ViewInputForm", "EditFind", "EditReplace" });
+			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "EditRename", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
 			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
 			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer" });

@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Reflection;
 using System.Windows.Forms;
 using Dalriza.Tests.Shell;
 using Microsoft.Win32;
@@ -61,6 +62,63 @@ namespace Dalriza.Tests.Edit
 			}
 			Assert.IsType<ActionElement>(after[0]);
 			Assert.True(cutEnabled, "the new action is selected in the view: Cut is enabled");
+		}
+
+		private static void Key(Control control, Keys key)
+		{
+			MethodInfo method = typeof(Control).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic);
+			method.Invoke(control, new object[] {new KeyEventArgs(key)});
+		}
+
+		/// <summary>
+		/// Runs the program with a new model and calls the step once with its window and its diagram window, then closes it.
+		/// </summary>
+		private static void WithTheDiagramWindow(Action<DiagramEditorForm, ElementView2> step)
+		{
+			bool ran = false;
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						step(window, (ElementView2)window.ActiveMdiChild);
+						window.Close();
+						return;
+					}
+				}
+			});
+			Assert.True(ran);
+		}
+
+		[Fact]
+		public void RenameEditsTheSelectedLifelinesNameInPlaceAndUndoPutsItBack()
+		{
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			string shown = null;
+			string renamed = null;
+			string afterUndo = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(client));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+				TextBox editor = (TextBox)view.DiagramView.Controls[0];
+				shown = editor.Text;
+				editor.Text = "Customer";
+				Key(editor, Keys.Return);
+				renamed = client.Name;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				afterUndo = client.Name;
+			});
+
+			Assert.Equal("Client", shown);
+			Assert.Equal("Customer", renamed);
+			Assert.Equal("Client", afterUndo);
 		}
 
 		[Fact]

@@ -1,0 +1,157 @@
+using System;
+using System.Collections;
+using System.Drawing;
+using System.Windows.Forms;
+using Dalriza.Controller;
+using Dalriza.SDB;
+
+/// <summary>
+/// The diagram view as the host of the library's controllers (its element views are their items): a
+/// CompositeController hands the keys to the in-place editor (InlineEditController: an element's text in a
+/// text box). The press, the release and the drags stay the view's own.
+/// </summary>
+public partial class DiagramView2 : ControllerHost, IScrollHandler
+{
+	private CompositeController m_controller;
+	private InlineEditController m_editController;
+
+	private void CreateControllers()
+	{
+		m_controller = new CompositeController(this);
+		m_editController = new InlineEditController(this, false);
+	}
+
+	/// <summary>
+	/// Edits the text of the one selected element in place; false when not one element is selected.
+	/// </summary>
+	public bool RenameSelection()
+	{
+		if (m_selection.Count != 1)
+			return false;
+		m_editController.EnterEditMode(m_selection.Primary, EnterEditModeReason.Keyboard);
+		return m_editController.IsEditorActive;
+	}
+
+	protected override void OnKeyDown(KeyEventArgs e)
+	{
+		m_controller.OnKeyDown(e);
+		base.OnKeyDown(e);
+	}
+
+	#region ControllerHost
+	public Control GetControl()
+	{
+		return this;
+	}
+
+	public IControllerItem HitTest(Point p)
+	{
+		return GetElementUIAtPoint(ConvertClientToLogical(p));
+	}
+
+	public bool PerformHitTest(ref ControllerMouseEvent mouseEvent)
+	{
+		return true;
+	}
+
+	public ArrayList GetMouseControllers(IControllerItem item, ref ControllerMouseEvent mouseEvent)
+	{
+		return new ArrayList();
+	}
+
+	public ArrayList GetKeyboardControllers()
+	{
+		return new ArrayList(new object[] {m_editController});
+	}
+
+	public ArrayList GetAllControllers()
+	{
+		return GetKeyboardControllers();
+	}
+
+	void ControllerHost.OnMouseUp(ref ControllerMouseEvent mouseEvent)
+	{
+	}
+
+	public void ClearSelection()
+	{
+		m_selection.Clear();
+	}
+	#endregion
+
+	#region IScrollHandler: in-place editing
+	public bool ShouldEditItem(IControllerItem item, EnterEditModeReason reason)
+	{
+		DiagramElementUI view = item as DiagramElementUI;
+		return view != null && view.Element != null && SequenceDiagram != null;
+	}
+
+	/// <summary>
+	/// A text box over the element's view, holding its text.
+	/// </summary>
+	public Control EditItem(IControllerItem item)
+	{
+		DiagramElementUI view = (DiagramElementUI)item;
+		Rectangle area = view.DiagramRectangle;
+		TextBox editor = new TextBox();
+		editor.Text = GetEditText(view);
+		editor.Location = ConvertLogicalToClient(area.Location);
+		editor.Width = Math.Max(80, (int)(area.Width * m_zoom));
+		Controls.Add(editor);
+		editor.SelectAll();
+		editor.Focus();
+		return editor;
+	}
+
+	/// <summary>
+	/// Gives the element the edited text, undoably.
+	/// </summary>
+	public void ExitEditMode(IControllerItem item, Control editor)
+	{
+		DiagramElementUI view = (DiagramElementUI)item;
+		string text = editor.Text;
+		ClearEdit(item, editor);
+		if (text == GetEditText(view))
+			return;
+		Element2 element = view.Element;
+		Element2 before = element.SaveContents();
+		if (view is TextElementView || view is NoteView)
+			element.Text = text;
+		else if (element is ElementData)
+			((ElementData)element).Name = text;
+		else if (element is ElementBase)
+			((ElementBase)element).Name = text;
+		else
+			element.Text = text;
+		SequenceDiagram.AddCommandAction(new ElementEditCommand(element, before, "Rename"), true);
+		SequenceDiagram.GenerateUpdateEvent();
+	}
+
+	public void CancelEdit(IControllerItem item, Control editor)
+	{
+		ClearEdit(item, editor);
+	}
+
+	public void ClearEdit(IControllerItem item, Control editor)
+	{
+		Controls.Remove(editor);
+		editor.Dispose();
+		Focus();
+	}
+
+	/// <summary>
+	/// The text an element's view shows: a note's text, else the element's name.
+	/// </summary>
+	private static string GetEditText(DiagramElementUI view)
+	{
+		Element2 element = view.Element;
+		if (view is TextElementView || view is NoteView)
+			return element.Text;
+		if (element is ElementData)
+			return ((ElementData)element).Name;
+		if (element is ElementBase)
+			return ((ElementBase)element).Name;
+		return element.Text;
+	}
+	#endregion
+}
