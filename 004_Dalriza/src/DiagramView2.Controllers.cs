@@ -8,9 +8,10 @@ using Dalriza.SDB;
 /// <summary>
 /// The diagram view as the host of the library's controllers (its element views are their items): a
 /// CompositeController hands the keys to the in-place editor (InlineEditController: an element's text in a
-/// text box). The press, the release and the drags stay the view's own.
+/// text box) and the wheel to the view (scrolling; with Ctrl, zooming). The press, the release and the drags
+/// stay the view's own.
 /// </summary>
-public partial class DiagramView2 : ControllerHost, IScrollHandler
+public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost
 {
 	private CompositeController m_controller;
 	private InlineEditController m_editController;
@@ -37,6 +38,31 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler
 		m_controller.OnKeyDown(e);
 		base.OnKeyDown(e);
 	}
+
+	protected override void OnMouseWheel(MouseEventArgs e)
+	{
+		m_controller.OnMouseWheel(e);
+		base.OnMouseWheel(e);
+	}
+
+	#region IWheelHost
+	/// <summary>
+	/// Scrolls up (down for negative lines) by lines of the view's font.
+	/// </summary>
+	public void MouseWheelScroll(int lines, double notches)
+	{
+		ScrollTo(new Point(m_scroll.X, m_scroll.Y - lines * Font.Height));
+		UpdateScrollSize();
+	}
+
+	/// <summary>
+	/// Zooms in (out for negative steps) by the steps of View > Zoom In.
+	/// </summary>
+	public void MouseWheelZoom(int steps, double notches)
+	{
+		Zoom = m_zoom * (float)Math.Pow(1.25, steps);
+	}
+	#endregion
 
 	#region ControllerHost
 	public Control GetControl()

@@ -71,6 +71,53 @@ namespace Dalriza.Tests.Edit
 			}
 		}
 
+		/// <summary>
+		/// Holds Ctrl down (or lets it go) where Mono's X11 driver keeps the keys pressed, which Control.ModifierKeys reads.
+		/// </summary>
+		private static void HoldCtrl(bool down)
+		{
+			Assembly forms = typeof(Control).Assembly;
+			object keyboard = forms.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", BindingFlags.Static | BindingFlags.NonPublic).GetValue(null);
+			byte[] keys = (byte[])keyboard.GetType().GetField("key_state_table", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(keyboard);
+			keys[(int)Keys.ControlKey] = (byte)(down ? 0x80 : 0);
+		}
+
+		private static void Wheel(Control control, int delta)
+		{
+			MethodInfo method = typeof(Control).GetMethod("OnMouseWheel", BindingFlags.Instance | BindingFlags.NonPublic);
+			method.Invoke(control, new object[] {new MouseEventArgs(MouseButtons.None, 0, 100, 100, delta)});
+		}
+
+		[Fact]
+		public void TheWheelWithCtrlZoomsTheDiagramInAndOutAndWithoutItLeavesTheZoom()
+		{
+			ActionItem node = new ActionItem("Order");
+			new DiagramModel().AddChildNode(node);
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			node.Diagram.AddHeaderElement(client);
+
+			using (ElementView2 window = new ElementView2(node))
+			{
+				DiagramView2 view = window.DiagramView;
+				view.Size = new Size(600, 400);
+				HoldCtrl(true);
+				try
+				{
+					Wheel(view, 120);
+					Assert.Equal(1.25f, view.Zoom, 3);
+					Wheel(view, -240);
+					Assert.Equal(0.8f, view.Zoom, 3);
+				}
+				finally
+				{
+					HoldCtrl(false);
+				}
+				Wheel(view, -120);
+				Assert.Equal(0.8f, view.Zoom, 3);
+			}
+		}
+
 		[Fact]
 		public void DraggingAFreeNotesCornerResizesItsBox()
 		{
