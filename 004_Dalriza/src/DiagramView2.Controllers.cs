@@ -8,18 +8,24 @@ using Dalriza.SDB;
 /// <summary>
 /// The diagram view as the host of the library's controllers (its element views are their items): a
 /// CompositeController hands the keys to the in-place editor (InlineEditController: an element's text in a
-/// text box) and the wheel to the view (scrolling; with Ctrl, zooming). The press, the release and the drags
-/// stay the view's own.
+/// text box), the wheel to the view (scrolling; with Ctrl, zooming) and the pointer's passing to the
+/// HoverController (an element's documentation in a tip, View > Element Documentation Tips). The press, the
+/// release and the drags stay the view's own.
 /// </summary>
-public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost
+public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, cR
 {
 	private CompositeController m_controller;
 	private InlineEditController m_editController;
+	private HoverController m_hoverController;
+	private ToolTip m_dataTip = new ToolTip();
+	private string m_dataTipText;
+	private Point m_pointer;
 
 	private void CreateControllers()
 	{
 		m_controller = new CompositeController(this);
 		m_editController = new InlineEditController(this, false);
+		m_hoverController = new HoverController(this);
 	}
 
 	/// <summary>
@@ -37,6 +43,21 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost
 	{
 		m_controller.OnKeyDown(e);
 		base.OnKeyDown(e);
+	}
+
+	protected override void OnMouseMove(MouseEventArgs e)
+	{
+		m_pointer = e.Location;
+		ControllerMouseEvent mouseEvent = new ControllerMouseEvent(e.Button, MouseAction.Move, e.Location);
+		m_controller.OnMouseMove(ref mouseEvent);
+		base.OnMouseMove(e);
+	}
+
+	protected override void OnMouseLeave(EventArgs e)
+	{
+		ControllerMouseEvent mouseEvent = new ControllerMouseEvent(MouseButtons.None, MouseAction.Leave, m_pointer);
+		m_controller.OnMouseLeave(ref mouseEvent);
+		base.OnMouseLeave(e);
 	}
 
 	protected override void OnMouseWheel(MouseEventArgs e)
@@ -64,6 +85,41 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost
 	}
 	#endregion
 
+	#region cR: data tips
+	/// <summary>
+	/// The text of the data tip shown, or null.
+	/// </summary>
+	public string DataTipText
+	{
+		get {return m_dataTipText;}
+	}
+
+	/// <summary>
+	/// Shows the element's data tip (its documentation) under the pointer where the element's view says it needs one.
+	/// </summary>
+	public void MouseEnterItem(IControllerItem item)
+	{
+		IDataTipProvider provider = item as IDataTipProvider;
+		Point logical = ConvertClientToLogical(m_pointer);
+		if (provider == null || !provider.NeedsDataTip(logical, null))
+			return;
+		m_dataTipText = provider.GetDataTipText(logical, null);
+		m_dataTip.Show(m_dataTipText, this, m_pointer.X, m_pointer.Y + Cursor.Size.Height);
+	}
+
+	public void MouseOverItem(IControllerItem item, Point p)
+	{
+	}
+
+	public void MouseLeaveItem(IControllerItem item)
+	{
+		if (m_dataTipText == null)
+			return;
+		m_dataTip.Hide(this);
+		m_dataTipText = null;
+	}
+	#endregion
+
 	#region ControllerHost
 	public Control GetControl()
 	{
@@ -82,7 +138,7 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost
 
 	public ArrayList GetMouseControllers(IControllerItem item, ref ControllerMouseEvent mouseEvent)
 	{
-		return new ArrayList();
+		return new ArrayList(new object[] {m_hoverController});
 	}
 
 	public ArrayList GetKeyboardControllers()
@@ -92,7 +148,7 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost
 
 	public ArrayList GetAllControllers()
 	{
-		return GetKeyboardControllers();
+		return new ArrayList(new object[] {m_editController, m_hoverController});
 	}
 
 	void ControllerHost.OnMouseUp(ref ControllerMouseEvent mouseEvent)

@@ -201,6 +201,11 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				return PasteClipboard();
 			case Commands.EditRename:
 				return m_view.RenameSelection();
+			case Commands.ViewElementDocumentationTips:
+				if (m_node == null)
+					return false;
+				m_node.Diagram.ShowDocumentationTips = !m_node.Diagram.ShowDocumentationTips;
+				return true;
 			case Commands.ViewInputForm:
 				ArrayList selected = m_view.DiagramView.GetElements();
 				if (selected.Count == 0)

@@ -1,5 +1,7 @@
 using System;
 
+using Infragistics.Win.UltraWinToolbars;
+
 using Dalriza.SDB;
 
 namespace SequenceDiagramEditor
@@ -60,6 +62,21 @@ namespace SequenceDiagramEditor
 					break;
 			}
 		} // ExecuteCommand
+
+		// --------------------------------------------------------------------------
+		/// <summary>
+		/// The checked tools follow the diagram window that comes to the front (its documentation tips).
+		/// </summary>
+		protected override void OnMdiChildActivate(EventArgs e)
+		{
+			base.OnMdiChildActivate(e);
+			ElementView2 view = ActiveMdiChild as ElementView2;
+
+			if ((view != null) && (view.MainDiagram != null) && (m_toolbarsManager != null) && m_toolbarsManager.Tools.Exists("ViewElementDocumentationTips"))
+			{
+				((StateButtonTool)m_toolbarsManager.Tools["ViewElementDocumentationTips"]).Checked = view.MainDiagram.Diagram.ShowDocumentationTips;
+			}
+		} // OnMdiChildActivate
 
 		// --------------------------------------------------------------------------
 		/// <summary>

@@ -180,6 +180,8 @@ namespace SequenceDiagramEditor
 			fileExit.SharedProps.Caption = "E&xit";
 			ButtonTool viewDiagramExplorer = new ButtonTool("ViewDiagramExplorer");
 			viewDiagramExplorer.SharedProps.Caption = "&Diagram Explorer";
+			StateButtonTool viewElementDocumentationTips = new StateButtonTool("ViewElementDocumentationTips");
+			viewElementDocumentationTips.SharedProps.Caption = "Element D&ocumentation Tips";
 			ButtonTool viewClassifierExplorer = new ButtonTool("ViewClassifierExplorer");
 			viewClassifierExplorer.SharedProps.Caption = "&Classifier Explorer";
 			ButtonTool windowNewApplicationWindow = new ButtonTool("WindowNewApplicationWindow");
@@ -206,14 +208,14 @@ namespace SequenceDiagramEditor
 				viewZoom50, viewZoom75, viewZoom100, viewZoom125, viewZoom150, viewZoom200, viewZoom400, viewZoomIn, viewZoomOut, editSelectAll, editDelete, editClear, diagramBringToFront, diagramSendToBack,
 				editCut, editCopy, editPaste, viewInputForm, editRename,
 				diagramAddMessage, diagramAddCallMessage, diagramAddAsynchronousMessage, diagramAddReturnMessage, diagramAddCreateMessage, diagramAddDestroyMessage, diagramAddDestroyElement, diagramAddAction, diagramAddState, diagramAddSteadyState, diagramAddFlowNote, diagramFreeNoteInsert, diagramAddSubDiagram, diagramAddBlock, diagramAddBlockEnd, diagramAddScenarioStart, diagramAddTimerStart, diagramAddTimerStop, diagramAddTimerExpiration,
-				viewDiagramExplorer, viewClassifierExplorer,
+				viewDiagramExplorer, viewClassifierExplorer, viewElementDocumentationTips,
 				windowNewApplicationWindow, cascadeWindows,
 				helpHelp, helpContents, helpIndex, helpSendFeedback, helpAbout});
 			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileExit" });
 			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "EditRename", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
 			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
-			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer" });
+			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer", "ViewElementDocumentationTips" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
 			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpSendFeedback", "HelpAbout" });
 			UltraToolbar mainMenu = new UltraToolbar("MainMenu");

@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Drawing;
 using System.Reflection;
 using System.Windows.Forms;
 using Dalriza.Tests.Shell;
@@ -64,10 +65,10 @@ namespace Dalriza.Tests.Edit
 			Assert.True(cutEnabled, "the new action is selected in the view: Cut is enabled");
 		}
 
-		private static void Key(Control control, Keys key)
+		private static void Send(Control control, string handler, EventArgs e)
 		{
-			MethodInfo method = typeof(Control).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic);
-			method.Invoke(control, new object[] {new KeyEventArgs(key)});
+			MethodInfo method = typeof(Control).GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic);
+			method.Invoke(control, new object[] {e});
 		}
 
 		/// <summary>
@@ -110,7 +111,7 @@ namespace Dalriza.Tests.Edit
 				TextBox editor = (TextBox)view.DiagramView.Controls[0];
 				shown = editor.Text;
 				editor.Text = "Customer";
-				Key(editor, Keys.Return);
+				Send(editor, "OnKeyDown", new KeyEventArgs(Keys.Return));
 				renamed = client.Name;
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
 				afterUndo = client.Name;
@@ -119,6 +120,41 @@ namespace Dalriza.Tests.Edit
 			Assert.Equal("Client", shown);
 			Assert.Equal("Customer", renamed);
 			Assert.Equal("Client", afterUndo);
+		}
+
+		[Fact]
+		public void WithTheDocumentationTipsToolCheckedThePointerOverALifelineShowsItsDocumentation()
+		{
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			client.Documentation = "places the orders";
+			string before = "";
+			string after = null;
+			bool afterUnchecking = true;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				DiagramView2 diagram = view.DiagramView;
+				Point head = diagram.ConvertLogicalToClient(diagram.GetMatchingElementUI(client).DiagramRectangle.Location);
+				MouseEventArgs over = new MouseEventArgs(MouseButtons.None, 0, head.X + 5, head.Y + 5, 0);
+				MouseEventArgs away = new MouseEventArgs(MouseButtons.None, 0, 5, diagram.Height - 5, 0);
+				Send(diagram, "OnMouseMove", over);
+				before = diagram.DataTipText;
+				Send(diagram, "OnMouseMove", away);
+				ToolStripMenuItem tool = ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewElementDocumentationTips");
+				tool.PerformClick();
+				Send(diagram, "OnMouseMove", over);
+				after = diagram.DataTipText;
+				Send(diagram, "OnMouseMove", away);
+				tool.PerformClick();
+				Send(diagram, "OnMouseMove", over);
+				afterUnchecking = view.MainDiagram.Diagram.ShowDocumentationTips || tool.Checked || diagram.DataTipText != null;
+			});
+
+			Assert.Null(before);
+			Assert.Equal("places the orders", after);
+			Assert.False(afterUnchecking, "unchecking the tool turns the tips off");
 		}
 
 		[Fact]
