@@ -65,6 +65,98 @@ namespace Dalriza.Tests.Edit
 			Assert.True(cutEnabled, "the new action is selected in the view: Cut is enabled");
 		}
 
+		private static void Send(Control control, string handler, EventArgs e)
+		{
+			MethodInfo method = typeof(Control).GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic);
+			method.Invoke(control, new object[] {e});
+		}
+
+		/// <summary>
+		/// Runs the program with a new model and calls the step once with its window and its diagram window, then closes it.
+		/// </summary>
+		private static void WithTheDiagramWindow(Action<DiagramEditorForm, ElementView2> step)
+		{
+			bool ran = false;
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						step(window, (ElementView2)window.ActiveMdiChild);
+						window.Close();
+						return;
+					}
+				}
+			});
+			Assert.True(ran);
+		}
+
+		[Fact]
+		public void RenameEditsTheSelectedLifelinesNameInPlaceAndUndoPutsItBack()
+		{
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			string shown = null;
+			string renamed = null;
+			string afterUndo = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(client));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+				TextBox editor = (TextBox)view.DiagramView.Controls[0];
+				shown = editor.Text;
+				editor.Text = "Customer";
+				Send(editor, "OnKeyDown", new KeyEventArgs(Keys.Return));
+				renamed = client.Name;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				afterUndo = client.Name;
+			});
+
+			Assert.Equal("Client", shown);
+			Assert.Equal("Customer", renamed);
+			Assert.Equal("Client", afterUndo);
+		}
+
+		[Fact]
+		public void WithTheDocumentationTipsToolCheckedThePointerOverALifelineShowsItsDocumentation()
+		{
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			client.Documentation = "places the orders";
+			string before = "";
+			string after = null;
+			bool afterUnchecking = true;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				DiagramView2 diagram = view.DiagramView;
+				Point head = diagram.ConvertLogicalToClient(diagram.GetMatchingElementUI(client).DiagramRectangle.Location);
+				MouseEventArgs over = new MouseEventArgs(MouseButtons.None, 0, head.X + 5, head.Y + 5, 0);
+				MouseEventArgs away = new MouseEventArgs(MouseButtons.None, 0, 5, diagram.Height - 5, 0);
+				Send(diagram, "OnMouseMove", over);
+				before = diagram.DataTipText;
+				Send(diagram, "OnMouseMove", away);
+				ToolStripMenuItem tool = ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewElementDocumentationTips");
+				tool.PerformClick();
+				Send(diagram, "OnMouseMove", over);
+				after = diagram.DataTipText;
+				Send(diagram, "OnMouseMove", away);
+				tool.PerformClick();
+				Send(diagram, "OnMouseMove", over);
+				afterUnchecking = view.MainDiagram.Diagram.ShowDocumentationTips || tool.Checked || diagram.DataTipText != null;
+			});
+
+			Assert.Null(before);
+			Assert.Equal("places the orders", after);
+			Assert.False(afterUnchecking, "unchecking the tool turns the tips off");
+		}
+
 		[Fact]
 		public void TheInputFormWithNothingSelectedAddsALifelineNamedAsTypedAndUndoTakesItOut()
 		{
