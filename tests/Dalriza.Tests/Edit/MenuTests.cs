@@ -65,6 +65,98 @@ namespace Dalriza.Tests.Edit
 			Assert.True(cutEnabled, "the new action is selected in the view: Cut is enabled");
 		}
 
+		private static void Send(Control control, string handler, EventArgs e)
+		{
+			MethodInfo method = typeof(Control).GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic);
+			method.Invoke(control, new object[] {e});
+		}
+
+		/// <summary>
+		/// Runs the program with a new model and calls the step once with its window and its diagram window, then closes it.
+		/// </summary>
+		private static void WithTheDiagramWindow(Action<DiagramEditorForm, ElementView2> step)
+		{
+			bool ran = false;
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						step(window, (ElementView2)window.ActiveMdiChild);
+						window.Close();
+						return;
+					}
+				}
+			});
+			Assert.True(ran);
+		}
+
+		[Fact]
+		public void RenameEditsTheSelectedLifelinesNameInPlaceAndUndoPutsItBack()
+		{
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			string shown = null;
+			string renamed = null;
+			string afterUndo = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(client));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+				TextBox editor = (TextBox)view.DiagramView.Controls[0];
+				shown = editor.Text;
+				editor.Text = "Customer";
+				Send(editor, "OnKeyDown", new KeyEventArgs(Keys.Return));
+				renamed = client.Name;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				afterUndo = client.Name;
+			});
+
+			Assert.Equal("Client", shown);
+			Assert.Equal("Customer", renamed);
+			Assert.Equal("Client", afterUndo);
+		}
+
+		[Fact]
+		public void WithTheDocumentationTipsToolCheckedThePointerOverALifelineShowsItsDocumentation()
+		{
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			client.Documentation = "places the orders";
+			string before = "";
+			string after = null;
+			bool afterUnchecking = true;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				DiagramView2 diagram = view.DiagramView;
+				Point head = diagram.ConvertLogicalToClient(diagram.GetMatchingElementUI(client).DiagramRectangle.Location);
+				MouseEventArgs over = new MouseEventArgs(MouseButtons.None, 0, head.X + 5, head.Y + 5, 0);
+				MouseEventArgs away = new MouseEventArgs(MouseButtons.None, 0, 5, diagram.Height - 5, 0);
+				Send(diagram, "OnMouseMove", over);
+				before = diagram.DataTipText;
+				Send(diagram, "OnMouseMove", away);
+				ToolStripMenuItem tool = ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewElementDocumentationTips");
+				tool.PerformClick();
+				Send(diagram, "OnMouseMove", over);
+				after = diagram.DataTipText;
+				Send(diagram, "OnMouseMove", away);
+				tool.PerformClick();
+				Send(diagram, "OnMouseMove", over);
+				afterUnchecking = view.MainDiagram.Diagram.ShowDocumentationTips || tool.Checked || diagram.DataTipText != null;
+			});
+
+			Assert.Null(before);
+			Assert.Equal("places the orders", after);
+			Assert.False(afterUnchecking, "unchecking the tool turns the tips off");
+		}
+
 		[Fact]
 		public void TheInputFormWithNothingSelectedAddsALifelineNamedAsTypedAndUndoTakesItOut()
 		{
@@ -369,6 +461,194 @@ namespace Dalriza.Tests.Edit
 			Assert.True(after[0] > before[0] + 20, "the message's name is drawn (" + before[0] + ", then " + after[0] + " black pixels)");
 			Assert.True(after[1] > before[1] + 20, "the scenario's title is drawn (" + before[1] + ", then " + after[1] + " black pixels)");
 			Assert.Equal("Ordering", ((BodyDocumentationNote)notes[0]).Title);
+		}
+	
+
+		[Fact]
+		public void TheInputFormOfAFreeNoteIsTheNotePageAndTheTextTypedThereIsTheNotes()
+		{
+			bool ran = false;
+			object shown = null;
+			FreeNote note = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && (shown == null))
+					{
+						shown = input.Page;
+						foreach (Control control in input.Page.Controls)
+						{
+							if (control is TextBox)
+							{
+								control.Text = "cached";
+							}
+						}
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							note = (FreeNote)((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram.Body.SubElements[0];
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.IsType<NoteInputForm>(shown);
+			Assert.Equal("cached", note.Text);
+		}
+	
+
+		[Fact]
+		public void ANewDiagramFromATemplateStartsWithCopiesOfItsLifelinesAndWithoutHeaderOnlyOfItsBody()
+		{
+			bool ran = false;
+			int dialogs = 0;
+			EditContext template = null;
+			ArrayList made = new ArrayList();
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if (form.Visible && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
+					{
+						// the template chooser: the first diagram
+						((ListBox)form.Controls[0]).SelectedIndex = 0;
+						((Button)form.AcceptButton).PerformClick();
+						return;
+					}
+
+					NewItemDialog dialog = form as NewItemDialog;
+					if ((dialog != null) && dialog.Visible && (dialog.Tag == null))
+					{
+						dialog.Tag = ++dialogs;
+						dialog.BeginInvoke(new MethodInvoker(delegate
+						{
+							BindingFlags field = BindingFlags.NonPublic | BindingFlags.Instance;
+							((Button)typeof(NewItemDialog).GetField("selectTemplateButton", field).GetValue(dialog)).PerformClick();
+							((RadioButton)typeof(NewItemDialog).GetField("secondChoiceRadioButton", field).GetValue(dialog)).Checked = dialogs == 2;
+							((Button)dialog.AcceptButton).PerformClick();
+						}));
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							template = ((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram;
+							ObjectElement client = new ObjectElement();
+							client.Name = "Client";
+							template.AddHeaderElement(client);
+							ActionElement action = new ActionElement();
+							action.Source = client;
+							template.AddBodyElement(action);
+							for (int i = 0; i < 2; i++)
+							{
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileNewSequenceDiagram").PerformClick();
+								made.Add(((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram);
+							}
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.Equal(2, dialogs);
+			foreach (EditContext diagram in made)
+			{
+				Assert.NotSame(template, diagram);
+				ObjectElement lifeline = (ObjectElement)diagram.Header.SubElements[0];
+				Assert.NotSame(template.Header.SubElements[0], lifeline);
+				Assert.Equal("Client", lifeline.Name);
+			}
+			Assert.Equal(0, ((EditContext)made[0]).Body.SubElements.Count);
+			ActionElement copy = (ActionElement)((EditContext)made[1]).Body.SubElements[0];
+			Assert.NotSame(template.Body.SubElements[0], copy);
+			Assert.Same(((EditContext)made[1]).Header.SubElements[0], copy.Source);
+		}
+	
+
+		[Fact]
+		public void ChangeElementTypeMakesTheSelectedCallAReturnOnTheSameLifelinesAndUndoTakesTheCallBack()
+		{
+			bool ran = false;
+			bool chosen = false;
+			bool applied = false;
+			CallMessage call = new CallMessage();
+			object changed = null;
+			object undone = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if (form.Visible && !chosen && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
+					{
+						chosen = true;
+						((ListBox)form.Controls[0]).SelectedItem = "ReturnMessage";
+						((Button)form.AcceptButton).PerformClick();
+						return;
+					}
+
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && !applied)
+					{
+						applied = true;
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							EditContext diagram = view.MainDiagram.Diagram;
+							foreach (string name in new string[] {"Client", "Server"})
+							{
+								ObjectElement lifeline = new ObjectElement();
+								lifeline.Name = name;
+								diagram.AddHeaderElement(lifeline);
+							}
+							call.Source = (ElementData)diagram.Header.SubElements[0];
+							call.Destination = (ElementData)diagram.Header.SubElements[1];
+							diagram.AddBodyElement(call);
+							view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(call));
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramChangeElementType").PerformClick();
+							changed = diagram.Body.SubElements[0];
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+							undone = diagram.Body.SubElements[0];
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(applied);
+			ReturnMessage reply = Assert.IsType<ReturnMessage>(changed);
+			Assert.Same(call.Source, reply.Source);
+			Assert.Same(call.Destination, reply.Destination);
+			Assert.Same(call, undone);
 		}
 
 		[Fact]
