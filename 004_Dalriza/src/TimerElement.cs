@@ -3,7 +3,7 @@ using Dalriza.SDB;
 /// <summary>
 /// A timer event on a lifeline (Source): started (TimerSet), stopped (TimerReset) or run out (TimerSignal), with its option.
 /// </summary>
-public abstract class TimerElement : ElementBase
+public abstract class TimerElement : EndpointElement2
 {
 	private bool m_option = false;
 

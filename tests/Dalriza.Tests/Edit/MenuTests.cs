@@ -693,5 +693,70 @@ namespace Dalriza.Tests.Edit
 			Assert.True(area.Height > 0 && area.Left <= body.Left + 20 && area.Right >= body.Right - 20, "the marker spans the body: " + area + " in " + body);
 			Assert.Equal(new object[] {marker}, selected.ToArray());
 		}
+
+		/// <summary>
+		/// Closes the error box a page shows over its input form (the box's owner); false when there is none.
+		/// </summary>
+		private static bool CloseErrorBox(Form input)
+		{
+			if (input.OwnedForms.Length == 0)
+				return false;
+			input.OwnedForms[0].Close();
+			return true;
+		}
+
+		[Fact]
+		public void OKOnATimersPageKeepsTheNameTypedWithNoErrorBox()
+		{
+			bool ran = false;
+			Form typedIn = null;
+			bool box = false;
+			TimerSet timer = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible)
+					{
+						if (typedIn == null)
+						{
+							// clicked later: an error box waits inside the click
+							typedIn = input;
+							input.Controls.Find("nameComboEditor", true)[0].Text = "timeout";
+							input.BeginInvoke(new MethodInvoker(((Button)input.AcceptButton).PerformClick));
+						}
+						else if (CloseErrorBox(input))
+						{
+							box = true;
+							input.BeginInvoke(new MethodInvoker(((Button)input.CancelButton).PerformClick));
+						}
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							ObjectElement lifeline = new ObjectElement();
+							lifeline.Name = "Client";
+							view.MainDiagram.Diagram.AddHeaderElement(lifeline);
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddTimerStart").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							timer = (TimerSet)view.MainDiagram.Diagram.Body.SubElements[0];
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.False(box, "no error box");
+			Assert.Equal("timeout", timer.Name);
+		}
 	}
 }
