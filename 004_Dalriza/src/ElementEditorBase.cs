@@ -137,6 +137,7 @@ public class ElementEditorBase : ControlPage
             if (!ValidateElement(element))
             {
                 element.Restore(toRestore);
+                sd.GenerateUpdateEvent();
 
                 if (!diagramIsModified)
                     ((DocumentInfoBase) sd).IsModified = false;

@@ -699,10 +699,15 @@ namespace Dalriza.Tests.Edit
 		/// </summary>
 		private static bool CloseErrorBox(Form input)
 		{
-			if (input.OwnedForms.Length == 0)
-				return false;
-			input.OwnedForms[0].Close();
-			return true;
+			foreach (Form box in input.OwnedForms)
+			{
+				if (box.DialogResult == DialogResult.None)
+				{
+					box.Close();
+					return true;
+				}
+			}
+			return false;
 		}
 
 		[Fact]
@@ -757,6 +762,73 @@ namespace Dalriza.Tests.Edit
 
 			Assert.False(box, "no error box");
 			Assert.Equal("timeout", timer.Name);
+		}
+
+		[Fact]
+		public void ARefusedLifelineOrTimerEditIsUndoneInTheDiagramOnCancel()
+		{
+			bool ran = false;
+			ArrayList typedIn = new ArrayList();
+			int boxes = 0;
+			int[] before = new int[2];
+			int[] after = new int[2];
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible)
+					{
+						if (!typedIn.Contains(input))
+						{
+							// an empty lifeline name, a timer on no lifeline: both refused with an error box
+							typedIn.Add(input);
+							input.Controls.Find(input.Page is TimerEditPanel ? "sourceComboEditor" : "mElementName", true)[0].Text = input.Page is TimerEditPanel ? "Nobody" : "";
+							input.BeginInvoke(new MethodInvoker(((Button)input.AcceptButton).PerformClick));
+						}
+						else if (CloseErrorBox(input))
+						{
+							boxes++;
+						}
+						else if (boxes == typedIn.Count)
+						{
+							((Button)input.CancelButton).PerformClick();
+						}
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							ObjectElement client = new ObjectElement();
+							client.Name = "Client";
+							view.MainDiagram.Diagram.AddHeaderElement(client);
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddTimerStart").PerformClick();
+							DiagramElement[] edited = new DiagramElement[] {client, (DiagramElement)view.MainDiagram.Diagram.Body.SubElements[0]};
+							for (int i = 0; i < edited.Length; i++)
+							{
+								view.DiagramView.DiagramView.Clear();
+								before[i] = DarkIn(view, edited[i]);
+								view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(edited[i]));
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+								view.DiagramView.DiagramView.Clear();
+								after[i] = DarkIn(view, edited[i]);
+							}
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.Equal(2, boxes);
+			Assert.True(before[0] > 0 && after[0] == before[0], "the lifeline's name is shown again (" + before[0] + ", then " + after[0] + " black pixels)");
+			Assert.True(before[1] > 0 && after[1] == before[1], "the timer is shown on its lifeline again (" + before[1] + ", then " + after[1] + " black pixels)");
 		}
 	}
 }
