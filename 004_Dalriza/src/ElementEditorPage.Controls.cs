@@ -7,7 +7,7 @@ public partial class ElementEditorPage
 	private DiagramView2 mDialogRequest;
 
 	/// <summary>
-	/// The diagram view the page edits the lifelines of.
+	/// The diagram view the page edits the lifelines of (its classifiers fill the type list).
 	/// </summary>
 	public DiagramView2 DiagramView
 	{
@@ -23,6 +23,7 @@ public partial class ElementEditorPage
 				mStereotype.Width = 200;
 				Controls.Add(mStereotype);
 			}
+			GetFirstTabStop();
 		}
 	}
 }

@@ -29,6 +29,8 @@ public class LifelineElementUI : ElementUI
 		{
 			m_nameUI.Update(type);
 			m_nameUI.Text = GetElementName();
+			if (ElementModel != null && ElementModel.DisplayClassifierName && ElementModel.Classifier != null)
+				m_nameUI.Text = GetElementName() + " : " + ElementModel.Classifier.ClassifierName;
 		}
 	}
 

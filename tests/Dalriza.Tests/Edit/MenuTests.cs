@@ -830,5 +830,59 @@ namespace Dalriza.Tests.Edit
 			Assert.True(before[0] > 0 && after[0] == before[0], "the lifeline's name is shown again (" + before[0] + ", then " + after[0] + " black pixels)");
 			Assert.True(before[1] > 0 && after[1] == before[1], "the timer is shown on its lifeline again (" + before[1] + ", then " + after[1] + " black pixels)");
 		}
+
+		[Fact]
+		public void ALifelinesPageOffersTheClassifiersWithItsOwnChosenAndItsHeadShowsTheClassifier()
+		{
+			bool ran = false;
+			int offered = 0;
+			string chosen = null;
+			int shown = 0;
+			int hidden = 0;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && (chosen == null))
+					{
+						ComboBox types = (ComboBox)input.Controls.Find("mElementType", true)[0];
+						offered = types.Items.Count;
+						chosen = types.Text;
+						((Button)input.CancelButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							ClassDefinition shop = new ClassDefinition("Shop");
+							window.ModelObject.AddChildNode(shop);
+							ObjectElement client = new ObjectElement();
+							client.Name = "Client";
+							client.Classifier = shop;
+							view.MainDiagram.Diagram.AddHeaderElement(client);
+							view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(client));
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							view.DiagramView.DiagramView.Clear();
+							shown = DarkIn(view, client);
+							client.DisplayClassifierName = false;
+							hidden = DarkIn(view, client);
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.Equal(2, offered); // none, Shop
+			Assert.Equal("Shop", chosen);
+			Assert.True(shown > hidden + 20, "the head shows the classifier's name (" + shown + " black pixels, " + hidden + " without it)");
+		}
 	}
 }
