@@ -322,6 +322,9 @@ namespace Infragistics.Win.UltraWinToolbars
 				menuItem.DropDownOpening += delegate
 				{
 					OnBeforeToolDropdown(new BeforeToolDropdownEventArgs(tool));
+					foreach (ToolStripItem child in menuItem.DropDownItems)
+						if (child.Tag is ListTool)
+							AddListItems((ToolStripMenuItem)child, (ListTool)child.Tag);
 					OnAfterToolDropdown(new ToolDropdownEventArgs(tool));
 				};
 				menuItem.DropDownClosed += delegate { OnAfterToolCloseup(new ToolDropdownEventArgs(tool)); };
@@ -361,6 +364,12 @@ namespace Infragistics.Win.UltraWinToolbars
 				};
 				item = box;
 			}
+			else if (tool is ListTool && inMenu)
+			{
+				ToolStripMenuItem menuItem = new ToolStripMenuItem();
+				AddListItems(menuItem, (ListTool)tool);
+				item = menuItem;
+			}
 			else if (inMenu)
 			{
 				ToolStripMenuItem menuItem = new ToolStripMenuItem();
@@ -386,6 +395,29 @@ namespace Infragistics.Win.UltraWinToolbars
 			items.Add(item);
 			UpdateItem(tool, item);
 			return item;
+		}
+
+		/// <summary>
+		/// A list tool in a menu is a submenu of its items (built again each time its menu opens); a click on one
+		/// selects it and clicks the tool.
+		/// </summary>
+		private void AddListItems(ToolStripMenuItem menuItem, ListTool list)
+		{
+			menuItem.DropDownItems.Clear();
+			foreach (ListToolItem listItem in list.ListToolItems)
+			{
+				ListToolItem clicked = listItem;
+				ToolStripMenuItem entry = new ToolStripMenuItem(listItem.Text);
+				entry.Name = listItem.Key;
+				entry.Click += delegate
+				{
+					if (!list.SharedProps.Enabled)
+						return;
+					list.SelectedItem = clicked;
+					OnToolClick(new ToolClickEventArgs(list, clicked));
+				};
+				menuItem.DropDownItems.Add(entry);
+			}
 		}
 
 		private void Click(ToolBase tool)

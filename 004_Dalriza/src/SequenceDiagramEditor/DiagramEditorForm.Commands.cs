@@ -1,5 +1,8 @@
 using System;
 
+using Infragistics.Win.UltraWinToolbars;
+
+using Dalriza.Common;
 using Dalriza.SDB;
 
 namespace SequenceDiagramEditor
@@ -26,6 +29,22 @@ namespace SequenceDiagramEditor
 					break;
 				case Commands.FileNewClassifier:
 					CreateNodeFromDialog(SelectedFolder, typeof(ClassDefinition), true);
+					break;
+				case Commands.FileNewBlankSystem:
+					ErrorReporter.Instance.CreateNewModel(ModelType, null);
+					break;
+				case Commands.FileOpenItem:
+					if ((SelectedNode != null) && SelectedNode.CanOpen)
+					{
+						OpenNodeView(SelectedNode);
+					}
+					break;
+				case Commands.FileRecentSystemsList:
+					ListToolItem recentItem = ((ListTool)m_toolbarsManager.Tools["FileRecentSystemsList"]).SelectedItem;
+					if (recentItem != null)
+					{
+						ErrorReporter.Instance.LoadModelFromFile(recentItem.Key, null, null);
+					}
 					break;
 				case Commands.EditFind:
 				case Commands.EditReplace:
@@ -60,6 +79,27 @@ namespace SequenceDiagramEditor
 					break;
 			}
 		} // ExecuteCommand
+
+		// --------------------------------------------------------------------------
+		/// <summary>
+		/// The File menu lists the recent files (the application's list, as it is when the menu opens).
+		/// </summary>
+		private void m_toolbarsManager_BeforeToolDropdown(object sender, BeforeToolDropdownEventArgs e)
+		{
+			if (e.Tool.Key == "FileMenu")
+			{
+				ListTool recentList = (ListTool)m_toolbarsManager.Tools["FileRecentSystemsList"];
+				MRUItemList recentFiles = ErrorReporter.Instance.FileMRUList;
+
+				recentList.ListToolItems.Clear();
+				for (int index = 0; index < recentFiles.Count; index++)
+				{
+					ListToolItem item = new ListToolItem(recentFiles.GetItem(index).GetValue());
+					item.Text = recentFiles.GetItem(index).GetKey();
+					recentList.ListToolItems.Add(item);
+				}
+			}
+		} // m_toolbarsManager_BeforeToolDropdown
 
 		// --------------------------------------------------------------------------
 		/// <summary>

@@ -194,6 +194,13 @@ namespace SequenceDiagramEditor
 			helpSendFeedback.SharedProps.Caption = "Send &Feedback...";
 			ButtonTool helpAbout = new ButtonTool("HelpAbout");
 			helpAbout.SharedProps.Caption = "&About";
+			ButtonTool fileNewBlankSystem = new ButtonTool("FileNewBlankSystem");
+			fileNewBlankSystem.SharedProps.Caption = "New &Blank System";
+			ButtonTool fileOpenItem = new ButtonTool("FileOpenItem");
+			fileOpenItem.SharedProps.Caption = "Open I&tem";
+			ListTool fileRecentSystemsList = new ListTool("FileRecentSystemsList");
+			fileRecentSystemsList.SharedProps.Caption = "Recent S&ystems";
+			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { fileNewBlankSystem, fileOpenItem, fileRecentSystemsList });
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
 				fileMenu, editMenu, viewMenu, windowMenu, helpMenu,
 				fileNewItem, fileNewFolder, fileNewSequenceDiagram, fileNewClassifier,
@@ -206,7 +213,7 @@ namespace SequenceDiagramEditor
 				viewDiagramExplorer, viewClassifierExplorer,
 				windowNewApplicationWindow, cascadeWindows,
 				helpHelp, helpContents, helpIndex, helpSendFeedback, helpAbout});
-			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileExit" });
+			fileMenu.Tools.AddToolRange(new string[] { "FileNewBlankSystem", "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileOpenItem", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileRecentSystemsList", "FileExit" });
 			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
 			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
@@ -219,6 +226,7 @@ namespace SequenceDiagramEditor
 			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "DiagramMenu", "WindowMenu", "HelpMenu" });
 			this.m_toolbarsManager.DockWithinContainer = this;
 			this.m_toolbarsManager.ToolClick += new ToolClickEventHandler(this.m_toolbarsManager_ToolClick);
+			this.m_toolbarsManager.BeforeToolDropdown += new BeforeToolDropdownEventHandler(this.m_toolbarsManager_BeforeToolDropdown);
 			//
 			// m_tabManager: the views as tabs
 			//

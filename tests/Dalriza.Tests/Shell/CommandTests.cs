@@ -61,6 +61,75 @@ namespace Dalriza.Tests.Shell
 		}
 
 		[Fact]
+		public void NewBlankSystemOpensASecondWindowWithANewModel()
+		{
+			int windows = 0;
+			DiagramModel newModel = null;
+			DiagramModel model = null;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				model = window.ModelObject;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileNewBlankSystem").PerformClick();
+				windows = ErrorReporter.Instance.ModelForms.Length;
+				DiagramEditorForm opened = (DiagramEditorForm)ErrorReporter.Instance.ModelForms[1];
+				newModel = opened.ModelObject;
+				opened.Close();
+			}));
+
+			Assert.Equal(2, windows);
+			Assert.NotSame(model, newModel);
+		}
+
+		[Fact]
+		public void OpenItemOpensTheDiagramSelectedInTheTree()
+		{
+			ModelNode diagram = null;
+			ActionItem opened = null;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				diagram = window.ModelObject.ChildNodes[0];
+				window.ActiveMdiChild.Close();
+				window.ModelTreeView.SetActiveNode(diagram, true);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileOpenItem").PerformClick();
+				opened = ((ElementView2)window.ActiveMdiChild).MainDiagram;
+			}));
+
+			Assert.Same(diagram, opened);
+		}
+
+		[Fact]
+		public void TheFileMenuListsTheRecentFilesAndOneOpensItsModel()
+		{
+			string path = Path.Combine(Path.GetTempPath(), "dalriza-recent-" + Guid.NewGuid().ToString("N") + ".sdx");
+			string openedName = null;
+
+			try
+			{
+				Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+				{
+					DiagramModel saved = new DiagramModel();
+					saved.ChildNodes[0].Name = "Ordering";
+					ErrorReporter.Instance.SaveModelToFile(saved, path);
+					ToolStripMenuItem fileMenu = ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileMenu");
+					fileMenu.ShowDropDown();
+					ProgramDriver.FindMenuItem(fileMenu.DropDownItems, path).PerformClick();
+					fileMenu.HideDropDown();
+					DiagramEditorForm opened = (DiagramEditorForm)ErrorReporter.Instance.ModelForms[1];
+					openedName = opened.ModelObject.ChildNodes[0].Name;
+					opened.Close();
+				}));
+			}
+			finally
+			{
+				File.Delete(path);
+			}
+
+			Assert.Equal("Ordering", openedName);
+		}
+
+		[Fact]
 		public void TheNewSequenceDiagramCommandAddsTheNamedDiagramToTheModelAndOpensIt()
 		{
 			bool ran = false;
