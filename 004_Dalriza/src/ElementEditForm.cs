@@ -67,16 +67,22 @@ public class ElementEditForm : Form
 		Button ok = new Button();
 		ok.Text = "OK";
 		ok.DialogResult = DialogResult.OK;
-		ok.Location = new Point(Math.Max(page.Width, 180) - 170, page.Bottom + 8);
+		ok.Location = new Point(Math.Max(page.Width, 260) - 253, page.Bottom + 8);
 		Button cancel = new Button();
 		cancel.Text = "Cancel";
 		cancel.DialogResult = DialogResult.Cancel;
 		cancel.Location = new Point(ok.Right + 8, ok.Top);
+		Button apply = new Button();
+		apply.Name = "IFCommit";
+		apply.Text = "&Apply";
+		apply.Location = new Point(cancel.Right + 8, ok.Top);
+		apply.Click += new EventHandler(Apply_Click);
 		Controls.Add(ok);
 		Controls.Add(cancel);
+		Controls.Add(apply);
 		AcceptButton = ok;
 		CancelButton = cancel;
-		ClientSize = new Size(Math.Max(page.Width, 180), ok.Bottom + 8);
+		ClientSize = new Size(Math.Max(page.Width, 260), ok.Bottom + 8);
 	}
 
 	public ElementEditorBase Page
@@ -91,6 +97,14 @@ public class ElementEditForm : Form
 	{
 		bool created;
 		return m_page.HandleEnterRequest(m_diagram, m_element, DropTarget.None, m_itemType, out created);
+	}
+
+	/// <summary>
+	/// Commits the page (Commands.IFCommit) and keeps the form open: a page that created an element is ready for the next.
+	/// </summary>
+	private void Apply_Click(object sender, EventArgs e)
+	{
+		ApplyChanges();
 	}
 
 	protected override void OnFormClosing(FormClosingEventArgs e)

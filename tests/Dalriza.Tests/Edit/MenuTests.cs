@@ -111,6 +111,55 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
+		public void TheInputFormsApplyAddsALifelineAndStaysOpenForTheNext()
+		{
+			bool ran = false;
+			bool typed = false;
+			bool openAfterApply = false;
+			ArrayList added = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && !typed)
+					{
+						typed = true;
+						foreach (string name in new string[] { "Customer", "Shop" })
+						{
+							input.Controls.Find("mElementName", true)[0].Text = name;
+							((Button)input.Controls.Find("IFCommit", true)[0]).PerformClick();
+						}
+						openAfterApply = input.Visible;
+						((Button)input.CancelButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						// the input form is modal: click later, so that the next steps fill it in
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							added = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(openAfterApply);
+			Assert.Equal(2, added.Count);
+			Assert.Equal("Customer", ((ObjectElement)added[0]).Name);
+			Assert.Equal("Shop", ((ObjectElement)added[1]).Name);
+		}
+
+		[Fact]
 		public void TheLifelinePagesElementTypeButtonMakesANewClassifierWithItsLifeline()
 		{
 			bool ran = false;
