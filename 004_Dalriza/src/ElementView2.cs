@@ -204,6 +204,9 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				if (selected.Count == 0)
 					return AddLifeline();
 				return selected.Count == 1 && EditElement(m_view.GetMatchingElementUI((DiagramElement)selected[0]));
+			case Commands.SequenceDiagramNextFreeNote:
+			case Commands.SequenceDiagramPreviousFreeNote:
+				return SelectFreeNote(command == Commands.SequenceDiagramNextFreeNote);
 			case Commands.DiagramBringToFront:
 			case Commands.DiagramSendToBack:
 				if (m_node == null)
@@ -226,6 +229,23 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		if (newElement == null || m_node == null)
 			return false;
 		InsertAtSelection(newElement);
+		return true;
+	}
+
+	/// <summary>
+	/// Selects the free note after (or before) the last selected element's view, the first (last) one when
+	/// nothing is selected, and scrolls it into sight; the selection stays when there is none.
+	/// </summary>
+	private bool SelectFreeNote(bool next)
+	{
+		if (m_view.BodyUI == null)
+			return false;
+		ArrayList selected = m_view.DiagramView.GetElements();
+		DiagramElementUI from = selected.Count == 0 ? null : m_view.GetMatchingElementUI((DiagramElement)selected[selected.Count - 1]);
+		DiagramElementUI note = next ? m_view.BodyUI.FindElementUI(from, typeof(FreeNoteView), true)
+			: m_view.BodyUI.FindElementUIBackward(from, typeof(FreeNoteView), true);
+		if (note != null)
+			SelectFindObject(m_node, note.Element);
 		return true;
 	}
 

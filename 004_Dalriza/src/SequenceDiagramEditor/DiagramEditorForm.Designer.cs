@@ -200,7 +200,11 @@ namespace SequenceDiagramEditor
 			fileOpenItem.SharedProps.Caption = "Open I&tem";
 			ListTool fileRecentSystemsList = new ListTool("FileRecentSystemsList");
 			fileRecentSystemsList.SharedProps.Caption = "Recent S&ystems";
-			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { fileNewBlankSystem, fileOpenItem, fileRecentSystemsList });
+			ButtonTool diagramNextFreeNote = new ButtonTool("SequenceDiagramNextFreeNote");
+			diagramNextFreeNote.SharedProps.Caption = "Next Free Note";
+			ButtonTool diagramPreviousFreeNote = new ButtonTool("SequenceDiagramPreviousFreeNote");
+			diagramPreviousFreeNote.SharedProps.Caption = "Pre&vious Free Note";
+			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { fileNewBlankSystem, fileOpenItem, fileRecentSystemsList, diagramNextFreeNote, diagramPreviousFreeNote });
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
 				fileMenu, editMenu, viewMenu, windowMenu, helpMenu,
 				fileNewItem, fileNewFolder, fileNewSequenceDiagram, fileNewClassifier,
@@ -216,7 +220,7 @@ namespace SequenceDiagramEditor
 			fileMenu.Tools.AddToolRange(new string[] { "FileNewBlankSystem", "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileOpenItem", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileRecentSystemsList", "FileExit" });
 			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
-			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
+			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramNextFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
 			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
 			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpSendFeedback", "HelpAbout" });

@@ -111,6 +111,45 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
+		public void NextAndPreviousFreeNoteSelectTheFreeNotesInTurn()
+		{
+			bool ran = false;
+			ArrayList notes = new ArrayList();
+			ArrayList selected = new ArrayList();
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						ElementView2 view = (ElementView2)window.ActiveMdiChild;
+						foreach (string key in new string[] { "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddAction", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddAction" })
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, key).PerformClick();
+							if (key == "SequenceDiagramFreeNoteInsert")
+							{
+								notes.Add(view.DiagramView.DiagramView.GetElements()[0]);
+							}
+						}
+						foreach (string key in new string[] { "SequenceDiagramPreviousFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramNextFreeNote" })
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, key).PerformClick();
+							selected.Add(view.DiagramView.DiagramView.GetElements()[0]);
+						}
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(ran);
+			Assert.Equal(new object[] { notes[1], notes[0], notes[1] }, selected.ToArray());
+		}
+
+		[Fact]
 		public void TheInputFormsApplyAddsALifelineAndStaysOpenForTheNext()
 		{
 			bool ran = false;
