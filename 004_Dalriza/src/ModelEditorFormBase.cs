@@ -273,6 +273,9 @@ public abstract class ModelEditorFormBase : Form
 			case Commands.HelpAbout:
 				SequenceDiagramEditor.ApplicationController.Instance.ShowAbout();
 				break;
+			case Commands.HelpGettingStarted:
+				SequenceDiagramEditor.ApplicationController.Instance.ShowSideWindow(this, true);
+				break;
 			case Commands.HelpHelp:
 				ShowHelp();
 				break;

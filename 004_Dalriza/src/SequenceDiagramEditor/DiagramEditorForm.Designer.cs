@@ -204,7 +204,9 @@ namespace SequenceDiagramEditor
 			diagramNextFreeNote.SharedProps.Caption = "Next Free Note";
 			ButtonTool diagramPreviousFreeNote = new ButtonTool("SequenceDiagramPreviousFreeNote");
 			diagramPreviousFreeNote.SharedProps.Caption = "Pre&vious Free Note";
-			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { fileNewBlankSystem, fileOpenItem, fileRecentSystemsList, diagramNextFreeNote, diagramPreviousFreeNote });
+			ButtonTool helpGettingStarted = new ButtonTool("HelpGettingStarted");
+			helpGettingStarted.SharedProps.Caption = "&Getting Started";
+			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { fileNewBlankSystem, fileOpenItem, fileRecentSystemsList, diagramNextFreeNote, diagramPreviousFreeNote, helpGettingStarted });
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
 				fileMenu, editMenu, viewMenu, windowMenu, helpMenu,
 				fileNewItem, fileNewFolder, fileNewSequenceDiagram, fileNewClassifier,
@@ -223,7 +225,7 @@ namespace SequenceDiagramEditor
 			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramNextFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
 			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
-			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpSendFeedback", "HelpAbout" });
+			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpGettingStarted", "HelpSendFeedback", "HelpAbout" });
 			UltraToolbar mainMenu = new UltraToolbar("MainMenu");
 			mainMenu.IsMainMenuBar = true;
 			this.m_toolbarsManager.Toolbars.AddRange(new UltraToolbar[] { mainMenu });

@@ -202,6 +202,26 @@ namespace Dalriza.Tests.Shell
 		}
 
 		[Fact]
+		public void GettingStartedOfTheHelpMenuShowsTheSideWindowBesideTheMainWindow()
+		{
+			Form owner = null;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "HelpGettingStarted").PerformClick();
+				foreach (Form form in Application.OpenForms)
+				{
+					if ((form is SideWindow) && form.Visible)
+					{
+						owner = form.Owner;
+					}
+				}
+			}));
+
+			Assert.IsType<DiagramEditorForm>(owner);
+		}
+
+		[Fact]
 		public void SendFeedbackOfTheHelpMenuOpensTheFeedbackFormWhichSendsItsReport()
 		{
 			bool ran = false;
