@@ -57,6 +57,7 @@ namespace Infragistics.Win.UltraWinEditors
 		private readonly EditorWithCombo editor;
 		private ComboEditorUIElement element;
 		private int listedVersion = -1;
+		private bool listing;
 		private ValueListItem selectedItem;
 
 		public UltraComboEditor()
@@ -270,21 +271,32 @@ namespace Infragistics.Win.UltraWinEditors
 				editor.ExitEditMode(false, true);
 		}
 
-		/// <summary>Fills the combo box's list from the value list when the value list changed since.</summary>
+		/// <summary>
+		/// Fills the combo box's list from the value list when the value list changed since; not again while it fills
+		/// (the combo box repaints as its list changes, and its paint reads the selected index).
+		/// </summary>
 		private void ListItems()
 		{
-			if (listedVersion == valueList.ContentsVersion && base.Items.Count == Items.Count)
+			if (listing || (listedVersion == valueList.ContentsVersion && base.Items.Count == Items.Count))
 				return;
-			listedVersion = valueList.ContentsVersion;
-			string text = base.Text;
-			int selected = base.SelectedIndex;
-			base.Items.Clear();
-			foreach (ValueListItem item in Items)
-				base.Items.Add(item.DisplayText ?? Convert.ToString(item.DataValue));
-			if (selected >= 0 && selected < base.Items.Count)
-				base.SelectedIndex = selected;
-			else if (DropDownStyle != Infragistics.Win.DropDownStyle.DropDownList)
-				base.Text = text;
+			listing = true;
+			try
+			{
+				listedVersion = valueList.ContentsVersion;
+				string text = base.Text;
+				int selected = base.SelectedIndex;
+				base.Items.Clear();
+				foreach (ValueListItem item in Items)
+					base.Items.Add(item.DisplayText ?? Convert.ToString(item.DataValue));
+				if (selected >= 0 && selected < base.Items.Count)
+					base.SelectedIndex = selected;
+				else if (DropDownStyle != Infragistics.Win.DropDownStyle.DropDownList)
+					base.Text = text;
+			}
+			finally
+			{
+				listing = false;
+			}
 		}
 
 		private void BeginInvokeCloseUp()

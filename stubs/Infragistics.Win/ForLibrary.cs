@@ -28,6 +28,21 @@ namespace Infragistics.Win
 	{
 		/// <summary>The control the editor's text is typed in.</summary>
 		public System.Windows.Forms.Control TextBox { get; set; }
+
+		/// <summary>A control that is its own text box (a combo editor) gets no text box laid over it.</summary>
+		protected override void DisplayTextBox()
+		{
+			if (TextBox == null)
+				base.DisplayTextBox();
+		}
+
+		protected override void OnBeforeExitEditMode(ref bool exitedEditorElement, bool saveChanges, bool undoChanges)
+		{
+			if (TextBox == null)
+				base.OnBeforeExitEditMode(ref exitedEditorElement, saveChanges, undoChanges);
+			else
+				exitedEditorElement = true;
+		}
 	}
 
 	public partial class ValueList

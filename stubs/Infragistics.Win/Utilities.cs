@@ -83,10 +83,45 @@ namespace Infragistics.Win
 	/// <summary>Shows a control in a drop-down window for an owner control, one drop-down per owner.</summary>
 	public static partial class DropDownManager
 	{
-		private sealed partial class DropDownForm : ToolStripDropDown
+		/// <summary>
+		/// The window a control drops down in: a borderless top-level window that takes neither the focus nor the
+		/// keyboard from the owner's form, so typing goes on in the edit control; a mouse press outside it closes it.
+		/// </summary>
+		private sealed partial class DropDownForm : Control, IMessageFilter
 		{
-			public Control Owner;
 			public EventHandler CloseUpHandler;
+			public event EventHandler Closed;
+
+			protected override CreateParams CreateParams
+			{
+				get
+				{
+					const int WS_POPUP = unchecked((int)0x80000000), WS_VISIBLE = 0x10000000, WS_EX_TOOLWINDOW = 0x80, WS_EX_TOPMOST = 0x8;
+					CreateParams cp = base.CreateParams;
+					cp.Style = WS_POPUP | (cp.Style & WS_VISIBLE);
+					cp.ExStyle |= WS_EX_TOOLWINDOW | WS_EX_TOPMOST;
+					return cp;
+				}
+			}
+
+			public void Close()
+			{
+				if (IsDisposed)
+					return;
+				Application.RemoveMessageFilter(this);
+				Hide();
+				if (Closed != null)
+					Closed(this, EventArgs.Empty);
+				Dispose();
+			}
+
+			public bool PreFilterMessage(ref Message m)
+			{
+				const int WM_LBUTTONDOWN = 0x201, WM_RBUTTONDOWN = 0x204, WM_MBUTTONDOWN = 0x207;
+				if ((m.Msg == WM_LBUTTONDOWN || m.Msg == WM_RBUTTONDOWN || m.Msg == WM_MBUTTONDOWN) && !Bounds.Contains(Cursor.Position))
+					Close();
+				return false;
+			}
 		}
 
 		private static readonly Hashtable dropDowns = new Hashtable();
@@ -96,29 +131,21 @@ namespace Infragistics.Win
 		{
 			CloseDropDown(owner);
 			DropDownForm form = new DropDownForm();
-			form.Owner = owner;
 			form.CloseUpHandler = closeUpHandler;
-			form.Margin = Padding.Empty;
-			form.Padding = Padding.Empty;
-			form.AutoSize = false;
-			dropDownControl.Size = size;
-			ToolStripControlHost host = new ToolStripControlHost(dropDownControl);
-			host.Margin = Padding.Empty;
-			host.Padding = Padding.Empty;
-			host.AutoSize = false;
-			host.Size = size;
-			form.Items.Add(host);
-			form.Size = size;
+			dropDownControl.Dock = DockStyle.Fill;
+			form.Controls.Add(dropDownControl);
 			form.Closed += delegate
 			{
 				dropDowns.Remove(owner);
-				host.Control.Parent = null;
+				dropDownControl.Parent = null;
 				if (form.CloseUpHandler != null)
 					form.CloseUpHandler(owner, EventArgs.Empty);
 			};
 			dropDowns[owner] = form;
 			Point at = alignRight ? new Point(location.X - size.Width, location.Y) : location;
-			form.Show(at);
+			form.Bounds = new Rectangle(at, size);
+			Application.AddMessageFilter(form);
+			form.CreateControl();
 		}
 
 		public static bool IsDroppedDown(Control owner)

@@ -25,13 +25,17 @@ namespace Dalriza.Tests.Library
 			using (TypingCombo combo = new TypingCombo())
 			{
 				form.Controls.Add(combo);
-				form.CreateControl();
 				combo.DropDownStyle = DropDownStyle.DropDownList;
 				combo.Items.Add(1, "Apple");
 				combo.Items.Add(2, "Banana");
 				combo.Items.Add(3, "Blueberry");
 				int changes = 0;
 				combo.SelectionChanged += delegate { changes++; };
+				form.Show();
+				combo.DroppedDown = true;
+				Application.DoEvents();
+				Assert.True(combo.DroppedDown);
+				combo.DroppedDown = false;
 
 				combo.Type('b');
 				Assert.Equal(2, combo.SelectedDataValue);
@@ -115,11 +119,12 @@ namespace Dalriza.Tests.Library
 		}
 
 		[Fact]
-		public void TheAutoCompleteComboSuggestsTheItemsHoldingTheTypedText()
+		public void TheAutoCompleteComboBesideATextBoxSuggestsTheItemsHoldingTheTypedText()
 		{
 			using (Form form = new Form())
 			using (AutoCompleteComboEditor combo = new AutoCompleteComboEditor())
 			{
+				form.Controls.Add(new TextBox());
 				form.Controls.Add(combo);
 				combo.Items.Add(1, "Banana");
 				combo.Items.Add(2, "Ananas");
