@@ -1,6 +1,7 @@
 // Stand-in for the control suite's docking library (Infragistics.Win.UltraWinDock): the dock
 // manager of the application's main window. It hosts each pane's control in a plain panel docked to
-// a side of the form, with a splitter, and saves/restores the panes' sizes and visibility.
+// a side of the form, with a splitter and a caption whose button closes the pane, and saves/restores the
+// panes' sizes and visibility.
 using System;
 using System.Collections;
 using System.ComponentModel;
@@ -110,9 +111,19 @@ namespace Infragistics.Win.UltraWinDock
 			m_control = control;
 			m_caption.Text = text;
 			m_caption.Dock = DockStyle.Top;
-			m_caption.Height = 18;
+			m_caption.Height = 20;
 			m_caption.BackColor = SystemColors.ActiveCaption;
 			m_caption.ForeColor = SystemColors.ActiveCaptionText;
+			// The caption's close button closes the pane (showing it again is the application's).
+			Button close = new Button();
+			close.Text = "x";
+			close.Dock = DockStyle.Right;
+			close.Width = 20;
+			close.Font = new Font(m_caption.Font.FontFamily, 7f);
+			close.FlatStyle = FlatStyle.Flat;
+			close.TabStop = false;
+			close.Click += delegate { Closed = true; };
+			m_caption.Controls.Add(close);
 			control.Dock = DockStyle.Fill;
 			m_panel.Controls.Add(control);
 			m_panel.Controls.Add(m_caption);

@@ -209,5 +209,41 @@ namespace Dalriza.Tests.Edit
 
 			Assert.IsType<BlankEditorPanel>(shown);
 		}
+
+		[Fact]
+		public void APanesCloseButtonClosesItAndTheViewMenuBringsItBack()
+		{
+			bool ran = false;
+			bool closed = false;
+			bool shown = false;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						foreach (Control caption in window.ModelTreeView.Parent.Controls)
+						{
+							foreach (Control button in caption.Controls)
+							{
+								((Button)button).PerformClick();
+							}
+						}
+						closed = !window.ModelTreeView.Visible;
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewDiagramExplorer").PerformClick();
+						shown = window.ModelTreeView.Visible;
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(ran);
+			Assert.True(closed);
+			Assert.True(shown);
+		}
 	}
 }
