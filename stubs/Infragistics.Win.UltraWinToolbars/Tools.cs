@@ -85,9 +85,7 @@ namespace Infragistics.Win.UltraWinToolbars
 		}
 
 		public string CustomizerDescription { get; set; }
-		public string CustomizerCaption { get; set; }
 		public string ToolTipText { get; set; }
-		public string StatusText { get; set; }
 		public string Category { get; set; }
 		public bool ShowInCustomizer { get; set; } = true;
 		public ToolDisplayStyle DisplayStyle { get; set; }
@@ -131,8 +129,6 @@ namespace Infragistics.Win.UltraWinToolbars
 		}
 
 		public object Tag { get; set; }
-
-		public bool IsFirstInGroup { get; set; }
 
 		public UltraToolbarsManager ToolbarsManager
 		{
@@ -208,8 +204,6 @@ namespace Infragistics.Win.UltraWinToolbars
 		}
 
 		public StateButtonMenuDisplayStyle MenuDisplayStyle { get; set; }
-
-		public string OptionSetKey { get; set; }
 	}
 
 	public partial class LabelTool : ToolBase

@@ -9,7 +9,6 @@ namespace TXTextControl
 	public partial class ParagraphFormat
 	{
 		public int LeftIndent { get; set; }
-		public int RightIndent { get; set; }
 		public int Alignment { get; set; }
 	}
 
