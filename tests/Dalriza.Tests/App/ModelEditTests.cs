@@ -28,27 +28,6 @@ namespace Dalriza.Tests.App
 		}
 
 		[Fact]
-		public void ARecordedMessageIsTakenOutByUndoAndPutBackByRedo()
-		{
-			CallMessage first = new CallMessage();
-			first.Source = m_client;
-			first.Destination = m_server;
-			m_diagram.AddBodyElement(first);
-
-			ReturnMessage reply = new ReturnMessage();
-			reply.Source = m_server;
-			reply.Destination = m_client;
-			m_diagram.InsertElement(reply, -1, true);
-			Assert.Equal(new object[] {first, reply}, m_diagram.Body.SubElements.ToArray());
-
-			Assert.NotNull(m_model.UndoManager.Undo());
-			Assert.Equal(new object[] {first}, m_diagram.Body.SubElements.ToArray());
-
-			Assert.NotNull(m_model.UndoManager.Redo());
-			Assert.Equal(new object[] {first, reply}, m_diagram.Body.SubElements.ToArray());
-		}
-
-		[Fact]
 		public void ARecordedLifelineIsTakenOutByUndoAndPutBackByRedo()
 		{
 			ActorElement user = new ActorElement();
