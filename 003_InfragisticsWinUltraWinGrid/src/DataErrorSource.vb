@@ -3,4 +3,5 @@
 ''' </summary>
 Public Enum DataErrorSource
 	RowDelete
+	CellUpdate
 End Enum

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The grid's keys: which key, in which grid state (UltraGridState) and with which modifier
-''' keys, performs which grid action. UltraGrid.OnKeyDown performs the first mapping that
-''' matches the key in the grid's current state.
+''' keys, performs which grid action. The grid's element performs every mapping that takes
+''' the key in the grid's current state, in order.
 ''' </summary>
 Public Class GridKeyActionMappings
 	Inherits KeyActionMappingsBase
@@ -24,7 +24,10 @@ Public Class GridKeyActionMappings
 
 	Private Shared Function DefaultMappings() As GridKeyActionMapping()
 		Return New GridKeyActionMapping() { _
-			New GridKeyActionMapping(Keys.Delete, UltraGridAction.DeleteRows, UltraGridState.InEdit, 0, SpecialKeys.All, 0) _
+			New GridKeyActionMapping(Keys.Delete, UltraGridAction.DeleteRows, UltraGridState.InEdit, 0, SpecialKeys.All, 0), _
+			New GridKeyActionMapping(Keys.F2, UltraGridAction.ToggleEditMode, 0, UltraGridState.Cell, SpecialKeys.All, 0), _
+			New GridKeyActionMapping(Keys.Enter, UltraGridAction.CommitRow, 0, UltraGridState.Row, SpecialKeys.All, 0), _
+			New GridKeyActionMapping(Keys.Escape, UltraGridAction.UndoCell, 0, UltraGridState.InEdit, SpecialKeys.All, 0) _
 		}
 	End Function
 

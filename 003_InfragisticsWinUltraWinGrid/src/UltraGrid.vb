@@ -45,6 +45,7 @@ Public Class UltraGrid
 	Public Event CellListSelect As CellEventHandler
 	Public Event BeforeCellListDropDown As CancelableCellEventHandler
 	Public Event SummaryValueChanged As SummaryValueChangedEventHandler
+	Public Event [Error] As ErrorEventHandler
 
 	''' <summary>
 	''' The object that tracks which events are being fired and which are disabled.
@@ -93,6 +94,8 @@ Public Class UltraGrid
 					RaiseEvent BeforeCellListDropDown(Me, CType(e, CancelableCellEventArgs))
 				Case GridEventIds.SummaryValueChanged
 					RaiseEvent SummaryValueChanged(Me, CType(e, SummaryValueChangedEventArgs))
+				Case GridEventIds.Error
+					RaiseEvent [Error](Me, CType(e, ErrorEventArgs))
 				Case GridEventIds.BeforeSortChange
 					Me.OnBeforeSortChange(CType(e, BeforeSortChangeEventArgs))
 				Case GridEventIds.AfterSortChange
@@ -184,30 +187,6 @@ Public Class UltraGrid
 		Return Me.KeyActionMappings
 	End Function
 
-	''' <summary>
-	''' A key mapped in the grid's current state is performed as its action; any other key goes
-	''' on as the base grid handles it (Tab may move on to the next control).
-	''' </summary>
-	Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
-		Dim state As Long = Me.GetCurrentState()
-		For Each mapping As GridKeyActionMapping In Me.KeyActionMappings
-			If mapping.Matches(e.KeyData, state) Then
-				Me.PerformKeyAction(mapping.ActionCode, e.Shift, e.Control)
-				e.Handled = True
-				Me.Invalidate()
-				Return
-			End If
-		Next
-		Me.OnKeyDownForwarded(e)
-	End Sub
-
-	''' <summary>
-	''' The keys mapped in the current state are the grid's own, not the form's.
-	''' </summary>
-	Protected Overrides Function IsInputKey(ByVal keyData As Keys) As Boolean
-		Return Me.KeyActionMappings.IsKeyMapped(keyData, Me.GetCurrentState()) OrElse MyBase.IsInputKey(keyData)
-	End Function
-
 	Protected Friend Overrides Function OnActiveRowChange(ByVal newActiveRow As UltraGridRow, ByVal scrollIntoView As Boolean) As Boolean
 		Dim oldRow As UltraGridRow = Me.currentActiveRow
 		If Not oldRow Is Nothing Then
@@ -268,6 +247,34 @@ Public Class UltraGrid
 		End Get
 	End Property
 
+	''' <summary>
+	''' A key goes the way the editor's keys go: Tab may move on to the next control, and the
+	''' grid element performs the actions the key is mapped to in the grid's current state.
+	''' </summary>
+	Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
+		Me.OnKeyDownForwarded(e)
+		Me.Invalidate()
+	End Sub
+
+	''' <summary>
+	''' Typing a character in the active cell puts it into edit mode with the character as its
+	''' text.
+	''' </summary>
+	Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
+		MyBase.OnKeyPress(e)
+		Dim cell As UltraGridCell = Me.ActiveCell
+		If e.Handled OrElse Char.IsControl(e.KeyChar) OrElse cell Is Nothing OrElse cell.IsInEditMode Then
+			Return
+		End If
+		If Not cell.EnterEditMode() Then
+			Dim textEditor As EditorWithText = TryCast(cell.EditorResolved, EditorWithText)
+			If Not textEditor Is Nothing Then
+				textEditor.SelectedText = e.KeyChar.ToString()
+			End If
+			e.Handled = True
+		End If
+	End Sub
+
 #End Region
 
 #Region "Selection and active cell"
@@ -302,10 +309,16 @@ Public Class UltraGrid
 			Return Me.activeCellValue
 		End Get
 		Set(ByVal value As UltraGridCell)
+			' The cell being edited leaves edit mode first; if it stays in it, it stays active.
+			Dim current As UltraGridCell = Me.ActiveCell
+			If Not current Is Nothing AndAlso Not current Is value AndAlso current.ExitEditMode() Then
+				Return
+			End If
 			If Not value Is Nothing Then
 				Me.ActiveRow = value.Row
 			End If
 			Me.activeCellValue = value
+			Me.Invalidate()
 		End Set
 	End Property
 
@@ -468,6 +481,14 @@ Public Class UltraGrid
 			End If
 			row.Selected = True
 			Me.ActiveRow = row
+		Else
+			' A cell: it becomes the active cell (its row the active row); a double-click puts
+			' it into edit mode.
+			Dim cell As UltraGridCell = row.Cells(column)
+			Me.ActiveCell = cell
+			If e.Clicks > 1 AndAlso Me.ActiveCell Is cell Then
+				cell.EnterEditMode(True)
+			End If
 		End If
 		Me.Invalidate()
 	End Sub
@@ -548,6 +569,9 @@ Public Class UltraGrid
 			TextRenderer.DrawText(g, text, Me.Font, Rectangle.Inflate(cellRect, -2, 0), If(selected, SystemColors.HighlightText, SystemColors.ControlText), TextFormatFlags.SingleLine Or TextFormatFlags.VerticalCenter Or If(summary Is Nothing, TextFormatFlags.EndEllipsis, TextFormatFlags.NoClipping))
 			If row Is Nothing AndAlso summary Is Nothing Then
 				Me.DrawSortIndicator(g, cellRect, column.SortIndicator)
+			ElseIf Not row Is Nothing AndAlso Not Me.ActiveCell Is Nothing AndAlso Me.ActiveCell.Row Is row AndAlso Me.ActiveCell.Column Is column Then
+				' The active cell is framed.
+				g.DrawRectangle(SystemPens.ControlText, cellRect.X + 1, cellRect.Y + 1, cellRect.Width - 2, cellRect.Height - 2)
 			End If
 			x += column.Width
 		Next
@@ -596,7 +620,8 @@ Public Class UltraGrid
 	Friend ReadOnly Property ActiveCellInternal() As UltraGridCell
 
 	''' <summary>
-	''' Unselects every selected row, cell and column. Returns True: the selection is cleared.
+	''' Unselects every selected row, cell and column. Returns whether that was cancelled:
+	''' False, nothing cancels it.
 	''' </summary>
 	Friend Function ClearAllSelected() As Boolean
 		Me.ClearSelectedRows()
@@ -604,7 +629,7 @@ Public Class UltraGrid
 		If Me.HasSelectedBeenAllocated Then
 			Me.Selected.Columns.Clear()
 		End If
-		Return True
+		Return False
 	End Function
 
 	''' <summary>
@@ -655,7 +680,12 @@ Public Class UltraGrid
 
 	Friend ReadOnly Property HasSwapDropDown() As Boolean
 
+	''' <summary>
+	''' A data error (a value a cell refused, a row that could not be deleted) is raised as the
+	''' grid's Error event, as the layout raises its own.
+	''' </summary>
 	Friend Sub InternalHandleDataError(ByVal de As DataErrorInfo)
+		Me.FireEvent(GridEventIds.Error, New ErrorEventArgs(de))
 	End Sub
 
 	Friend ReadOnly Property InvalidateCellOnMouseEnterLeave() As Boolean

@@ -828,7 +828,18 @@ Public Class UltraGridBand
 
 	Friend ReadOnly Property AllowRowSummariesResolved() As AllowRowSummaries
 
+	''' <summary>
+	''' Whether the band's cells may be edited: the band's override says, else the layout's
+	''' (True unless set otherwise).
+	''' </summary>
 	Friend ReadOnly Property AllowUpdateResolved() As DefaultableBoolean
+		Get
+			If Me.HasOverride AndAlso Me.overrideValue.ShouldSerializeAllowUpdate() Then
+				Return Me.overrideValue.AllowUpdate
+			End If
+			Return If(Me.Layout Is Nothing, DefaultableBoolean.True, Me.Layout.AllowUpdateDefault)
+		End Get
+	End Property
 
 	Friend ReadOnly Property AreColumnHeadersInSeparateLayoutArea() As Boolean
 

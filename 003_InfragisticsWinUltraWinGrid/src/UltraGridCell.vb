@@ -273,37 +273,143 @@ Public Class UltraGridCell
 
 	Friend ReadOnly Property AccessibilityObject() As Global.System.Windows.Forms.AccessibleObject
 
+	''' <summary>
+	''' Leaves edit mode without taking the edited text: the cell keeps its value.
+	''' </summary>
 	Friend Sub CancelUpdate()
+		If Me.IsInEditMode Then
+			Me.ExitEditMode(True, True)
+		End If
 	End Sub
 
+	''' <summary>
+	''' Whether the cell may be edited (its activation allows it).
+	''' </summary>
 	Friend ReadOnly Property CanEnterEditMode() As Boolean
+		Get
+			Return Me.CanBeModified
+		End Get
+	End Property
 
 	Friend ReadOnly Property CellClickActionResolved() As CellClickAction
 
 	Friend ReadOnly Property CellDisplayStyle() As CellDisplayStyle
 
-	Friend Function CommitEditValue(ByVal keepEditingMode As Boolean, ByVal value2 As Boolean, Optional ByVal value3 As Boolean = Nothing) As Object
-		Return Nothing
+	''' <summary>
+	''' Writes the value of the text being edited into the cell (and so into the row's list
+	''' object). A value the cell refuses (of the wrong type, say) goes to the grid's Error event
+	''' when fireDataError is set, the cell keeps its value and cancelled is set. Returns whether
+	''' the value was taken. The cell stays in edit mode either way (ExitEditMode leaves it), so
+	''' stayInEditMode asks for nothing more.
+	''' </summary>
+	Friend Function CommitEditValue(ByRef cancelled As Boolean, ByVal fireDataError As Boolean, Optional ByVal stayInEditMode As Boolean = False) As Boolean
+		cancelled = False
+		Dim element As EmbeddableUIElementBase = If(Me.IsInEditMode, Me.Layout.EmbeddableElementBeingEdited, Nothing)
+		If element Is Nothing Then
+			Return True
+		End If
+		Dim newValue As Object = element.Editor.Value
+		If Object.Equals(newValue, Me.Value) Then
+			Return True
+		End If
+		Me.inCommitEditValueField = True
+		Try
+			Me.Value = newValue
+		Catch ex As Exception
+			cancelled = True
+			Dim grid As UltraGrid = Me.OwnerGrid
+			If fireDataError AndAlso Not grid Is Nothing Then
+				grid.InternalHandleDataError(New DataErrorInfo(ex, newValue, Me.Row, Me, DataErrorSource.CellUpdate, SR.GetString("DataErrorCellUpdateUnableToUpdateValue", ex.Message)))
+			End If
+			Return False
+		Finally
+			Me.inCommitEditValueField = False
+		End Try
+		Me.CellChangeHelper(Me, EventArgs.Empty)
+		Return True
 	End Function
 
 	Friend ReadOnly Property Editor() As EmbeddableEditorBase
 
 	Friend ReadOnly Property EditorControl() As Object
 
+	''' <summary>
+	''' The editor that edits the cell: the one its column resolves for its row.
+	''' </summary>
 	Friend ReadOnly Property EditorResolved() As EmbeddableEditorBase
+		Get
+			Return Me.columnValue.GetEditor(Me.Row)
+		End Get
+	End Property
 
-	Friend Function EnterEditMode(Optional ByVal value1 As Boolean = Nothing, Optional ByVal value2 As Boolean = Nothing) As Boolean
-		Return Nothing
+	''' <summary>
+	''' Puts the cell into edit mode: its editor edits the value over the cell where the grid
+	''' draws it (the column's editor owner decides whether it may, and makes the cell active).
+	''' Returns True when the cell did not go into edit mode.
+	''' </summary>
+	Friend Function EnterEditMode(Optional ByVal byMouse As Boolean = False, Optional ByVal dontFocus As Boolean = False) As Boolean
+		If Me.IsInEditMode Then
+			Return False
+		End If
+		Dim grid As UltraGrid = Me.OwnerGrid
+		Dim editor As EmbeddableEditorBase = Me.EditorResolved
+		If grid Is Nothing OrElse editor Is Nothing OrElse Not Me.CanEnterEditMode OrElse Not Me.Row.IsStillValid Then
+			Return True
+		End If
+
+		' The edited element stands for the cell in the grid's active scroll regions.
+		Dim cellRect As Rectangle = grid.GetCellRectangle(Me.Row, Me.columnValue)
+		Dim regions As New RowColRegionIntersectionUIElement(Me.Layout.UIElement, grid.ActiveRowScrollRegion, grid.ActiveColScrollRegion)
+		Dim cellElement As New CellUIElement(regions, Me.columnValue)
+		cellElement.InitializeCell(Me.columnValue, Me.Row)
+		cellElement.Rect = cellRect
+		Dim element As New EmbeddableUIElementBase(cellElement, Me.columnValue.EditorOwnerInfo, editor, cellElement)
+		element.Rect = Rectangle.Inflate(cellRect, -1, -1)
+
+		Me.Layout.EmbeddableElementBeingEdited = element
+		If Not editor.EnterEditMode(element) Then
+			Me.Layout.EmbeddableElementBeingEdited = Nothing
+			Return True
+		End If
+		Return False
 	End Function
 
-	Friend Function ExitEditMode(Optional ByVal value1 As Boolean = Nothing, Optional ByVal value2 As Boolean = Nothing) As Boolean
-		Return Nothing
+	''' <summary>
+	''' Takes the cell out of edit mode: the edited value is committed unless the edit is
+	''' cancelled. Returns True when the cell stays in edit mode (a value it refused, or a
+	''' handler kept it), which forceExit does not allow.
+	''' </summary>
+	Friend Function ExitEditMode(Optional ByVal cancellingEditOperation As Boolean = False, Optional ByVal forceExit As Boolean = False) As Boolean
+		If Not Me.IsInEditMode Then
+			Return False
+		End If
+		Dim editor As EmbeddableEditorBase = Me.Layout.EmbeddableElementBeingEdited.Editor
+		Me.Layout.CancellingEditOperationFlag = cancellingEditOperation
+		Me.Layout.ForceExitEditOperationFlag = forceExit
+		If Not editor.ExitEditMode(forceExit, Not cancellingEditOperation) Then
+			Me.Layout.CancellingEditOperationFlag = False
+			Me.Layout.ForceExitEditOperationFlag = False
+			Return True
+		End If
+		Me.Layout.EmbeddableElementBeingEdited = Nothing
+		Dim grid As UltraGrid = Me.OwnerGrid
+		If Not grid Is Nothing Then
+			grid.Focus()
+			grid.Invalidate()
+		End If
+		Return False
 	End Function
 
 	Friend Sub HideDropDown()
 	End Sub
 
+	Private inCommitEditValueField As Boolean = False
+
 	Friend ReadOnly Property InCommitEditValue() As Boolean
+		Get
+			Return Me.inCommitEditValueField
+		End Get
+	End Property
 
 	Friend Sub InternalOnSubObjectPropChanged(ByVal propChange As Global.Infragistics.Shared.PropChangeInfo)
 	End Sub
@@ -313,8 +419,16 @@ Public Class UltraGridCell
 
 	Friend ReadOnly Property IsDisabled() As Boolean
 
+	''' <summary>
+	''' Whether the cell's editor is editing it now.
+	''' </summary>
 	Friend ReadOnly Property IsInEditMode() As Boolean
-
+		Get
+			Dim element As EmbeddableUIElementBase = If(Me.Layout Is Nothing, Nothing, Me.Layout.EmbeddableElementBeingEdited)
+			Dim cellElement As CellUIElementBase = If(element Is Nothing, Nothing, TryCast(element.OwnerContext, CellUIElementBase))
+			Return Not cellElement Is Nothing AndAlso element.Editor.IsInEditMode AndAlso cellElement.Row Is Me.Row AndAlso cellElement.Column Is Me.columnValue
+		End Get
+	End Property
 	Friend Sub SetFocusAndActivate(ByVal value1 As Boolean, ByVal value2 As Boolean, Optional ByVal value3 As Boolean = Nothing)
 	End Sub
 
@@ -331,7 +445,15 @@ Public Class UltraGridCell
 	Friend Sub ToggleDropDown()
 	End Sub
 
+	''' <summary>
+	''' Leaves edit mode (committing) when the cell is in it, else enters it.
+	''' </summary>
 	Friend Sub ToggleEditMode()
+		If Me.IsInEditMode Then
+			Me.ExitEditMode()
+		Else
+			Me.EnterEditMode()
+		End If
 	End Sub
 
 	Friend ReadOnly Property ToolTipTextResolved() As String

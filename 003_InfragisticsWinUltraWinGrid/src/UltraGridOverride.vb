@@ -41,7 +41,7 @@ Public Class UltraGridOverride
 
 	Public Property AllowRowSummaries() As AllowRowSummaries
 
-	Public Property AllowUpdate() As Object
+	Public Property AllowUpdate() As DefaultableBoolean
 
 	Public Property BorderStyleCardArea() As Object
 
@@ -217,7 +217,7 @@ Public Class UltraGridOverride
 	End Function
 
 	Friend Function ShouldSerializeAllowUpdate() As Boolean
-		Return Nothing
+		Return DefaultableBoolean.Default <> Me.AllowUpdate
 	End Function
 
 	Friend Function ShouldSerializeBorderStyleCardArea() As Boolean

@@ -50,4 +50,23 @@ Public Class UltraGridUIElement
 		End If
 	End Sub
 
+	''' <summary>
+	''' The grid's key to action mappings: the grid element performs a key's actions.
+	''' </summary>
+	Protected Overrides ReadOnly Property KeyActionMappings() As KeyActionMappingsBase
+		Get
+			Return Me.layoutValue.Grid.GetKeyActionMappings()
+		End Get
+	End Property
+
+	Protected Overrides ReadOnly Property CurrentState() As Long
+		Get
+			Return Me.layoutValue.Grid.GetCurrentState()
+		End Get
+	End Property
+
+	Protected Overrides Function PerformKeyAction(ByVal actionCode As [Enum], ByVal shiftKeyDown As Boolean, ByVal ctlKeyDown As Boolean) As Boolean
+		Return Me.layoutValue.Grid.PerformKeyAction(actionCode, shiftKeyDown, ctlKeyDown)
+	End Function
+
 End Class

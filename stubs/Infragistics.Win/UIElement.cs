@@ -837,6 +837,30 @@ namespace Infragistics.Win
 
 		protected virtual bool PerformKeyAction(Enum actionCode, bool shiftKeyDown, bool ctlKeyDown) { return false; }
 
+		/// <summary>True when a mapping takes the key in the current state.</summary>
+		internal bool IsKeyMapped(Keys keyData)
+		{
+			KeyActionMappingsBase mappings = this.KeyActionMappings;
+			return mappings != null && mappings.IsKeyMapped(keyData, this.CurrentState);
+		}
+
+		/// <summary>Performs, in order, the action of each mapping that takes the key in the state the control is in
+		/// when the key is pressed; true when one was performed.</summary>
+		internal bool ProcessKeyDown(KeyEventArgs e)
+		{
+			KeyActionMappingsBase mappings = this.KeyActionMappings;
+			if (mappings == null)
+				return false;
+			long state = this.CurrentState;
+			bool performed = false;
+			foreach (KeyActionMappingBase mapping in mappings)
+			{
+				if (mapping.Matches(e.KeyData, state) && this.PerformKeyAction(mapping.ActionCode, e.Shift, e.Control))
+					performed = true;
+			}
+			return performed;
+		}
+
 		protected internal virtual bool OnPreMouseDown(ref MouseMessageInfo msgInfo) { return false; }
 
 		/// <summary>The element the mouse was last over.</summary>

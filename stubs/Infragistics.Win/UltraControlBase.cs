@@ -178,6 +178,25 @@ namespace Infragistics.Win
 			}
 		}
 
+		/// <summary>A key the control element maps in its current state performs its actions; any other key is raised as usual.</summary>
+		protected override void OnKeyDown(KeyEventArgs e)
+		{
+			ControlUIElementBase root = this.ControlUIElement;
+			if (root != null && root.ProcessKeyDown(e))
+			{
+				e.Handled = true;
+				return;
+			}
+			base.OnKeyDown(e);
+		}
+
+		/// <summary>The keys the control element maps in its current state are the control's own, not the form's.</summary>
+		protected override bool IsInputKey(Keys keyData)
+		{
+			ControlUIElementBase root = this.ControlUIElement;
+			return (root != null && root.IsKeyMapped(keyData)) || base.IsInputKey(keyData);
+		}
+
 		private UIElement mouseDownElement;
 		private UIElement captureElement;
 

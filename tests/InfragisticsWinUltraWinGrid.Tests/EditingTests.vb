@@ -45,4 +45,72 @@ Public Class EditingTests
 		Assert.Equal(4, grid.Rows.Count)
 	End Sub
 
+	''' <summary>
+	''' The text box the cell's editor edits in, over the cell.
+	''' </summary>
+	Private Shared Function EditBox(ByVal grid As UltraGrid) As TextBox
+		Return grid.Controls.OfType(Of TextBox)().Single(Function(box) box.Visible)
+	End Function
+
+	<Fact>
+	Public Sub F2EditsTheActiveCellEnterCommitsItAndEscapeCancels()
+		Dim table As DataTable = GridFixture.NewItemsTable()
+		Dim grid As UserGrid = GridFixture.BindGrid(table)
+		grid.Size = New Size(400, 200)
+		Dim qty As UltraGridCell = grid.Rows(0).Cells("Qty")
+
+		grid.ClickAt(Point.Add(grid.GetCellRectangle(qty.Row, qty.Column).Location, New Size(3, 3)))
+		Assert.Same(qty, grid.ActiveCell)
+		grid.Press(Keys.F2)
+		Assert.True(qty.IsInEditMode)
+		Assert.Equal("3", EditBox(grid).Text)
+		EditBox(grid).Text = "8"
+		grid.Press(Keys.Enter)
+
+		Assert.False(qty.IsInEditMode)
+		Assert.Equal(8, table.Rows(0)("Qty"))
+
+		grid.Press(Keys.F2)
+		EditBox(grid).Text = "5"
+		grid.Press(Keys.Escape)
+		Assert.False(qty.IsInEditMode)
+		Assert.Equal(8, table.Rows(0)("Qty"))
+	End Sub
+
+	<Fact>
+	Public Sub TypingOrADoubleClickPutsTheCellIntoEditMode()
+		Dim grid As UserGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		grid.Size = New Size(400, 200)
+		Dim name As UltraGridCell = grid.Rows(1).Cells("Name")
+
+		grid.DoubleClickCell(name)
+		Assert.True(name.IsInEditMode)
+		Assert.Equal("Apple", EditBox(grid).Text)
+		grid.Press(Keys.Escape)
+
+		grid.Type("Q"c)
+		Assert.True(name.IsInEditMode)
+		Assert.Equal("Q", EditBox(grid).Text)
+	End Sub
+
+	<Fact>
+	Public Sub AValueOfTheWrongTypeGoesToTheErrorEventAndTheCellKeepsItsValue()
+		Dim table As DataTable = GridFixture.NewItemsTable()
+		Dim grid As UserGrid = GridFixture.BindGrid(table)
+		grid.Size = New Size(400, 200)
+		Dim qty As UltraGridCell = grid.Rows(0).Cells("Qty")
+		Dim errors As New List(Of DataErrorInfo)
+		AddHandler grid.Error, Sub(sender As Object, e As ErrorEventArgs) errors.Add(e.DataErrorInfo)
+
+		grid.DoubleClickCell(qty)
+		EditBox(grid).Text = "many"
+		grid.Press(Keys.Enter)
+
+		Assert.Equal(1, errors.Count)
+		Assert.Same(qty, errors(0).Cell)
+		Assert.Equal("many", errors(0).InvalidValue)
+		Assert.Equal(3, table.Rows(0)("Qty"))
+		Assert.Equal(3, qty.Value)
+	End Sub
+
 End Class

@@ -71,6 +71,22 @@ Friend Class UserGrid
 	End Sub
 
 	''' <summary>
+	''' Clicks the cell twice in a row.
+	''' </summary>
+	Friend Sub DoubleClickCell(ByVal cell As UltraGridCell)
+		Dim point As Point = Point.Add(Me.GetCellRectangle(cell.Row, cell.Column).Location, New Size(3, 3))
+		Me.ClickAt(point)
+		Me.OnMouseDown(New MouseEventArgs(MouseButtons.Left, 2, point.X, point.Y, 0))
+	End Sub
+
+	''' <summary>
+	''' Types the character.
+	''' </summary>
+	Friend Sub Type(ByVal character As Char)
+		Me.OnKeyPress(New KeyPressEventArgs(character))
+	End Sub
+
+	''' <summary>
 	''' Presses and releases the key (with its modifier keys).
 	''' </summary>
 	Friend Sub Press(ByVal keyData As Keys)
