@@ -27,7 +27,17 @@ Public Class GridKeyActionMappings
 			New GridKeyActionMapping(Keys.Delete, UltraGridAction.DeleteRows, UltraGridState.InEdit, 0, SpecialKeys.All, 0), _
 			New GridKeyActionMapping(Keys.F2, UltraGridAction.ToggleEditMode, 0, UltraGridState.Cell, SpecialKeys.All, 0), _
 			New GridKeyActionMapping(Keys.Enter, UltraGridAction.CommitRow, 0, UltraGridState.Row, SpecialKeys.All, 0), _
-			New GridKeyActionMapping(Keys.Escape, UltraGridAction.UndoCell, 0, UltraGridState.InEdit, SpecialKeys.All, 0) _
+			New GridKeyActionMapping(Keys.Escape, UltraGridAction.UndoCell, 0, UltraGridState.InEdit, SpecialKeys.All, 0), _
+			New GridKeyActionMapping(Keys.Right, UltraGridAction.NextCell, UltraGridState.InEdit, UltraGridState.Cell, SpecialKeys.Alt, 0), _
+			New GridKeyActionMapping(Keys.Left, UltraGridAction.PrevCell, UltraGridState.InEdit, UltraGridState.Cell, SpecialKeys.Alt, 0), _
+			New GridKeyActionMapping(Keys.Down, UltraGridAction.BelowCell, UltraGridState.InEdit, UltraGridState.Cell, SpecialKeys.Alt, 0), _
+			New GridKeyActionMapping(Keys.Up, UltraGridAction.AboveCell, UltraGridState.InEdit, UltraGridState.Cell, SpecialKeys.Alt, 0), _
+			New GridKeyActionMapping(Keys.Down, UltraGridAction.BelowRow, UltraGridState.Cell, UltraGridState.Row, SpecialKeys.Alt, 0), _
+			New GridKeyActionMapping(Keys.Up, UltraGridAction.AboveRow, UltraGridState.Cell, UltraGridState.Row, SpecialKeys.Alt, 0), _
+			New GridKeyActionMapping(Keys.Tab, UltraGridAction.NextCellByTab, 0, UltraGridState.Cell, SpecialKeys.All, 0), _
+			New GridKeyActionMapping(Keys.Tab, UltraGridAction.PrevCellByTab, 0, UltraGridState.Cell, SpecialKeys.AltCtrl, SpecialKeys.Shift), _
+			New GridKeyActionMapping(Keys.Home, UltraGridAction.FirstCellInRow, UltraGridState.InEdit, UltraGridState.Cell, SpecialKeys.All, 0), _
+			New GridKeyActionMapping(Keys.End, UltraGridAction.LastCellInRow, UltraGridState.InEdit, UltraGridState.Cell, SpecialKeys.All, 0) _
 		}
 	End Function
 

@@ -5,6 +5,12 @@
 Public MustInherit Class HeaderBase
 	Inherits GridItemBase
 
+	Friend Overrides ReadOnly Property IsItemSelected() As Boolean
+		Get
+			Return False
+		End Get
+	End Property
+
 	Private captionValue As String = Nothing
 	Private visiblePositionValue As Integer = -1
 	<NonSerialized()> Friend proportionalResizeOverride As DefaultableBoolean = DefaultableBoolean.Default

@@ -59,7 +59,15 @@ Public MustInherit Class ScrollRegionsCollectionBase(Of TRegion As ScrollRegionB
 
 	Friend ReadOnly Property DefaultActiveRegion() As TRegion
 
+	''' <summary>
+	''' The first region (made when there is none yet).
+	''' </summary>
 	Friend ReadOnly Property FirstVisibleRegion() As Object
+		Get
+			Me.InitFirstRegion()
+			Return Me(0)
+		End Get
+	End Property
 
 	Friend Function GetNextVisibleRegion(ByVal activeRegion As TRegion, ByVal value2 As Boolean) As TRegion
 		Return Nothing

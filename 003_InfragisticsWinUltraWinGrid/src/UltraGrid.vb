@@ -6,6 +6,7 @@
 <LicenseProvider(GetType(UltraLicenseProvider))> _
 Public Class UltraGrid
 	Inherits UltraGridBase
+	Implements ISelectionManager
 
 #Region "Private Members"
 
@@ -330,6 +331,134 @@ Public Class UltraGrid
 
 #End Region
 
+#Region "ISelectionManager"
+
+	''' <summary>
+	''' Keyboard navigation makes the item active: a cell becomes the active cell, a row the
+	''' active row. Returns whether that was cancelled.
+	''' </summary>
+	Private Function ISelectionManager_ActivateItem(ByVal item As ISelectableItem) As Boolean Implements ISelectionManager.ActivateItem
+		Dim cell As UltraGridCell = TryCast(item, UltraGridCell)
+		If Not cell Is Nothing Then
+			Me.ActiveCell = cell
+			Return Not Me.ActiveCell Is cell
+		End If
+		Dim row As UltraGridRow = TryCast(item, UltraGridRow)
+		If Not row Is Nothing Then
+			Me.ActiveRow = row
+			Return Not Me.ActiveRow Is row
+		End If
+		Return True
+	End Function
+
+	''' <summary>
+	''' Rows are selected as the row selectors select them (several with Ctrl or Shift); the
+	''' keys move the active cell without selecting cells.
+	''' </summary>
+	Private Function ISelectionManager_GetSelectionStrategy(ByVal item As ISelectableItem) As ISelectionStrategy Implements ISelectionManager.GetSelectionStrategy
+		If TypeOf item Is UltraGridRow Then
+			Return New SelectionStrategyExtended(Me)
+		End If
+		Return New SelectionStrategyNone(Me)
+	End Function
+
+	''' <summary>
+	''' Selects the row (alone when clearExistingSelection). Returns whether that was cancelled.
+	''' </summary>
+	Private Function ISelectionManager_SelectItem(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.SelectItem
+		Dim row As UltraGridRow = TryCast(item, UltraGridRow)
+		If row Is Nothing Then
+			Return True
+		End If
+		If clearExistingSelection Then
+			Me.ClearAllSelected()
+		End If
+		row.Selected = True
+		Return False
+	End Function
+
+	Private Function ISelectionManager_SelectRange(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.SelectRange
+		Return CType(Me, ISelectionManager).SelectItem(item, False)
+	End Function
+
+	Private Function ISelectionManager_UnselectItem(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.UnselectItem
+		Dim row As UltraGridRow = TryCast(item, UltraGridRow)
+		If Not row Is Nothing Then
+			row.Selected = False
+		End If
+		Return False
+	End Function
+
+	Private Function ISelectionManager_UnselectRange(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.UnselectRange
+		Return CType(Me, ISelectionManager).UnselectItem(item, False)
+	End Function
+
+	Private Function ISelectionManager_GetControl() As Control Implements ISelectionManager.GetControl
+		Return Me
+	End Function
+
+	Private Function ISelectionManager_GetPivotItem(ByVal item As ISelectableItem) As ISelectableItem Implements ISelectionManager.GetPivotItem
+		Return Nothing
+	End Function
+
+	Private Function ISelectionManager_IsItemSelectableWithCurrentSelection(ByVal item As ISelectableItem) As Boolean Implements ISelectionManager.IsItemSelectableWithCurrentSelection
+		Return True
+	End Function
+
+	Private Function ISelectionManager_IsMaxSelectedItemsExceeded(ByVal item As ISelectableItem) As Boolean Implements ISelectionManager.IsMaxSelectedItemsExceeded
+		Return False
+	End Function
+
+	Private Function ISelectionManager_ItemNearestPoint(ByVal point As Point, ByVal lastItem As ISelectableItem) As ISelectableItem Implements ISelectionManager.ItemNearestPoint
+		Return lastItem
+	End Function
+
+	' The grid selects by click and key, not by dragging: the drag members do nothing.
+
+	Private Function ISelectionManager_OnDragStart(ByVal item As ISelectableItem, ByVal mousePosition As Point) As Boolean Implements ISelectionManager.OnDragStart
+		Return False
+	End Function
+
+	Private Sub ISelectionManager_OnDragMove(ByRef msginfo As MouseMessageInfo) Implements ISelectionManager.OnDragMove
+	End Sub
+
+	Private Sub ISelectionManager_OnDragEnd(ByVal cancelled As Boolean) Implements ISelectionManager.OnDragEnd
+	End Sub
+
+	Private Sub ISelectionManager_OnMouseUp(ByRef msginfo As MouseMessageInfo) Implements ISelectionManager.OnMouseUp
+	End Sub
+
+	Private Function ISelectionManager_DoesDragNeedScrollHorizontal(ByVal mouseLoc As Point, ByRef timerInterval As Integer) As Boolean Implements ISelectionManager.DoesDragNeedScrollHorizontal
+		Return False
+	End Function
+
+	Private Function ISelectionManager_DoesDragNeedScrollVertical(ByVal mouseLoc As Point, ByRef timerInterval As Integer) As Boolean Implements ISelectionManager.DoesDragNeedScrollVertical
+		Return False
+	End Function
+
+	Private Sub ISelectionManager_DoDragScrollHorizontal(ByVal timerInterval As Integer) Implements ISelectionManager.DoDragScrollHorizontal
+	End Sub
+
+	Private Sub ISelectionManager_DoDragScrollVertical(ByVal timerInterval As Integer) Implements ISelectionManager.DoDragScrollVertical
+	End Sub
+
+	Private Sub ISelectionManager_EnterSnakingMode(ByVal item As ISelectableItem) Implements ISelectionManager.EnterSnakingMode
+	End Sub
+
+	Private Sub ISelectionManager_ClearInitialSelection() Implements ISelectionManager.ClearInitialSelection
+	End Sub
+
+	Private Sub ISelectionManager_SetInitialSelection(ByVal item As ISelectableItem) Implements ISelectionManager.SetInitialSelection
+	End Sub
+
+	Private Sub ISelectionManager_SetPivotItem(ByVal item As ISelectableItem, ByVal isRangeSelect As Boolean) Implements ISelectionManager.SetPivotItem
+	End Sub
+
+	Private Sub ISelectionManager_TranslateItem(ByRef item As ISelectableItem) Implements ISelectionManager.TranslateItem
+	End Sub
+
+#End Region
+
 #Region "Printing"
 
 	''' <summary>
@@ -383,18 +512,10 @@ Public Class UltraGrid
 	''' The columns of the first band that are shown, in their visible order.
 	''' </summary>
 	Private Function GetShownColumns() As List(Of UltraGridColumn)
-		Dim columns As New List(Of UltraGridColumn)
 		If Me.DisplayLayout.Bands.Count = 0 Then
-			Return columns
+			Return New List(Of UltraGridColumn)
 		End If
-		Dim band As UltraGridBand = Me.DisplayLayout.Bands(0)
-		For i As Integer = 0 To band.Columns.Count - 1
-			If Not band.Columns(i).Hidden AndAlso Not band.Columns(i).IsChaptered Then
-				columns.Add(band.Columns(i))
-			End If
-		Next
-		columns.Sort(Function(a, b) If(a.Header.VisiblePosition <> b.Header.VisiblePosition, a.Header.VisiblePosition.CompareTo(b.Header.VisiblePosition), a.Index.CompareTo(b.Index)))
-		Return columns
+		Return Me.DisplayLayout.Bands(0).GetOrderedVisibleColumns()
 	End Function
 
 	''' <summary>

@@ -764,7 +764,40 @@ Public Class UltraGridBand
 		Return Nothing
 	End Function
 
+	''' <summary>
+	''' The band's shown columns (not hidden, not chaptered) in their visible order.
+	''' </summary>
+	Friend Function GetOrderedVisibleColumns() As List(Of UltraGridColumn)
+		Dim ordered As New List(Of UltraGridColumn)
+		For i As Integer = 0 To Me.Columns.Count - 1
+			If Not Me.Columns(i).Hidden AndAlso Not Me.Columns(i).IsChaptered Then
+				ordered.Add(Me.Columns(i))
+			End If
+		Next
+		ordered.Sort(Function(a, b) If(a.Header.VisiblePosition <> b.Header.VisiblePosition, a.Header.VisiblePosition.CompareTo(b.Header.VisiblePosition), a.Index.CompareTo(b.Index)))
+		Return ordered
+	End Function
+
+	''' <summary>
+	''' The shown column that is first, last, next to or before the column (NavigateType);
+	''' Nothing past the ends.
+	''' </summary>
 	Friend Function GetRelatedVisibleCol(ByVal column As UltraGridColumn, ByVal navType As Object, ByVal value3 As Boolean) As UltraGridColumn
+		Dim ordered As List(Of UltraGridColumn) = Me.GetOrderedVisibleColumns()
+		If ordered.Count = 0 Then
+			Return Nothing
+		End If
+		Dim index As Integer = ordered.IndexOf(column)
+		Select Case CType(navType, NavigateType)
+			Case NavigateType.First
+				Return ordered(0)
+			Case NavigateType.Last
+				Return ordered(ordered.Count - 1)
+			Case NavigateType.Next
+				Return If(index >= 0 AndAlso index + 1 < ordered.Count, ordered(index + 1), Nothing)
+			Case NavigateType.Prev
+				Return If(index > 0, ordered(index - 1), Nothing)
+		End Select
 		Return Nothing
 	End Function
 
@@ -872,11 +905,11 @@ Public Class UltraGridBand
 	End Function
 
 	Friend Function GetFirstVisibleCol(ByVal activeColScrollRegion As ColScrollRegion, ByVal value2 As Boolean) As UltraGridColumn
-		Return Nothing
+		Return Me.GetRelatedVisibleCol(Nothing, NavigateType.First, False)
 	End Function
 
 	Friend Function GetLastVisibleCol(ByVal activeColScrollRegion As ColScrollRegion, ByVal value2 As Boolean) As UltraGridColumn
-		Return Nothing
+		Return Me.GetRelatedVisibleCol(Nothing, NavigateType.Last, False)
 	End Function
 
 	Friend Function GetSyncPosition(ByVal value1 As UltraGridColumn) As Integer

@@ -115,6 +115,12 @@ Public Class UltraGridCell
 		End Set
 	End Property
 
+	Friend Overrides ReadOnly Property IsItemSelected() As Boolean
+		Get
+			Return Me.selectedValue
+		End Get
+	End Property
+
 	Public Property Activation() As Activation
 		Get
 			Return Me.activationValue

@@ -337,7 +337,7 @@ Partial Public Class UltraGridLayout
             row = _grid.GetRow(ChildRow.First)
             column = row.Band.GetFirstVisibleCol(Nothing, False)
         Else
-            Dim viewStyleBase As ViewStyleBase = _viewStyleImpl
+            Dim viewStyleBase As ViewStyleBase = Me.ViewStyleImpl
             If (viewStyleBase Is Nothing) Then
                 Return Nothing
             End If
@@ -421,7 +421,7 @@ Partial Public Class UltraGridLayout
         If first Then
             row = _grid.Rows.GetFirstVisibleRow()
         Else
-            Dim viewStyleBase As ViewStyleBase = _viewStyleImpl
+            Dim viewStyleBase As ViewStyleBase = Me.ViewStyleImpl
             If (viewStyleBase Is Nothing) Then
                 Return Nothing
             End If
@@ -451,7 +451,7 @@ Partial Public Class UltraGridLayout
             End If
         End If
 
-        Dim viewStyleBase As ViewStyleBase = _viewStyleImpl
+        Dim viewStyleBase As ViewStyleBase = Me.ViewStyleImpl
         If (viewStyleBase Is Nothing) Then
             Return Nothing
         End If

@@ -443,6 +443,12 @@ Public Class UltraGridRow
 		End Set
 	End Property
 
+	Friend Overrides ReadOnly Property IsItemSelected() As Boolean
+		Get
+			Return Me.selectedValue
+		End Get
+	End Property
+
 	Friend ReadOnly Property IsActiveRow() As Boolean
 		Get
 			Return Not Me.Layout Is Nothing AndAlso Not Me.Layout.Grid Is Nothing AndAlso Me.Layout.Grid.ActiveRow Is Me
@@ -757,18 +763,37 @@ Public Class UltraGridRow
 		Return Nothing
 	End Function
 
+	''' <summary>
+	''' The first, last, next or previous row of the row's collection, in the order the rows
+	''' are shown; Nothing past the ends.
+	''' </summary>
 	Friend Function GetSibling(ByVal last As SiblingRow, ByVal forward As Boolean, Optional ByVal value3 As Boolean = Nothing, Optional ByVal specialRows As IncludeRowTypes = Nothing) As UltraGridRow
+		Dim rows As RowsCollection = Me.parentCollectionValue
+		If rows Is Nothing OrElse rows.Count = 0 Then
+			Return Nothing
+		End If
+		Dim index As Integer = rows.IndexOf(Me)
+		Select Case last
+			Case SiblingRow.First
+				Return rows(0)
+			Case SiblingRow.Last
+				Return rows(rows.Count - 1)
+			Case SiblingRow.Next
+				Return If(index >= 0 AndAlso index + 1 < rows.Count, rows(index + 1), Nothing)
+			Case SiblingRow.Previous
+				Return If(index > 0, rows(index - 1), Nothing)
+		End Select
 		Return Nothing
 	End Function
 
 	Friend ReadOnly Property HasAppearance() As Boolean
 
 	Friend Function HasNextSibling(ByVal forward As Boolean, ByVal specialRows As Object, Optional ByVal specialRows2 As IncludeRowTypes = Nothing) As Boolean
-		Return Nothing
+		Return Not Me.GetSibling(SiblingRow.Next, forward) Is Nothing
 	End Function
 
 	Friend Function HasPrevSibling(ByVal forward As Boolean, ByVal specialRows As Object, Optional ByVal specialRows2 As IncludeRowTypes = Nothing) As Boolean
-		Return Nothing
+		Return Not Me.GetSibling(SiblingRow.Previous, forward) Is Nothing
 	End Function
 
 	Friend ReadOnly Property HeightInsideRowBorders() As Object

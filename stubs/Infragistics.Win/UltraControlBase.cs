@@ -419,21 +419,30 @@ namespace Infragistics.Win
 		}
 
 		/// <summary>Keyboard navigation to the item: activates it and selects it as the strategy allows
-		/// (Shift extends, Ctrl moves without selecting, a toggle command flips the item).</summary>
+		/// (Shift extends, Ctrl moves without selecting, a toggle command flips the item). The manager's
+		/// ActivateItem and select members answer whether they were cancelled; true when the item was
+		/// activated.</summary>
 		public virtual bool ProcessKeyBoardItem(ISelectableItem item, bool shiftKeyDown, bool ctlKeyDown, bool forceToggle)
 		{
-			if (item == null || this.manager == null || !this.manager.ActivateItem(item))
+			if (item == null || this.manager == null || this.manager.ActivateItem(item))
 				return false;
 			if (!item.IsSelectable || (!this.IsMultiSelect && !this.IsSingleSelect))
 				return true;
 			if (forceToggle)
-				return item.IsSelected ? this.manager.UnselectItem(item, false) : this.manager.SelectItem(item, !this.IsMultiSelect);
-			if (this.IsMultiSelect && shiftKeyDown)
-				return this.manager.SelectRange(item, !ctlKeyDown);
-			if (this.IsMultiSelect && ctlKeyDown)
-				return true;
-			this.manager.SetPivotItem(item, false);
-			return this.manager.SelectItem(item, true);
+			{
+				if (item.IsSelected)
+					this.manager.UnselectItem(item, false);
+				else
+					this.manager.SelectItem(item, !this.IsMultiSelect);
+			}
+			else if (this.IsMultiSelect && shiftKeyDown)
+				this.manager.SelectRange(item, !ctlKeyDown);
+			else if (!this.IsMultiSelect || !ctlKeyDown)
+			{
+				this.manager.SetPivotItem(item, false);
+				this.manager.SelectItem(item, true);
+			}
+			return true;
 		}
 	}
 

@@ -113,4 +113,31 @@ Public Class EditingTests
 		Assert.Equal(3, qty.Value)
 	End Sub
 
+	<Fact>
+	Public Sub ArrowsTabHomeAndEndMoveTheActiveCell()
+		Dim grid As UserGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		grid.Size = New Size(400, 200)
+		Dim row0 As UltraGridRow = grid.Rows(0)
+		Dim row1 As UltraGridRow = grid.Rows(1)
+
+		grid.ClickAt(Point.Add(grid.GetCellRectangle(row0, row0.Band.Columns("Name")).Location, New Size(3, 3)))
+		Assert.Same(row0.Cells("Name"), grid.ActiveCell)
+		grid.Press(Keys.Right)
+		Assert.Same(row0.Cells("Qty"), grid.ActiveCell)
+		grid.Press(Keys.Down)
+		Assert.Same(row1.Cells("Qty"), grid.ActiveCell)
+		Assert.Same(row1, grid.ActiveRow)
+		grid.Press(Keys.End)
+		Assert.Same(row1.Cells("Price"), grid.ActiveCell)
+		grid.Press(Keys.Home)
+		Assert.Same(row1.Cells("Name"), grid.ActiveCell)
+		grid.Press(Keys.Tab)
+		Assert.Same(row1.Cells("Qty"), grid.ActiveCell)
+		grid.Press(Keys.Shift Or Keys.Tab)
+		grid.Press(Keys.Up)
+		Assert.Same(row0.Cells("Name"), grid.ActiveCell)
+		grid.Press(Keys.Left)
+		Assert.Same(row0.Cells("Name"), grid.ActiveCell)
+	End Sub
+
 End Class
