@@ -11,7 +11,7 @@ public class ClassDefinition : Classifier
 	/// <summary>
 	/// A group of message names (kept for the model's stored form).
 	/// </summary>
-	public class MessageGroup
+	public class MessageGroup : IModelElement
 	{
 		private Guid m_target;
 		private string m_names = string.Empty;
@@ -26,6 +26,25 @@ public class ClassDefinition : Classifier
 		{
 			get {return m_names;}
 			set {m_names = value == null ? string.Empty : value;}
+		}
+
+		public string SerializationTypeString
+		{
+			get {return "MESSAGEGROUP";}
+		}
+
+		public void Write(IModelWriter writer, bool containing)
+		{
+			writer.StartModelElement(this, containing);
+			writer.Write("Target", m_target.ToString());
+			writer.Write("Names", m_names);
+			writer.EndModelElement(containing);
+		}
+
+		public void Read(IXmlReader reader, IModelNode node)
+		{
+			m_target = new Guid(reader.String("Target", node));
+			Names = reader.String("Names", node);
 		}
 	}
 

@@ -176,6 +176,15 @@ public abstract class EditorFormBase : Form
 		}
 	}
 
+	/// <summary>Writes changed controls back into the element (before the model is saved).</summary>
+	public void SaveChanges()
+	{
+		if (m_isDirty)
+		{
+			SaveFormData();
+		}
+	}
+
 	protected override void OnFormClosing(FormClosingEventArgs e)
 	{
 		base.OnFormClosing(e);

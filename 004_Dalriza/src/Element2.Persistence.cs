@@ -6,12 +6,15 @@ using System.Reflection;
 /// <summary>
 /// A diagram element in a model file: its id, then the values of its public read/write properties
 /// (texts, numbers, flags, enumerations, colours) under their names, and the elements it refers
-/// to (a message's lifelines, a note's anchor...) by id, set again once the whole diagram is read.
+/// to (a message's lifelines, a note's anchor...) by id, set again once the whole diagram is read;
+/// a lifeline's classifier by its id, set once the whole model is read.
 /// </summary>
 public abstract partial class Element2 : IModelElement
 {
 	[ThreadStatic]
 	private static ArrayList s_references;
+	[ThreadStatic]
+	private static ArrayList s_classifierReferences;
 
 	public virtual void Write(IModelWriter writer, bool containing)
 	{
@@ -24,6 +27,11 @@ public abstract partial class Element2 : IModelElement
 			{
 				if (value != null)
 					writer.Write(property.Name, ((Element2)value).ElementId.ToString());
+			}
+			else if (property.PropertyType == typeof(IClassifier))
+			{
+				if (value != null)
+					writer.Write(property.Name, ((IClassifier)value).ClassifierId.ToString());
 			}
 			else if (value != null)
 			{
@@ -50,6 +58,12 @@ public abstract partial class Element2 : IModelElement
 					s_references = new ArrayList();
 				s_references.Add(new object[] {this, property, new Guid(text)});
 			}
+			else if (property.PropertyType == typeof(IClassifier))
+			{
+				if (s_classifierReferences == null)
+					s_classifierReferences = new ArrayList();
+				s_classifierReferences.Add(new object[] {this, property, new Guid(text)});
+			}
 			else
 			{
 				property.SetValue(this, TypeDescriptor.GetConverter(property.PropertyType).ConvertFromInvariantString(text), null);
@@ -67,6 +81,18 @@ public abstract partial class Element2 : IModelElement
 		foreach (object[] reference in s_references)
 			((PropertyInfo)reference[1]).SetValue(reference[0], diagram.FindElement((Guid)reference[2]), null);
 		s_references = null;
+	}
+
+	/// <summary>
+	/// Sets the classifiers read since the last call to the model's classifiers they name.
+	/// </summary>
+	public static void ResolveClassifiers(ModelNode model)
+	{
+		if (s_classifierReferences == null)
+			return;
+		foreach (object[] reference in s_classifierReferences)
+			((PropertyInfo)reference[1]).SetValue(reference[0], model.FindNode((Guid)reference[2]) as IClassifier, null);
+		s_classifierReferences = null;
 	}
 
 	/// <summary>
@@ -90,7 +116,7 @@ public abstract partial class Element2 : IModelElement
 		if (property.Name == "Parent")
 			return false;
 		Type type = property.PropertyType;
-		if (typeof(Element2).IsAssignableFrom(type))
+		if (typeof(Element2).IsAssignableFrom(type) || type == typeof(IClassifier))
 			return true;
 		return type == typeof(string) || type.IsPrimitive || type.IsEnum || type == typeof(System.Drawing.Color) || type == typeof(Guid);
 	}

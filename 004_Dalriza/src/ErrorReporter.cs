@@ -232,9 +232,22 @@ public class ErrorReporter
 		return true;
 	}
 
-	/// <summary>Writes a model to a file, as LoadModelFromFile reads it.</summary>
+	/// <summary>
+	/// Writes a model to a file, as LoadModelFromFile reads it; what the editor windows of its
+	/// model window changed goes into the model first.
+	/// </summary>
 	public void SaveModelToFile(object model, string path)
 	{
+		foreach (ModelEditorFormBase form in m_modelForms)
+		{
+			foreach (Form child in (form.ModelObject == model) ? form.MdiChildren : new Form[0])
+			{
+				if (child is EditorFormBase)
+				{
+					((EditorFormBase)child).SaveChanges();
+				}
+			}
+		}
 		ModelFile.Write((ModelNode)model, path);
 
 		FileMRUList.Insert(Path.GetFileNameWithoutExtension(path), path, null, false);

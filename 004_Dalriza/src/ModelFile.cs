@@ -34,6 +34,7 @@ public class ModelFile
 		using (XmlTextReader xml = new NameDecodingReader(path))
 			document.Load(xml);
 		ModelNode model = (ModelNode)new XmlModelReader(new TypeRegistry()).ExtractElement(new XmlNodeWrapper(document.DocumentElement));
+		Element2.ResolveClassifiers(model);
 		DiagramModel diagramModel = model as DiagramModel;
 		if (diagramModel != null)
 			diagramModel.IsModified = false;

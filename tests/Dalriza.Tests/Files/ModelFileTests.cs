@@ -55,7 +55,12 @@ namespace Dalriza.Tests.Files
 			ClassDefinition shop = new ClassDefinition("Shop");
 			shop.Description = "sells things";
 			shop.IgnoreCase = true;
+			shop.SetTimersFromText("timeout\r\nretry");
+			shop.AddStateName("open");
+			shop.AddMessageName("pay", shop);
+			shop.SetMessageAttributesFromText("amount", Guid.Empty);
 			model.AddChildNode(shop);
+			server.Classifier = shop;
 
 			string path = Path.Combine(m_folder, "orders%41.sdx"); // a path, not a URL: %41 stays as it is
 			ModelFile.Write(model, path);
@@ -68,6 +73,10 @@ namespace Dalriza.Tests.Files
 			Assert.Equal("Shop", openedShop.Name);
 			Assert.Equal("sells things", openedShop.Description);
 			Assert.True(openedShop.IgnoreCase);
+			Assert.Equal(new string[] {"timeout", "retry"}, openedShop.GetTimerNames());
+			Assert.Equal(new string[] {"open"}, openedShop.GetStateNames());
+			Assert.Equal(new string[] {"pay"}, openedShop.GetMessageNames(openedShop));
+			Assert.Equal("amount", openedShop.GetMessageAttributeNames(Guid.Empty)[0]);
 			ActionItem openedNode = (ActionItem)opened.ChildNodes[0];
 			Assert.Equal("Ordering", openedNode.Name);
 			Assert.Equal(node.Id, openedNode.Id);
@@ -82,6 +91,8 @@ namespace Dalriza.Tests.Files
 			Assert.Equal("Client", openedClient.Name);
 			Assert.Equal("places orders", openedClient.Documentation);
 			Assert.Equal("Server", openedServer.Name);
+			Assert.Same(openedShop, openedServer.Classifier);
+			Assert.Null(openedClient.Classifier);
 
 			Assert.Equal(2, openedDiagram.Body.SubElements.Count);
 			CallMessage openedCall = Assert.IsType<CallMessage>(openedDiagram.Body.SubElements[0]);

@@ -109,5 +109,52 @@ namespace Dalriza.Tests.Find
 			Assert.IsType<ModelElementForm>(opened);
 			Assert.Contains(opened, tabs);
 		}
+
+		[Fact]
+		public void SavedWithItsEditorOpenTheClassifierKeepsItsTimersAttributesAndLifeline()
+		{
+			Dalriza.Tests.Shell.ProgramDriver.StartWithANewModel(m_keyPath);
+			string path = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".sdx");
+
+			bool saved = false;
+			EventHandler step = delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !saved)
+					{
+						ClassDefinition classifier = new ClassDefinition("Server");
+						window.ModelObject.AddChildNode(classifier);
+						ObjectElement lifeline = new ObjectElement();
+						lifeline.Classifier = classifier;
+						((ActionItem)window.ModelObject.ChildNodes[0]).Diagram.AddHeaderElement(lifeline);
+						window.ModelObject.FireUpdateEvent(null, Dalriza.SDB.ModelUpdateEventType.StructuralChange, 0);
+						TreeNode node = FindTreeNode(window.ReportTreeView.Nodes, classifier);
+						typeof(TreeView).GetMethod("OnNodeMouseDoubleClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(window.ReportTreeView, new object[] { new TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 2, 0, 0) });
+						Form editor = window.ModelObject.GetViewForNode(classifier);
+						Field<TextBox>(Field<ClassifierTimersPage>(editor, "m_fmrOverviewTab"), "m_txtTimers").Text = "timeout\nretry";
+						Field<TextBox>(Field<ClassifierAttributesPage>(editor, "m_fmrMessageDescription"), "m_txtAttributes").Text = "amount";
+						ApplicationController.Instance.SaveModelToFile(window.ModelObject, path);
+						saved = true;
+						window.Close();
+						return;
+					}
+				}
+			};
+			Dalriza.Tests.Shell.ProgramDriver.Run(step);
+
+			DiagramModel opened = (DiagramModel)ModelFile.Read(path);
+			System.IO.File.Delete(path);
+			ClassDefinition openedClassifier = (ClassDefinition)opened.ChildNodes[1];
+			Assert.Same(openedClassifier, ((ElementData)((ActionItem)opened.ChildNodes[0]).Diagram.Header.SubElements[0]).Classifier);
+			Assert.Equal(new string[] {"amount"}, openedClassifier.GetMessageAttributeNames(null));
+			using (ModelElementForm form = new ModelElementForm(openedClassifier))
+			{
+				form.Show();
+				Application.DoEvents();
+				Assert.Equal("timeout\nretry\n", Field<TextBox>(Field<ClassifierTimersPage>(form, "m_fmrOverviewTab"), "m_txtTimers").Text);
+			}
+		}
 	}
 }
