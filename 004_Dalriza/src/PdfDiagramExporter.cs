@@ -259,12 +259,12 @@ public class PdfDiagramExporter : DiagramExporterBase
         m_objCurrentPage.Canvas.DrawTextBox(strHeading, this.textFont, null, backgroundBrush, x + fltMarginWidth,
             y + fltMarginHeight, fltHeightHeading, fltTextHeight, 0, (O2S.Components.PDF4NET.Graphics.Shapes.TextAlign)10, true, 0);
         // Border of the heading column.
-        m_objCurrentPage.Canvas.DrawRectangle(frontPen, y, x, fltWidthHeading, fltRectHeight);
+        m_objCurrentPage.Canvas.DrawRectangle(frontPen, x, y, fltWidthHeading, fltRectHeight);
         // The caption starts right after the heading column plus its padding.
         m_objCurrentPage.Canvas.DrawTextBox(strCaption, textFont, null, backgroundBrush, x + fltWidthHeading + fltMarginWidth, y + fltMarginHeight,
             fltHeightCaption, fltTextHeight, 0, (O2S.Components.PDF4NET.Graphics.Shapes.TextAlign)10, true, 0);
         // Border of the caption column, which sits to the right of the heading column.
-        m_objCurrentPage.Canvas.DrawRectangle(frontPen, y, x + fltWidthHeading, fltWidthCaption, fltRectHeight);
+        m_objCurrentPage.Canvas.DrawRectangle(frontPen, x + fltWidthHeading, y, fltWidthCaption, fltRectHeight);
 
         // The next note is placed directly below this row.
         this.m_fltVerticalPosition += fltRectHeight;
@@ -445,11 +445,11 @@ public class PdfDiagramExporter : DiagramExporterBase
                 fltYPosition = DrawingHelpers.LineDrawer.TwipsToPDFPoint(objCurPageSettings.ControlPageMargins.Top);
                 // The image is placed at the top-left margin corner.
                 fltXPosition = DrawingHelpers.LineDrawer.TwipsToPDFPoint(objCurPageSettings.ControlPageMargins.Left);
-                // Pixel width divided by dpi, times 100, gives hundredths of an inch, truncated to
-                // an int. For example, 1700 px at 200 dpi gives 850.
-                fltWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint((int)(printImage.PhysicalDimension.Width * 100 
+                // Pixel width divided by dpi, times 1440, gives twips, truncated to an int. For
+                // example, 1700 px at 200 dpi gives 12240.
+                fltWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint((int)(printImage.PhysicalDimension.Width * 1440 
                     / printImage.HorizontalResolution));
-                fltHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint((int)(printImage.PhysicalDimension.Height * 100 
+                fltHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint((int)(printImage.PhysicalDimension.Height * 1440 
                     / printImage.VerticalResolution));
                 // The image is drawn into the computed rectangle, using the aspect-ratio mode and
                 // the quality value passed here.
@@ -588,10 +588,10 @@ public class PdfDiagramExporter : DiagramExporterBase
         float y = m_fltVerticalPosition;
         m_objCurrentPage.Canvas.DrawTextBox(strHeading, this.textFont, null, backgroundBrush, x + fltMarginWidth,
             y + fltMarginHeight, fltHeightHeading, fltTextHeight, 0, (O2S.Components.PDF4NET.Graphics.Shapes.TextAlign)10, true, 0);
-        m_objCurrentPage.Canvas.DrawRectangle(frontPen, y, x, fltWidthHeading, fltRectHeight);
+        m_objCurrentPage.Canvas.DrawRectangle(frontPen, x, y, fltWidthHeading, fltRectHeight);
         m_objCurrentPage.Canvas.DrawTextBox(strCaption, textFont, null, backgroundBrush, x + fltWidthHeading + fltMarginWidth, y + fltMarginHeight,
             fltHeightCaption, fltTextHeight, 0, (O2S.Components.PDF4NET.Graphics.Shapes.TextAlign)10, true, 0);
-        m_objCurrentPage.Canvas.DrawRectangle(frontPen, y, x + fltWidthHeading, fltWidthCaption, fltRectHeight);
+        m_objCurrentPage.Canvas.DrawRectangle(frontPen, x + fltWidthHeading, y, fltWidthCaption, fltRectHeight);
 
         // The next note starts directly below this row.
         this.m_fltVerticalPosition += fltRectHeight;

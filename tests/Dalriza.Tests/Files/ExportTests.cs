@@ -1,8 +1,10 @@
 using System;
 using System.Drawing;
 using System.Drawing.Printing;
+using System.Globalization;
 using System.IO;
 using System.Text;
+using System.Text.RegularExpressions;
 using Xunit;
 
 namespace Dalriza.Tests.Files
@@ -85,6 +87,14 @@ namespace Dalriza.Tests.Files
 			Assert.Contains("(Client)", text);
 			Assert.Contains("(placeOrder)", text);
 			Assert.Contains("/Subtype /Image", text);
+
+			// The diagram's picture is as wide as its page (in points, not 14 times smaller).
+			Match picture = Regex.Match(text, @"q ([\d.]+) 0 0 [\d.]+ [\d.]+ -?[\d.]+ cm /Im0 Do");
+			Assert.True(float.Parse(picture.Groups[1].Value, CultureInfo.InvariantCulture) > 400, picture.Value);
+			// The documentation's heading and caption boxes sit side by side on one row.
+			MatchCollection boxes = Regex.Matches(text, @"w ([\d.]+) ([\d.]+) [\d.]+ [\d.]+ re S");
+			Assert.Equal(boxes[0].Groups[2].Value, boxes[1].Groups[2].Value);
+			Assert.True(float.Parse(boxes[1].Groups[1].Value, CultureInfo.InvariantCulture) > float.Parse(boxes[0].Groups[1].Value, CultureInfo.InvariantCulture));
 		}
 
 		[Fact]
