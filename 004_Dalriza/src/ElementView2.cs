@@ -311,6 +311,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			case Commands.SequenceDiagramFreeNoteInsert: return new FreeNote();
 			case Commands.SequenceDiagramAddSubDiagram: return new ReferenceMarkerModel();
 			case Commands.SequenceDiagramAddBlock: return new BlockStart();
+			case Commands.SequenceDiagramAddElseBlock: return new TextCaption();
 			case Commands.SequenceDiagramAddBlockEnd: return new BlockEnd();
 			case Commands.SequenceDiagramAddScenarioStart: return new DocumentedElement();
 			case Commands.SequenceDiagramAddTimerStart: return new TimerSet();
@@ -346,6 +347,8 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			element.Destination = (ElementData)lifelines[index + 1 < lifelines.Count ? index + 1 : Math.Max(0, index - 1)];
 		}
 		diagram.InsertElement(element, SelectionEnd(), true);
+		if (element is BlockEnd || element is IBlockTerminator)
+			diagram.Body.JoinInnermostBlock(element);
 		m_view.DiagramView.Select(m_view.GetMatchingElementUI(element));
 	}
 

@@ -162,9 +162,17 @@ public class Lifeline2 : LayoutElement
 		return (Rectangle)m_segments[key];
 	}
 
+	/// <summary>
+	/// Where the segment of an element ends: for a block, at the end or divider that closes it
+	/// (SequenceBody.FindEndpointAfter); else, and for a block left open, at the lifeline's bottom.
+	/// </summary>
 	public int GetSegmentBottom(LayoutElement element)
 	{
-		return m_bottom;
+		BlockStart block = element.Element as BlockStart;
+		BodyElementUI body = element.BodyUI;
+		ElementBase end = (block == null || body == null || body.ElementModel == null) ? null : body.ElementModel.FindEndpointAfter(block);
+		DiagramElementUI endView = end == null ? null : body.GetMatchingElementUI(end);
+		return endView == null ? m_bottom : endView.DiagramRectangle.Top;
 	}
 
 	/// <summary>

@@ -14,6 +14,21 @@ public class OperationShape : GuidelinedElementUI
     protected bool isPinned;
     protected Point referenceOrigin;
 
+    static OperationShape()
+    {
+        DefaultActiveLength = Colour.Create(0.25, Colour.INCH);
+        DefaultPassiveLength = Colour.Create(0.125, Colour.INCH);
+    }
+
+    /// <summary>
+    /// Once the lifelines have their range, the block reserves its segment, which its brace then marks.
+    /// </summary>
+    public override void PostLayoutProcessing(Rectangle parent)
+    {
+        base.PostLayoutProcessing(parent);
+        PerformSegmentReservation();
+    }
+
     public override void Draw(Graphics g, Rectangle clip)
     {
         base.Draw(g, clip);

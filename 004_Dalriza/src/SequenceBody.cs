@@ -210,6 +210,25 @@ public partial class SequenceBody : DiagramElement
 	}
 
 	/// <summary>
+	/// Puts a block's end or divider on the lifeline of the innermost block still open before it, the one it
+	/// then closes or divides; with no block open before it, it keeps its lifeline.
+	/// </summary>
+	public void JoinInnermostBlock(ElementBase element)
+	{
+		ElementData source = element.Source;
+		for (int location = OModelElements.IndexOf(element) - 1; location >= 0; location--)
+		{
+			BlockStart block = OModelElements[location] as BlockStart;
+			if (block == null || block is IBlockTerminator)
+				continue;
+			element.Source = block.Source;
+			if (FindStartBefore((IBlockSourceProvider)element) == block)
+				return;
+		}
+		element.Source = source;
+	}
+
+	/// <summary>
 	/// Builds a buffer from the elements, deep-copies them through a fresh mapper when cloning,
 	/// optionally records an undoable insert, then inserts at location.
 	/// </summary>

@@ -350,6 +350,7 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 		factory.RegisterMapping(StringDecoder.DecodeString("\u001D/..?(\t?=7?4."), typeof(ElementStripLayout));
 		factory.RegisterMapping(typeof(TextCaption), typeof(ReservedSegment));
 		factory.RegisterMapping(typeof(BlockStart), typeof(OperationShape));
+		factory.RegisterMapping(typeof(BlockEnd), typeof(BlockEndView));
 		factory.RegisterMapping(typeof(Attribute2), typeof(AttributeShape));
 		factory.RegisterMapping(typeof(FrameElement), typeof(FrameElementView));
 		factory.RegisterMapping(typeof(DocumentedElement), typeof(BraceElementView));

@@ -214,6 +214,10 @@ namespace SequenceDiagramEditor
 			diagramChangeElementType.SharedProps.Caption = "&Change Element Type...";
 			this.m_toolbarsManager.Tools.Add(diagramChangeElementType);
 			diagramMenu.Tools.AddTool("DiagramChangeElementType");
+			ButtonTool diagramAddElseBlock = new ButtonTool("SequenceDiagramAddElseBlock");
+			diagramAddElseBlock.SharedProps.Caption = "E&lse Block";
+			this.m_toolbarsManager.Tools.Add(diagramAddElseBlock);
+			diagramMenu.Tools.AddTool("SequenceDiagramAddElseBlock");
 			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
 			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpSendFeedback", "HelpAbout" });

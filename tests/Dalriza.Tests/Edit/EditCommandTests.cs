@@ -188,6 +188,39 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
+		public void ABlocksElseAndEndJoinItsLifelineAndItsBraceRunsDownToEach()
+		{
+			using (ElementView2 window = OpenDiagram())
+			{
+				Select(window, m_call);
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramAddBlock));
+				BlockStart block = (BlockStart)Body[1];
+				Select(window, m_action);
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramAddElseBlock));
+				TextCaption divider = (TextCaption)Body[3];
+				Select(window, m_server);
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramAddBlockEnd));
+				BlockEnd end = (BlockEnd)Body[5];
+
+				// the block stands on the client; the else and the end were added beside the server's elements
+				Assert.Same(m_client, divider.Source);
+				Assert.Same(m_client, end.Source);
+				Assert.Same(divider, m_diagram.Body.FindEndpointAfter(block));
+				Assert.Same(end, m_diagram.Body.FindEndpointAfter(divider));
+				Assert.Same(block, end.Start);
+
+				Lifeline2 client = window.DiagramView.BodyUI.FindLifeline(m_client);
+				DiagramElementUI blockView = window.DiagramView.GetMatchingElementUI(block);
+				DiagramElementUI dividerView = window.DiagramView.GetMatchingElementUI(divider);
+				DiagramElementUI endView = window.DiagramView.GetMatchingElementUI(end);
+				Assert.True(endView != null && endView.IsDisplayable, "the end is drawn");
+				Assert.NotEqual(Rectangle.Empty, client.GetReservedSegment(true, blockView));
+				Assert.Equal(dividerView.DiagramRectangle.Top, client.GetSegmentBottom(blockView));
+				Assert.Equal(endView.DiagramRectangle.Top, client.GetSegmentBottom(dividerView));
+			}
+		}
+
+		[Fact]
 		public void UndoAndRedoGoOneStepAtATime()
 		{
 			using (ElementView2 window = OpenDiagram())
