@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Drawing;
 using System.Reflection;
 using System.Windows.Forms;
 using Dalriza.Tests.Shell;
@@ -62,6 +63,98 @@ namespace Dalriza.Tests.Edit
 			}
 			Assert.IsType<ActionElement>(after[0]);
 			Assert.True(cutEnabled, "the new action is selected in the view: Cut is enabled");
+		}
+
+		private static void Send(Control control, string handler, EventArgs e)
+		{
+			MethodInfo method = typeof(Control).GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic);
+			method.Invoke(control, new object[] {e});
+		}
+
+		/// <summary>
+		/// Runs the program with a new model and calls the step once with its window and its diagram window, then closes it.
+		/// </summary>
+		private static void WithTheDiagramWindow(Action<DiagramEditorForm, ElementView2> step)
+		{
+			bool ran = false;
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						step(window, (ElementView2)window.ActiveMdiChild);
+						window.Close();
+						return;
+					}
+				}
+			});
+			Assert.True(ran);
+		}
+
+		[Fact]
+		public void RenameEditsTheSelectedLifelinesNameInPlaceAndUndoPutsItBack()
+		{
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			string shown = null;
+			string renamed = null;
+			string afterUndo = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(client));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+				TextBox editor = (TextBox)view.DiagramView.Controls[0];
+				shown = editor.Text;
+				editor.Text = "Customer";
+				Send(editor, "OnKeyDown", new KeyEventArgs(Keys.Return));
+				renamed = client.Name;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				afterUndo = client.Name;
+			});
+
+			Assert.Equal("Client", shown);
+			Assert.Equal("Customer", renamed);
+			Assert.Equal("Client", afterUndo);
+		}
+
+		[Fact]
+		public void WithTheDocumentationTipsToolCheckedThePointerOverALifelineShowsItsDocumentation()
+		{
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			client.Documentation = "places the orders";
+			string before = "";
+			string after = null;
+			bool afterUnchecking = true;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				DiagramView2 diagram = view.DiagramView;
+				Point head = diagram.ConvertLogicalToClient(diagram.GetMatchingElementUI(client).DiagramRectangle.Location);
+				MouseEventArgs over = new MouseEventArgs(MouseButtons.None, 0, head.X + 5, head.Y + 5, 0);
+				MouseEventArgs away = new MouseEventArgs(MouseButtons.None, 0, 5, diagram.Height - 5, 0);
+				Send(diagram, "OnMouseMove", over);
+				before = diagram.DataTipText;
+				Send(diagram, "OnMouseMove", away);
+				ToolStripMenuItem tool = ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewElementDocumentationTips");
+				tool.PerformClick();
+				Send(diagram, "OnMouseMove", over);
+				after = diagram.DataTipText;
+				Send(diagram, "OnMouseMove", away);
+				tool.PerformClick();
+				Send(diagram, "OnMouseMove", over);
+				afterUnchecking = view.MainDiagram.Diagram.ShowDocumentationTips || tool.Checked || diagram.DataTipText != null;
+			});
+
+			Assert.Null(before);
+			Assert.Equal("places the orders", after);
+			Assert.False(afterUnchecking, "unchecking the tool turns the tips off");
 		}
 
 		[Fact]
@@ -209,6 +302,165 @@ namespace Dalriza.Tests.Edit
 			});
 
 			Assert.IsType<BlankEditorPanel>(shown);
+		}
+
+		private static int Dark(Bitmap bitmap, int left, int top, int right, int bottom)
+		{
+			int dark = 0;
+			for (int x = left; x <= right; x++)
+			{
+				for (int y = top; y <= bottom; y++)
+				{
+					if (bitmap.GetPixel(x, y).GetBrightness() < 0.3f)
+						dark++;
+				}
+			}
+			return dark;
+		}
+
+		[Fact]
+		public void EachMessageKindFromTheDiagramMenuIsDrawnAsItsKind()
+		{
+			string[] tools = new string[] {"SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage",
+				"SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage"};
+			bool ran = false;
+			int[] line = new int[tools.Length];
+			int[] head = new int[tools.Length];
+			int[] cross = new int[tools.Length];
+			int length = 0;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						ElementView2 view = (ElementView2)window.ActiveMdiChild;
+						foreach (string name in new string[] {"Client", "Server"})
+						{
+							ObjectElement lifeline = new ObjectElement();
+							lifeline.Name = name;
+							view.MainDiagram.Diagram.AddHeaderElement(lifeline);
+						}
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
+						foreach (string tool in tools)
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
+						view.DiagramView.DiagramView.Clear();
+						Rectangle extent = view.DiagramView.DiagramExtent;
+						using (Bitmap bitmap = new Bitmap(extent.Width, extent.Height))
+						{
+							using (Graphics graphics = Graphics.FromImage(bitmap))
+								view.DiagramView.RenderDiagram(graphics);
+							for (int i = 0; i < tools.Length; i++)
+							{
+								// the row of the line: its black pixels, those inside the arrow head, those right of the lifeline (a cross)
+								Rectangle area = view.DiagramView.GetMatchingElementUI((DiagramElement)view.MainDiagram.Diagram.Body.SubElements[i]).DiagramRectangle;
+								length = area.Width - 20;
+								int y = area.Top;
+								for (int row = area.Top; row <= area.Bottom; row++)
+								{
+									if (Dark(bitmap, area.Left + 10, row, area.Right - 10, row) > Dark(bitmap, area.Left + 10, y, area.Right - 10, y))
+										y = row;
+								}
+								line[i] = Dark(bitmap, area.Left + 10, y, area.Right - 10, y);
+								head[i] = Dark(bitmap, area.Right - 5, y - 1, area.Right - 3, y - 1) + Dark(bitmap, area.Right - 5, y + 1, area.Right - 3, y + 1);
+								cross[i] = Dark(bitmap, area.Right + 2, y - 4, area.Right + 4, y + 4);
+							}
+						}
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(ran);
+			bool[] dashed = new bool[] {false, false, true, true, false};
+			bool[] filledHead = new bool[] {true, false, false, false, false};
+			bool[] crossed = new bool[] {false, false, false, false, true};
+			for (int i = 0; i < tools.Length; i++)
+			{
+				Assert.True(dashed[i] == (line[i] < length * 3 / 4), tools[i] + ": dashed " + dashed[i] + " (" + line[i] + " of " + length + ")");
+				Assert.True(filledHead[i] == (head[i] > 2), tools[i] + ": filled head " + filledHead[i] + " (" + head[i] + ")");
+				Assert.True(crossed[i] == (cross[i] > 2), tools[i] + ": a cross at the lifeline " + crossed[i] + " (" + cross[i] + ")");
+			}
+		}
+
+		/// <summary>
+		/// The black pixels the diagram window paints in an element's area.
+		/// </summary>
+		private static int DarkIn(ElementView2 view, DiagramElement element)
+		{
+			Rectangle extent = view.DiagramView.DiagramExtent;
+			Rectangle area = Rectangle.Intersect(extent, view.DiagramView.GetMatchingElementUI(element).DiagramRectangle);
+			using (Bitmap bitmap = new Bitmap(extent.Width, extent.Height))
+			{
+				using (Graphics graphics = Graphics.FromImage(bitmap))
+					view.DiagramView.RenderDiagram(graphics);
+				return area.IsEmpty ? 0 : Dark(bitmap, area.Left, area.Top, area.Right - 1, area.Bottom - 1);
+			}
+		}
+
+		[Fact]
+		public void AMessagesAndAScenariosNameTypedInTheirPagesIsDrawnAndPrinted()
+		{
+			bool ran = false;
+			Form typedIn = null;
+			int[] before = new int[2];
+			int[] after = new int[2];
+			ArrayList notes = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && (input != typedIn))
+					{
+						typedIn = input;
+						if (input.Page is MessageEditPage)
+							input.Controls.Find("TransitionNameEditor", true)[0].Text = "placeOrder";
+						else
+							((Control)typeof(DocumentedElementEditor).GetField("TitleEdit", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(input.Page)).Text = "Ordering";
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							foreach (string name in new string[] {"Client", "Server"})
+							{
+								ObjectElement lifeline = new ObjectElement();
+								lifeline.Name = name;
+								view.MainDiagram.Diagram.AddHeaderElement(lifeline);
+							}
+							string[] tools = new string[] {"SequenceDiagramAddMessage", "SequenceDiagramAddScenarioStart"};
+							for (int i = 0; i < tools.Length; i++)
+							{
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tools[i]).PerformClick();
+								DiagramElement added = (DiagramElement)view.MainDiagram.Diagram.Body.SubElements[i];
+								before[i] = DarkIn(view, added);
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+								view.DiagramView.DiagramView.Clear();
+								after[i] = DarkIn(view, added);
+							}
+							notes = view.DiagramView.BodyUI.GetBodies();
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(after[0] > before[0] + 20, "the message's name is drawn (" + before[0] + ", then " + after[0] + " black pixels)");
+			Assert.True(after[1] > before[1] + 20, "the scenario's title is drawn (" + before[1] + ", then " + after[1] + " black pixels)");
+			Assert.Equal("Ordering", ((BodyDocumentationNote)notes[0]).Title);
 		}
 	
 
