@@ -477,6 +477,14 @@ public partial class BodyElementUI : DiagramElementUI
 	}
 
 	/// <summary>
+	/// An insertion position is drawn across the body as across a flow element that holds others.
+	/// </summary>
+	protected override Point[] GetInsertionPositionLines(DiagramElementUI prevUI, DiagramElementUI nextUI)
+	{
+		return FlowElementUI.GetInsertionPositionLines(DiagramRectangle, this, prevUI, nextUI);
+	}
+
+	/// <summary>
 	/// A point above the middle of a shown element is an insertion position before it (the body's
 	/// elements run downwards, as within a flow element).
 	/// </summary>

@@ -245,6 +245,7 @@ public partial class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 			e.Graphics.TranslateTransform(-m_scroll.X, -m_scroll.Y);
 			e.Graphics.ScaleTransform(m_zoom, m_zoom);
 			RenderDiagram(e.Graphics);
+			PaintInsertionPosition(e.Graphics);
 			if (m_dropGuide != null && m_dropGuide.Length > 1)
 			{
 				using (Pen pen = new Pen(DiagramElementUI.DropIndicatorColor, 2))

@@ -1,9 +1,10 @@
 using Dalriza.SDB.Sequence;
 
 /// <summary>
-/// Where an element goes in: an insertion position in an area of the diagram.
+/// Where an element goes in: an insertion position in an area of the diagram. Positions compare by their
+/// location (the diagram view's insertion point is one).
 /// </summary>
-public sealed class DropTarget
+public sealed class DropTarget : IComparableMatch
 {
 	public static readonly DropTarget None = new DropTarget(-1, InsertionPositionArea.Body);
 
@@ -29,6 +30,16 @@ public sealed class DropTarget
 	public bool IsNone
 	{
 		get {return m_location < 0;}
+	}
+
+	public int CompareTo(object obj)
+	{
+		return m_location.CompareTo(((DropTarget)obj).m_location);
+	}
+
+	public bool Matches(IComparableMatch other)
+	{
+		return Equals(other);
 	}
 
 	public override bool Equals(object obj)

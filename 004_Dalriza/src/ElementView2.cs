@@ -229,11 +229,41 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 					delegate { SetOrder(body, before); return false; }, delegate { SetOrder(body, after); return false; }), true);
 				return true;
 		}
+		Keys key = GetInsertionPointKey(command);
+		if (key != Keys.None)
+			return m_view.MoveInsertionPoint(key);
 		ElementBase newElement = CreateElement(command);
 		if (newElement == null || m_node == null)
 			return false;
 		InsertAtSelection(newElement);
 		return true;
+	}
+
+	/// <summary>
+	/// The key an insertion point command of the Edit menu stands for (with Shift for an Extend one), or None.
+	/// </summary>
+	private static Keys GetInsertionPointKey(Commands command)
+	{
+		switch (command)
+		{
+			case Commands.EditIPMoveLeft: return Keys.Left;
+			case Commands.EditIPMoveRight: return Keys.Right;
+			case Commands.EditIPMoveUp: return Keys.Up;
+			case Commands.EditIPMoveDown: return Keys.Down;
+			case Commands.EditIPMovePageUp: return Keys.PageUp;
+			case Commands.EditIPMovePageDown: return Keys.PageDown;
+			case Commands.EditIPMoveHome: return Keys.Home;
+			case Commands.EditIPMoveEnd: return Keys.End;
+			case Commands.EditIPMoveLeftExtend: return Keys.Left | Keys.Shift;
+			case Commands.EditIPMoveRightExtend: return Keys.Right | Keys.Shift;
+			case Commands.EditIPMoveUpExtend: return Keys.Up | Keys.Shift;
+			case Commands.EditIPMoveDownExtend: return Keys.Down | Keys.Shift;
+			case Commands.EditIPMovePageUpExtend: return Keys.PageUp | Keys.Shift;
+			case Commands.EditIPMovePageDownExtend: return Keys.PageDown | Keys.Shift;
+			case Commands.EditIPMoveHomeExtend: return Keys.Home | Keys.Shift;
+			case Commands.EditIPMoveEndExtend: return Keys.End | Keys.Shift;
+		}
+		return Keys.None;
 	}
 
 	/// <summary>
@@ -270,9 +300,9 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 	}
 
 	/// <summary>
-	/// Puts a new element into the body after the selection (at the end when no body element is
-	/// selected), undoably, on the selected lifeline (or the selected element's) and the one right of it,
-	/// and selects its view.
+	/// Puts a new element into the body at the insertion point (which then follows it) or after the selection
+	/// (at the end when no body element is selected), undoably, on the selected lifeline (or the selected
+	/// element's) and the one right of it, and selects its view.
 	/// </summary>
 	private void InsertAtSelection(ElementBase element)
 	{
@@ -294,15 +324,24 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			element.Source = source;
 			element.Destination = (ElementData)lifelines[index + 1 < lifelines.Count ? index + 1 : Math.Max(0, index - 1)];
 		}
-		diagram.InsertElement(element, SelectionEnd(), true);
+		int location = SelectionEnd();
+		diagram.InsertElement(element, location, true);
 		m_view.DiagramView.Select(m_view.GetMatchingElementUI(element));
+		if (m_view.InsertionPosition != null)
+		{
+			DropTarget after = new DropTarget(location + element.TotalInsertionPositions, InsertionPositionArea.Body);
+			m_view.SetCurrentInsertionPosition(after);
+			m_view.SetPivotInsertionPosition(after);
+		}
 	}
 
 	/// <summary>
-	/// The insertion position right after the last selected body element, or -1 (the end).
+	/// The insertion point, else the insertion position right after the last selected body element, or -1 (the end).
 	/// </summary>
 	private int SelectionEnd()
 	{
+		if (m_view.InsertionPosition != null)
+			return ((DropTarget)m_view.GetCurrentInsertionPosition()).Location;
 		SequenceBody body = m_node.Diagram.Body;
 		int location = -1;
 		foreach (DiagramElement selected in m_view.DiagramView.GetElements())

@@ -176,22 +176,31 @@ public class FlowElementUI : DiagramElementUI, IDataTipProvider
 
     protected override Point[] GetInsertionPositionLines(DiagramElementUI prevUI, DiagramElementUI nextUI)
     {
-        int left = DiagramRectangle.Left;
-        int right = DiagramRectangle.Right;
+        return GetInsertionPositionLines(DiagramRectangle, ElementModel(), prevUI, nextUI);
+    }
+
+    /// <summary>
+    /// The lines of the insertion position between two flow elements across an area of the body (a flow
+    /// element's that holds others, or the body's own).
+    /// </summary>
+    public static Point[] GetInsertionPositionLines(Rectangle area, BodyElementUI body, DiagramElementUI prevUI, DiagramElementUI nextUI)
+    {
+        int left = area.Left;
+        int right = area.Right;
 
         if(prevUI == null && nextUI != null)
         {
-            int top = DiagramRectangle.Top;
+            int top = area.Top;
             return new Point[] { new Point(left, top), new Point(right, top) };
         }
 
         if(nextUI == null)
         {
-            int bottom = DiagramRectangle.Bottom;
+            int bottom = area.Bottom;
             return new Point[] { new Point(left, bottom), new Point(right, bottom) };
         }
 
-        int halfSpacing = ElementModel().GetGuidelineSpacing() / 2;
+        int halfSpacing = body.GetGuidelineSpacing() / 2;
 
         if(BodyElementUI.AreOnSharedGuideline((FlowElementUI)prevUI, (FlowElementUI)nextUI))
         {

@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Windows.Forms;
 
 using Infragistics.Win.UltraWinToolbars;
@@ -110,6 +111,20 @@ namespace SequenceDiagramEditor
 			ButtonTool editRename = new ButtonTool("EditRename");
 			editRename.SharedProps.Caption = "Rena&me";
 			editRename.SharedProps.Shortcut = Shortcut.F2;
+			PopupMenuTool editInsertionPointMenu = new PopupMenuTool("EditInsertionPointMenu");
+			editInsertionPointMenu.SharedProps.Caption = "Insertion &Point";
+			ArrayList editInsertionPointTools = new ArrayList();
+			foreach (string[] move in new string[][] {
+				new string[] { "Left", "&Left" }, new string[] { "Right", "&Right" }, new string[] { "Up", "&Up" }, new string[] { "Down", "&Down" },
+				new string[] { "PageUp", "Page U&p" }, new string[] { "PageDown", "Page Dow&n" }, new string[] { "Home", "&Home" }, new string[] { "End", "&End" } })
+			{
+				ButtonTool moveTool = new ButtonTool("EditIPMove" + move[0]);
+				moveTool.SharedProps.Caption = "Move " + move[1];
+				ButtonTool extendTool = new ButtonTool("EditIPMove" + move[0] + "Extend");
+				extendTool.SharedProps.Caption = "Extend " + move[1].Replace("&", "");
+				editInsertionPointTools.Add(moveTool);
+				editInsertionPointTools.Add(extendTool);
+			}
 			ButtonTool viewInputForm = new ButtonTool("ViewInputForm");
 			viewInputForm.SharedProps.Caption = "&Input Form...";
 			ButtonTool diagramAddMessage = new ButtonTool("SequenceDiagramAddMessage");
@@ -211,8 +226,14 @@ namespace SequenceDiagramEditor
 				viewDiagramExplorer, viewClassifierExplorer, viewElementDocumentationTips,
 				windowNewApplicationWindow, cascadeWindows,
 				helpHelp, helpContents, helpIndex, helpSendFeedback, helpAbout});
+			this.m_toolbarsManager.Tools.Add(editInsertionPointMenu);
+			this.m_toolbarsManager.Tools.AddRange((ToolBase[])editInsertionPointTools.ToArray(typeof(ToolBase)));
+			foreach (ToolBase tool in editInsertionPointTools)
+			{
+				editInsertionPointMenu.Tools.AddTool(tool.Key);
+			}
 			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileExit" });
-			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "EditRename", "ViewInputForm", "EditFind", "EditReplace" });
+			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "EditRename", "EditInsertionPointMenu", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
 			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
 			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer", "ViewElementDocumentationTips" });

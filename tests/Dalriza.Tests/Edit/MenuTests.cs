@@ -158,6 +158,40 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
+		public void TheKeysMoveTheInsertionPointWhereTheDiagramMenusAddsGoInAndAnExtendToolSelectsWhatItPasses()
+		{
+			ArrayList order = null;
+			ArrayList selected = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				EditContext diagram = view.MainDiagram.Diagram;
+				ObjectElement client = new ObjectElement();
+				ObjectElement server = new ObjectElement();
+				diagram.AddHeaderElement(client);
+				diagram.AddHeaderElement(server);
+				CallMessage call = new CallMessage();
+				call.Source = client;
+				call.Destination = server;
+				ActionElement action = new ActionElement();
+				action.Source = server;
+				diagram.AddBodyElement(call);
+				diagram.AddBodyElement(action);
+				Send(view.DiagramView, "OnKeyDown", new KeyEventArgs(Keys.End));
+				Send(view.DiagramView, "OnKeyDown", new KeyEventArgs(Keys.Up));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddFlowNote").PerformClick();
+				order = new ArrayList(diagram.Body.SubElements);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditIPMoveHomeExtend").PerformClick();
+				selected = view.DiagramView.DiagramView.GetElements();
+			});
+
+			Assert.IsType<CallMessage>(order[0]);
+			Assert.IsType<NoteElement2>(order[1]);
+			Assert.IsType<ActionElement>(order[2]);
+			Assert.Equal(new object[] {order[1], order[0]}, selected.ToArray());
+		}
+
+		[Fact]
 		public void TheInputFormWithNothingSelectedAddsALifelineNamedAsTypedAndUndoTakesItOut()
 		{
 			bool ran = false;
