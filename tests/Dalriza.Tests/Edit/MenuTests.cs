@@ -337,5 +337,352 @@ namespace Dalriza.Tests.Edit
 
 			Assert.IsType<BlankEditorPanel>(shown);
 		}
+
+		private static int Dark(Bitmap bitmap, int left, int top, int right, int bottom)
+		{
+			int dark = 0;
+			for (int x = left; x <= right; x++)
+			{
+				for (int y = top; y <= bottom; y++)
+				{
+					if (bitmap.GetPixel(x, y).GetBrightness() < 0.3f)
+						dark++;
+				}
+			}
+			return dark;
+		}
+
+		[Fact]
+		public void EachMessageKindFromTheDiagramMenuIsDrawnAsItsKind()
+		{
+			string[] tools = new string[] {"SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage",
+				"SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage"};
+			bool ran = false;
+			int[] line = new int[tools.Length];
+			int[] head = new int[tools.Length];
+			int[] cross = new int[tools.Length];
+			int length = 0;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						ElementView2 view = (ElementView2)window.ActiveMdiChild;
+						foreach (string name in new string[] {"Client", "Server"})
+						{
+							ObjectElement lifeline = new ObjectElement();
+							lifeline.Name = name;
+							view.MainDiagram.Diagram.AddHeaderElement(lifeline);
+						}
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
+						foreach (string tool in tools)
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
+						view.DiagramView.DiagramView.Clear();
+						Rectangle extent = view.DiagramView.DiagramExtent;
+						using (Bitmap bitmap = new Bitmap(extent.Width, extent.Height))
+						{
+							using (Graphics graphics = Graphics.FromImage(bitmap))
+								view.DiagramView.RenderDiagram(graphics);
+							for (int i = 0; i < tools.Length; i++)
+							{
+								// the row of the line: its black pixels, those inside the arrow head, those right of the lifeline (a cross)
+								Rectangle area = view.DiagramView.GetMatchingElementUI((DiagramElement)view.MainDiagram.Diagram.Body.SubElements[i]).DiagramRectangle;
+								length = area.Width - 20;
+								int y = area.Top;
+								for (int row = area.Top; row <= area.Bottom; row++)
+								{
+									if (Dark(bitmap, area.Left + 10, row, area.Right - 10, row) > Dark(bitmap, area.Left + 10, y, area.Right - 10, y))
+										y = row;
+								}
+								line[i] = Dark(bitmap, area.Left + 10, y, area.Right - 10, y);
+								head[i] = Dark(bitmap, area.Right - 5, y - 1, area.Right - 3, y - 1) + Dark(bitmap, area.Right - 5, y + 1, area.Right - 3, y + 1);
+								cross[i] = Dark(bitmap, area.Right + 2, y - 4, area.Right + 4, y + 4);
+							}
+						}
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(ran);
+			bool[] dashed = new bool[] {false, false, true, true, false};
+			bool[] filledHead = new bool[] {true, false, false, false, false};
+			bool[] crossed = new bool[] {false, false, false, false, true};
+			for (int i = 0; i < tools.Length; i++)
+			{
+				Assert.True(dashed[i] == (line[i] < length * 3 / 4), tools[i] + ": dashed " + dashed[i] + " (" + line[i] + " of " + length + ")");
+				Assert.True(filledHead[i] == (head[i] > 2), tools[i] + ": filled head " + filledHead[i] + " (" + head[i] + ")");
+				Assert.True(crossed[i] == (cross[i] > 2), tools[i] + ": a cross at the lifeline " + crossed[i] + " (" + cross[i] + ")");
+			}
+		}
+
+		/// <summary>
+		/// The black pixels the diagram window paints in an element's area.
+		/// </summary>
+		private static int DarkIn(ElementView2 view, DiagramElement element)
+		{
+			Rectangle extent = view.DiagramView.DiagramExtent;
+			Rectangle area = Rectangle.Intersect(extent, view.DiagramView.GetMatchingElementUI(element).DiagramRectangle);
+			using (Bitmap bitmap = new Bitmap(extent.Width, extent.Height))
+			{
+				using (Graphics graphics = Graphics.FromImage(bitmap))
+					view.DiagramView.RenderDiagram(graphics);
+				return area.IsEmpty ? 0 : Dark(bitmap, area.Left, area.Top, area.Right - 1, area.Bottom - 1);
+			}
+		}
+
+		[Fact]
+		public void AMessagesAndAScenariosNameTypedInTheirPagesIsDrawnAndPrinted()
+		{
+			bool ran = false;
+			Form typedIn = null;
+			int[] before = new int[2];
+			int[] after = new int[2];
+			ArrayList notes = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && (input != typedIn))
+					{
+						typedIn = input;
+						if (input.Page is MessageEditPage)
+							input.Controls.Find("TransitionNameEditor", true)[0].Text = "placeOrder";
+						else
+							((Control)typeof(DocumentedElementEditor).GetField("TitleEdit", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(input.Page)).Text = "Ordering";
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							foreach (string name in new string[] {"Client", "Server"})
+							{
+								ObjectElement lifeline = new ObjectElement();
+								lifeline.Name = name;
+								view.MainDiagram.Diagram.AddHeaderElement(lifeline);
+							}
+							string[] tools = new string[] {"SequenceDiagramAddMessage", "SequenceDiagramAddScenarioStart"};
+							for (int i = 0; i < tools.Length; i++)
+							{
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tools[i]).PerformClick();
+								DiagramElement added = (DiagramElement)view.MainDiagram.Diagram.Body.SubElements[i];
+								before[i] = DarkIn(view, added);
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+								view.DiagramView.DiagramView.Clear();
+								after[i] = DarkIn(view, added);
+							}
+							notes = view.DiagramView.BodyUI.GetBodies();
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(after[0] > before[0] + 20, "the message's name is drawn (" + before[0] + ", then " + after[0] + " black pixels)");
+			Assert.True(after[1] > before[1] + 20, "the scenario's title is drawn (" + before[1] + ", then " + after[1] + " black pixels)");
+			Assert.Equal("Ordering", ((BodyDocumentationNote)notes[0]).Title);
+		}
+	
+
+		[Fact]
+		public void TheInputFormOfAFreeNoteIsTheNotePageAndTheTextTypedThereIsTheNotes()
+		{
+			bool ran = false;
+			object shown = null;
+			FreeNote note = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && (shown == null))
+					{
+						shown = input.Page;
+						foreach (Control control in input.Page.Controls)
+						{
+							if (control is TextBox)
+							{
+								control.Text = "cached";
+							}
+						}
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							note = (FreeNote)((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram.Body.SubElements[0];
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.IsType<NoteInputForm>(shown);
+			Assert.Equal("cached", note.Text);
+		}
+	
+
+		[Fact]
+		public void ANewDiagramFromATemplateStartsWithCopiesOfItsLifelinesAndWithoutHeaderOnlyOfItsBody()
+		{
+			bool ran = false;
+			int dialogs = 0;
+			EditContext template = null;
+			ArrayList made = new ArrayList();
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if (form.Visible && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
+					{
+						// the template chooser: the first diagram
+						((ListBox)form.Controls[0]).SelectedIndex = 0;
+						((Button)form.AcceptButton).PerformClick();
+						return;
+					}
+
+					NewItemDialog dialog = form as NewItemDialog;
+					if ((dialog != null) && dialog.Visible && (dialog.Tag == null))
+					{
+						dialog.Tag = ++dialogs;
+						dialog.BeginInvoke(new MethodInvoker(delegate
+						{
+							BindingFlags field = BindingFlags.NonPublic | BindingFlags.Instance;
+							((Button)typeof(NewItemDialog).GetField("selectTemplateButton", field).GetValue(dialog)).PerformClick();
+							((RadioButton)typeof(NewItemDialog).GetField("secondChoiceRadioButton", field).GetValue(dialog)).Checked = dialogs == 2;
+							((Button)dialog.AcceptButton).PerformClick();
+						}));
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							template = ((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram;
+							ObjectElement client = new ObjectElement();
+							client.Name = "Client";
+							template.AddHeaderElement(client);
+							ActionElement action = new ActionElement();
+							action.Source = client;
+							template.AddBodyElement(action);
+							for (int i = 0; i < 2; i++)
+							{
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileNewSequenceDiagram").PerformClick();
+								made.Add(((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram);
+							}
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.Equal(2, dialogs);
+			foreach (EditContext diagram in made)
+			{
+				Assert.NotSame(template, diagram);
+				ObjectElement lifeline = (ObjectElement)diagram.Header.SubElements[0];
+				Assert.NotSame(template.Header.SubElements[0], lifeline);
+				Assert.Equal("Client", lifeline.Name);
+			}
+			Assert.Equal(0, ((EditContext)made[0]).Body.SubElements.Count);
+			ActionElement copy = (ActionElement)((EditContext)made[1]).Body.SubElements[0];
+			Assert.NotSame(template.Body.SubElements[0], copy);
+			Assert.Same(((EditContext)made[1]).Header.SubElements[0], copy.Source);
+		}
+	
+
+		[Fact]
+		public void ChangeElementTypeMakesTheSelectedCallAReturnOnTheSameLifelinesAndUndoTakesTheCallBack()
+		{
+			bool ran = false;
+			bool chosen = false;
+			bool applied = false;
+			CallMessage call = new CallMessage();
+			object changed = null;
+			object undone = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if (form.Visible && !chosen && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
+					{
+						chosen = true;
+						((ListBox)form.Controls[0]).SelectedItem = "ReturnMessage";
+						((Button)form.AcceptButton).PerformClick();
+						return;
+					}
+
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && !applied)
+					{
+						applied = true;
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							EditContext diagram = view.MainDiagram.Diagram;
+							foreach (string name in new string[] {"Client", "Server"})
+							{
+								ObjectElement lifeline = new ObjectElement();
+								lifeline.Name = name;
+								diagram.AddHeaderElement(lifeline);
+							}
+							call.Source = (ElementData)diagram.Header.SubElements[0];
+							call.Destination = (ElementData)diagram.Header.SubElements[1];
+							diagram.AddBodyElement(call);
+							view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(call));
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramChangeElementType").PerformClick();
+							changed = diagram.Body.SubElements[0];
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+							undone = diagram.Body.SubElements[0];
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(applied);
+			ReturnMessage reply = Assert.IsType<ReturnMessage>(changed);
+			Assert.Same(call.Source, reply.Source);
+			Assert.Same(call.Destination, reply.Destination);
+			Assert.Same(call, undone);
+		}
 	}
 }
