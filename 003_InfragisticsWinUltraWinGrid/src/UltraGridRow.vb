@@ -416,13 +416,37 @@ Public Class UltraGridRow
 		End Get
 	End Property
 
+	''' <summary>
+	''' Whether the row is selected; a row of a grid is in (or leaves) the grid's Selected rows,
+	''' and the grid raises AfterSelectChange.
+	''' </summary>
 	Public Property Selected() As Boolean
 		Get
 			Return Me.selectedValue
 		End Get
 		Set(ByVal value As Boolean)
+			If value = Me.selectedValue Then
+				Return
+			End If
 			Me.selectedValue = value
+			Dim grid As UltraGrid = If(Me.Layout Is Nothing, Nothing, TryCast(Me.Layout.Grid, UltraGrid))
+			If grid Is Nothing Then
+				Return
+			End If
+			If value Then
+				grid.Selected.Rows.Add(Me)
+			Else
+				grid.Selected.Rows.Remove(Me)
+			End If
+			grid.FireEvent(GridEventIds.AfterSelectChange, New AfterSelectChangeEventArgs(GetType(UltraGridRow)))
+			grid.Invalidate()
 		End Set
+	End Property
+
+	Friend Overrides ReadOnly Property IsItemSelected() As Boolean
+		Get
+			Return Me.selectedValue
+		End Get
 	End Property
 
 	Friend ReadOnly Property IsActiveRow() As Boolean
@@ -680,7 +704,16 @@ Public Class UltraGridRow
 
 	Friend ReadOnly Property Appearance() As AppearanceBase
 
+	''' <summary>
+	''' Deletes the row's object from the list the row's collection shows (what the list
+	''' refuses is thrown to the caller).
+	''' </summary>
 	Friend Sub DeleteHelper()
+		Dim list As IList = Me.Band.GetList(Me.ParentRow)
+		If list Is Nothing OrElse Me.ListIndex < 0 OrElse Me.ListIndex >= list.Count OrElse Not list(Me.ListIndex) Is Me.ListObject Then
+			Throw New InvalidOperationException()
+		End If
+		list.RemoveAt(Me.ListIndex)
 	End Sub
 
 	Friend ReadOnly Property Fixed() As Boolean
@@ -730,18 +763,37 @@ Public Class UltraGridRow
 		Return Nothing
 	End Function
 
+	''' <summary>
+	''' The first, last, next or previous row of the row's collection, in the order the rows
+	''' are shown; Nothing past the ends.
+	''' </summary>
 	Friend Function GetSibling(ByVal last As SiblingRow, ByVal forward As Boolean, Optional ByVal value3 As Boolean = Nothing, Optional ByVal specialRows As IncludeRowTypes = Nothing) As UltraGridRow
+		Dim rows As RowsCollection = Me.parentCollectionValue
+		If rows Is Nothing OrElse rows.Count = 0 Then
+			Return Nothing
+		End If
+		Dim index As Integer = rows.IndexOf(Me)
+		Select Case last
+			Case SiblingRow.First
+				Return rows(0)
+			Case SiblingRow.Last
+				Return rows(rows.Count - 1)
+			Case SiblingRow.Next
+				Return If(index >= 0 AndAlso index + 1 < rows.Count, rows(index + 1), Nothing)
+			Case SiblingRow.Previous
+				Return If(index > 0, rows(index - 1), Nothing)
+		End Select
 		Return Nothing
 	End Function
 
 	Friend ReadOnly Property HasAppearance() As Boolean
 
 	Friend Function HasNextSibling(ByVal forward As Boolean, ByVal specialRows As Object, Optional ByVal specialRows2 As IncludeRowTypes = Nothing) As Boolean
-		Return Nothing
+		Return Not Me.GetSibling(SiblingRow.Next, forward) Is Nothing
 	End Function
 
 	Friend Function HasPrevSibling(ByVal forward As Boolean, ByVal specialRows As Object, Optional ByVal specialRows2 As IncludeRowTypes = Nothing) As Boolean
-		Return Nothing
+		Return Not Me.GetSibling(SiblingRow.Previous, forward) Is Nothing
 	End Function
 
 	Friend ReadOnly Property HeightInsideRowBorders() As Object

@@ -13,7 +13,7 @@ using Dalriza.SDB.Sequence;
 /// them layer by layer, and keeps the selection. Diagram units are hundredths of an inch, one
 /// to a pixel at 100% zoom.
 /// </summary>
-public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrollable
+public partial class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrollable
 {
 	private static readonly ZLayer[] s_paintOrder = new ZLayer[]
 	{
@@ -45,10 +45,11 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrol
 			m_factory = printer.ElementFactory;
 		m_background = new DiagramColor(Color.White);
 		m_background.Alpha = Alpha.Opaque;
-		m_defaultFont = new Font("Arial", 8.25f);
+		m_defaultFont = new Font(StringDecoder.DecodeString("\u001B(3;6"), 8.25f);
 		BackColor = Color.White;
 		DoubleBuffered = true;
 		m_selection.Changed += new EventHandler(SelectionChanged);
+		CreateControllers();
 	}
 
 	#region Diagram
@@ -244,6 +245,7 @@ public class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI, IScrol
 			e.Graphics.TranslateTransform(-m_scroll.X, -m_scroll.Y);
 			e.Graphics.ScaleTransform(m_zoom, m_zoom);
 			RenderDiagram(e.Graphics);
+			PaintInsertionPosition(e.Graphics);
 			if (m_dropGuide != null && m_dropGuide.Length > 1)
 			{
 				using (Pen pen = new Pen(DiagramElementUI.DropIndicatorColor, 2))

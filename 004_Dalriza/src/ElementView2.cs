@@ -60,6 +60,61 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 	}
 
 	/// <summary>
+	/// Offers the other kinds that the element's page makes; the page, opened for the kind chosen, puts a new
+	/// element of that kind in the element's place (undoably).
+	/// </summary>
+	public bool ChangeElementType(DiagramElementUI element)
+	{
+		ElementEditorBase page = (m_node == null || element == null) ? null : ElementEditForm.CreatePage(m_view, element);
+		if (page == null)
+			return false;
+		ArrayList itemTypes = new ArrayList();
+		ArrayList kinds = new ArrayList();
+		for (long itemType = 1; itemType <= LastItemType; itemType++)
+		{
+			Element2 kind = page.CreateElement(itemType);
+			if (kind != null && kind.GetType() != element.Element.GetType() && !kinds.Contains(kind.GetType().Name))
+			{
+				itemTypes.Add(itemType);
+				kinds.Add(kind.GetType().Name);
+			}
+		}
+		using (Form chooser = new Form())
+		using (ListBox list = new ListBox())
+		using (Button ok = new Button())
+		using (Button cancel = new Button())
+		{
+			chooser.Text = "Change Element Type";
+			chooser.FormBorderStyle = FormBorderStyle.FixedDialog;
+			chooser.StartPosition = FormStartPosition.CenterParent;
+			chooser.ShowInTaskbar = false;
+			chooser.ClientSize = new Size(216, 184);
+			list.SetBounds(8, 8, 200, 136);
+			list.Items.AddRange(kinds.ToArray());
+			ok.SetBounds(52, 152, 75, 24);
+			ok.Text = "OK";
+			ok.DialogResult = DialogResult.OK;
+			cancel.SetBounds(133, 152, 75, 24);
+			cancel.Text = "Cancel";
+			cancel.DialogResult = DialogResult.Cancel;
+			chooser.Controls.AddRange(new Control[] {list, ok, cancel});
+			chooser.AcceptButton = ok;
+			chooser.CancelButton = cancel;
+			if (chooser.ShowDialog(this) != DialogResult.OK || list.SelectedIndex < 0)
+			{
+				page.Dispose();
+				return true;
+			}
+			using (ElementEditForm form = new ElementEditForm(page, m_node.Diagram, element, (long)itemTypes[list.SelectedIndex]))
+				form.ShowDialog(this);
+		}
+		return true;
+	}
+
+	// The highest item type a page makes an element of (the views' ItemType numbers).
+	private const long LastItemType = 26;
+
+	/// <summary>
 	/// Puts the body's elements back in an order (undo and redo of bring to front / send to back).
 	/// </summary>
 	private void SetOrder(SequenceBody body, ArrayList order)
@@ -199,6 +254,13 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				return CopySelection(command == Commands.EditCut);
 			case Commands.EditPaste:
 				return PasteClipboard();
+			case Commands.EditRename:
+				return m_view.RenameSelection();
+			case Commands.ViewElementDocumentationTips:
+				if (m_node == null)
+					return false;
+				m_node.Diagram.ShowDocumentationTips = !m_node.Diagram.ShowDocumentationTips;
+				return true;
 			case Commands.ViewInputForm:
 				ArrayList selected = m_view.DiagramView.GetElements();
 				if (selected.Count == 0)
@@ -207,6 +269,9 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			case Commands.SequenceDiagramNextFreeNote:
 			case Commands.SequenceDiagramPreviousFreeNote:
 				return SelectFreeNote(command == Commands.SequenceDiagramNextFreeNote);
+			case Commands.DiagramChangeElementType:
+				ArrayList chosen = m_view.DiagramView.GetElements();
+				return chosen.Count == 1 && ChangeElementType(m_view.GetMatchingElementUI((DiagramElement)chosen[0]));
 			case Commands.DiagramBringToFront:
 			case Commands.DiagramSendToBack:
 				if (m_node == null)
@@ -225,6 +290,9 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 					delegate { SetOrder(body, before); return false; }, delegate { SetOrder(body, after); return false; }), true);
 				return true;
 		}
+		Keys key = GetInsertionPointKey(command);
+		if (key != Keys.None)
+			return m_view.MoveInsertionPoint(key);
 		ElementBase newElement = CreateElement(command);
 		if (newElement == null || m_node == null)
 			return false;
@@ -247,6 +315,33 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		if (note != null)
 			SelectFindObject(m_node, note.Element);
 		return true;
+	}
+
+	/// <summary>
+	/// The key an insertion point command of the Edit menu stands for (with Shift for an Extend one), or None.
+	/// </summary>
+	private static Keys GetInsertionPointKey(Commands command)
+	{
+		switch (command)
+		{
+			case Commands.EditIPMoveLeft: return Keys.Left;
+			case Commands.EditIPMoveRight: return Keys.Right;
+			case Commands.EditIPMoveUp: return Keys.Up;
+			case Commands.EditIPMoveDown: return Keys.Down;
+			case Commands.EditIPMovePageUp: return Keys.PageUp;
+			case Commands.EditIPMovePageDown: return Keys.PageDown;
+			case Commands.EditIPMoveHome: return Keys.Home;
+			case Commands.EditIPMoveEnd: return Keys.End;
+			case Commands.EditIPMoveLeftExtend: return Keys.Left | Keys.Shift;
+			case Commands.EditIPMoveRightExtend: return Keys.Right | Keys.Shift;
+			case Commands.EditIPMoveUpExtend: return Keys.Up | Keys.Shift;
+			case Commands.EditIPMoveDownExtend: return Keys.Down | Keys.Shift;
+			case Commands.EditIPMovePageUpExtend: return Keys.PageUp | Keys.Shift;
+			case Commands.EditIPMovePageDownExtend: return Keys.PageDown | Keys.Shift;
+			case Commands.EditIPMoveHomeExtend: return Keys.Home | Keys.Shift;
+			case Commands.EditIPMoveEndExtend: return Keys.End | Keys.Shift;
+		}
+		return Keys.None;
 	}
 
 	/// <summary>
@@ -273,6 +368,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			case Commands.SequenceDiagramFreeNoteInsert: return new FreeNote();
 			case Commands.SequenceDiagramAddSubDiagram: return new ReferenceMarkerModel();
 			case Commands.SequenceDiagramAddBlock: return new BlockStart();
+			case Commands.SequenceDiagramAddElseBlock: return new TextCaption();
 			case Commands.SequenceDiagramAddBlockEnd: return new BlockEnd();
 			case Commands.SequenceDiagramAddScenarioStart: return new DocumentedElement();
 			case Commands.SequenceDiagramAddTimerStart: return new TimerSet();
@@ -283,9 +379,9 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 	}
 
 	/// <summary>
-	/// Puts a new element into the body after the selection (at the end when no body element is
-	/// selected), undoably, on the selected lifeline (or the selected element's) and the one right of it,
-	/// and selects its view.
+	/// Puts a new element into the body at the insertion point (which then follows it) or after the selection
+	/// (at the end when no body element is selected), undoably, on the selected lifeline (or the selected
+	/// element's) and the one right of it, and selects its view.
 	/// </summary>
 	private void InsertAtSelection(ElementBase element)
 	{
@@ -307,15 +403,26 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			element.Source = source;
 			element.Destination = (ElementData)lifelines[index + 1 < lifelines.Count ? index + 1 : Math.Max(0, index - 1)];
 		}
-		diagram.InsertElement(element, SelectionEnd(), true);
+		int location = SelectionEnd();
+		diagram.InsertElement(element, location, true);
+		if (element is BlockEnd || element is IBlockTerminator)
+			diagram.Body.JoinInnermostBlock(element);
 		m_view.DiagramView.Select(m_view.GetMatchingElementUI(element));
+		if (m_view.InsertionPosition != null)
+		{
+			DropTarget after = new DropTarget(location + element.TotalInsertionPositions, InsertionPositionArea.Body);
+			m_view.SetCurrentInsertionPosition(after);
+			m_view.SetPivotInsertionPosition(after);
+		}
 	}
 
 	/// <summary>
-	/// The insertion position right after the last selected body element, or -1 (the end).
+	/// The insertion point, else the insertion position right after the last selected body element, or -1 (the end).
 	/// </summary>
 	private int SelectionEnd()
 	{
+		if (m_view.InsertionPosition != null)
+			return ((DropTarget)m_view.GetCurrentInsertionPosition()).Location;
 		SequenceBody body = m_node.Diagram.Body;
 		int location = -1;
 		foreach (DiagramElement selected in m_view.DiagramView.GetElements())
@@ -386,7 +493,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		ArrayList elements = m_view.DiagramView.GetElements();
 		if (elements.Count == 0)
 			return false;
-		CompositeAction action = new CompositeAction("Delete");
+		CompositeAction action = new CompositeAction(StringDecoder.DecodeString("\u001E?6?.?"));
 		ArrayList commands = new ArrayList();
 		foreach (DiagramElement element in elements)
 		{
@@ -398,7 +505,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				if (index >= 0)
 				{
 					diagram.Header.RemoveElement(lifeline);
-					commands.Add(new LifelineDeleteCommand(m_node, lifeline, index, "Delete"));
+					commands.Add(new LifelineDeleteCommand(m_node, lifeline, index, StringDecoder.DecodeString("\u001E?6?.?")));
 				}
 				continue;
 			}
@@ -408,7 +515,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			bool deleted = false;
 			object state = body.DeleteElement(element, ref deleted, true);
 			if (deleted)
-				commands.Add(new DeleteCommand(m_node, element, location, state, 10, "Delete"));
+				commands.Add(new DeleteCommand(m_node, element, location, state, 10, StringDecoder.DecodeString("\u001E?6?.?")));
 		}
 		foreach (ActionBase command in commands)
 			action.AddAction(command);

@@ -82,6 +82,21 @@ namespace SequenceDiagramEditor
 
 		// --------------------------------------------------------------------------
 		/// <summary>
+		/// The checked tools follow the diagram window that comes to the front (its documentation tips).
+		/// </summary>
+		protected override void OnMdiChildActivate(EventArgs e)
+		{
+			base.OnMdiChildActivate(e);
+			ElementView2 view = ActiveMdiChild as ElementView2;
+
+			if ((view != null) && (view.MainDiagram != null) && (m_toolbarsManager != null) && m_toolbarsManager.Tools.Exists("ViewElementDocumentationTips"))
+			{
+				((StateButtonTool)m_toolbarsManager.Tools["ViewElementDocumentationTips"]).Checked = view.MainDiagram.Diagram.ShowDocumentationTips;
+			}
+		} // OnMdiChildActivate
+
+		// --------------------------------------------------------------------------
+		/// <summary>
 		/// The File menu lists the recent files (the application's list, as it is when the menu opens).
 		/// </summary>
 		private void m_toolbarsManager_BeforeToolDropdown(object sender, BeforeToolDropdownEventArgs e)

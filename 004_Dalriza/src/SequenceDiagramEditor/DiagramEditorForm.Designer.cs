@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Windows.Forms;
 
 using Infragistics.Win.UltraWinToolbars;
@@ -107,6 +108,23 @@ namespace SequenceDiagramEditor
 			ButtonTool editPaste = new ButtonTool("EditPaste");
 			editPaste.SharedProps.Caption = "&Paste";
 			editPaste.SharedProps.Shortcut = Shortcut.CtrlV;
+			ButtonTool editRename = new ButtonTool("EditRename");
+			editRename.SharedProps.Caption = "Rena&me";
+			editRename.SharedProps.Shortcut = Shortcut.F2;
+			PopupMenuTool editInsertionPointMenu = new PopupMenuTool("EditInsertionPointMenu");
+			editInsertionPointMenu.SharedProps.Caption = "Insertion &Point";
+			ArrayList editInsertionPointTools = new ArrayList();
+			foreach (string[] move in new string[][] {
+				new string[] { "Left", "&Left" }, new string[] { "Right", "&Right" }, new string[] { "Up", "&Up" }, new string[] { "Down", "&Down" },
+				new string[] { "PageUp", "Page U&p" }, new string[] { "PageDown", "Page Dow&n" }, new string[] { "Home", "&Home" }, new string[] { "End", "&End" } })
+			{
+				ButtonTool moveTool = new ButtonTool("EditIPMove" + move[0]);
+				moveTool.SharedProps.Caption = "Move " + move[1];
+				ButtonTool extendTool = new ButtonTool("EditIPMove" + move[0] + "Extend");
+				extendTool.SharedProps.Caption = "Extend " + move[1].Replace("&", "");
+				editInsertionPointTools.Add(moveTool);
+				editInsertionPointTools.Add(extendTool);
+			}
 			ButtonTool viewInputForm = new ButtonTool("ViewInputForm");
 			viewInputForm.SharedProps.Caption = "&Input Form...";
 			ButtonTool diagramAddMessage = new ButtonTool("SequenceDiagramAddMessage");
@@ -177,6 +195,8 @@ namespace SequenceDiagramEditor
 			fileExit.SharedProps.Caption = "E&xit";
 			ButtonTool viewDiagramExplorer = new ButtonTool("ViewDiagramExplorer");
 			viewDiagramExplorer.SharedProps.Caption = "&Diagram Explorer";
+			StateButtonTool viewElementDocumentationTips = new StateButtonTool("ViewElementDocumentationTips");
+			viewElementDocumentationTips.SharedProps.Caption = "Element D&ocumentation Tips";
 			ButtonTool viewClassifierExplorer = new ButtonTool("ViewClassifierExplorer");
 			viewClassifierExplorer.SharedProps.Caption = "&Classifier Explorer";
 			ButtonTool windowNewApplicationWindow = new ButtonTool("WindowNewApplicationWindow");
@@ -214,16 +234,30 @@ namespace SequenceDiagramEditor
 				editUndo, editRedo, editFind, editReplace,
 				zoomMenu, diagramMenu,
 				viewZoom50, viewZoom75, viewZoom100, viewZoom125, viewZoom150, viewZoom200, viewZoom400, viewZoomIn, viewZoomOut, editSelectAll, editDelete, editClear, diagramBringToFront, diagramSendToBack,
-				editCut, editCopy, editPaste, viewInputForm,
+				editCut, editCopy, editPaste, viewInputForm, editRename,
 				diagramAddMessage, diagramAddCallMessage, diagramAddAsynchronousMessage, diagramAddReturnMessage, diagramAddCreateMessage, diagramAddDestroyMessage, diagramAddDestroyElement, diagramAddAction, diagramAddState, diagramAddSteadyState, diagramAddFlowNote, diagramFreeNoteInsert, diagramAddSubDiagram, diagramAddBlock, diagramAddBlockEnd, diagramAddScenarioStart, diagramAddTimerStart, diagramAddTimerStop, diagramAddTimerExpiration,
-				viewDiagramExplorer, viewClassifierExplorer,
+				viewDiagramExplorer, viewClassifierExplorer, viewElementDocumentationTips,
 				windowNewApplicationWindow, cascadeWindows,
 				helpHelp, helpContents, helpIndex, helpSendFeedback, helpAbout});
+			this.m_toolbarsManager.Tools.Add(editInsertionPointMenu);
+			this.m_toolbarsManager.Tools.AddRange((ToolBase[])editInsertionPointTools.ToArray(typeof(ToolBase)));
+			foreach (ToolBase tool in editInsertionPointTools)
+			{
+				editInsertionPointMenu.Tools.AddTool(tool.Key);
+			}
 			fileMenu.Tools.AddToolRange(new string[] { "FileNewBlankSystem", "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileOpenItem", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileRecentSystemsList", "FileExit" });
-			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "ViewInputForm", "EditFind", "EditReplace" });
+			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "EditRename", "EditInsertionPointMenu", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
 			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramNextFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
-			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer" });
+			ButtonTool diagramChangeElementType = new ButtonTool("DiagramChangeElementType");
+			diagramChangeElementType.SharedProps.Caption = "&Change Element Type...";
+			this.m_toolbarsManager.Tools.Add(diagramChangeElementType);
+			diagramMenu.Tools.AddTool("DiagramChangeElementType");
+			ButtonTool diagramAddElseBlock = new ButtonTool("SequenceDiagramAddElseBlock");
+			diagramAddElseBlock.SharedProps.Caption = "E&lse Block";
+			this.m_toolbarsManager.Tools.Add(diagramAddElseBlock);
+			diagramMenu.Tools.AddTool("SequenceDiagramAddElseBlock");
+			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer", "ViewElementDocumentationTips" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
 			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpGettingStarted", "HelpSendFeedback", "HelpAbout" });
 			UltraToolbar mainMenu = new UltraToolbar("MainMenu");
