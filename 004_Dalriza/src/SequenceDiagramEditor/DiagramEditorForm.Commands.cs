@@ -46,6 +46,9 @@ namespace SequenceDiagramEditor
 						ErrorReporter.Instance.LoadModelFromFile(recentItem.Key, null, null);
 					}
 					break;
+				case Commands.ToolsCustomizeKeyboard:
+					CommandRouter.GetInstance().ShowCustomizeDialog();
+					break;
 				case Commands.EditFind:
 				case Commands.EditReplace:
 					SearchReplaceForm searchForm = new SearchReplaceForm();

@@ -226,7 +226,12 @@ namespace SequenceDiagramEditor
 			diagramPreviousFreeNote.SharedProps.Caption = "Pre&vious Free Note";
 			ButtonTool helpGettingStarted = new ButtonTool("HelpGettingStarted");
 			helpGettingStarted.SharedProps.Caption = "&Getting Started";
-			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { fileNewBlankSystem, fileOpenItem, fileRecentSystemsList, diagramNextFreeNote, diagramPreviousFreeNote, helpGettingStarted });
+			PopupMenuTool toolsMenu = new PopupMenuTool("ToolsMenu");
+			toolsMenu.SharedProps.Caption = "&Tools";
+			ButtonTool toolsCustomizeKeyboard = new ButtonTool("ToolsCustomizeKeyboard");
+			toolsCustomizeKeyboard.SharedProps.Caption = "Customize &Keyboard...";
+			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { fileNewBlankSystem, fileOpenItem, fileRecentSystemsList, diagramNextFreeNote, diagramPreviousFreeNote, helpGettingStarted, toolsMenu, toolsCustomizeKeyboard });
+			toolsMenu.Tools.AddTool("ToolsCustomizeKeyboard");
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
 				fileMenu, editMenu, viewMenu, windowMenu, helpMenu,
 				fileNewItem, fileNewFolder, fileNewSequenceDiagram, fileNewClassifier,
@@ -263,7 +268,7 @@ namespace SequenceDiagramEditor
 			UltraToolbar mainMenu = new UltraToolbar("MainMenu");
 			mainMenu.IsMainMenuBar = true;
 			this.m_toolbarsManager.Toolbars.AddRange(new UltraToolbar[] { mainMenu });
-			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "DiagramMenu", "WindowMenu", "HelpMenu" });
+			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "DiagramMenu", "ToolsMenu", "WindowMenu", "HelpMenu" });
 			this.m_toolbarsManager.DockWithinContainer = this;
 			this.m_toolbarsManager.ToolClick += new ToolClickEventHandler(this.m_toolbarsManager_ToolClick);
 			this.m_toolbarsManager.BeforeToolDropdown += new BeforeToolDropdownEventHandler(this.m_toolbarsManager_BeforeToolDropdown);

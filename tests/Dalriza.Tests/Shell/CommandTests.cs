@@ -222,6 +222,42 @@ namespace Dalriza.Tests.Shell
 		}
 
 		[Fact]
+		public void CustomizeKeyboardOfTheToolsMenuShowsTheRoutersCommandsInTheKeyboardMappingDialog()
+		{
+			bool ran = false;
+			int listed = -1;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
+					if ((dialog != null) && dialog.Visible && (listed < 0))
+					{
+						listed = dialog.CommandList.Items.Count;
+						((Button)dialog.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						// the dialog is modal: click later, so that the next steps answer it
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.Equal(CommandRouter.GetInstance().GetCommands().Count, listed);
+		}
+
+		[Fact]
 		public void SendFeedbackOfTheHelpMenuOpensTheFeedbackFormWhichSendsItsReport()
 		{
 			bool ran = false;
