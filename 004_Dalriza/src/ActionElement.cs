@@ -87,4 +87,13 @@ public class ActionElement : ElementBase
 			m_secondaryOption = copy.m_secondaryOption;
 		}
 	}
+
+	/// <summary>
+	/// Its lifeline's classifier keeps the action's name (as the action page adds it).
+	/// </summary>
+	public override void InitializeClassifier(IClassifier classifier, ElementData data)
+	{
+		if (data == Source)
+			classifier.AddActionName(Name);
+	}
 }

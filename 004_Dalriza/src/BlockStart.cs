@@ -178,4 +178,13 @@ public class BlockStart : BlockBegin
 			m_tertiaryFlag = copy.m_tertiaryFlag;
 		}
 	}
+
+	/// <summary>
+	/// Its lifeline's classifier keeps the block's text (as the block page adds it).
+	/// </summary>
+	public override void InitializeClassifier(IClassifier classifier, ElementData data)
+	{
+		if (data == Source)
+			classifier.AddBlockText(Text);
+	}
 }

@@ -158,6 +158,38 @@ public partial class DiagramModel : ModelNode, IClassifierRepository
 		(parent == null ? (ModelNode)this : parent).AddChildNode(classifier);
 		return classifier;
 	}
+
+	/// <summary>
+	/// Gives each lifeline of the model's diagrams that has no classifier the classifier of its name (a new one beside
+	/// its diagram when the model has none); each lifeline's classifier then takes the names the diagram's elements use
+	/// with it (InitializeClassifiers).
+	/// </summary>
+	public void ImportClassifiersFromDiagrams()
+	{
+		foreach (ModelNode node in GetDiagramNodes())
+		{
+			EditContext diagram = ((ActionItem)node).Diagram;
+			foreach (DiagramElement element in diagram.Header.SubElements)
+			{
+				ElementData lifeline = element as ElementData;
+				if (lifeline == null || lifeline.Classifier != null || lifeline.Name.Length == 0)
+					continue;
+				IClassifier classifier = null;
+				foreach (IClassifier existing in GetClassifierList())
+				{
+					if (existing.ClassifierName == lifeline.Name)
+						classifier = existing;
+				}
+				lifeline.Classifier = classifier != null ? classifier : CreateNewClassifier(lifeline.Name, false, node.Parent);
+			}
+			foreach (DiagramElement element in diagram.Header.SubElements)
+			{
+				ElementData lifeline = element as ElementData;
+				if (lifeline != null && lifeline.Classifier != null)
+					diagram.Body.InitializeClassifiers(lifeline.Classifier, lifeline);
+			}
+		}
+	}
 	#endregion
 
 	/// <summary>

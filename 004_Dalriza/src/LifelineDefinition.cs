@@ -68,4 +68,13 @@ public class LifelineDefinition : ElementBase
 			m_isFinal = copy.m_isFinal;
 		}
 	}
+
+	/// <summary>
+	/// Its lifeline's classifier keeps the state's name (as the state page adds it).
+	/// </summary>
+	public override void InitializeClassifier(IClassifier classifier, ElementData data)
+	{
+		if (data == Source)
+			classifier.AddStateName(Name);
+	}
 }

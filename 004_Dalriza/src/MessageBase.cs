@@ -173,4 +173,18 @@ public class MessageBase : ElementBase
 			m_embeddedReturn = message.m_embeddedReturn;
 		}
 	}
+
+	/// <summary>
+	/// The receiving lifeline's classifier keeps the message's name and attributes for the sender's classifier (as the
+	/// message page adds them).
+	/// </summary>
+	public override void InitializeClassifier(IClassifier classifier, ElementData data)
+	{
+		if (data == Destination)
+		{
+			IClassifier sender = Source == null ? null : Source.Classifier;
+			classifier.AddMessageName(Name, sender);
+			classifier.AddMessageAttributeName(Attributes, sender);
+		}
+	}
 }

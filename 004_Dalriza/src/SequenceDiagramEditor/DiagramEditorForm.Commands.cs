@@ -46,6 +46,10 @@ namespace SequenceDiagramEditor
 						ErrorReporter.Instance.LoadModelFromFile(recentItem.Key, null, null);
 					}
 					break;
+				case Commands.ClassifierToolsImportFromDiagrams:
+					ModelObject.ImportClassifiersFromDiagrams();
+					ModelObject.FireUpdateEvent(null, ModelUpdateEventType.StructuralChange, 0);
+					break;
 				case Commands.ToolsCustomizeKeyboard:
 					CommandRouter.GetInstance().ShowCustomizeDialog();
 					break;

@@ -232,6 +232,12 @@ namespace SequenceDiagramEditor
 			toolsCustomizeKeyboard.SharedProps.Caption = "Customize &Keyboard...";
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { fileNewBlankSystem, fileOpenItem, fileRecentSystemsList, diagramNextFreeNote, diagramPreviousFreeNote, helpGettingStarted, toolsMenu, toolsCustomizeKeyboard });
 			toolsMenu.Tools.AddTool("ToolsCustomizeKeyboard");
+			PopupMenuTool classifierMenu = new PopupMenuTool("ClassifierMenu");
+			classifierMenu.SharedProps.Caption = "&Classifier";
+			ButtonTool classifierToolsImportFromDiagrams = new ButtonTool("ClassifierToolsImportFromDiagrams");
+			classifierToolsImportFromDiagrams.SharedProps.Caption = "&Import from Diagrams";
+			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { classifierMenu, classifierToolsImportFromDiagrams });
+			classifierMenu.Tools.AddTool("ClassifierToolsImportFromDiagrams");
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
 				fileMenu, editMenu, viewMenu, windowMenu, helpMenu,
 				fileNewItem, fileNewFolder, fileNewSequenceDiagram, fileNewClassifier,
@@ -268,7 +274,7 @@ namespace SequenceDiagramEditor
 			UltraToolbar mainMenu = new UltraToolbar("MainMenu");
 			mainMenu.IsMainMenuBar = true;
 			this.m_toolbarsManager.Toolbars.AddRange(new UltraToolbar[] { mainMenu });
-			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "DiagramMenu", "ToolsMenu", "WindowMenu", "HelpMenu" });
+			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "DiagramMenu", "ClassifierMenu", "ToolsMenu", "WindowMenu", "HelpMenu" });
 			this.m_toolbarsManager.DockWithinContainer = this;
 			this.m_toolbarsManager.ToolClick += new ToolClickEventHandler(this.m_toolbarsManager_ToolClick);
 			this.m_toolbarsManager.BeforeToolDropdown += new BeforeToolDropdownEventHandler(this.m_toolbarsManager_BeforeToolDropdown);

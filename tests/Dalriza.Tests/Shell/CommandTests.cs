@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Diagnostics;
 using System.IO;
 using System.Windows.Forms;
@@ -255,6 +256,42 @@ namespace Dalriza.Tests.Shell
 			});
 
 			Assert.Equal(CommandRouter.GetInstance().GetCommands().Count, listed);
+		}
+
+		[Fact]
+		public void ImportFromDiagramsMakesAClassifierForEachLifelineWithoutOneWithTheNamesItsElementsUse()
+		{
+			ObjectElement customer = new ObjectElement();
+			customer.Name = "Customer";
+			ObjectElement shop = new ObjectElement();
+			shop.Name = "Shop";
+			IClassifier shopClassifier = null;
+			ArrayList tree = new ArrayList();
+			int classifiers = 0;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				EditContext diagram = ((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram;
+				diagram.AddHeaderElement(customer);
+				diagram.AddHeaderElement(shop);
+				ActionElement pay = new ActionElement();
+				pay.Name = "Pay";
+				pay.Source = customer;
+				diagram.InsertElement(pay, -1, true);
+				shopClassifier = window.ModelObject.CreateNewClassifier("Shop", false, null);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ClassifierToolsImportFromDiagrams").PerformClick();
+				foreach (TreeNode node in window.ReportTreeView.Nodes[0].Nodes)
+				{
+					tree.Add(node.Text);
+				}
+				classifiers = window.ModelObject.GetClassifierList().Count;
+			}));
+
+			Assert.Equal("Customer", customer.Classifier.ClassifierName);
+			Assert.Equal(new string[] { "Pay" }, customer.Classifier.GetActionNames());
+			Assert.Same(shopClassifier, shop.Classifier);
+			Assert.Equal(2, classifiers);
+			Assert.Contains("Customer", (string[])tree.ToArray(typeof(string)));
 		}
 
 		[Fact]
