@@ -269,6 +269,8 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			case Commands.SequenceDiagramNextFreeNote:
 			case Commands.SequenceDiagramPreviousFreeNote:
 				return SelectFreeNote(command == Commands.SequenceDiagramNextFreeNote);
+			case Commands.SequenceDiagramFreeNoteSetAnchor:
+				return SetFreeNoteAnchor();
 			case Commands.DiagramChangeElementType:
 				ArrayList chosen = m_view.DiagramView.GetElements();
 				return chosen.Count == 1 && ChangeElementType(m_view.GetMatchingElementUI((DiagramElement)chosen[0]));
@@ -315,6 +317,36 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		if (note != null)
 			SelectFindObject(m_node, note.Element);
 		return true;
+	}
+
+	/// <summary>
+	/// Anchors the selected free note to the other selected element, undoably: the note then stands beside it
+	/// (FixedRelative). False unless a free note and one other element are selected.
+	/// </summary>
+	private bool SetFreeNoteAnchor()
+	{
+		ArrayList selected = m_view.DiagramView.GetElements();
+		if (m_node == null || selected.Count != 2)
+			return false;
+		int index = selected[0] is FreeNote ? 0 : 1;
+		FreeNote note = selected[index] as FreeNote;
+		DiagramElement anchor = (DiagramElement)selected[1 - index];
+		if (note == null)
+			return false;
+		DiagramElement oldAnchor = note.Anchor;
+		FreeNoteLayout oldLayout = note.LayoutMode;
+		SetAnchor(note, anchor, FreeNoteLayout.FixedRelative);
+		m_node.Diagram.AddCommandAction(new Dalriza.Command.DelegateCommandAction(Commands.SequenceDiagramFreeNoteSetAnchor.ToString(),
+			delegate { SetAnchor(note, oldAnchor, oldLayout); return false; },
+			delegate { SetAnchor(note, anchor, FreeNoteLayout.FixedRelative); return false; }), true);
+		return true;
+	}
+
+	private void SetAnchor(FreeNote note, DiagramElement anchor, FreeNoteLayout layout)
+	{
+		note.Anchor = anchor;
+		note.LayoutMode = layout;
+		m_node.Diagram.GenerateUpdateEvent();
 	}
 
 	/// <summary>

@@ -224,6 +224,9 @@ namespace SequenceDiagramEditor
 			diagramNextFreeNote.SharedProps.Caption = "Next Free Note";
 			ButtonTool diagramPreviousFreeNote = new ButtonTool("SequenceDiagramPreviousFreeNote");
 			diagramPreviousFreeNote.SharedProps.Caption = "Pre&vious Free Note";
+			ButtonTool diagramFreeNoteSetAnchor = new ButtonTool("SequenceDiagramFreeNoteSetAnchor");
+			diagramFreeNoteSetAnchor.SharedProps.Caption = "Anchor Free Note";
+			this.m_toolbarsManager.Tools.Add(diagramFreeNoteSetAnchor);
 			ButtonTool helpGettingStarted = new ButtonTool("HelpGettingStarted");
 			helpGettingStarted.SharedProps.Caption = "&Getting Started";
 			PopupMenuTool toolsMenu = new PopupMenuTool("ToolsMenu");
@@ -259,7 +262,7 @@ namespace SequenceDiagramEditor
 			fileMenu.Tools.AddToolRange(new string[] { "FileNewBlankSystem", "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileOpenItem", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileRecentSystemsList", "FileExit" });
 			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "EditRename", "EditInsertionPointMenu", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
-			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramNextFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
+			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramNextFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramFreeNoteSetAnchor", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
 			ButtonTool diagramChangeElementType = new ButtonTool("DiagramChangeElementType");
 			diagramChangeElementType.SharedProps.Caption = "&Change Element Type...";
 			this.m_toolbarsManager.Tools.Add(diagramChangeElementType);

@@ -3,6 +3,7 @@ using System.Collections;
 using System.Drawing;
 using System.Reflection;
 using System.Windows.Forms;
+using Dalriza.SDB.Sequence;
 using Dalriza.Tests.Shell;
 using Microsoft.Win32;
 using SequenceDiagramEditor;
@@ -275,6 +276,51 @@ namespace Dalriza.Tests.Edit
 
 			Assert.True(ran);
 			Assert.Equal(new object[] { notes[1], notes[0], notes[1] }, selected.ToArray());
+		}
+
+		[Fact]
+		public void AnchorFreeNoteAnchorsTheSelectedNoteToTheOtherSelectedElementBesideItAndUndoTakesItBack()
+		{
+			bool ran = false;
+			FreeNote note = null;
+			DiagramElement action = null;
+			DiagramElement anchored = null;
+			FreeNoteLayout layout = FreeNoteLayout.Automatic;
+			int noteTop = -1;
+			int actionTop = -2;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						DiagramView2 view = ((ElementView2)window.ActiveMdiChild).DiagramView;
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+						note = (FreeNote)view.DiagramView.GetElements()[0];
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+						action = (DiagramElement)view.DiagramView.GetElements()[0];
+						view.DiagramView.Add(view.GetMatchingElementUI(note));
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteSetAnchor").PerformClick();
+						anchored = note.Anchor;
+						layout = note.LayoutMode;
+						noteTop = view.GetMatchingElementUI(note).DiagramRectangle.Top;
+						actionTop = view.GetMatchingElementUI(action).DiagramRectangle.Top;
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.Same(action, anchored);
+			Assert.Equal(FreeNoteLayout.FixedRelative, layout);
+			Assert.Equal(actionTop, noteTop);
+			Assert.Null(note.Anchor);
+			Assert.Equal(FreeNoteLayout.Automatic, note.LayoutMode);
 		}
 
 		[Fact]
