@@ -236,8 +236,19 @@ public abstract class DiagramElement : Element2
 			}
 			else if(Contains(oldElement))
 			{
+				int index = SubElements.IndexOf(oldElement);
 				RemoveElement(oldElement);
-				AddElement(newElement);
+				if(index >= 0)
+				{
+					// the new element takes the old one's place (a lifeline keeps its column)
+					SubElements.Insert(index, newElement);
+					newElement.Parent = this;
+					SetDirty(ModelUpdateEventType.StructuralChange);
+				}
+				else
+				{
+					AddElement(newElement);
+				}
 				ElementReplaced(oldElement, newElement);
 				return true;
 			}

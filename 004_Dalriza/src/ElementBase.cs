@@ -160,6 +160,18 @@ public abstract class ElementBase : DiagramElement
 	}
 	#endregion
 
+	/// <summary>
+	/// An element follows a lifeline it refers to into the one of another kind that replaces it.
+	/// </summary>
+	public override void ElementReplaced(DiagramElement oldElement, DiagramElement newElement)
+	{
+		base.ElementReplaced(oldElement, newElement);
+		if (m_source == oldElement)
+			m_source = newElement as ElementData;
+		if (m_destination == oldElement)
+			m_destination = newElement as ElementData;
+	}
+
 	public virtual ElementLayout Layout
 	{
 		get {return ElementLayout.Flow;}

@@ -332,6 +332,14 @@ public partial class ElementEditorPage : ElementEditorBase
 		return true;
 	}
 
+	/// <summary>
+	/// A lifeline of another kind may keep the name of the one it replaces.
+	/// </summary>
+	protected override bool ValidateElementReplace(Element2 element, Element2 toReplace)
+	{
+		return mDialogRequest.SequenceDiagram.FindElementData(mElementName.Text) == toReplace || ValidateElement(element);
+	}
+
 	protected override void CompleteElementEdit(
 		Element2 element, Element2 clone, EditContext command)
 	{

@@ -47,6 +47,19 @@ public partial class SequenceHeader : DiagramElement
 		get {return GetType().Name;}
 	}
 
+	/// <summary>
+	/// The body's elements follow a lifeline replaced by one of another kind (and back, on undo).
+	/// </summary>
+	public override bool ReplaceElement(DiagramElement oldElement, DiagramElement newElement)
+	{
+		if (!base.ReplaceElement(oldElement, newElement))
+			return false;
+		if (SequenceDiagram != null)
+			SequenceDiagram.Body.ElementReplaced(oldElement, newElement);
+		SetDirty(ModelUpdateEventType.StructuralChange);
+		return true;
+	}
+
 	public override bool IsInsertionPositionElement
 	{
 		get {return false;}

@@ -87,5 +87,24 @@ namespace Dalriza.Tests.App
 			Assert.NotNull(m_model.UndoManager.Redo());
 			Assert.Equal(new object[] {creation, action}, m_diagram.Body.SubElements.ToArray());
 		}
+	
+
+		[Fact]
+		public void ALifelineReplacedByAnotherKindKeepsItsPlaceAndItsMessagesFollowItAndBackByUndo()
+		{
+			CallMessage call = new CallMessage();
+			call.Source = m_client;
+			call.Destination = m_server;
+			m_diagram.AddBodyElement(call);
+
+			ActorElement user = new ActorElement();
+			m_diagram.ReplaceElement(m_client, user, true);
+			Assert.Equal(new object[] {user, m_server}, m_diagram.Header.SubElements.ToArray());
+			Assert.Same(user, call.Source);
+
+			Assert.NotNull(m_model.UndoManager.Undo());
+			Assert.Equal(new object[] {m_client, m_server}, m_diagram.Header.SubElements.ToArray());
+			Assert.Same(m_client, call.Source);
+		}
 	}
 }
