@@ -79,6 +79,11 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				kinds.Add(kind.GetType().Name);
 			}
 		}
+		if (kinds.Count == 0)
+		{
+			page.Dispose();
+			return false;
+		}
 		using (Form chooser = new Form())
 		using (ListBox list = new ListBox())
 		using (Button ok = new Button())
@@ -91,6 +96,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			chooser.ClientSize = new Size(216, 184);
 			list.SetBounds(8, 8, 200, 136);
 			list.Items.AddRange(kinds.ToArray());
+			list.SelectedIndex = 0;
 			ok.SetBounds(52, 152, 75, 24);
 			ok.Text = "OK";
 			ok.DialogResult = DialogResult.OK;
