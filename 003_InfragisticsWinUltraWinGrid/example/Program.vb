@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Shows a form with a grid of fruit: the quantities are summed below the rows and a filter
-''' keeps the rows with a quantity of at least 2. With --check the program writes the rows it
-''' shows (and the sum) to the console and closes as soon as the form is up.
+''' keeps the rows with a quantity of at least the minimum chosen in the combo above (2). A
+''' fruit's colour is chosen from a drop-down while its cell is edited. With --check the program
+''' writes the rows it shows (and the sum) to the console and closes as soon as the form is up.
 ''' </summary>
 Public Module Program
 
@@ -9,11 +10,25 @@ Public Module Program
 		Dim table As New DataTable("Fruit")
 		table.Columns.Add("Name", GetType(String))
 		table.Columns.Add("Qty", GetType(Integer))
-		table.Rows.Add("Pear", 3)
-		table.Rows.Add("Apple", 1)
-		table.Rows.Add("Plum", 4)
-		table.Rows.Add("Fig", 2)
+		table.Columns.Add("Colour", GetType(Integer))
+		table.Rows.Add("Pear", 3, 1)
+		table.Rows.Add("Apple", 1, 2)
+		table.Rows.Add("Plum", 4, 3)
+		table.Rows.Add("Fig", 2, 3)
 		Return table
+	End Function
+
+	''' <summary>
+	''' A list of codes and their texts (for a drop-down or a combo).
+	''' </summary>
+	Private Function MakeList(ByVal name As String, ByVal ParamArray texts() As String) As DataTable
+		Dim list As New DataTable(name)
+		list.Columns.Add("Id", GetType(Integer))
+		list.Columns.Add("Text", GetType(String))
+		For i As Integer = 0 To texts.Length - 1
+			list.Rows.Add(i + 1, texts(i))
+		Next
+		Return list
 	End Function
 
 	<STAThread()>
@@ -29,9 +44,30 @@ Public Module Program
 		form.Controls.Add(grid)
 		grid.DataSource = MakeTable()
 
+		Dim colours As New UltraDropDown()
+		form.Controls.Add(colours)
+		colours.DataSource = MakeList("Colours", "Green", "Red", "Purple")
+		colours.ValueMember = "Id"
+		colours.DisplayMember = "Text"
+
+		Dim minimum As New UltraCombo()
+		minimum.Dock = DockStyle.Top
+		minimum.Height = minimum.Font.Height + 10
+		form.Controls.Add(minimum)
+		minimum.DataSource = MakeList("Minimum", "at least 1", "at least 2", "at least 3", "at least 4")
+		minimum.ValueMember = "Id"
+		minimum.DisplayMember = "Text"
+
 		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+		band.Columns("Colour").ValueList = colours
 		band.Summaries.Add("Total", SummaryType.Sum, band.Columns("Qty"))
-		band.ColumnFilters("Qty").FilterConditions.Add(FilterComparisionOperator.GreaterThanOrEqualTo, 2)
+		Dim filter As ColumnFilter = band.ColumnFilters("Qty")
+		AddHandler minimum.ValueChanged, Sub(sender As Object, e As EventArgs)
+											 filter.FilterConditions.Clear()
+											 filter.FilterConditions.Add(FilterComparisionOperator.GreaterThanOrEqualTo, minimum.Value)
+											 grid.Invalidate()
+										 End Sub
+		minimum.Value = 2
 
 		If Array.IndexOf(args, "--check") >= 0 Then
 			AddHandler form.Shown, Sub(sender As Object, e As EventArgs)

@@ -33,6 +33,17 @@ Public Class BandHeader
 		End Sub
 	End Class
 
+	''' <summary>
+	''' How wide the band's header is: its shown columns side by side.
+	''' </summary>
 	Friend ReadOnly Property OverallExtent() As Integer
+		Get
+			Dim extent As Integer = 0
+			For Each column As UltraGridColumn In Me.bandValue.GetOrderedVisibleColumns()
+				extent += column.Width
+			Next
+			Return extent
+		End Get
+	End Property
 
 End Class

@@ -37,7 +37,8 @@ Public Class GridKeyActionMappings
 			New GridKeyActionMapping(Keys.Tab, UltraGridAction.NextCellByTab, 0, UltraGridState.Cell, SpecialKeys.All, 0), _
 			New GridKeyActionMapping(Keys.Tab, UltraGridAction.PrevCellByTab, 0, UltraGridState.Cell, SpecialKeys.AltCtrl, SpecialKeys.Shift), _
 			New GridKeyActionMapping(Keys.Home, UltraGridAction.FirstCellInRow, UltraGridState.InEdit, UltraGridState.Cell, SpecialKeys.All, 0), _
-			New GridKeyActionMapping(Keys.End, UltraGridAction.LastCellInRow, UltraGridState.InEdit, UltraGridState.Cell, SpecialKeys.All, 0) _
+			New GridKeyActionMapping(Keys.End, UltraGridAction.LastCellInRow, UltraGridState.InEdit, UltraGridState.Cell, SpecialKeys.All, 0), _
+			New GridKeyActionMapping(Keys.F4, UltraGridAction.ToggleDropdown, 0, UltraGridState.Cell, SpecialKeys.All, 0) _
 		}
 	End Function
 

@@ -34,7 +34,8 @@ Public Class UltraCombo
 	Protected Overrides Function FireBeforeDropDown() As Boolean
 		Dim e As New CancelEventArgs()
 		RaiseEvent BeforeDropDown(Me, e)
-		Return Not e.Cancel
+		' True cancels the drop-down, as the drop-down base reads it.
+		Return e.Cancel
 	End Function
 
 	Protected Overrides Sub FireAfterDropDown()
@@ -165,7 +166,8 @@ Public Class UltraCombo
 #Region "Drawing"
 
 	''' <summary>
-	''' Draws the combo as a plain box showing its text: the display text of the selected value.
+	''' Draws the combo as a plain box showing its text (the display text of the selected value)
+	''' and its drop-down button.
 	''' </summary>
 	Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
 		' As in the drop-down: from the first paint on, a new text invalidates the control.
@@ -178,7 +180,14 @@ Public Class UltraCombo
 		e.Graphics.FillRectangle(SystemBrushes.Window, box)
 		e.Graphics.DrawRectangle(SystemPens.ControlDark, box.X, box.Y, box.Width - 1, box.Height - 1)
 		box.Inflate(-1 - Me.Padding.Width, -1 - Me.Padding.Height)
+		box.Width = Math.Max(0, Me.ButtonRect.Left - box.Left)
 		TextRenderer.DrawText(e.Graphics, Me.Text, Me.Font, box, SystemColors.WindowText, TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
+		' The drop-down button: a raised box with an arrow pointing down.
+		Dim button As Rectangle = Me.ButtonRect
+		ControlPaint.DrawButton(e.Graphics, button, ButtonState.Normal)
+		Dim cx As Integer = button.Left + button.Width \ 2
+		Dim cy As Integer = button.Top + button.Height \ 2
+		e.Graphics.FillPolygon(SystemBrushes.ControlText, New Point() {New Point(cx - 4, cy - 2), New Point(cx + 4, cy - 2), New Point(cx, cy + 2)})
 	End Sub
 
 #End Region
@@ -215,13 +224,91 @@ Public Class UltraCombo
 
 	Friend Property DropDownStyle() As Object
 
+	Private editorOwnerValue As UltraGridComboEditorOwner = Nothing
+
+	''' <summary>
+	''' What the combo's editor edits: the combo's own value, with the combo as its list.
+	''' </summary>
 	Friend ReadOnly Property EditorOwner() As Global.Infragistics.Win.EmbeddableEditorOwnerBase
+		Get
+			If Me.editorOwnerValue Is Nothing Then
+				Me.editorOwnerValue = New UltraGridComboEditorOwner(Me)
+			End If
+			Return Me.editorOwnerValue
+		End Get
+	End Property
 
 	Friend ReadOnly Property HasAppearance() As Boolean
 
 	Friend ReadOnly Property HasButtonAppearance() As Boolean
 
+	Private editorValue As EditorWithCombo = Nothing
+
+	''' <summary>
+	''' The combo's editor: it edits the text over the combo and drops the combo's rows down.
+	''' </summary>
 	Friend ReadOnly Property InternalEditor() As Global.Infragistics.Win.EmbeddableEditorBase
+		Get
+			If Me.editorValue Is Nothing Then
+				Me.editorValue = New EditorWithCombo(Me.EditorOwner)
+				AddHandler Me.editorValue.AfterCloseUp, AddressOf Me.OnEditorAfterCloseUp
+			End If
+			Return Me.editorValue
+		End Get
+	End Property
+
+	''' <summary>
+	''' The drop-down button at the right of the combo.
+	''' </summary>
+	Private ReadOnly Property ButtonRect() As Rectangle
+		Get
+			Dim side As Integer = Math.Max(0, Me.ClientSize.Height - 2)
+			Return New Rectangle(Me.ClientSize.Width - side - 1, 1, side, side)
+		End Get
+	End Property
+
+	''' <summary>
+	''' A click on the button drops the rows down, or closes them up.
+	''' </summary>
+	Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+		MyBase.OnMouseDown(e)
+		If e.Button = MouseButtons.Left AndAlso Me.ButtonRect.Contains(e.Location) Then
+			Me.ToggleDropDown()
+		End If
+	End Sub
+
+	''' <summary>
+	''' Drops the rows down under the combo (its editor edits the text meanwhile), or closes
+	''' them up when they are down.
+	''' </summary>
+	Friend Sub ToggleDropDown()
+		Dim editor As EmbeddableEditorBase = Me.InternalEditor
+		If editor.IsDroppedDown Then
+			editor.CloseUp()
+			Return
+		End If
+		If Not editor.IsInEditMode Then
+			Dim element As New EmbeddableUIElementBase(Me.DisplayLayout.UIElement, Me.EditorOwner, editor, Me)
+			element.Rect = New Rectangle(1, 1, Math.Max(0, Me.ButtonRect.Left - 1), Math.Max(0, Me.ClientSize.Height - 2))
+			editor.EnterEditMode(element)
+		End If
+		editor.DropDown()
+	End Sub
+
+	''' <summary>
+	''' The list closed up: the value chosen in it becomes the combo's Value (and its text
+	''' the combo's Text), and the editing ends.
+	''' </summary>
+	Private Sub OnEditorAfterCloseUp(ByVal sender As Object, ByVal e As EventArgs)
+		Dim editor As EmbeddableEditorBase = Me.InternalEditor
+		If Not editor.IsInEditMode Then
+			Return
+		End If
+		Dim chosen As Object = editor.Value
+		editor.ExitEditMode(True, False)
+		Me.Value = chosen
+		Me.Invalidate()
+	End Sub
 
 	Friend Function InternalIsInputKey(ByVal keyData As Global.System.Windows.Forms.Keys) As String
 		Return Nothing

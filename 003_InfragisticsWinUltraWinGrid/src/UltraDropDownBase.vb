@@ -1610,6 +1610,24 @@ Public MustInherit Class UltraDropDownBase
 
 #End Region ' ScrollSelectedRowIntoView
 
+#Region "ControlForGridDisplay"
+
+    Private listControl As DropDownListControl = Nothing
+
+    ''' <summary>
+    ''' The rows are shown in a list control of their own, which is what drops down.
+    ''' </summary>
+    Protected Friend Overrides ReadOnly Property ControlForGridDisplay As Control
+        Get
+            If Me.listControl Is Nothing Then
+                Me.listControl = New DropDownListControl(Me)
+            End If
+            Return Me.listControl
+        End Get
+    End Property
+
+#End Region ' ControlForGridDisplay
+
 #Region "SelectedRow related code"
 
     ''' <summary>

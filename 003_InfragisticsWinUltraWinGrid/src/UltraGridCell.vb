@@ -377,6 +377,10 @@ Public Class UltraGridCell
 			Me.Layout.EmbeddableElementBeingEdited = Nothing
 			Return True
 		End If
+		' A cell with a list to choose from (the column's value list) shows it while edited.
+		If editor.SupportsDropDown AndAlso Not Me.Row.GetValueListResolved(Me.columnValue) Is Nothing Then
+			editor.DropDown()
+		End If
 		Return False
 	End Function
 
@@ -406,7 +410,13 @@ Public Class UltraGridCell
 		Return False
 	End Function
 
+	''' <summary>
+	''' Closes the list of the cell's editor up.
+	''' </summary>
 	Friend Sub HideDropDown()
+		If Me.IsInEditMode Then
+			Me.Layout.EmbeddableElementBeingEdited.Editor.CloseUp()
+		End If
 	End Sub
 
 	Private inCommitEditValueField As Boolean = False
@@ -438,7 +448,14 @@ Public Class UltraGridCell
 	Friend Sub SetFocusAndActivate(ByVal value1 As Boolean, ByVal value2 As Boolean, Optional ByVal value3 As Boolean = Nothing)
 	End Sub
 
+	''' <summary>
+	''' Drops the list of the cell's editor (the column's value list) down under the cell, the
+	''' cell going into edit mode first.
+	''' </summary>
 	Friend Sub ShowDropDown()
+		If Me.IsInEditMode OrElse Not Me.EnterEditMode() Then
+			Me.Layout.EmbeddableElementBeingEdited.Editor.DropDown()
+		End If
 	End Sub
 
 	Friend ReadOnly Property Style() As ColumnStyle
@@ -449,6 +466,11 @@ Public Class UltraGridCell
 	End Sub
 
 	Friend Sub ToggleDropDown()
+		If Me.IsInEditMode AndAlso Me.Layout.EmbeddableElementBeingEdited.Editor.IsDroppedDown Then
+			Me.HideDropDown()
+		Else
+			Me.ShowDropDown()
+		End If
 	End Sub
 
 	''' <summary>

@@ -3,7 +3,8 @@
 // DateTimeEditor, CheckEditor, ColorPickerEditor, EmbeddableImageRenderer), the owner base that
 // tells an editor about the value it shows (EmbeddableEditorOwnerBase) and the editor's
 // element. Plain stand-ins: an editor turns its owner's value into text (through the owner's
-// value list and format) and takes an edited value back; it draws nothing itself.
+// value list and format) and takes an edited value back; it draws nothing itself (a text editor
+// edits in a text box over the element, a combo editor drops its owner's value list down).
 using System;
 using System.Collections;
 using System.ComponentModel;
@@ -667,9 +668,12 @@ namespace Infragistics.Win
 		}
 	}
 
-	/// <summary>A text editor with a drop-down list (the owner's value list) and buttons.</summary>
-	public partial class EditorWithCombo : EmbeddableEditorButtonBase
+	/// <summary>A text editor with a drop-down list (the owner's value list) and buttons. While edited it
+	/// drops the list down under the element and owns it; the item chosen there becomes its value.</summary>
+	public partial class EditorWithCombo : EmbeddableEditorButtonBase, IValueListOwner
 	{
+		private IValueList droppedDownList;
+
 		public EditorWithCombo() { }
 
 		public EditorWithCombo(EmbeddableEditorOwnerBase defaultOwner) : base(defaultOwner) { }
@@ -677,6 +681,72 @@ namespace Infragistics.Win
 		public override bool SupportsDropDown { get { return true; } }
 
 		public int SelectedIndex { get; set; }
+
+		/// <summary>Drops the owner's value list down under the element being edited, showing the edited value's item.</summary>
+		public override void DropDown()
+		{
+			EmbeddableUIElementBase element = this.ElementBeingEdited;
+			IValueList list = element != null && element.Owner != null ? element.Owner.GetValueList(element.OwnerContext) : null;
+			if (list == null || element.Control == null)
+				return;
+			base.DropDown();
+			if (!this.IsDroppedDown)
+				return;
+			this.droppedDownList = list;
+			list.Activate(this);
+			int index = -1;
+			list.GetText(this.Value, ref index);
+			if (!list.DropDown(element.Control.RectangleToScreen(element.Rect), index, this.CurrentEditText))
+			{
+				this.droppedDownList = null;
+				base.CloseUp();
+			}
+		}
+
+		/// <summary>Closes the list up (the list tells the editor through OnCloseUp).</summary>
+		public override void CloseUp()
+		{
+			IValueList list = this.droppedDownList;
+			if (list != null && list.IsDroppedDown)
+				list.CloseUp();
+			else
+				this.OnListClosedUp();
+		}
+
+		private void OnListClosedUp()
+		{
+			IValueList list = this.droppedDownList;
+			this.droppedDownList = null;
+			if (list != null && this.IsInEditMode && list.SelectedItemIndex >= 0)
+			{
+				this.SelectedIndex = list.SelectedItemIndex;
+				this.Value = list.GetValue(list.SelectedItemIndex);
+				this.OnSelectionChanged();
+			}
+			// After its list, the editing goes on in the editor's text box.
+			if (list != null && this.IsInEditMode)
+				this.Focus();
+			base.CloseUp();
+		}
+
+		Control IValueListOwner.Control
+		{
+			get { return this.ElementBeingEdited != null ? this.ElementBeingEdited.Control : null; }
+		}
+
+		Control IValueListOwner.EditControl
+		{
+			get { return this.TextBox; }
+		}
+
+		void IValueListOwner.OnSelectedItemChanged() { }
+
+		void IValueListOwner.OnCloseUp()
+		{
+			this.OnListClosedUp();
+		}
+
+		void IValueListOwner.OnSelectionChangeCommitted() { }
 
 		protected virtual void OnTextBoxMouseWheel(MouseEventArgs e) { }
 	}

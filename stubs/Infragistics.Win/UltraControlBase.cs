@@ -1,7 +1,8 @@
 // Stand-in for the control suite's Windows Forms base library (Infragistics.Win): the control
 // base of the suite's controls (UltraControlBase, a Windows Forms Control that hosts a UI
-// element tree and paints/hit-tests through it), the accessible object bases, and the
-// selection manager/strategy contracts. Plain stand-ins beyond what the grid calls.
+// element tree, paints/hit-tests through it and performs the keys its element maps), the
+// accessible object bases, and the selection manager/strategy contracts. Plain stand-ins
+// beyond what the grid calls.
 using System;
 using System.ComponentModel;
 using System.Drawing;

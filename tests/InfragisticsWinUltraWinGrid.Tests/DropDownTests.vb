@@ -58,4 +58,68 @@ Public Class DropDownTests
 		Assert.Equal("4", grid.Rows(2).Cells("Qty").Text)
 	End Sub
 
+	<Fact>
+	Public Sub TheCombosButtonDropsItsRowsDownAndAChoiceSetsItsValueAndText()
+		Dim combo As New UserCombo()
+		combo.BindingContext = New BindingContext()
+		combo.Size = New Size(200, 24)
+		combo.DataSource = NewCodes()
+		combo.ValueMember = "Id"
+		combo.DisplayMember = "Text"
+		Dim changes As Integer = 0
+		AddHandler combo.ValueChanged, Sub(sender As Object, e As EventArgs) changes += 1
+
+		combo.ClickAt(New Point(195, 12))
+		Assert.True(combo.IsDroppedDown)
+		DropDownTests.ChooseRow(combo, 1)
+
+		Assert.False(combo.IsDroppedDown)
+		Assert.Equal(2, combo.Value)
+		Assert.Equal("Two", combo.Text)
+		Assert.Equal(1, changes)
+	End Sub
+
+	''' <summary>
+	''' Clicks the row (by index) in the list the drop-down shows while dropped down.
+	''' </summary>
+	Private Shared Sub ChooseRow(ByVal dropDown As UltraDropDownBase, ByVal index As Integer)
+		Dim list As Control = dropDown.ControlForGridDisplay
+		Dim onMouseDown As Reflection.MethodInfo = list.GetType().GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+		onMouseDown.Invoke(list, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 5, index * (list.Font.Height + 4) + 3, 0)})
+	End Sub
+
+	<Fact>
+	Public Sub AColumnsDropDownShowsWhileItsCellIsEditedAndTheChoiceIsCommitted()
+		Dim dropDown As New UltraDropDown()
+		dropDown.BindingContext = New BindingContext()
+		dropDown.DataSource = NewCodes()
+		dropDown.ValueMember = "Id"
+		dropDown.DisplayMember = "Text"
+		Dim table As DataTable = GridFixture.NewItemsTable()
+		Dim grid As UserGrid = GridFixture.BindGrid(table)
+		grid.Size = New Size(400, 200)
+		grid.DisplayLayout.Bands(0).Columns("Qty").ValueList = dropDown
+
+		grid.DoubleClickCell(grid.Rows(1).Cells("Qty"))
+		Assert.True(dropDown.IsDroppedDown)
+		DropDownTests.ChooseRow(dropDown, 2)
+		Assert.False(dropDown.IsDroppedDown)
+		grid.Press(Keys.Enter)
+
+		Assert.Equal(3, table.Rows(1)("Qty"))
+		Assert.Equal("Three", grid.Rows(1).Cells("Qty").Text)
+	End Sub
+
+End Class
+
+''' <summary>
+''' A combo that takes the clicks a person gives it, through its own handlers.
+''' </summary>
+Friend Class UserCombo
+	Inherits UltraCombo
+
+	Friend Sub ClickAt(ByVal point As Point)
+		Me.OnMouseDown(New MouseEventArgs(MouseButtons.Left, 1, point.X, point.Y, 0))
+	End Sub
+
 End Class
