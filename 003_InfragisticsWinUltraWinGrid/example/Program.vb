@@ -68,6 +68,8 @@ Public Module Program
 											 grid.Invalidate()
 										 End Sub
 		minimum.Value = 2
+		' A value the grid refuses (a word for a quantity) is reported; the cell keeps its value.
+		AddHandler grid.Error, Sub(sender As Object, e As ErrorEventArgs) MessageBox.Show(form, e.DataErrorInfo.ErrorText, form.Text)
 
 		If Array.IndexOf(args, "--check") >= 0 Then
 			AddHandler form.Shown, Sub(sender As Object, e As EventArgs)
