@@ -158,6 +158,40 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
+		public void TheKeysMoveTheInsertionPointWhereTheDiagramMenusAddsGoInAndAnExtendToolSelectsWhatItPasses()
+		{
+			ArrayList order = null;
+			ArrayList selected = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				EditContext diagram = view.MainDiagram.Diagram;
+				ObjectElement client = new ObjectElement();
+				ObjectElement server = new ObjectElement();
+				diagram.AddHeaderElement(client);
+				diagram.AddHeaderElement(server);
+				CallMessage call = new CallMessage();
+				call.Source = client;
+				call.Destination = server;
+				ActionElement action = new ActionElement();
+				action.Source = server;
+				diagram.AddBodyElement(call);
+				diagram.AddBodyElement(action);
+				Send(view.DiagramView, "OnKeyDown", new KeyEventArgs(Keys.End));
+				Send(view.DiagramView, "OnKeyDown", new KeyEventArgs(Keys.Up));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddFlowNote").PerformClick();
+				order = new ArrayList(diagram.Body.SubElements);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditIPMoveHomeExtend").PerformClick();
+				selected = view.DiagramView.DiagramView.GetElements();
+			});
+
+			Assert.IsType<CallMessage>(order[0]);
+			Assert.IsType<NoteElement2>(order[1]);
+			Assert.IsType<ActionElement>(order[2]);
+			Assert.Equal(new object[] {order[1], order[0]}, selected.ToArray());
+		}
+
+		[Fact]
 		public void TheInputFormWithNothingSelectedAddsALifelineNamedAsTypedAndUndoTakesItOut()
 		{
 			bool ran = false;
@@ -649,6 +683,85 @@ namespace Dalriza.Tests.Edit
 			Assert.Same(call.Source, reply.Source);
 			Assert.Same(call.Destination, reply.Destination);
 			Assert.Same(call, undone);
+		}
+
+		[Fact]
+		public void APanesCloseButtonClosesItAndTheViewMenuBringsItBack()
+		{
+			bool ran = false;
+			bool closed = false;
+			bool shown = false;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						foreach (Control caption in window.ModelTreeView.Parent.Controls)
+						{
+							foreach (Control button in caption.Controls)
+							{
+								((Button)button).PerformClick();
+							}
+						}
+						closed = !window.ModelTreeView.Visible;
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewDiagramExplorer").PerformClick();
+						shown = window.ModelTreeView.Visible;
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(ran);
+			Assert.True(closed);
+			Assert.True(shown);
+		}
+
+		[Fact]
+		public void TheSubDiagramFromTheMenuSpansTheBodyAndAClickOnItSelectsIt()
+		{
+			bool ran = false;
+			Rectangle area = Rectangle.Empty;
+			Rectangle body = Rectangle.Empty;
+			ArrayList selected = null;
+			object marker = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						ElementView2 view = (ElementView2)window.ActiveMdiChild;
+						foreach (string name in new string[] {"Client", "Server"})
+						{
+							ObjectElement lifeline = new ObjectElement();
+							lifeline.Name = name;
+							view.MainDiagram.Diagram.AddHeaderElement(lifeline);
+						}
+						foreach (string tool in new string[] {"SequenceDiagramAddCallMessage", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddCallMessage"})
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
+						marker = view.MainDiagram.Diagram.Body.SubElements[1];
+						area = view.DiagramView.GetMatchingElementUI((DiagramElement)marker).DiagramRectangle;
+						body = view.DiagramView.BodyUI.DiagramRectangle;
+						Point point = view.DiagramView.ConvertLogicalToClient(new Point(area.Left + 5, area.Top + area.Height / 2));
+						typeof(Control).GetMethod("OnMouseDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(view.DiagramView,
+							new object[] {new MouseEventArgs(MouseButtons.Left, 1, point.X, point.Y, 0)});
+						selected = view.DiagramView.DiagramView.GetElements();
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(area.Height > 0 && area.Left <= body.Left + 20 && area.Right >= body.Right - 20, "the marker spans the body: " + area + " in " + body);
+			Assert.Equal(new object[] {marker}, selected.ToArray());
 		}
 	}
 }
