@@ -64,6 +64,9 @@ Public Class EditingTests
 		grid.Press(Keys.F2)
 		Assert.True(qty.IsInEditMode)
 		Assert.Equal("3", EditBox(grid).Text)
+		' While editing, the arrows belong to the text box.
+		grid.Press(Keys.Right)
+		Assert.Same(qty, grid.ActiveCell)
 		EditBox(grid).Text = "8"
 		grid.Press(Keys.Enter)
 
@@ -91,6 +94,12 @@ Public Class EditingTests
 		grid.Type("Q"c)
 		Assert.True(name.IsInEditMode)
 		Assert.Equal("Q", EditBox(grid).Text)
+		grid.Press(Keys.Escape)
+
+		' A band that does not allow updates keeps its cells out of edit mode.
+		grid.DisplayLayout.Override.AllowUpdate = DefaultableBoolean.False
+		grid.DoubleClickCell(name)
+		Assert.False(name.IsInEditMode)
 	End Sub
 
 	<Fact>
