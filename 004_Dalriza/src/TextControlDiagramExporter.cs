@@ -451,10 +451,12 @@ public class TextControlDiagramExporter : DiagramExporterBase
 		if (imageReplacementIndex < 0)
 			return rtfStartIndex;
 
-		resultBuilder.Append(rtfText.Substring(rtfStartIndex, imageReplacementIndex - rtfStartIndex));
+		// The whole marker (prefix and diagram id) stays for AppendDiagramItem; the picture follows it.
+		int markerEnd = imageReplacementIndex + GuidUtilities.SafeSubstitute.Length + Guid.Empty.ToString().Length;
+		resultBuilder.Append(rtfText.Substring(rtfStartIndex, markerEnd - rtfStartIndex));
 		resultBuilder.Append(imagePath);
 
-		return imageReplacementIndex + GuidUtilities.SafeSubstitute.Length;
+		return markerEnd;
 	}
 
 	protected void AppendDiagramItem(StringBuilder builder, DiagramExport2 info)

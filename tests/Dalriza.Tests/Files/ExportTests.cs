@@ -114,6 +114,9 @@ namespace Dalriza.Tests.Files
 			Assert.Contains("placeOrder", rtf);
 			Assert.Contains("\\trowd", rtf);
 			Assert.Contains("\\pict", rtf);
+			// The diagram's marker becomes its section and picture: neither it nor the id is text.
+			Assert.DoesNotContain(m_node.Id.ToString(), rtf);
+			Assert.DoesNotContain("@@", rtf);
 		}
 
 		[Fact]
