@@ -153,7 +153,7 @@ namespace SequenceDiagramEditor
 		// --------------------------------------------------------------------------
 		/// <summary>
 		/// An export of the active diagram (or of all diagrams of the model), with the table of
-		/// contents and the diagrams' documentation.
+		/// contents and the diagrams' documentation, on the pages the page setup gave.
 		/// </summary>
 		private DiagramExporter CreateExporter()
 		{
@@ -168,6 +168,12 @@ namespace SequenceDiagramEditor
 			}
 			exporter.SetIncludeTableOfContents(true);
 			exporter.SetIncludeDiagrams(true);
+			if (m_pageSettings != null)
+			{
+				// The page setup's margins and orientation.
+				exporter.SetPageMargins(m_pageSettings.Margins);
+				exporter.SetOrientationOption(m_pageSettings.Landscape ? DefaultableBoolean.True : DefaultableBoolean.False);
+			}
 			return exporter;
 		} // CreateExporter
 

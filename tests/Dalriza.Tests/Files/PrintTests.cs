@@ -1,6 +1,11 @@
 using System;
 using System.Drawing;
 using System.Drawing.Printing;
+using System.Reflection;
+using System.Windows.Forms;
+using Microsoft.Win32;
+using SequenceDiagramEditor;
+using Dalriza.Tests.Shell;
 using Xunit;
 
 namespace Dalriza.Tests.Files
@@ -57,6 +62,81 @@ namespace Dalriza.Tests.Files
 					Assert.True(dark > 50, "the page shows the diagram (" + dark + " dark pixels)");
 				}
 			}
+		}
+	
+		private static Control FindControl(Control parent, string text)
+		{
+			foreach (Control control in parent.Controls)
+			{
+				Control found = (control.Text == text) ? control : FindControl(control, text);
+				if (found != null)
+				{
+					return found;
+				}
+			}
+			return null;
+		}
+
+		[Fact]
+		public void ThePageSetupsOrientationReachesThePreviewAndTheExports()
+		{
+			if (PrinterSettings.InstalledPrinters.Count == 0)
+			{
+				return; // Page Setup needs a printer (.ci/run makes one)
+			}
+			string keyPath = @"Software\Dalriza\Tests\" + Guid.NewGuid().ToString("N");
+			ProgramDriver.StartWithANewModel(keyPath);
+
+			bool ran = false;
+			bool? previewLandscape = null;
+			object exportOrientation = null;
+			EventHandler step = delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if ((form.Text == "Page Setup") && form.Visible)
+					{
+						((RadioButton)FindControl(form, "L&andscape")).Checked = true;
+						((Button)FindControl(form, "OK")).PerformClick();
+						return;
+					}
+
+					PrintPreviewDialog preview = form as PrintPreviewDialog;
+					if ((preview != null) && preview.Visible)
+					{
+						previewLandscape = preview.Document.DefaultPageSettings.Landscape;
+						preview.Close();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						// The dialogs are modal: click later, so that the next steps answer them.
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FilePageSetup").PerformClick();
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FilePrintPreview").PerformClick();
+							DiagramExporter exporter = (DiagramExporter)typeof(DiagramEditorForm).GetMethod("CreateExporter", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(window, null);
+							exportOrientation = exporter.GetOrientationOption();
+							window.Close();
+						}));
+						return;
+					}
+				}
+			};
+			try
+			{
+				ProgramDriver.Run(step);
+			}
+			finally
+			{
+				Registry.CurrentUser.DeleteSubKeyTree(keyPath, false);
+			}
+
+			Assert.Equal(true, previewLandscape);
+			Assert.Equal(DefaultableBoolean.True, exportOrientation);
 		}
 	}
 }
