@@ -6,6 +6,7 @@
 <LicenseProvider(GetType(UltraLicenseProvider))> _
 Public Class UltraGrid
 	Inherits UltraGridBase
+	Implements ISelectionManager
 
 #Region "Private Members"
 
@@ -45,6 +46,7 @@ Public Class UltraGrid
 	Public Event CellListSelect As CellEventHandler
 	Public Event BeforeCellListDropDown As CancelableCellEventHandler
 	Public Event SummaryValueChanged As SummaryValueChangedEventHandler
+	Public Event [Error] As ErrorEventHandler
 
 	''' <summary>
 	''' The object that tracks which events are being fired and which are disabled.
@@ -93,6 +95,8 @@ Public Class UltraGrid
 					RaiseEvent BeforeCellListDropDown(Me, CType(e, CancelableCellEventArgs))
 				Case GridEventIds.SummaryValueChanged
 					RaiseEvent SummaryValueChanged(Me, CType(e, SummaryValueChangedEventArgs))
+				Case GridEventIds.Error
+					RaiseEvent [Error](Me, CType(e, ErrorEventArgs))
 				Case GridEventIds.BeforeSortChange
 					Me.OnBeforeSortChange(CType(e, BeforeSortChangeEventArgs))
 				Case GridEventIds.AfterSortChange
@@ -184,30 +188,6 @@ Public Class UltraGrid
 		Return Me.KeyActionMappings
 	End Function
 
-	''' <summary>
-	''' A key mapped in the grid's current state is performed as its action; any other key goes
-	''' on as the base grid handles it (Tab may move on to the next control).
-	''' </summary>
-	Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
-		Dim state As Long = Me.GetCurrentState()
-		For Each mapping As GridKeyActionMapping In Me.KeyActionMappings
-			If mapping.Matches(e.KeyData, state) Then
-				Me.PerformKeyAction(mapping.ActionCode, e.Shift, e.Control)
-				e.Handled = True
-				Me.Invalidate()
-				Return
-			End If
-		Next
-		Me.OnKeyDownForwarded(e)
-	End Sub
-
-	''' <summary>
-	''' The keys mapped in the current state are the grid's own, not the form's.
-	''' </summary>
-	Protected Overrides Function IsInputKey(ByVal keyData As Keys) As Boolean
-		Return Me.KeyActionMappings.IsKeyMapped(keyData, Me.GetCurrentState()) OrElse MyBase.IsInputKey(keyData)
-	End Function
-
 	Protected Friend Overrides Function OnActiveRowChange(ByVal newActiveRow As UltraGridRow, ByVal scrollIntoView As Boolean) As Boolean
 		Dim oldRow As UltraGridRow = Me.currentActiveRow
 		If Not oldRow Is Nothing Then
@@ -268,6 +248,34 @@ Public Class UltraGrid
 		End Get
 	End Property
 
+	''' <summary>
+	''' A key goes the way the editor's keys go: Tab may move on to the next control, and the
+	''' grid element performs the actions the key is mapped to in the grid's current state.
+	''' </summary>
+	Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
+		Me.OnKeyDownForwarded(e)
+		Me.Invalidate()
+	End Sub
+
+	''' <summary>
+	''' Typing a character in the active cell puts it into edit mode with the character as its
+	''' text.
+	''' </summary>
+	Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
+		MyBase.OnKeyPress(e)
+		Dim cell As UltraGridCell = Me.ActiveCell
+		If e.Handled OrElse Char.IsControl(e.KeyChar) OrElse cell Is Nothing OrElse cell.IsInEditMode Then
+			Return
+		End If
+		If Not cell.EnterEditMode() Then
+			Dim textEditor As EditorWithText = TryCast(cell.EditorResolved, EditorWithText)
+			If Not textEditor Is Nothing Then
+				textEditor.SelectedText = e.KeyChar.ToString()
+			End If
+			e.Handled = True
+		End If
+	End Sub
+
 #End Region
 
 #Region "Selection and active cell"
@@ -302,10 +310,16 @@ Public Class UltraGrid
 			Return Me.activeCellValue
 		End Get
 		Set(ByVal value As UltraGridCell)
+			' The cell being edited leaves edit mode first; if it stays in it, it stays active.
+			Dim current As UltraGridCell = Me.ActiveCell
+			If Not current Is Nothing AndAlso Not current Is value AndAlso current.ExitEditMode() Then
+				Return
+			End If
 			If Not value Is Nothing Then
 				Me.ActiveRow = value.Row
 			End If
 			Me.activeCellValue = value
+			Me.Invalidate()
 		End Set
 	End Property
 
@@ -314,6 +328,134 @@ Public Class UltraGrid
 			Return Me.printManagerValue
 		End Get
 	End Property
+
+#End Region
+
+#Region "ISelectionManager"
+
+	''' <summary>
+	''' Keyboard navigation makes the item active: a cell becomes the active cell, a row the
+	''' active row. Returns whether that was cancelled.
+	''' </summary>
+	Private Function ISelectionManager_ActivateItem(ByVal item As ISelectableItem) As Boolean Implements ISelectionManager.ActivateItem
+		Dim cell As UltraGridCell = TryCast(item, UltraGridCell)
+		If Not cell Is Nothing Then
+			Me.ActiveCell = cell
+			Return Not Me.ActiveCell Is cell
+		End If
+		Dim row As UltraGridRow = TryCast(item, UltraGridRow)
+		If Not row Is Nothing Then
+			Me.ActiveRow = row
+			Return Not Me.ActiveRow Is row
+		End If
+		Return True
+	End Function
+
+	''' <summary>
+	''' Rows are selected as the row selectors select them (several with Ctrl or Shift); the
+	''' keys move the active cell without selecting cells.
+	''' </summary>
+	Private Function ISelectionManager_GetSelectionStrategy(ByVal item As ISelectableItem) As ISelectionStrategy Implements ISelectionManager.GetSelectionStrategy
+		If TypeOf item Is UltraGridRow Then
+			Return New SelectionStrategyExtended(Me)
+		End If
+		Return New SelectionStrategyNone(Me)
+	End Function
+
+	''' <summary>
+	''' Selects the row (alone when clearExistingSelection). Returns whether that was cancelled.
+	''' </summary>
+	Private Function ISelectionManager_SelectItem(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.SelectItem
+		Dim row As UltraGridRow = TryCast(item, UltraGridRow)
+		If row Is Nothing Then
+			Return True
+		End If
+		If clearExistingSelection Then
+			Me.ClearAllSelected()
+		End If
+		row.Selected = True
+		Return False
+	End Function
+
+	Private Function ISelectionManager_SelectRange(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.SelectRange
+		Return CType(Me, ISelectionManager).SelectItem(item, False)
+	End Function
+
+	Private Function ISelectionManager_UnselectItem(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.UnselectItem
+		Dim row As UltraGridRow = TryCast(item, UltraGridRow)
+		If Not row Is Nothing Then
+			row.Selected = False
+		End If
+		Return False
+	End Function
+
+	Private Function ISelectionManager_UnselectRange(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.UnselectRange
+		Return CType(Me, ISelectionManager).UnselectItem(item, False)
+	End Function
+
+	Private Function ISelectionManager_GetControl() As Control Implements ISelectionManager.GetControl
+		Return Me
+	End Function
+
+	Private Function ISelectionManager_GetPivotItem(ByVal item As ISelectableItem) As ISelectableItem Implements ISelectionManager.GetPivotItem
+		Return Nothing
+	End Function
+
+	Private Function ISelectionManager_IsItemSelectableWithCurrentSelection(ByVal item As ISelectableItem) As Boolean Implements ISelectionManager.IsItemSelectableWithCurrentSelection
+		Return True
+	End Function
+
+	Private Function ISelectionManager_IsMaxSelectedItemsExceeded(ByVal item As ISelectableItem) As Boolean Implements ISelectionManager.IsMaxSelectedItemsExceeded
+		Return False
+	End Function
+
+	Private Function ISelectionManager_ItemNearestPoint(ByVal point As Point, ByVal lastItem As ISelectableItem) As ISelectableItem Implements ISelectionManager.ItemNearestPoint
+		Return lastItem
+	End Function
+
+	' The grid selects by click and key, not by dragging: the drag members do nothing.
+
+	Private Function ISelectionManager_OnDragStart(ByVal item As ISelectableItem, ByVal mousePosition As Point) As Boolean Implements ISelectionManager.OnDragStart
+		Return False
+	End Function
+
+	Private Sub ISelectionManager_OnDragMove(ByRef msginfo As MouseMessageInfo) Implements ISelectionManager.OnDragMove
+	End Sub
+
+	Private Sub ISelectionManager_OnDragEnd(ByVal cancelled As Boolean) Implements ISelectionManager.OnDragEnd
+	End Sub
+
+	Private Sub ISelectionManager_OnMouseUp(ByRef msginfo As MouseMessageInfo) Implements ISelectionManager.OnMouseUp
+	End Sub
+
+	Private Function ISelectionManager_DoesDragNeedScrollHorizontal(ByVal mouseLoc As Point, ByRef timerInterval As Integer) As Boolean Implements ISelectionManager.DoesDragNeedScrollHorizontal
+		Return False
+	End Function
+
+	Private Function ISelectionManager_DoesDragNeedScrollVertical(ByVal mouseLoc As Point, ByRef timerInterval As Integer) As Boolean Implements ISelectionManager.DoesDragNeedScrollVertical
+		Return False
+	End Function
+
+	Private Sub ISelectionManager_DoDragScrollHorizontal(ByVal timerInterval As Integer) Implements ISelectionManager.DoDragScrollHorizontal
+	End Sub
+
+	Private Sub ISelectionManager_DoDragScrollVertical(ByVal timerInterval As Integer) Implements ISelectionManager.DoDragScrollVertical
+	End Sub
+
+	Private Sub ISelectionManager_EnterSnakingMode(ByVal item As ISelectableItem) Implements ISelectionManager.EnterSnakingMode
+	End Sub
+
+	Private Sub ISelectionManager_ClearInitialSelection() Implements ISelectionManager.ClearInitialSelection
+	End Sub
+
+	Private Sub ISelectionManager_SetInitialSelection(ByVal item As ISelectableItem) Implements ISelectionManager.SetInitialSelection
+	End Sub
+
+	Private Sub ISelectionManager_SetPivotItem(ByVal item As ISelectableItem, ByVal isRangeSelect As Boolean) Implements ISelectionManager.SetPivotItem
+	End Sub
+
+	Private Sub ISelectionManager_TranslateItem(ByRef item As ISelectableItem) Implements ISelectionManager.TranslateItem
+	End Sub
 
 #End Region
 
@@ -370,18 +512,10 @@ Public Class UltraGrid
 	''' The columns of the first band that are shown, in their visible order.
 	''' </summary>
 	Private Function GetShownColumns() As List(Of UltraGridColumn)
-		Dim columns As New List(Of UltraGridColumn)
 		If Me.DisplayLayout.Bands.Count = 0 Then
-			Return columns
+			Return New List(Of UltraGridColumn)
 		End If
-		Dim band As UltraGridBand = Me.DisplayLayout.Bands(0)
-		For i As Integer = 0 To band.Columns.Count - 1
-			If Not band.Columns(i).Hidden AndAlso Not band.Columns(i).IsChaptered Then
-				columns.Add(band.Columns(i))
-			End If
-		Next
-		columns.Sort(Function(a, b) If(a.Header.VisiblePosition <> b.Header.VisiblePosition, a.Header.VisiblePosition.CompareTo(b.Header.VisiblePosition), a.Index.CompareTo(b.Index)))
-		Return columns
+		Return Me.DisplayLayout.Bands(0).GetOrderedVisibleColumns()
 	End Function
 
 	''' <summary>
@@ -468,6 +602,14 @@ Public Class UltraGrid
 			End If
 			row.Selected = True
 			Me.ActiveRow = row
+		Else
+			' A cell: it becomes the active cell (its row the active row); a double-click puts
+			' it into edit mode.
+			Dim cell As UltraGridCell = row.Cells(column)
+			Me.ActiveCell = cell
+			If e.Clicks > 1 AndAlso Me.ActiveCell Is cell Then
+				cell.EnterEditMode(True)
+			End If
 		End If
 		Me.Invalidate()
 	End Sub
@@ -548,6 +690,9 @@ Public Class UltraGrid
 			TextRenderer.DrawText(g, text, Me.Font, Rectangle.Inflate(cellRect, -2, 0), If(selected, SystemColors.HighlightText, SystemColors.ControlText), TextFormatFlags.SingleLine Or TextFormatFlags.VerticalCenter Or If(summary Is Nothing, TextFormatFlags.EndEllipsis, TextFormatFlags.NoClipping))
 			If row Is Nothing AndAlso summary Is Nothing Then
 				Me.DrawSortIndicator(g, cellRect, column.SortIndicator)
+			ElseIf Not row Is Nothing AndAlso Not Me.ActiveCell Is Nothing AndAlso Me.ActiveCell.Row Is row AndAlso Me.ActiveCell.Column Is column Then
+				' The active cell is framed.
+				g.DrawRectangle(SystemPens.ControlText, cellRect.X + 1, cellRect.Y + 1, cellRect.Width - 2, cellRect.Height - 2)
 			End If
 			x += column.Width
 		Next
@@ -596,7 +741,8 @@ Public Class UltraGrid
 	Friend ReadOnly Property ActiveCellInternal() As UltraGridCell
 
 	''' <summary>
-	''' Unselects every selected row, cell and column. Returns True: the selection is cleared.
+	''' Unselects every selected row, cell and column. Returns whether that was cancelled:
+	''' False, nothing cancels it.
 	''' </summary>
 	Friend Function ClearAllSelected() As Boolean
 		Me.ClearSelectedRows()
@@ -604,7 +750,7 @@ Public Class UltraGrid
 		If Me.HasSelectedBeenAllocated Then
 			Me.Selected.Columns.Clear()
 		End If
-		Return True
+		Return False
 	End Function
 
 	''' <summary>
@@ -655,7 +801,12 @@ Public Class UltraGrid
 
 	Friend ReadOnly Property HasSwapDropDown() As Boolean
 
+	''' <summary>
+	''' A data error (a value a cell refused, a row that could not be deleted) is raised as the
+	''' grid's Error event, as the layout raises its own.
+	''' </summary>
 	Friend Sub InternalHandleDataError(ByVal de As DataErrorInfo)
+		Me.FireEvent(GridEventIds.Error, New ErrorEventArgs(de))
 	End Sub
 
 	Friend ReadOnly Property InvalidateCellOnMouseEnterLeave() As Boolean
