@@ -502,6 +502,11 @@ public class CompositeController:ControllerBase
 		}
 		atx.GetControl().Capture = false;
 	}
+	protected override void TerminateCapture(bool cancel)
+	{
+		base.TerminateCapture(cancel);
+		captureController = null;
+	}
 	public override void OnClientDisposed()
 	{
 		if (captureController != null)

@@ -399,10 +399,11 @@ public partial class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 	}
 
 	/// <summary>
-	/// Moves (or copies) the dragged flow elements to the drop target.
+	/// Moves (or copies) the dragged flow elements to the drop target; the drop guide goes.
 	/// </summary>
 	public void DropElements(DropTarget target, DiagramElementUI source, ArrayList items, bool copy)
 	{
+		HideDropGuide();
 		EditContext diagram = SequenceDiagram;
 		if (diagram == null || target == null || target.IsNone)
 			return;

@@ -97,6 +97,13 @@ namespace Dalriza.Tests.Library
 			Send(controller, MouseAction.Move, 45, 42);
 			Send(controller, MouseAction.Up, 45, 42);
 			Assert.Equal(new object[] { "prepare", "start 10,10", "move 45,42", "end 45,42" }, Filter(host.Calls));
+
+			// the drag's end ends its capture: a press beside the item drags nothing
+			host.Calls.Clear();
+			Send(controller, MouseAction.Down, 80, 80);
+			Send(controller, MouseAction.Move, 120, 120);
+			Send(controller, MouseAction.Up, 120, 120);
+			Assert.Empty(Filter(host.Calls));
 		}
 
 		[Fact]
