@@ -348,6 +348,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			case Commands.SequenceDiagramFreeNoteInsert: return new FreeNote();
 			case Commands.SequenceDiagramAddSubDiagram: return new ReferenceMarkerModel();
 			case Commands.SequenceDiagramAddBlock: return new BlockStart();
+			case Commands.SequenceDiagramAddElseBlock: return new TextCaption();
 			case Commands.SequenceDiagramAddBlockEnd: return new BlockEnd();
 			case Commands.SequenceDiagramAddScenarioStart: return new DocumentedElement();
 			case Commands.SequenceDiagramAddTimerStart: return new TimerSet();
@@ -384,6 +385,8 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		}
 		int location = SelectionEnd();
 		diagram.InsertElement(element, location, true);
+		if (element is BlockEnd || element is IBlockTerminator)
+			diagram.Body.JoinInnermostBlock(element);
 		m_view.DiagramView.Select(m_view.GetMatchingElementUI(element));
 		if (m_view.InsertionPosition != null)
 		{
