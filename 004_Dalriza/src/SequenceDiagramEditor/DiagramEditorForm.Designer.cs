@@ -220,7 +220,18 @@ namespace SequenceDiagramEditor
 			fileOpenItem.SharedProps.Caption = "Open I&tem";
 			ListTool fileRecentSystemsList = new ListTool("FileRecentSystemsList");
 			fileRecentSystemsList.SharedProps.Caption = "Recent S&ystems";
-			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { fileNewBlankSystem, fileOpenItem, fileRecentSystemsList });
+			ButtonTool diagramNextFreeNote = new ButtonTool("SequenceDiagramNextFreeNote");
+			diagramNextFreeNote.SharedProps.Caption = "Next Free Note";
+			ButtonTool diagramPreviousFreeNote = new ButtonTool("SequenceDiagramPreviousFreeNote");
+			diagramPreviousFreeNote.SharedProps.Caption = "Pre&vious Free Note";
+			ButtonTool helpGettingStarted = new ButtonTool("HelpGettingStarted");
+			helpGettingStarted.SharedProps.Caption = "&Getting Started";
+			PopupMenuTool toolsMenu = new PopupMenuTool("ToolsMenu");
+			toolsMenu.SharedProps.Caption = "&Tools";
+			ButtonTool toolsCustomizeKeyboard = new ButtonTool("ToolsCustomizeKeyboard");
+			toolsCustomizeKeyboard.SharedProps.Caption = "Customize &Keyboard...";
+			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { fileNewBlankSystem, fileOpenItem, fileRecentSystemsList, diagramNextFreeNote, diagramPreviousFreeNote, helpGettingStarted, toolsMenu, toolsCustomizeKeyboard });
+			toolsMenu.Tools.AddTool("ToolsCustomizeKeyboard");
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
 				fileMenu, editMenu, viewMenu, windowMenu, helpMenu,
 				fileNewItem, fileNewFolder, fileNewSequenceDiagram, fileNewClassifier,
@@ -242,7 +253,7 @@ namespace SequenceDiagramEditor
 			fileMenu.Tools.AddToolRange(new string[] { "FileNewBlankSystem", "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileOpenItem", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileRecentSystemsList", "FileExit" });
 			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "EditRename", "EditInsertionPointMenu", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
-			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
+			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramNextFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
 			ButtonTool diagramChangeElementType = new ButtonTool("DiagramChangeElementType");
 			diagramChangeElementType.SharedProps.Caption = "&Change Element Type...";
 			this.m_toolbarsManager.Tools.Add(diagramChangeElementType);
@@ -253,11 +264,11 @@ namespace SequenceDiagramEditor
 			diagramMenu.Tools.AddTool("SequenceDiagramAddElseBlock");
 			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer", "ViewElementDocumentationTips" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
-			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpSendFeedback", "HelpAbout" });
+			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpGettingStarted", "HelpSendFeedback", "HelpAbout" });
 			UltraToolbar mainMenu = new UltraToolbar("MainMenu");
 			mainMenu.IsMainMenuBar = true;
 			this.m_toolbarsManager.Toolbars.AddRange(new UltraToolbar[] { mainMenu });
-			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "DiagramMenu", "WindowMenu", "HelpMenu" });
+			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "DiagramMenu", "ToolsMenu", "WindowMenu", "HelpMenu" });
 			this.m_toolbarsManager.DockWithinContainer = this;
 			this.m_toolbarsManager.ToolClick += new ToolClickEventHandler(this.m_toolbarsManager_ToolClick);
 			this.m_toolbarsManager.BeforeToolDropdown += new BeforeToolDropdownEventHandler(this.m_toolbarsManager_BeforeToolDropdown);

@@ -239,6 +239,94 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
+		public void NextAndPreviousFreeNoteSelectTheFreeNotesInTurn()
+		{
+			bool ran = false;
+			ArrayList notes = new ArrayList();
+			ArrayList selected = new ArrayList();
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						ElementView2 view = (ElementView2)window.ActiveMdiChild;
+						foreach (string key in new string[] { "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddAction", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddAction" })
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, key).PerformClick();
+							if (key == "SequenceDiagramFreeNoteInsert")
+							{
+								notes.Add(view.DiagramView.DiagramView.GetElements()[0]);
+							}
+						}
+						foreach (string key in new string[] { "SequenceDiagramPreviousFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramNextFreeNote" })
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, key).PerformClick();
+							selected.Add(view.DiagramView.DiagramView.GetElements()[0]);
+						}
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(ran);
+			Assert.Equal(new object[] { notes[1], notes[0], notes[1] }, selected.ToArray());
+		}
+
+		[Fact]
+		public void TheInputFormsApplyAddsALifelineAndStaysOpenForTheNext()
+		{
+			bool ran = false;
+			bool typed = false;
+			bool openAfterApply = false;
+			ArrayList added = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && !typed)
+					{
+						typed = true;
+						foreach (string name in new string[] { "Customer", "Shop" })
+						{
+							input.Controls.Find("mElementName", true)[0].Text = name;
+							((Button)input.Controls.Find("IFCommit", true)[0]).PerformClick();
+						}
+						openAfterApply = input.Visible;
+						((Button)input.CancelButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						// the input form is modal: click later, so that the next steps fill it in
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							added = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(openAfterApply);
+			Assert.Equal(2, added.Count);
+			Assert.Equal("Customer", ((ObjectElement)added[0]).Name);
+			Assert.Equal("Shop", ((ObjectElement)added[1]).Name);
+		}
+
+		[Fact]
 		public void TheLifelinePagesElementTypeButtonMakesANewClassifierWithItsLifeline()
 		{
 			bool ran = false;
