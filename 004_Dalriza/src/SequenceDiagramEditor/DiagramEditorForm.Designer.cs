@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Windows.Forms;
 
 using Infragistics.Win.UltraWinToolbars;
@@ -110,6 +111,20 @@ namespace SequenceDiagramEditor
 			ButtonTool editRename = new ButtonTool("EditRename");
 			editRename.SharedProps.Caption = "Rena&me";
 			editRename.SharedProps.Shortcut = Shortcut.F2;
+			PopupMenuTool editInsertionPointMenu = new PopupMenuTool("EditInsertionPointMenu");
+			editInsertionPointMenu.SharedProps.Caption = "Insertion &Point";
+			ArrayList editInsertionPointTools = new ArrayList();
+			foreach (string[] move in new string[][] {
+				new string[] { "Left", "&Left" }, new string[] { "Right", "&Right" }, new string[] { "Up", "&Up" }, new string[] { "Down", "&Down" },
+				new string[] { "PageUp", "Page U&p" }, new string[] { "PageDown", "Page Dow&n" }, new string[] { "Home", "&Home" }, new string[] { "End", "&End" } })
+			{
+				ButtonTool moveTool = new ButtonTool("EditIPMove" + move[0]);
+				moveTool.SharedProps.Caption = "Move " + move[1];
+				ButtonTool extendTool = new ButtonTool("EditIPMove" + move[0] + "Extend");
+				extendTool.SharedProps.Caption = "Extend " + move[1].Replace("&", "");
+				editInsertionPointTools.Add(moveTool);
+				editInsertionPointTools.Add(extendTool);
+			}
 			ButtonTool viewInputForm = new ButtonTool("ViewInputForm");
 			viewInputForm.SharedProps.Caption = "&Input Form...";
 			ButtonTool diagramAddMessage = new ButtonTool("SequenceDiagramAddMessage");
@@ -199,6 +214,24 @@ namespace SequenceDiagramEditor
 			helpSendFeedback.SharedProps.Caption = "Send &Feedback...";
 			ButtonTool helpAbout = new ButtonTool("HelpAbout");
 			helpAbout.SharedProps.Caption = "&About";
+			ButtonTool fileNewBlankSystem = new ButtonTool("FileNewBlankSystem");
+			fileNewBlankSystem.SharedProps.Caption = "New &Blank System";
+			ButtonTool fileOpenItem = new ButtonTool("FileOpenItem");
+			fileOpenItem.SharedProps.Caption = "Open I&tem";
+			ListTool fileRecentSystemsList = new ListTool("FileRecentSystemsList");
+			fileRecentSystemsList.SharedProps.Caption = "Recent S&ystems";
+			ButtonTool diagramNextFreeNote = new ButtonTool("SequenceDiagramNextFreeNote");
+			diagramNextFreeNote.SharedProps.Caption = "Next Free Note";
+			ButtonTool diagramPreviousFreeNote = new ButtonTool("SequenceDiagramPreviousFreeNote");
+			diagramPreviousFreeNote.SharedProps.Caption = "Pre&vious Free Note";
+			ButtonTool helpGettingStarted = new ButtonTool("HelpGettingStarted");
+			helpGettingStarted.SharedProps.Caption = "&Getting Started";
+			PopupMenuTool toolsMenu = new PopupMenuTool("ToolsMenu");
+			toolsMenu.SharedProps.Caption = "&Tools";
+			ButtonTool toolsCustomizeKeyboard = new ButtonTool("ToolsCustomizeKeyboard");
+			toolsCustomizeKeyboard.SharedProps.Caption = "Customize &Keyboard...";
+			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] { fileNewBlankSystem, fileOpenItem, fileRecentSystemsList, diagramNextFreeNote, diagramPreviousFreeNote, helpGettingStarted, toolsMenu, toolsCustomizeKeyboard });
+			toolsMenu.Tools.AddTool("ToolsCustomizeKeyboard");
 			this.m_toolbarsManager.Tools.AddRange(new ToolBase[] {
 				fileMenu, editMenu, viewMenu, windowMenu, helpMenu,
 				fileNewItem, fileNewFolder, fileNewSequenceDiagram, fileNewClassifier,
@@ -211,10 +244,16 @@ namespace SequenceDiagramEditor
 				viewDiagramExplorer, viewClassifierExplorer, viewElementDocumentationTips,
 				windowNewApplicationWindow, cascadeWindows,
 				helpHelp, helpContents, helpIndex, helpSendFeedback, helpAbout});
-			fileMenu.Tools.AddToolRange(new string[] { "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileExit" });
-			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "EditRename", "ViewInputForm", "EditFind", "EditReplace" });
+			this.m_toolbarsManager.Tools.Add(editInsertionPointMenu);
+			this.m_toolbarsManager.Tools.AddRange((ToolBase[])editInsertionPointTools.ToArray(typeof(ToolBase)));
+			foreach (ToolBase tool in editInsertionPointTools)
+			{
+				editInsertionPointMenu.Tools.AddTool(tool.Key);
+			}
+			fileMenu.Tools.AddToolRange(new string[] { "FileNewBlankSystem", "FileNewItem", "FileNewFolder", "FileNewSequenceDiagram", "FileNewClassifier", "FileOpen", "FileOpenItem", "FileSave", "FilePageSetup", "FilePrint", "FilePrintPreview", "FilePrintDocumentation", "FileExportToPDF", "FileExportToRTF", "FileExportToImage", "FileClose", "FileRecentSystemsList", "FileExit" });
+			editMenu.Tools.AddToolRange(new string[] { "EditUndo", "EditRedo", "EditCut", "EditCopy", "EditPaste", "EditSelectAll", "EditDelete", "EditClear", "EditRename", "EditInsertionPointMenu", "ViewInputForm", "EditFind", "EditReplace" });
 			zoomMenu.Tools.AddToolRange(new string[] { "ViewZoom50", "ViewZoom75", "ViewZoom100", "ViewZoom125", "ViewZoom150", "ViewZoom200", "ViewZoom400", "ViewZoomIn", "ViewZoomOut" });
-			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
+			diagramMenu.Tools.AddToolRange(new string[] { "SequenceDiagramAddMessage", "SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage", "SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage", "SequenceDiagramAddDestroyElement", "SequenceDiagramAddAction", "SequenceDiagramAddState", "SequenceDiagramAddSteadyState", "SequenceDiagramAddFlowNote", "SequenceDiagramFreeNoteInsert", "SequenceDiagramNextFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddScenarioStart", "SequenceDiagramAddTimerStart", "SequenceDiagramAddTimerStop", "SequenceDiagramAddTimerExpiration", "DiagramBringToFront", "DiagramSendToBack" });
 			ButtonTool diagramChangeElementType = new ButtonTool("DiagramChangeElementType");
 			diagramChangeElementType.SharedProps.Caption = "&Change Element Type...";
 			this.m_toolbarsManager.Tools.Add(diagramChangeElementType);
@@ -225,13 +264,14 @@ namespace SequenceDiagramEditor
 			diagramMenu.Tools.AddTool("SequenceDiagramAddElseBlock");
 			viewMenu.Tools.AddToolRange(new string[] { "ZoomMenu", "ViewDiagramExplorer", "ViewClassifierExplorer", "ViewElementDocumentationTips" });
 			windowMenu.Tools.AddToolRange(new string[] { "WindowNewApplicationWindow", "CascadeWindows" });
-			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpSendFeedback", "HelpAbout" });
+			helpMenu.Tools.AddToolRange(new string[] { "HelpHelp", "HelpContents", "HelpIndex", "HelpGettingStarted", "HelpSendFeedback", "HelpAbout" });
 			UltraToolbar mainMenu = new UltraToolbar("MainMenu");
 			mainMenu.IsMainMenuBar = true;
 			this.m_toolbarsManager.Toolbars.AddRange(new UltraToolbar[] { mainMenu });
-			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "DiagramMenu", "WindowMenu", "HelpMenu" });
+			mainMenu.Tools.AddToolRange(new string[] { "FileMenu", "EditMenu", "ViewMenu", "DiagramMenu", "ToolsMenu", "WindowMenu", "HelpMenu" });
 			this.m_toolbarsManager.DockWithinContainer = this;
 			this.m_toolbarsManager.ToolClick += new ToolClickEventHandler(this.m_toolbarsManager_ToolClick);
+			this.m_toolbarsManager.BeforeToolDropdown += new BeforeToolDropdownEventHandler(this.m_toolbarsManager_BeforeToolDropdown);
 			//
 			// m_tabManager: the views as tabs
 			//
