@@ -11,7 +11,8 @@ namespace SequenceDiagramEditor
 	{
 		// --------------------------------------------------------------------------
 		/// <summary>
-		/// Runs the window's own commands (new items, find and replace, undo, redo); the active diagram view runs
+		/// Runs the window's own commands (new items and models, opening the selected node or a recent file, the
+		/// classifier import, the keyboard dialog, find and replace, undo, redo); the active diagram view runs
 		/// those it knows (zoom, select all, delete, order), the base the rest.
 		/// </summary>
 		protected override void ExecuteCommand(long commandId)
