@@ -13,7 +13,7 @@ results=$(mktemp -d)
 status=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
 	name=$(basename "$dll" .dll)
-	timeout 1200 $run "$runner" "$dll" -noappdomain -nologo -xml "$results/$name.xml" || status=1
+	timeout 1200 $run "$runner" "$dll" -noappdomain -parallel none -nologo -xml "$results/$name.xml" || status=1
 done
 python3 - "$results" <<'PY'
 import sys, glob, xml.etree.ElementTree as ET
