@@ -79,6 +79,11 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				kinds.Add(kind.GetType().Name);
 			}
 		}
+		if (kinds.Count == 0)
+		{
+			page.Dispose();
+			return false;
+		}
 		using (Form chooser = new Form())
 		using (ListBox list = new ListBox())
 		using (Button ok = new Button())
@@ -91,6 +96,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			chooser.ClientSize = new Size(216, 184);
 			list.SetBounds(8, 8, 200, 136);
 			list.Items.AddRange(kinds.ToArray());
+			list.SelectedIndex = 0;
 			ok.SetBounds(52, 152, 75, 24);
 			ok.Text = "OK";
 			ok.DialogResult = DialogResult.OK;
@@ -266,6 +272,11 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 				if (selected.Count == 0)
 					return AddLifeline();
 				return selected.Count == 1 && EditElement(m_view.GetMatchingElementUI((DiagramElement)selected[0]));
+			case Commands.SequenceDiagramNextFreeNote:
+			case Commands.SequenceDiagramPreviousFreeNote:
+				return SelectFreeNote(command == Commands.SequenceDiagramNextFreeNote);
+			case Commands.SequenceDiagramFreeNoteSetAnchor:
+				return SetFreeNoteAnchor();
 			case Commands.DiagramChangeElementType:
 				ArrayList chosen = m_view.DiagramView.GetElements();
 				return chosen.Count == 1 && ChangeElementType(m_view.GetMatchingElementUI((DiagramElement)chosen[0]));
@@ -287,11 +298,88 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 					delegate { SetOrder(body, before); return false; }, delegate { SetOrder(body, after); return false; }), true);
 				return true;
 		}
+		Keys key = GetInsertionPointKey(command);
+		if (key != Keys.None)
+			return m_view.MoveInsertionPoint(key);
 		ElementBase newElement = CreateElement(command);
 		if (newElement == null || m_node == null)
 			return false;
 		InsertAtSelection(newElement);
 		return true;
+	}
+
+	/// <summary>
+	/// Selects the free note after (or before) the last selected element's view, the first (last) one when
+	/// nothing is selected, and scrolls it into sight; the selection stays when there is none.
+	/// </summary>
+	private bool SelectFreeNote(bool next)
+	{
+		if (m_view.BodyUI == null)
+			return false;
+		ArrayList selected = m_view.DiagramView.GetElements();
+		DiagramElementUI from = selected.Count == 0 ? null : m_view.GetMatchingElementUI((DiagramElement)selected[selected.Count - 1]);
+		DiagramElementUI note = next ? m_view.BodyUI.FindElementUI(from, typeof(FreeNoteView), true)
+			: m_view.BodyUI.FindElementUIBackward(from, typeof(FreeNoteView), true);
+		if (note != null)
+			SelectFindObject(m_node, note.Element);
+		return true;
+	}
+
+	/// <summary>
+	/// Anchors the selected free note to the other selected element, undoably: the note then stands beside it
+	/// (FixedRelative). False unless a free note and one other element are selected.
+	/// </summary>
+	private bool SetFreeNoteAnchor()
+	{
+		ArrayList selected = m_view.DiagramView.GetElements();
+		if (m_node == null || selected.Count != 2)
+			return false;
+		int index = selected[0] is FreeNote ? 0 : 1;
+		FreeNote note = selected[index] as FreeNote;
+		DiagramElement anchor = (DiagramElement)selected[1 - index];
+		if (note == null)
+			return false;
+		DiagramElement oldAnchor = note.Anchor;
+		FreeNoteLayout oldLayout = note.LayoutMode;
+		SetAnchor(note, anchor, FreeNoteLayout.FixedRelative);
+		m_node.Diagram.AddCommandAction(new Dalriza.Command.DelegateCommandAction(Commands.SequenceDiagramFreeNoteSetAnchor.ToString(),
+			delegate { SetAnchor(note, oldAnchor, oldLayout); return false; },
+			delegate { SetAnchor(note, anchor, FreeNoteLayout.FixedRelative); return false; }), true);
+		return true;
+	}
+
+	private void SetAnchor(FreeNote note, DiagramElement anchor, FreeNoteLayout layout)
+	{
+		note.Anchor = anchor;
+		note.LayoutMode = layout;
+		m_node.Diagram.GenerateUpdateEvent();
+	}
+
+	/// <summary>
+	/// The key an insertion point command of the Edit menu stands for (with Shift for an Extend one), or None.
+	/// </summary>
+	private static Keys GetInsertionPointKey(Commands command)
+	{
+		switch (command)
+		{
+			case Commands.EditIPMoveLeft: return Keys.Left;
+			case Commands.EditIPMoveRight: return Keys.Right;
+			case Commands.EditIPMoveUp: return Keys.Up;
+			case Commands.EditIPMoveDown: return Keys.Down;
+			case Commands.EditIPMovePageUp: return Keys.PageUp;
+			case Commands.EditIPMovePageDown: return Keys.PageDown;
+			case Commands.EditIPMoveHome: return Keys.Home;
+			case Commands.EditIPMoveEnd: return Keys.End;
+			case Commands.EditIPMoveLeftExtend: return Keys.Left | Keys.Shift;
+			case Commands.EditIPMoveRightExtend: return Keys.Right | Keys.Shift;
+			case Commands.EditIPMoveUpExtend: return Keys.Up | Keys.Shift;
+			case Commands.EditIPMoveDownExtend: return Keys.Down | Keys.Shift;
+			case Commands.EditIPMovePageUpExtend: return Keys.PageUp | Keys.Shift;
+			case Commands.EditIPMovePageDownExtend: return Keys.PageDown | Keys.Shift;
+			case Commands.EditIPMoveHomeExtend: return Keys.Home | Keys.Shift;
+			case Commands.EditIPMoveEndExtend: return Keys.End | Keys.Shift;
+		}
+		return Keys.None;
 	}
 
 	/// <summary>
@@ -318,6 +406,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			case Commands.SequenceDiagramFreeNoteInsert: return new FreeNote();
 			case Commands.SequenceDiagramAddSubDiagram: return new ReferenceMarkerModel();
 			case Commands.SequenceDiagramAddBlock: return new BlockStart();
+			case Commands.SequenceDiagramAddElseBlock: return new TextCaption();
 			case Commands.SequenceDiagramAddBlockEnd: return new BlockEnd();
 			case Commands.SequenceDiagramAddScenarioStart: return new DocumentedElement();
 			case Commands.SequenceDiagramAddTimerStart: return new TimerSet();
@@ -328,9 +417,9 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 	}
 
 	/// <summary>
-	/// Puts a new element into the body after the selection (at the end when no body element is
-	/// selected), undoably, on the selected lifeline (or the selected element's) and the one right of it,
-	/// and selects its view.
+	/// Puts a new element into the body at the insertion point (which then follows it) or after the selection
+	/// (at the end when no body element is selected), undoably, on the selected lifeline (or the selected
+	/// element's) and the one right of it, and selects its view.
 	/// </summary>
 	private void InsertAtSelection(ElementBase element)
 	{
@@ -352,15 +441,26 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			element.Source = source;
 			element.Destination = (ElementData)lifelines[index + 1 < lifelines.Count ? index + 1 : Math.Max(0, index - 1)];
 		}
-		diagram.InsertElement(element, SelectionEnd(), true);
+		int location = SelectionEnd();
+		diagram.InsertElement(element, location, true);
+		if (element is BlockEnd || element is IBlockTerminator)
+			diagram.Body.JoinInnermostBlock(element);
 		m_view.DiagramView.Select(m_view.GetMatchingElementUI(element));
+		if (m_view.InsertionPosition != null)
+		{
+			DropTarget after = new DropTarget(location + element.TotalInsertionPositions, InsertionPositionArea.Body);
+			m_view.SetCurrentInsertionPosition(after);
+			m_view.SetPivotInsertionPosition(after);
+		}
 	}
 
 	/// <summary>
-	/// The insertion position right after the last selected body element, or -1 (the end).
+	/// The insertion point, else the insertion position right after the last selected body element, or -1 (the end).
 	/// </summary>
 	private int SelectionEnd()
 	{
+		if (m_view.InsertionPosition != null)
+			return ((DropTarget)m_view.GetCurrentInsertionPosition()).Location;
 		SequenceBody body = m_node.Diagram.Body;
 		int location = -1;
 		foreach (DiagramElement selected in m_view.DiagramView.GetElements())

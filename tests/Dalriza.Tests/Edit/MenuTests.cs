@@ -3,6 +3,7 @@ using System.Collections;
 using System.Drawing;
 using System.Reflection;
 using System.Windows.Forms;
+using Dalriza.SDB.Sequence;
 using Dalriza.Tests.Shell;
 using Microsoft.Win32;
 using SequenceDiagramEditor;
@@ -158,6 +159,40 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
+		public void TheKeysMoveTheInsertionPointWhereTheDiagramMenusAddsGoInAndAnExtendToolSelectsWhatItPasses()
+		{
+			ArrayList order = null;
+			ArrayList selected = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				EditContext diagram = view.MainDiagram.Diagram;
+				ObjectElement client = new ObjectElement();
+				ObjectElement server = new ObjectElement();
+				diagram.AddHeaderElement(client);
+				diagram.AddHeaderElement(server);
+				CallMessage call = new CallMessage();
+				call.Source = client;
+				call.Destination = server;
+				ActionElement action = new ActionElement();
+				action.Source = server;
+				diagram.AddBodyElement(call);
+				diagram.AddBodyElement(action);
+				Send(view.DiagramView, "OnKeyDown", new KeyEventArgs(Keys.End));
+				Send(view.DiagramView, "OnKeyDown", new KeyEventArgs(Keys.Up));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddFlowNote").PerformClick();
+				order = new ArrayList(diagram.Body.SubElements);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditIPMoveHomeExtend").PerformClick();
+				selected = view.DiagramView.DiagramView.GetElements();
+			});
+
+			Assert.IsType<CallMessage>(order[0]);
+			Assert.IsType<NoteElement2>(order[1]);
+			Assert.IsType<ActionElement>(order[2]);
+			Assert.Equal(new object[] {order[1], order[0]}, selected.ToArray());
+		}
+
+		[Fact]
 		public void TheInputFormWithNothingSelectedAddsALifelineNamedAsTypedAndUndoTakesItOut()
 		{
 			bool ran = false;
@@ -202,6 +237,139 @@ namespace Dalriza.Tests.Edit
 			Assert.IsType<ObjectElement>(added[0]);
 			Assert.Equal("Customer", ((ObjectElement)added[0]).Name);
 			Assert.Equal(0, afterUndo);
+		}
+
+		[Fact]
+		public void NextAndPreviousFreeNoteSelectTheFreeNotesInTurn()
+		{
+			bool ran = false;
+			ArrayList notes = new ArrayList();
+			ArrayList selected = new ArrayList();
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						ElementView2 view = (ElementView2)window.ActiveMdiChild;
+						foreach (string key in new string[] { "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddAction", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddAction" })
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, key).PerformClick();
+							if (key == "SequenceDiagramFreeNoteInsert")
+							{
+								notes.Add(view.DiagramView.DiagramView.GetElements()[0]);
+							}
+						}
+						foreach (string key in new string[] { "SequenceDiagramPreviousFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramNextFreeNote" })
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, key).PerformClick();
+							selected.Add(view.DiagramView.DiagramView.GetElements()[0]);
+						}
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(ran);
+			Assert.Equal(new object[] { notes[1], notes[0], notes[1] }, selected.ToArray());
+		}
+
+		[Fact]
+		public void AnchorFreeNoteAnchorsTheSelectedNoteToTheOtherSelectedElementBesideItAndUndoTakesItBack()
+		{
+			bool ran = false;
+			FreeNote note = null;
+			DiagramElement action = null;
+			DiagramElement anchored = null;
+			FreeNoteLayout layout = FreeNoteLayout.Automatic;
+			int noteTop = -1;
+			int actionTop = -2;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						DiagramView2 view = ((ElementView2)window.ActiveMdiChild).DiagramView;
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+						note = (FreeNote)view.DiagramView.GetElements()[0];
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+						action = (DiagramElement)view.DiagramView.GetElements()[0];
+						view.DiagramView.Add(view.GetMatchingElementUI(note));
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteSetAnchor").PerformClick();
+						anchored = note.Anchor;
+						layout = note.LayoutMode;
+						noteTop = view.GetMatchingElementUI(note).DiagramRectangle.Top;
+						actionTop = view.GetMatchingElementUI(action).DiagramRectangle.Top;
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.Same(action, anchored);
+			Assert.Equal(FreeNoteLayout.FixedRelative, layout);
+			Assert.Equal(actionTop, noteTop);
+			Assert.Null(note.Anchor);
+			Assert.Equal(FreeNoteLayout.Automatic, note.LayoutMode);
+		}
+
+		[Fact]
+		public void TheInputFormsApplyAddsALifelineAndStaysOpenForTheNext()
+		{
+			bool ran = false;
+			bool typed = false;
+			bool openAfterApply = false;
+			ArrayList added = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && !typed)
+					{
+						typed = true;
+						foreach (string name in new string[] { "Customer", "Shop" })
+						{
+							input.Controls.Find("mElementName", true)[0].Text = name;
+							((Button)input.Controls.Find("IFCommit", true)[0]).PerformClick();
+						}
+						openAfterApply = input.Visible;
+						((Button)input.CancelButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						// the input form is modal: click later, so that the next steps fill it in
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+							added = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(openAfterApply);
+			Assert.Equal(2, added.Count);
+			Assert.Equal("Customer", ((ObjectElement)added[0]).Name);
+			Assert.Equal("Shop", ((ObjectElement)added[1]).Name);
 		}
 
 		[Fact]
@@ -649,6 +817,42 @@ namespace Dalriza.Tests.Edit
 			Assert.Same(call.Source, reply.Source);
 			Assert.Same(call.Destination, reply.Destination);
 			Assert.Same(call, undone);
+		}
+
+		[Fact]
+		public void APanesCloseButtonClosesItAndTheViewMenuBringsItBack()
+		{
+			bool ran = false;
+			bool closed = false;
+			bool shown = false;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						foreach (Control caption in window.ModelTreeView.Parent.Controls)
+						{
+							foreach (Control button in caption.Controls)
+							{
+								((Button)button).PerformClick();
+							}
+						}
+						closed = !window.ModelTreeView.Visible;
+						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewDiagramExplorer").PerformClick();
+						shown = window.ModelTreeView.Visible;
+						window.Close();
+						return;
+					}
+				}
+			});
+
+			Assert.True(ran);
+			Assert.True(closed);
+			Assert.True(shown);
 		}
 
 		[Fact]

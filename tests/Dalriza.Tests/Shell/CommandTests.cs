@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Diagnostics;
 using System.IO;
 using System.Windows.Forms;
@@ -58,6 +59,75 @@ namespace Dalriza.Tests.Shell
 			}));
 
 			Assert.Equal(2f, zoom);
+		}
+
+		[Fact]
+		public void NewBlankSystemOpensASecondWindowWithANewModel()
+		{
+			int windows = 0;
+			DiagramModel newModel = null;
+			DiagramModel model = null;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				model = window.ModelObject;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileNewBlankSystem").PerformClick();
+				windows = ErrorReporter.Instance.ModelForms.Length;
+				DiagramEditorForm opened = (DiagramEditorForm)ErrorReporter.Instance.ModelForms[1];
+				newModel = opened.ModelObject;
+				opened.Close();
+			}));
+
+			Assert.Equal(2, windows);
+			Assert.NotSame(model, newModel);
+		}
+
+		[Fact]
+		public void OpenItemOpensTheDiagramSelectedInTheTree()
+		{
+			ModelNode diagram = null;
+			ActionItem opened = null;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				diagram = window.ModelObject.ChildNodes[0];
+				window.ActiveMdiChild.Close();
+				window.ModelTreeView.SetActiveNode(diagram, true);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileOpenItem").PerformClick();
+				opened = ((ElementView2)window.ActiveMdiChild).MainDiagram;
+			}));
+
+			Assert.Same(diagram, opened);
+		}
+
+		[Fact]
+		public void TheFileMenuListsTheRecentFilesAndOneOpensItsModel()
+		{
+			string path = Path.Combine(Path.GetTempPath(), "dalriza-recent-" + Guid.NewGuid().ToString("N") + ".sdx");
+			string openedName = null;
+
+			try
+			{
+				Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+				{
+					DiagramModel saved = new DiagramModel();
+					saved.ChildNodes[0].Name = "Ordering";
+					ErrorReporter.Instance.SaveModelToFile(saved, path);
+					ToolStripMenuItem fileMenu = ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileMenu");
+					fileMenu.ShowDropDown();
+					ProgramDriver.FindMenuItem(fileMenu.DropDownItems, path).PerformClick();
+					fileMenu.HideDropDown();
+					DiagramEditorForm opened = (DiagramEditorForm)ErrorReporter.Instance.ModelForms[1];
+					openedName = opened.ModelObject.ChildNodes[0].Name;
+					opened.Close();
+				}));
+			}
+			finally
+			{
+				File.Delete(path);
+			}
+
+			Assert.Equal("Ordering", openedName);
 		}
 
 		[Fact]
@@ -130,6 +200,98 @@ namespace Dalriza.Tests.Shell
 			Assert.IsType<ActionItem>(added);
 			Assert.Equal(2, views);
 			Assert.Equal("Orders", selectedInTree);
+		}
+
+		[Fact]
+		public void GettingStartedOfTheHelpMenuShowsTheSideWindowBesideTheMainWindow()
+		{
+			Form owner = null;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "HelpGettingStarted").PerformClick();
+				foreach (Form form in Application.OpenForms)
+				{
+					if ((form is SideWindow) && form.Visible)
+					{
+						owner = form.Owner;
+					}
+				}
+			}));
+
+			Assert.IsType<DiagramEditorForm>(owner);
+		}
+
+		[Fact]
+		public void CustomizeKeyboardOfTheToolsMenuShowsTheRoutersCommandsInTheKeyboardMappingDialog()
+		{
+			bool ran = false;
+			int listed = -1;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
+					if ((dialog != null) && dialog.Visible && (listed < 0))
+					{
+						listed = dialog.CommandList.Items.Count;
+						((Button)dialog.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						// the dialog is modal: click later, so that the next steps answer it
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.Equal(CommandRouter.GetInstance().GetCommands().Count, listed);
+		}
+
+		[Fact]
+		public void ImportFromDiagramsMakesAClassifierForEachLifelineWithoutOneWithTheNamesItsElementsUse()
+		{
+			ObjectElement customer = new ObjectElement();
+			customer.Name = "Customer";
+			ObjectElement shop = new ObjectElement();
+			shop.Name = "Shop";
+			IClassifier shopClassifier = null;
+			ArrayList tree = new ArrayList();
+			int classifiers = 0;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				EditContext diagram = ((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram;
+				diagram.AddHeaderElement(customer);
+				diagram.AddHeaderElement(shop);
+				ActionElement pay = new ActionElement();
+				pay.Name = "Pay";
+				pay.Source = customer;
+				diagram.InsertElement(pay, -1, true);
+				shopClassifier = window.ModelObject.CreateNewClassifier("Shop", false, null);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ClassifierToolsImportFromDiagrams").PerformClick();
+				foreach (TreeNode node in window.ReportTreeView.Nodes[0].Nodes)
+				{
+					tree.Add(node.Text);
+				}
+				classifiers = window.ModelObject.GetClassifierList().Count;
+			}));
+
+			Assert.Equal("Customer", customer.Classifier.ClassifierName);
+			Assert.Equal(new string[] { "Pay" }, customer.Classifier.GetActionNames());
+			Assert.Same(shopClassifier, shop.Classifier);
+			Assert.Equal(2, classifiers);
+			Assert.Contains("Customer", (string[])tree.ToArray(typeof(string)));
 		}
 
 		[Fact]
