@@ -1,3 +1,4 @@
+using System.Collections;
 using System.Windows.Forms;
 
 /// <summary>
@@ -31,8 +32,13 @@ public class KeyboardMappingDialog : Form
 		commandList.Items.Clear();
 		foreach (CommandDefinition command in CommandRouter.GetInstance().GetCommands())
 		{
+			ArrayList shortcuts = new ArrayList();
+			foreach (ShortcutKey shortcut in command.KeyShortcuts)
+			{
+				shortcuts.Add(shortcut.Text);
+			}
 			ListViewItem item = new ListViewItem(command.Caption);
-			item.SubItems.Add(command.BuildShortcutText(null));
+			item.SubItems.Add(string.Join(", ", (string[])shortcuts.ToArray(typeof(string))));
 			item.Tag = command;
 			commandList.Items.Add(item);
 		}

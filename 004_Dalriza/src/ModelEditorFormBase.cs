@@ -16,9 +16,9 @@ using Dalriza.SDB;
 /// with the model tree and the classifier tree beside them, menus and tools that run the
 /// application's commands, and a status bar. It saves its layout when it closes and restores it
 /// when it opens. A subclass names its model type, creates its views and adds its controls
-/// (InitializeComponent).
+/// (InitializeComponent). The command router runs the window's commands (RegisterCommands).
 /// </summary>
-public abstract class ModelEditorFormBase : Form
+public abstract class ModelEditorFormBase : Form, CommandHandler, CommandContextProvider
 {
 	private static int s_documentCount;
 
@@ -294,6 +294,67 @@ public abstract class ModelEditorFormBase : Form
 		}
 	}
 
+	/// <summary>
+	/// Makes the window's commands known to the command router: each tool that runs a command (getCommand tells
+	/// which) names it by its caption and works in the window's command context, where its tool's shortcut is its key;
+	/// the router then runs the tools' clicks and the keys through this window (RouteCommand).
+	/// </summary>
+	protected void RegisterCommands(CommandRouter.ToolVisitor getCommand)
+	{
+		CommandRouter router = CommandRouter.GetInstance();
+
+		if (router.GetContext(DefaultCommandContext) == null)
+		{
+			router.AddContext(DefaultCommandContext, ModelType.Name);
+		}
+
+		router.RegisterToolbarsManagerWithHandler(ToolbarsManager, this);
+		router.VisitTools(ToolbarsManager, delegate(ToolBase tool, out long commandId)
+		{
+			if (!getCommand(tool, out commandId))
+			{
+				return false;
+			}
+
+			if (router.GetCommand(commandId) == null)
+			{
+				router.AddCommand(tool.Key, commandId, tool.CaptionResolved.Replace("&", string.Empty));
+				router.BindCommandContext(commandId, DefaultCommandContext);
+				if (tool.SharedProps.Shortcut != Shortcut.None)
+				{
+					router.BindKeyContext(commandId, (Keys)tool.SharedProps.Shortcut, DefaultCommandContext);
+				}
+			}
+			return true;
+		});
+		router.ReloadSchemes(false);
+	}
+
+	/// <summary>Runs a command the router routes here; a tool's state is its tool's (the window sets it).</summary>
+	public bool RouteCommand(CommandDefinition command, CommandHandleCode code, object param)
+	{
+		switch (code)
+		{
+			case CommandHandleCode.Execute:
+				ExecuteCommand(command.CommandId);
+				return true;
+			case CommandHandleCode.UpdateUI:
+				if ((param is ToolState) && ToolbarsManager.Tools.Exists(command.ModuleName))
+				{
+					((ToolState)param).Enabled = ToolbarsManager.Tools[command.ModuleName].SharedProps.Enabled;
+				}
+				return true;
+		}
+
+		return false;
+	}
+
+	/// <summary>The window's keys work while it is the active window (not in a dialog it owns).</summary>
+	public long GetCommandContextId()
+	{
+		return (ActiveForm == this) ? DefaultCommandContext : 0;
+	}
+
 	private void ShowPane(Control control)
 	{
 		if (DockManager == null)
@@ -378,6 +439,7 @@ public abstract class ModelEditorFormBase : Form
 		{
 			ErrorReporter.Instance.TheRegistryDataManager.SetValue(FormLayoutKey, GetFormLayoutData());
 		}
+		CommandRouter.GetInstance().UnregisterToolbarsManager(ToolbarsManager);
 
 		base.OnFormClosed(e);
 	}

@@ -291,18 +291,14 @@ namespace SequenceDiagramEditor
 			//
 			this.ClientSize = new System.Drawing.Size(900, 640);
 			this.StartPosition = FormStartPosition.WindowsDefaultLocation;
+			this.RegisterCommands(new CommandRouter.ToolVisitor(TryGetCommand));
 		}
 		#endregion
 
 		private void m_toolbarsManager_ToolClick(object sender, ToolClickEventArgs e)
 		{
-			long commandId;
-
-			if (TryGetCommand(e.Tool, out commandId))
-			{
-				ExecuteCommand(commandId);
-			}
-			else if (e.Tool.Key == "CascadeWindows")
+			// the command router runs the tools that name a command (RegisterCommands)
+			if (e.Tool.Key == "CascadeWindows")
 			{
 				LayoutMdi(MdiLayout.Cascade);
 			}

@@ -223,19 +223,24 @@ namespace Dalriza.Tests.Shell
 		}
 
 		[Fact]
-		public void CustomizeKeyboardOfTheToolsMenuShowsTheRoutersCommandsInTheKeyboardMappingDialog()
+		public void CustomizeKeyboardListsTheMenuCommandsAndTheRouterRunsAClickAndABoundKeyOnceEach()
 		{
 			bool ran = false;
-			int listed = -1;
+			System.Collections.Generic.List<string> listed = new System.Collections.Generic.List<string>();
+			float clickZoom = 0;
+			float zoom = 0;
 
 			ProgramDriver.Run(delegate
 			{
 				foreach (Form form in Application.OpenForms)
 				{
 					KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
-					if ((dialog != null) && dialog.Visible && (listed < 0))
+					if ((dialog != null) && dialog.Visible && (listed.Count == 0))
 					{
-						listed = dialog.CommandList.Items.Count;
+						foreach (ListViewItem item in dialog.CommandList.Items)
+						{
+							listed.Add(item.Text + " " + item.SubItems[1].Text);
+						}
 						((Button)dialog.AcceptButton).PerformClick();
 						return;
 					}
@@ -248,6 +253,18 @@ namespace Dalriza.Tests.Shell
 						window.BeginInvoke(new MethodInvoker(delegate
 						{
 							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
+
+							// Zoom In clicked, then F6 bound to it in its context pressed in the active window's diagram
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewZoomIn").PerformClick();
+							clickZoom = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
+							CommandRouter router = CommandRouter.GetInstance();
+							CommandDefinition zoomIn = router.GetCommand((long)Dalriza.SDB.Commands.ViewZoomIn);
+							router.BindKeyContext(zoomIn.CommandId, Keys.F6, ((ActionNode)zoomIn.Contexts[0]).Level);
+							router.ReloadSchemes(false);
+							ProgramDriver.MarkActive(window);
+							Message key = Message.Create(window.ActiveMdiChild.Handle, 0x100, new IntPtr((int)Keys.F6), IntPtr.Zero);
+							((IMessageFilter)router).PreFilterMessage(ref key);
+							zoom = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
 							window.Close();
 						}));
 						return;
@@ -255,7 +272,10 @@ namespace Dalriza.Tests.Shell
 				}
 			});
 
-			Assert.Equal(CommandRouter.GetInstance().GetCommands().Count, listed);
+			Assert.Contains("Open... Ctrl+O", listed);
+			Assert.Contains("Customize Keyboard... ", listed);
+			Assert.Equal(1.25f, clickZoom);
+			Assert.Equal(1.25f * 1.25f, zoom);
 		}
 
 		[Fact]

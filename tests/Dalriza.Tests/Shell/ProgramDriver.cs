@@ -53,6 +53,29 @@ namespace Dalriza.Tests.Shell
 			return null;
 		}
 
+		[System.Runtime.InteropServices.DllImport("libX11")]
+		private static extern IntPtr XOpenDisplay(IntPtr name);
+		[System.Runtime.InteropServices.DllImport("libX11")]
+		private static extern IntPtr XDefaultRootWindow(IntPtr display);
+		[System.Runtime.InteropServices.DllImport("libX11")]
+		private static extern IntPtr XInternAtom(IntPtr display, string name, bool onlyIfExists);
+		[System.Runtime.InteropServices.DllImport("libX11")]
+		private static extern int XChangeProperty(IntPtr display, IntPtr window, IntPtr property, IntPtr type, int format, int mode, ref IntPtr data, int count);
+		[System.Runtime.InteropServices.DllImport("libX11")]
+		private static extern int XCloseDisplay(IntPtr display);
+
+		/// <summary>
+		/// Marks the form the active window as a window manager does (on the root window: Xvfb runs none, and
+		/// Form.ActiveForm, which the command router's keys go by, reads it).
+		/// </summary>
+		public static void MarkActive(Form form)
+		{
+			IntPtr display = XOpenDisplay(IntPtr.Zero);
+			IntPtr window = form.Handle;
+			XChangeProperty(display, XDefaultRootWindow(display), XInternAtom(display, "_NET_ACTIVE_WINDOW", false), new IntPtr(33), 32, 0, ref window, 1);
+			XCloseDisplay(display);
+		}
+
 		public static void Run(EventHandler step)
 		{
 			int ticks = 0;
