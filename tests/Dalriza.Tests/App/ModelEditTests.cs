@@ -66,7 +66,6 @@ namespace Dalriza.Tests.App
 			Assert.NotNull(m_model.UndoManager.Redo());
 			Assert.Equal(new object[] {creation, action}, m_diagram.Body.SubElements.ToArray());
 		}
-	
 
 		[Fact]
 		public void ALifelineReplacedByAnotherKindKeepsItsPlaceAndItsMessagesFollowItAndBackByUndo()

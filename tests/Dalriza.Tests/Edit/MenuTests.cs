@@ -630,7 +630,6 @@ namespace Dalriza.Tests.Edit
 			Assert.True(after[1] > before[1] + 20, "the scenario's title is drawn (" + before[1] + ", then " + after[1] + " black pixels)");
 			Assert.Equal("Ordering", ((BodyDocumentationNote)notes[0]).Title);
 		}
-	
 
 		[Fact]
 		public void TheInputFormOfAFreeNoteIsTheNotePageAndTheTextTypedThereIsTheNotes()
@@ -677,7 +676,6 @@ namespace Dalriza.Tests.Edit
 			Assert.IsType<NoteInputForm>(shown);
 			Assert.Equal("cached", note.Text);
 		}
-	
 
 		[Fact]
 		public void ANewDiagramFromATemplateStartsWithCopiesOfItsLifelinesAndWithoutHeaderOnlyOfItsBody()
@@ -751,7 +749,6 @@ namespace Dalriza.Tests.Edit
 			Assert.NotSame(template.Body.SubElements[0], copy);
 			Assert.Same(((EditContext)made[1]).Header.SubElements[0], copy.Source);
 		}
-	
 
 		[Fact]
 		public void ChangeElementTypeMakesTheSelectedCallAReturnOnTheSameLifelinesAndUndoTakesTheCallBack()

@@ -63,7 +63,7 @@ namespace Dalriza.Tests.Files
 				}
 			}
 		}
-	
+
 		private static Control FindControl(Control parent, string text)
 		{
 			foreach (Control control in parent.Controls)
