@@ -84,36 +84,14 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			page.Dispose();
 			return false;
 		}
-		using (Form chooser = new Form())
-		using (ListBox list = new ListBox())
-		using (Button ok = new Button())
-		using (Button cancel = new Button())
+		int chosen = ListChooser.Choose(this, "Change Element Type", kinds.ToArray(), null, 0);
+		if (chosen < 0)
 		{
-			chooser.Text = "Change Element Type";
-			chooser.FormBorderStyle = FormBorderStyle.FixedDialog;
-			chooser.StartPosition = FormStartPosition.CenterParent;
-			chooser.ShowInTaskbar = false;
-			chooser.ClientSize = new Size(216, 184);
-			list.SetBounds(8, 8, 200, 136);
-			list.Items.AddRange(kinds.ToArray());
-			list.SelectedIndex = 0;
-			ok.SetBounds(52, 152, 75, 24);
-			ok.Text = "OK";
-			ok.DialogResult = DialogResult.OK;
-			cancel.SetBounds(133, 152, 75, 24);
-			cancel.Text = "Cancel";
-			cancel.DialogResult = DialogResult.Cancel;
-			chooser.Controls.AddRange(new Control[] {list, ok, cancel});
-			chooser.AcceptButton = ok;
-			chooser.CancelButton = cancel;
-			if (chooser.ShowDialog(this) != DialogResult.OK || list.SelectedIndex < 0)
-			{
-				page.Dispose();
-				return true;
-			}
-			using (ElementEditForm form = new ElementEditForm(page, m_node.Diagram, element, (long)itemTypes[list.SelectedIndex]))
-				form.ShowDialog(this);
+			page.Dispose();
+			return true;
 		}
+		using (ElementEditForm form = new ElementEditForm(page, m_node.Diagram, element, (long)itemTypes[chosen]))
+			form.ShowDialog(this);
 		return true;
 	}
 
