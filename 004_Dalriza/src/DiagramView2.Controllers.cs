@@ -62,6 +62,16 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 		return m_insertionController.OnKeyDown(new KeyEventArgs(key));
 	}
 
+	/// <summary>
+	/// While an element's text is edited in place, the Delete key is the text box's, not Edit > Delete's.
+	/// </summary>
+	protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
+	{
+		if (keyData == Keys.Delete && m_editController.IsEditorActive)
+			return false;
+		return base.ProcessCmdKey(ref msg, keyData);
+	}
+
 	protected override bool IsInputKey(Keys keyData)
 	{
 		switch (keyData & Keys.KeyCode)
@@ -105,6 +115,15 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 		base.OnMouseLeave(e);
 	}
 
+	/// <summary>
+	/// Leaving the view (for another tab) leaves the element under the pointer: its data tip goes.
+	/// </summary>
+	protected override void OnLeave(EventArgs e)
+	{
+		OnMouseLeave(e);
+		base.OnLeave(e);
+	}
+
 	protected override void OnMouseWheel(MouseEventArgs e)
 	{
 		m_controller.OnMouseWheel(e);
@@ -140,13 +159,14 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 	}
 
 	/// <summary>
-	/// Shows the element's data tip (its documentation) under the pointer where the element's view says it needs one.
+	/// Shows the element's data tip (its documentation) under the pointer where the element's view says it needs one
+	/// (in the tab in front only).
 	/// </summary>
 	public void MouseEnterItem(IControllerItem item)
 	{
 		IDataTipProvider provider = item as IDataTipProvider;
 		Point logical = ConvertClientToLogical(m_pointer);
-		if (provider == null || !provider.NeedsDataTip(logical, null))
+		if (provider == null || !provider.NeedsDataTip(logical, null) || (ParentForm.IsMdiChild && ParentForm.MdiParent.ActiveMdiChild != ParentForm))
 			return;
 		m_dataTipText = provider.GetDataTipText(logical, null);
 		m_dataTip.Show(m_dataTipText, this, m_pointer.X, m_pointer.Y + Cursor.Size.Height);
@@ -278,13 +298,14 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 	}
 
 	/// <summary>
-	/// Moves the insertion point (null takes it away), scrolling it into sight when asked.
+	/// Moves the insertion point (null takes it away: Shift then extends from the selection), scrolling it into
+	/// sight when asked.
 	/// </summary>
 	public void SetCurrentInsertionPosition(IComparableMatch position, bool scroll)
 	{
 		m_insertionPosition = (DropTarget)position;
 		if (m_insertionPosition == null)
-			m_pivotPosition = null;
+			m_pivotPosition = (DropTarget)GetCurrentInsertionPosition();
 		else if (scroll && m_bodyUI != null)
 		{
 			Point[] lines = m_bodyUI.GetInsertionPositionLinesAt(m_insertionPosition.Location);

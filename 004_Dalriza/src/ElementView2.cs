@@ -3,6 +3,7 @@ using System.Collections;
 using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
+using Infragistics.Win.UltraWinToolbars;
 using Dalriza.SDB;
 using Dalriza.SDB.Sequence;
 
@@ -73,10 +74,10 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		for (long itemType = 1; itemType <= LastItemType; itemType++)
 		{
 			Element2 kind = page.CreateElement(itemType);
-			if (kind != null && kind.GetType() != element.Element.GetType() && !kinds.Contains(kind.GetType().Name))
+			if (kind != null && kind.GetType() != element.Element.GetType() && !kinds.Contains(GetKindName(kind)))
 			{
 				itemTypes.Add(itemType);
-				kinds.Add(kind.GetType().Name);
+				kinds.Add(GetKindName(kind));
 			}
 		}
 		if (kinds.Count == 0)
@@ -97,6 +98,22 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 
 	// The highest item type a page makes an element of (the views' ItemType numbers).
 	private const long LastItemType = 26;
+
+	/// <summary>
+	/// The name the program shows a kind under: the caption of the main window's Diagram menu tool that adds it,
+	/// else its type's name.
+	/// </summary>
+	private string GetKindName(Element2 kind)
+	{
+		UltraToolbarsManager toolbars = MdiParent == null ? null : UltraToolbarsManager.FromForm(MdiParent);
+		foreach (Commands command in Enum.GetValues(typeof(Commands)))
+		{
+			ElementBase made = CreateElement(command);
+			if (toolbars != null && made != null && made.GetType() == kind.GetType() && toolbars.Tools.Exists(command.ToString()))
+				return toolbars.Tools[command.ToString()].CaptionResolved.Replace("&", string.Empty);
+		}
+		return kind.GetType().Name;
+	}
 
 	/// <summary>
 	/// Puts the body's elements back in an order (undo and redo of bring to front / send to back).

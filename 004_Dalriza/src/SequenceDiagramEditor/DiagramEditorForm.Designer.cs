@@ -93,6 +93,7 @@ namespace SequenceDiagramEditor
 			editSelectAll.SharedProps.Caption = "Select &All";
 			ButtonTool editDelete = new ButtonTool("EditDelete");
 			editDelete.SharedProps.Caption = "&Delete";
+			editDelete.SharedProps.Shortcut = Shortcut.Del;
 			ButtonTool editClear = new ButtonTool("EditClear");
 			editClear.SharedProps.Caption = "Cle&ar";
 			ButtonTool diagramBringToFront = new ButtonTool("DiagramBringToFront");

@@ -767,7 +767,7 @@ namespace Dalriza.Tests.Edit
 					if (form.Visible && !chosen && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
 					{
 						chosen = true;
-						((ListBox)form.Controls[0]).SelectedItem = "ReturnMessage";
+						((ListBox)form.Controls[0]).SelectedItem = "Return Message";
 						((Button)form.AcceptButton).PerformClick();
 						return;
 					}
@@ -1084,6 +1084,100 @@ namespace Dalriza.Tests.Edit
 			Assert.Equal(2, offered); // none, Shop
 			Assert.Equal("Shop", chosen);
 			Assert.True(shown > hidden + 20, "the head shows the classifier's name (" + shown + " black pixels, " + hidden + " without it)");
+		}
+
+		[Fact]
+		public void AfterAClickOnAnActionShiftDownTwiceSelectsTheTwoActionsAfterIt()
+		{
+			ArrayList actions = new ArrayList();
+			ArrayList selected = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				ObjectElement client = new ObjectElement();
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				for (int index = 0; index < 4; index++)
+				{
+					ActionElement action = new ActionElement();
+					action.Source = client;
+					view.MainDiagram.Diagram.AddBodyElement(action);
+					actions.Add(action);
+				}
+				Rectangle area = view.DiagramView.GetMatchingElementUI((DiagramElement)actions[1]).DiagramRectangle;
+				Point click = view.DiagramView.ConvertLogicalToClient(new Point(area.Left + area.Width / 2, area.Top + area.Height / 2));
+				Send(view.DiagramView, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, click.X, click.Y, 0));
+				Send(view.DiagramView, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, click.X, click.Y, 0));
+				Send(view.DiagramView, "OnKeyDown", new KeyEventArgs(Keys.Down | Keys.Shift));
+				Send(view.DiagramView, "OnKeyDown", new KeyEventArgs(Keys.Down | Keys.Shift));
+				selected = view.DiagramView.DiagramView.GetElements();
+			});
+
+			Assert.Equal(new object[] {actions[1], actions[2], actions[3]}, selected.ToArray());
+		}
+
+		[Fact]
+		public void TheDeleteKeyDeletesTheSelectedElementButNotWhileItsTextIsEditedInPlace()
+		{
+			ActionElement action = new ActionElement();
+			ArrayList whileEdited = null;
+			ArrayList afterDelete = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				ObjectElement client = new ObjectElement();
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				action.Source = client;
+				view.MainDiagram.Diagram.AddBodyElement(action);
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(action));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+				TextBox editor = (TextBox)view.DiagramView.Controls[0];
+				Message key = Message.Create(editor.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
+				editor.PreProcessMessage(ref key);
+				whileEdited = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+				Send(editor, "OnKeyDown", new KeyEventArgs(Keys.Escape));
+				key = Message.Create(view.DiagramView.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
+				view.DiagramView.PreProcessMessage(ref key);
+				afterDelete = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+			});
+
+			Assert.Equal(new object[] {action}, whileEdited.ToArray());
+			Assert.Empty(afterDelete);
+		}
+
+		[Fact]
+		public void ADocumentationTipGoesWhenItsTabIsLeftForAnotherAndStaysAway()
+		{
+			string shown = null;
+			string afterSwitch = "";
+			string movedOver = "";
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				ObjectElement client = new ObjectElement();
+				client.Name = "Client";
+				client.Documentation = "places the orders";
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewElementDocumentationTips").PerformClick();
+				DiagramView2 diagram = view.DiagramView;
+				Point head = diagram.ConvertLogicalToClient(diagram.GetMatchingElementUI(client).DiagramRectangle.Location);
+				MouseEventArgs over = new MouseEventArgs(MouseButtons.None, 0, head.X + 5, head.Y + 5, 0);
+				diagram.Focus();
+				Send(diagram, "OnMouseMove", over);
+				shown = diagram.DataTipText;
+
+				ActionItem other = new ActionItem("Billing");
+				window.ModelObject.AddChildNode(other);
+				window.ModelObject.FireUpdateEvent(null, Dalriza.SDB.ModelUpdateEventType.StructuralChange, 0);
+				window.ModelTreeView.SetActiveNode(other, true);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileOpenItem").PerformClick();
+				afterSwitch = diagram.DataTipText;
+				Send(diagram, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, head.X + 6, head.Y + 6, 0));
+				movedOver = diagram.DataTipText;
+			});
+
+			Assert.Equal("places the orders", shown);
+			Assert.Null(afterSwitch);
+			Assert.Null(movedOver);
 		}
 	}
 }
