@@ -9,7 +9,7 @@ using Dalriza.SDB;
 public abstract class DocumentInfoBase
 {
 	private ModelNode m_owner;
-	private Size m_size = new Size(850, 1100);
+	private Size m_size = Size.Empty;
 	private string m_defaultFontName = StringDecoder.DecodeString("\u001B(3;6");
 	private float m_defaultFontSize = 8.25f;
 	private bool m_modified;
@@ -44,7 +44,8 @@ public abstract class DocumentInfoBase
 	}
 
 	/// <summary>
-	/// The page size the diagram is laid out for, in hundredths of an inch.
+	/// The size the diagram asks of a printed page, in hundredths of an inch: the printers narrow
+	/// the page setup's margins toward it (FitMarginsToPage). None (empty) keeps the margins.
 	/// </summary>
 	public Size Size
 	{

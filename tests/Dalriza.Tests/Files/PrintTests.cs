@@ -138,5 +138,37 @@ namespace Dalriza.Tests.Files
 			Assert.Equal(true, previewLandscape);
 			Assert.Equal(DefaultableBoolean.True, exportOrientation);
 		}
+
+		[Fact]
+		public void ADiagramPrintedInLandscapeStartsBelowItsTopMargin()
+		{
+			if (PrinterSettings.InstalledPrinters.Count == 0)
+			{
+				return; // printing needs a printer (.ci/run makes one)
+			}
+			DiagramModel model = new DiagramModel();
+			ActionItem node = (ActionItem)model.ChildNodes[0];
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			node.Diagram.AddHeaderElement(client);
+
+			float top = 0;
+			using (PrintDocument document = new PrintDocument())
+			using (SequenceDiagramPrinter printer = new SequenceDiagramPrinter())
+			{
+				// As the window prints after a page setup of landscape with a top margin of 40 mm.
+				printer.SetModel(node.Diagram);
+				printer.AttachDocument(document);
+				document.DefaultPageSettings.Landscape = true;
+				document.DefaultPageSettings.Margins = new Margins(100, 100, 157, 100);
+				document.PrintPage += delegate(object sender, PrintPageEventArgs e)
+				{
+					top = e.Graphics.Transform.OffsetY;
+				};
+				document.Print();
+			}
+
+			Assert.Equal(157f, top);
+		}
 	}
 }
