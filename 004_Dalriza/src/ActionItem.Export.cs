@@ -36,7 +36,7 @@ public partial class ActionItem
 
 				// The documentation follows the diagram's pages, as wide as a page's printable area (in twips).
 				PageSettings page = document.DefaultPageSettings;
-				int width = (int)((page.Bounds.Width - page.Margins.Left - page.Margins.Right) * 14.4);
+				int width = (int)((DiagramExport2.GetPaperSize(page).Width - page.Margins.Left - page.Margins.Right) * 14.4);
 				printer.ExportDiagramHeaderDocumentation(width);
 				printer.ExportDiagramBodyDocumentation(DefaultableBoolean.True, width);
 			}

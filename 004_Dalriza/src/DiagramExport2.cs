@@ -21,7 +21,8 @@ public class DiagramExport2
 	private string m_labelDescription2 = string.Empty;
 	private string m_labelDescription3 = string.Empty;
 
-	/// <param name="pageSize">The page's size in hundredths of an inch (as page settings give it).</param>
+	/// <param name="pageSize">The page's size in hundredths of an inch (the paper, turned for landscape,
+	/// as GetPaperSize gives it).</param>
 	/// <param name="margins">The margins in hundredths of an inch.</param>
 	public DiagramExport2(Guid diagramId, string label, Size pageSize, Margins margins, bool landscape)
 	{
@@ -120,6 +121,16 @@ public class DiagramExport2
 	public bool ControlPageLandscape
 	{
 		get {return m_landscape;}
+	}
+
+	/// <summary>
+	/// The paper of the page settings in hundredths of an inch, turned for landscape (their Bounds
+	/// is the paper under .NET, but under Mono only the part inside the margins).
+	/// </summary>
+	public static Size GetPaperSize(PageSettings settings)
+	{
+		PaperSize paper = settings.PaperSize;
+		return settings.Landscape ? new Size(paper.Height, paper.Width) : new Size(paper.Width, paper.Height);
 	}
 
 	/// <summary>

@@ -131,10 +131,13 @@ public class DiagramExporterBase : IDiagramExporter
 	}
 
 	/// <summary>
-	/// Asks whether the page is exported (ExportingDiagramPage may cancel the export).
+	/// Asks whether the page is exported (ExportingDiagramPage may cancel the export). The page is
+	/// drawn as its picture, so its page and margin bounds are the picture's (the footer goes inside).
 	/// </summary>
 	public virtual PrintPageEventArgs BeginDiagramPage(int pageIndex, PrintPageEventArgs e)
 	{
+		Rectangle picture = new Rectangle(Point.Empty, PrintController.RenderArea);
+		e = new PrintPageEventArgs(e.Graphics, picture, picture, e.PageSettings);
 		m_currentPage++;
 		if (ExportingDiagramPage != null)
 		{

@@ -442,13 +442,13 @@ public class DiagramPrintBase : IDiagramView, IDisposable
 	}
 	
 	/// <summary>
-	/// Printable size in diagram units. Example: bounds 850 wide, margins 100 each, scale 0.5 gives
+	/// Printable size in diagram units. Example: paper 850 wide, margins 100 each, scale 0.5 gives
 	/// (850-200)/0.5 = 1300.
 	/// </summary>
 	protected virtual Size GetPageSize(PageSettings pageSettings)
 	{
-		int width = pageSettings.Bounds.Width;
-		int height = pageSettings.Bounds.Height;
+		int width = DiagramExport2.GetPaperSize(pageSettings).Width;
+		int height = DiagramExport2.GetPaperSize(pageSettings).Height;
 
 		width -= pageSettings.Margins.Left;
 		width -= pageSettings.Margins.Right;

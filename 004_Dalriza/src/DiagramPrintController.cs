@@ -57,9 +57,9 @@ public class DiagramPrintController : PrintController
 	public override Graphics OnStartPage(PrintDocument document, PrintPageEventArgs e)
 	{
 		base.OnStartPage(document, e);
-		Rectangle bounds = e.PageBounds;
-		int width = Math.Max(1, bounds.Width);
-		int height = Math.Max(1, bounds.Height);
+		// The picture is the page's printed area (its render area), drawn at 100 dpi.
+		int width = Math.Max(1, m_renderArea.Width);
+		int height = Math.Max(1, m_renderArea.Height);
 		if (m_portableNetworkGraphic)
 		{
 			Bitmap bitmap = new Bitmap(width, height);
@@ -96,7 +96,7 @@ public class DiagramPrintController : PrintController
 		}
 		if (m_currentImage != null)
 		{
-			m_pages.Add(new PreviewPageInfo(m_currentImage, new Size(e.PageBounds.Width, e.PageBounds.Height)));
+			m_pages.Add(new PreviewPageInfo(m_currentImage, m_renderArea));
 			m_currentImage = null;
 		}
 		base.OnEndPage(document, e);

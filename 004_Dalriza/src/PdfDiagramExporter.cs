@@ -140,7 +140,7 @@ public class PdfDiagramExporter : DiagramExporterBase
         // the current diagram details
         DiagramExport2 objInfo = new DiagramExport2(
             diagramId,title
-            , prtdoc.DefaultPageSettings.Bounds.Size
+            , DiagramExport2.GetPaperSize(prtdoc.DefaultPageSettings)
             , prtdoc.DefaultPageSettings.Margins
             , prtdoc.DefaultPageSettings.Landscape);
         // The three label texts are stored with the diagram. LabelInformationDescription1 is later
@@ -446,11 +446,12 @@ public class PdfDiagramExporter : DiagramExporterBase
                 // The image is placed at the top-left margin corner.
                 fltXPosition = DrawingHelpers.LineDrawer.TwipsToPDFPoint(objCurPageSettings.ControlPageMargins.Left);
                 // Pixel width divided by dpi, times 1440, gives twips, truncated to an int. For
-                // example, 1700 px at 200 dpi gives 12240.
+                // example, 1700 px at 200 dpi gives 12240. The dpi is the one the page was drawn at
+                // (the PNG copy's is lost: Mono reads it back as 96).
                 fltWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint((int)(printImage.PhysicalDimension.Width * 1440 
-                    / printImage.HorizontalResolution));
+                    / info.Image.HorizontalResolution));
                 fltHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint((int)(printImage.PhysicalDimension.Height * 1440 
-                    / printImage.VerticalResolution));
+                    / info.Image.VerticalResolution));
                 // The image is drawn into the computed rectangle, using the aspect-ratio mode and
                 // the quality value passed here.
                 newPage.Canvas.DrawImage(printImage, fltXPosition, fltYPosition, fltWidth, fltHeight,

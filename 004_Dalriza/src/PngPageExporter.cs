@@ -39,7 +39,7 @@ public class PngPageExporter : DiagramExporterBase
     ref bool renderCaption)
   {
     base.BeginDiagramExport(doc, diagramId, diagramLabel, diagramTitle, diagramSubtitle, diagramDescription, ref renderSurroundingText, ref renderCaption);
-    DiagramExport2 pageInformation = new DiagramExport2(diagramId, diagramLabel, doc.DefaultPageSettings.Bounds.Size, doc.DefaultPageSettings.Margins, doc.DefaultPageSettings.Landscape);
+    DiagramExport2 pageInformation = new DiagramExport2(diagramId, diagramLabel, DiagramExport2.GetPaperSize(doc.DefaultPageSettings), doc.DefaultPageSettings.Margins, doc.DefaultPageSettings.Landscape);
     pageInformation.SetDiagramTitle(diagramTitle);
     pageInformation.SetDiagramSubtitle(diagramSubtitle);
     pageInformation.SetDiagramDescription(diagramDescription);

@@ -58,7 +58,7 @@ public class TextControlDiagramExporter : DiagramExporterBase
 	{
 		base.BeginDiagramExport (document, diagramGUID, diagramName, diagramURL, diagramPath, diagramDescription, ref cancel, ref showExportResults);
 
-		DiagramExport2 info = new DiagramExport2(diagramGUID, diagramName, document.DefaultPageSettings.Bounds.Size, document.DefaultPageSettings.Margins, document.DefaultPageSettings.Landscape);
+		DiagramExport2 info = new DiagramExport2(diagramGUID, diagramName, DiagramExport2.GetPaperSize(document.DefaultPageSettings), document.DefaultPageSettings.Margins, document.DefaultPageSettings.Landscape);
 		if (m_Documents.Count == 0)
 		{
 			info.IsFirst = true;

@@ -123,12 +123,14 @@ namespace O2S.Components.PDF4NET
 					writer.WriteStream(imageId, string.Format("<< /Type /XObject /Subtype /Image /Width {0} /Height {1} /ColorSpace /DeviceRGB /BitsPerComponent 8 /Filter /FlateDecode", image.Width, image.Height), image.CompressedPixels);
 					xobjects.AppendFormat("/Im{0} {1} 0 R ", index++, imageId);
 				}
+				// A landscape page is its sheet turned: as wide as the sheet is high.
+				bool turned = page.Orientation == PageOrientation.Landscape;
 				int contentId = writer.Reserve();
-				writer.WriteStream(contentId, "<<", Encoding.GetEncoding(1252).GetBytes(page.Canvas.GetContent(page.Height)));
+				writer.WriteStream(contentId, "<<", Encoding.GetEncoding(1252).GetBytes(page.Canvas.GetContent(turned ? page.Width : page.Height)));
 				string resources = string.Format("<< /Font << /F1 {0} 0 R >> /XObject << {1}>> >>", fontId, xobjects);
 				writer.WriteObject((int)pageIds[page], string.Format(System.Globalization.CultureInfo.InvariantCulture,
 					"<< /Type /Page /Parent {0} 0 R /MediaBox [0 0 {1:0.##} {2:0.##}] /Resources {3} /Contents {4} 0 R >>",
-					pagesId, page.Width, page.Height, resources, contentId));
+					pagesId, turned ? page.Height : page.Width, turned ? page.Width : page.Height, resources, contentId));
 			}
 			writer.WriteObject(pagesId, string.Format("<< /Type /Pages /Kids [{0}] /Count {1} >>", kids, m_pages.Count));
 

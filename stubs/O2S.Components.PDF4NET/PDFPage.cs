@@ -1,5 +1,6 @@
 // Stands in for the PDF library (O2S.Components.PDF4NET): a page (size in points, origin at the
-// top left as the exporter draws) and its canvas.
+// top left as the exporter draws; Width and Height are the sheet's, which a landscape page shows
+// turned) and its canvas.
 using O2S.Components.PDF4NET.Graphics;
 
 namespace O2S.Components.PDF4NET

@@ -141,5 +141,33 @@ namespace Dalriza.Tests.Files
 				Assert.True(dark > 50, "the page shows the diagram (" + dark + " dark pixels)");
 			}
 		}
+
+		[Fact]
+		public void ALandscapePdfPageIsThePaperTurnedAndItsPictureFitsInsideTheMargins()
+		{
+			if (PrinterSettings.InstalledPrinters.Count == 0)
+			{
+				return; // the export needs a printer (.ci/run makes one)
+			}
+			string path = Path.Combine(m_folder, "landscape.pdf");
+			DiagramExporter exporter = new DiagramExporter(m_model);
+			exporter.AddDiagram(m_node.Id);
+			exporter.SetOrientationOption(DefaultableBoolean.True);
+			using (PdfDiagramExporter pdf = new PdfDiagramExporter())
+			{
+				exporter.SetExportDocument(pdf);
+				Assert.True(exporter.Export());
+				pdf.GetDocument().Save(path);
+			}
+
+			// In points: the page is the paper turned (wider than high), the picture the area inside the
+			// margins of an inch, at their corner.
+			string text = File.ReadAllText(path);
+			Match page = Regex.Match(text, @"/MediaBox \[0 0 ([\d.]+) ([\d.]+)\]");
+			float width = float.Parse(page.Groups[1].Value, CultureInfo.InvariantCulture);
+			float height = float.Parse(page.Groups[2].Value, CultureInfo.InvariantCulture);
+			Assert.True(height > 590 && width > height, page.Value);
+			Assert.Contains(string.Format(CultureInfo.InvariantCulture, "q {0:0.##} 0 0 {1:0.##} 72 72 cm /Im0 Do Q", width - 144, height - 144), text);
+		}
 	}
 }
