@@ -89,6 +89,14 @@ public class ActionElement : ElementBase
 	}
 
 	/// <summary>
+	/// An action's name is its Name (what its page edits and its view shows), not its text.
+	/// </summary>
+	public override string GetElementName()
+	{
+		return Name;
+	}
+
+	/// <summary>
 	/// Its lifeline's classifier keeps the action's name (as the action page adds it).
 	/// </summary>
 	public override void InitializeClassifier(IClassifier classifier, ElementData data)

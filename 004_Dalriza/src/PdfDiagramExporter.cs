@@ -227,9 +227,9 @@ public class PdfDiagramExporter : DiagramExporterBase
         // Inner padding of 5 twips on every side of each text box.
         float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
         float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
-        // The heading column is a fixed 150 twips wide. The caption column takes the rest of
-        // intWidth.
-        int intTopWidth = 150;
+        // The heading column is a fixed 150 hundredths of an inch (1.5 in, as in the RTF export's
+        // header table), in twips as intWidth is. The caption column takes the rest of intWidth.
+        int intTopWidth = 150 * 1440 / 100;
         float fltWidthHeading = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intTopWidth);
         float fltWidthCaption = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intWidth - intTopWidth);
         // The text box width is the column width minus the padding on both sides.
@@ -562,9 +562,9 @@ public class PdfDiagramExporter : DiagramExporterBase
 
         float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
         float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
-        // Here the heading column is 40 twips wide, narrower than the 150 used for header notes.
+        // The heading column is as wide as the header notes' (40 twips, 2 pt, held no name).
         // Otherwise the layout follows the header-note rules.
-        int intTopWidth = 40;
+        int intTopWidth = 150 * 1440 / 100;
         float fltWidthHeading = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intTopWidth);
         float fltWidthCaption = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intWidth - intTopWidth);
         float fltHeightHeading = fltWidthHeading - (2 * fltMarginWidth);

@@ -169,5 +169,32 @@ namespace Dalriza.Tests.Files
 			Assert.True(height > 590 && width > height, page.Value);
 			Assert.Contains(string.Format(CultureInfo.InvariantCulture, "q {0:0.##} 0 0 {1:0.##} 72 72 cm /Im0 Do Q", width - 144, height - 144), text);
 		}
+
+		[Fact]
+		public void ThePdfDocumentationTableNamesTheMessageAndTheActionInAColumnTheyFit()
+		{
+			ActionElement action = new ActionElement();
+			action.Name = "confirmOrder";
+			action.Source = m_node.Diagram.FindElementData("Server");
+			action.Documentation = "the server confirms the order";
+			m_node.Diagram.AddBodyElement(action);
+			string path = Path.Combine(m_folder, "documentation.pdf");
+			using (PdfDiagramExporter pdf = new PdfDiagramExporter())
+			{
+				if (!Export(pdf))
+					return;
+				pdf.GetDocument().Save(path);
+			}
+
+			// Each row: the element's name, and on its line its documentation an inch and a half to the right.
+			string text = File.ReadAllText(path);
+			foreach (string[] row in new string[][] {new string[] {"placeOrder", "the order goes to the server"}, new string[] {"confirmOrder", "the server confirms the order"}})
+			{
+				Match name = Regex.Match(text, @"([\d.]+) ([\d.]+) Td \(" + row[0] + @"\) Tj");
+				Match documentation = Regex.Match(text, @"([\d.]+) ([\d.]+) Td \(" + row[1] + @"\) Tj");
+				Assert.Equal(documentation.Groups[2].Value, name.Groups[2].Value);
+				Assert.True(float.Parse(documentation.Groups[1].Value, CultureInfo.InvariantCulture) - float.Parse(name.Groups[1].Value, CultureInfo.InvariantCulture) >= 100, row[0]);
+			}
+		}
 	}
 }
