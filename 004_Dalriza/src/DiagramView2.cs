@@ -446,19 +446,20 @@ public partial class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 	}
 
 	/// <summary>
-	/// Moves freely placed elements to the frames they were dragged to.
+	/// Moves freely placed elements (free notes) to the frames (in diagram units) they were dragged to, as one
+	/// undoable action.
 	/// </summary>
 	public void MoveElements(ArrayList items, Rectangle[] frames, bool copy)
 	{
+		CompositeAction action = new CompositeAction("Move");
 		for (int i = 0; i < items.Count && i < frames.Length; i++)
 		{
-			FlowElementUI item = items[i] as FlowElementUI;
+			FreeNoteView item = items[i] as FreeNoteView;
 			if (item != null)
-			{
-				Point topLeft = ConvertClientToLogical(PointToClient(frames[i].Location));
-				item.PerformFixedLayout(m_bodyUI == null ? m_extent : m_bodyUI.Bounds, topLeft);
-			}
+				action.AddAction(item.MoveTo(frames[i].Location));
 		}
+		if (SequenceDiagram != null)
+			SequenceDiagram.AddCommandAction(action, true);
 		Invalidate();
 	}
 	#endregion

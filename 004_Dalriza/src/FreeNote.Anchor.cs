@@ -1,11 +1,15 @@
 using System;
+using Dalriza.SDB;
 
 /// <summary>
-/// The stored id of the element a note is anchored to, looked up again after loading.
+/// The stored id of the element a note is anchored to, looked up again after loading, and where a note
+/// placed by hand stands.
 /// </summary>
 public partial class FreeNote
 {
 	private Guid m_anchor_id = Guid.Empty;
+	private int m_place_x;
+	private int m_place_y;
 
 	/// <summary>
 	/// The id of the anchor element (kept when the note is written and read back).
@@ -14,5 +18,35 @@ public partial class FreeNote
 	{
 		get {return m_anchor != null ? m_anchor.ElementId : m_anchor_id;}
 		set {m_anchor_id = value;}
+	}
+
+	/// <summary>
+	/// Where the note stands by hand: its left and top in the diagram (FixedAbsolute), or how far it stands
+	/// from its place beside its anchor (FixedRelative).
+	/// </summary>
+	public int PlaceX
+	{
+		get {return m_place_x;}
+		set
+		{
+			if (value != m_place_x)
+			{
+				m_place_x = value;
+				SetDirty(ModelUpdateEventType.ContentChange);
+			}
+		}
+	}
+
+	public int PlaceY
+	{
+		get {return m_place_y;}
+		set
+		{
+			if (value != m_place_y)
+			{
+				m_place_y = value;
+				SetDirty(ModelUpdateEventType.ContentChange);
+			}
+		}
 	}
 }

@@ -50,6 +50,8 @@ public partial class FreeNote : ElementBase
 			n.DetailLevel = DetailLevel;
 			n.Anchor = Anchor;
 			n.LayoutMode = LayoutMode;
+			n.PlaceX = PlaceX;
+			n.PlaceY = PlaceY;
 			n.SizeLocked = SizeLocked;
 			n.LineColor = LineColor;
 			n.FillColor = FillColor;
@@ -70,6 +72,8 @@ public partial class FreeNote : ElementBase
 			DetailLevel = n.DetailLevel;
 			Anchor = n.Anchor;
 			LayoutMode = n.LayoutMode;
+			PlaceX = n.PlaceX;
+			PlaceY = n.PlaceY;
 			SizeLocked = n.SizeLocked;
 			LineColor = n.LineColor;
 			FillColor = n.FillColor;

@@ -42,22 +42,57 @@ public class FreeNoteView : TextElementView
 			page.SetData(Element as FreeNote);
 	}
 
+	private Point m_spot;
+	private bool m_stacked;
+
 	/// <summary>
-	/// A free note stands beside its anchor's view (at the body's top right without one).
+	/// A free note stands as its layout mode says: FixedAbsolute at its place in the diagram; FixedRelative that far
+	/// from its spot; Automatic at its spot. Its spot is at the body's right beside its anchor's view, or without
+	/// one under the Automatic notes without one before it (the first at the body's top).
 	/// </summary>
 	public override void PerformFixedLayout(Rectangle parent, Point location)
 	{
 		Rectangle content = ComputeContentRectangle(parent);
 		FreeNote note = Element as FreeNote;
+		FreeNoteLayout mode = note == null ? FreeNoteLayout.Automatic : note.LayoutMode;
+		DiagramElementUI anchor = (note == null || note.Anchor == null || DiagramUI == null) ? null : DiagramUI.GetMatchingElementUI(note.Anchor);
 		int top = parent.Top + DefaultMargin;
-		if (note != null && note.Anchor != null && DiagramUI != null)
-		{
-			DiagramElementUI anchor = DiagramUI.GetMatchingElementUI(note.Anchor);
-			if (anchor != null)
-				top = anchor.DiagramRectangle.Top;
-		}
-		content.Offset(0, top);
+		DiagramElementUI before = (anchor == null && BodyUI != null) ? BodyUI.FindElementUIBackward(this, typeof(FreeNoteView), true) : null;
+		while (before != null && !((FreeNoteView)before).m_stacked)
+			before = BodyUI.FindElementUIBackward(before, typeof(FreeNoteView), true);
+		if (before != null)
+			top = before.DiagramRectangle.Bottom + DefaultMargin;
+		m_stacked = anchor == null && mode == FreeNoteLayout.Automatic;
+		m_spot = new Point(content.Left, anchor != null ? anchor.DiagramRectangle.Top : top);
+		content.Location = m_spot;
+		if (mode == FreeNoteLayout.FixedAbsolute)
+			content.Location = new Point(note.PlaceX, note.PlaceY);
+		else if (mode == FreeNoteLayout.FixedRelative)
+			content.Offset(note.PlaceX, note.PlaceY);
 		DiagramRectangle = content;
+	}
+
+	/// <summary>
+	/// Puts the note where it was dropped: a FixedRelative note that far from its spot, any other fixed there
+	/// (FixedAbsolute); returns the action that undoes and redoes it.
+	/// </summary>
+	public ActionBase MoveTo(Point location)
+	{
+		FreeNote note = (FreeNote)Element;
+		FreeNoteLayout oldMode = note.LayoutMode;
+		Point oldPlace = new Point(note.PlaceX, note.PlaceY);
+		FreeNoteLayout mode = oldMode == FreeNoteLayout.FixedRelative ? oldMode : FreeNoteLayout.FixedAbsolute;
+		Point place = mode == FreeNoteLayout.FixedRelative ? new Point(location.X - m_spot.X, location.Y - m_spot.Y) : location;
+		Place(note, mode, place);
+		return new Dalriza.Command.DelegateCommandAction("Move", delegate { Place(note, oldMode, oldPlace); return false; },
+			delegate { Place(note, mode, place); return false; });
+	}
+
+	private static void Place(FreeNote note, FreeNoteLayout mode, Point place)
+	{
+		note.LayoutMode = mode;
+		note.PlaceX = place.X;
+		note.PlaceY = place.Y;
 	}
 
 	/// <summary>

@@ -344,7 +344,7 @@ public class LayoutElement : IControllerItem
 		{
 			int x = orientation == Dalriza.SDB.Diagram.BraceOrientation.Left ? bounds.Left : bounds.Right;
 			int mid = bounds.Top + bounds.Height / 2;
-			int curl = Math.Max(2, Math.Abs(x - tip.X) / 4);
+			int curl = Math.Max(2, Math.Min(Math.Abs(x - tip.X), bounds.Height) / 4);
 			int dir = x < tip.X ? 1 : -1;
 			graphics.DrawLine(pen, x, bounds.Top, x + dir * curl, bounds.Top + curl);
 			graphics.DrawLine(pen, x + dir * curl, bounds.Top + curl, x + dir * curl, mid - curl);

@@ -136,7 +136,9 @@ public class Lifeline2 : LayoutElement
 
 	/// <summary>
 	/// Reserves a segment of the lifeline for an element (an activation bar) of the given length,
-	/// on its left or right side, under a key.
+	/// on its left or right side, under a key. The segment of an owner's view runs from its top to its
+	/// segment's bottom and stands beside the segments reserved around its top (on the outer side, to
+	/// their left).
 	/// </summary>
 	public void ReserveSegment(bool outer, bool left, object key, object owner, int length)
 	{
@@ -144,7 +146,15 @@ public class Lifeline2 : LayoutElement
 			return;
 		int width = Math.Max(4, length);
 		int x = left ? diagramRectangle.X - width / 2 : diagramRectangle.X;
-		m_segments[key] = new Rectangle(x, m_top, width, Math.Max(0, m_bottom - m_top));
+		LayoutElement view = owner as LayoutElement;
+		int top = view == null ? m_top : view.DiagramRectangle.Top;
+		foreach (DictionaryEntry reserved in m_segments)
+		{
+			Rectangle around = (Rectangle)reserved.Value;
+			if (reserved.Key != key && around.Top <= top && top < around.Bottom)
+				x = outer ? Math.Min(x, around.Left - width) : Math.Max(x, around.Right);
+		}
+		m_segments[key] = new Rectangle(x, top, width, Math.Max(0, (view == null ? m_bottom : GetSegmentBottom(view)) - top));
 	}
 
 	public void Reserve(bool outer, bool left, object key, object owner, int length)

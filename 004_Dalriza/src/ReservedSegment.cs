@@ -66,7 +66,7 @@ public class ReservedSegment : OperationShape {
 				{
 					if (HasPrimaryFlag)
 					{
-						lifeline.Reserve(HasTertiaryFlag, true, segKey, segKey, du);
+						lifeline.Reserve(HasTertiaryFlag, true, segKey, this, du);
 					}
 					else
 					{
