@@ -1692,6 +1692,8 @@ Public MustInherit Class UltraDropDownBase
         ' If we have a selected row scroll it into view
         If Me._selectedRow IsNot Nothing AndAlso DirectCast(Me, IValueList).IsDroppedDown Then
             Me.ActiveRowScrollRegion.ScrollRowIntoView(Me._selectedRow)
+            ' The open list shows the new row highlighted.
+            Me.ControlForGridDisplay.Invalidate()
         End If
 
         ' Notify the owner the selected item has changed. This is used to notify

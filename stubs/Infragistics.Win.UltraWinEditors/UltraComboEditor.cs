@@ -216,6 +216,14 @@ namespace Infragistics.Win.UltraWinEditors
 		{
 		}
 
+		/// <summary>A key an override has handled (a move in a suggestion list of its own) does not move the combo box's selection.</summary>
+		protected override void OnKeyDown(KeyEventArgs e)
+		{
+			if (e.Handled)
+				return;
+			base.OnKeyDown(e);
+		}
+
 		/// <summary>A key an override has handled (a type-ahead search of its own) is not searched again by the combo box.</summary>
 		protected override void OnKeyPress(KeyPressEventArgs e)
 		{

@@ -495,12 +495,18 @@ namespace Infragistics.Win
 					this.textBox.BorderStyle = BorderStyle.None;
 					this.textBox.Visible = false;
 					this.textBox.TextChanged += this.OnTextBoxTextChanged;
-					this.textBox.KeyDown += delegate(object sender, KeyEventArgs e) { this.RaiseKeyDown(e); };
+					this.textBox.KeyDown += delegate(object sender, KeyEventArgs e) { this.OnTextBoxKeyDown(e); };
 					this.textBox.KeyUp += delegate(object sender, KeyEventArgs e) { this.RaiseKeyUp(e); };
 					this.textBox.KeyPress += delegate(object sender, KeyPressEventArgs e) { this.RaiseKeyPress(e); };
 				}
 				return this.textBox;
 			}
+		}
+
+		/// <summary>A key pressed in the text box; the editor's KeyDown tells the owner.</summary>
+		protected virtual void OnTextBoxKeyDown(KeyEventArgs e)
+		{
+			this.RaiseKeyDown(e);
 		}
 
 		private void OnTextBoxTextChanged(object sender, EventArgs e)
@@ -747,6 +753,22 @@ namespace Infragistics.Win
 		}
 
 		void IValueListOwner.OnSelectionChangeCommitted() { }
+
+		/// <summary>Up and Down move the highlight in the open list and Enter takes it; other keys go on to the owner.</summary>
+		protected override void OnTextBoxKeyDown(KeyEventArgs e)
+		{
+			IValueList list = this.droppedDownList;
+			if (list != null && list.IsDroppedDown && (e.KeyData == Keys.Up || e.KeyData == Keys.Down || e.KeyData == Keys.Enter))
+			{
+				if (e.KeyData == Keys.Enter)
+					this.CloseUp();
+				else
+					list.MoveNextItemPreviousItem(e.KeyData == Keys.Up);
+				e.Handled = true;
+			}
+			else
+				base.OnTextBoxKeyDown(e);
+		}
 
 		protected virtual void OnTextBoxMouseWheel(MouseEventArgs e) { }
 	}

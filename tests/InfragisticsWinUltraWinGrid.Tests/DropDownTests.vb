@@ -110,6 +110,34 @@ Public Class DropDownTests
 		Assert.Equal("Three", grid.Rows(1).Cells("Qty").Text)
 	End Sub
 
+	<Fact>
+	Public Sub UpAndDownInAColumnsOpenDropDownMoveItsHighlightAndEnterTakesIt()
+		Dim dropDown As New UltraDropDown()
+		dropDown.BindingContext = New BindingContext()
+		dropDown.DataSource = NewCodes()
+		dropDown.ValueMember = "Id"
+		dropDown.DisplayMember = "Text"
+		Dim table As DataTable = GridFixture.NewItemsTable()
+		Dim grid As UserGrid = GridFixture.BindGrid(table)
+		grid.Size = New Size(400, 200)
+		grid.DisplayLayout.Bands(0).Columns("Qty").ValueList = dropDown
+
+		grid.DoubleClickCell(grid.Rows(1).Cells("Qty"))
+		Assert.True(dropDown.IsDroppedDown)
+		' The keys go where a person's go: to the text box the cell is edited in.
+		Dim box As TextBox = grid.Controls.OfType(Of TextBox)().Single(Function(b) b.Visible)
+		Dim onKeyDown As Reflection.MethodInfo = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+		For Each key As Keys In New Keys() {Keys.Down, Keys.Down, Keys.Up}
+			onKeyDown.Invoke(box, New Object() {New KeyEventArgs(key)})
+		Next
+		Assert.Equal("Two", dropDown.SelectedRow.Cells("Text").Value)
+		onKeyDown.Invoke(box, New Object() {New KeyEventArgs(Keys.Enter)})
+		Assert.False(dropDown.IsDroppedDown)
+		onKeyDown.Invoke(box, New Object() {New KeyEventArgs(Keys.Enter)})
+
+		Assert.Equal(2, table.Rows(1)("Qty"))
+	End Sub
+
 End Class
 
 ''' <summary>

@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Data;
+using System.Reflection;
 using System.Windows.Forms;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinTree;
@@ -138,6 +139,31 @@ namespace Dalriza.Tests.Library
 				Assert.True(DropDownManager.IsDroppedDown(combo));
 				combo.Text = "zz";
 				Assert.False(DropDownManager.IsDroppedDown(combo));
+				form.Close();
+			}
+		}
+
+		[Fact]
+		public void DownDownEnterInTheAutoCompleteComboTakesTheHighlightedSuggestion()
+		{
+			using (Form form = new Form())
+			using (AutoCompleteComboEditor combo = new AutoCompleteComboEditor())
+			{
+				form.Controls.Add(new TextBox());
+				form.Controls.Add(combo);
+				combo.Items.Add(1, "Banana");
+				combo.Items.Add(2, "Ananas");
+				combo.Items.Add(3, "Cherry");
+				form.Show();
+				combo.Focus();
+				Application.DoEvents();
+				combo.Text = "nan";
+
+				MethodInfo onKeyDown = typeof(Control).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic);
+				foreach (Keys key in new Keys[] { Keys.Down, Keys.Down, Keys.Enter })
+					onKeyDown.Invoke(combo, new object[] { new KeyEventArgs(key) });
+				Assert.False(DropDownManager.IsDroppedDown(combo));
+				Assert.Equal("Ananas", combo.Text);
 				form.Close();
 			}
 		}
