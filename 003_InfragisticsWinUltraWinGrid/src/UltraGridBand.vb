@@ -538,8 +538,8 @@ Public Class UltraGridBand
 		End Get
 	End Property
 
-	Friend Sub SetSortedColumn(ByVal column As UltraGridColumn, ByVal sortIndicator As SortIndicator, ByVal addToExisting As Boolean)
-		Me.SetSortedColumn(column, sortIndicator, addToExisting, Not addToExisting)
+	Friend Sub SetSortedColumn(ByVal column As UltraGridColumn, ByVal sortIndicator As SortIndicator, ByVal clearOthers As Boolean)
+		Me.SetSortedColumn(column, sortIndicator, Not clearOthers, clearOthers)
 	End Sub
 
 	''' <summary>

@@ -76,4 +76,20 @@ Public Class SortingTests
 		Assert.Equal(SortIndicator.Descending, qty.SortIndicator)
 	End Sub
 
+	''' <summary>
+	''' A click on a second header (single sort mode) sorts by that column alone.
+	''' </summary>
+	<Fact>
+	Public Sub ClickingASecondHeaderSortsByItsColumnAlone()
+		Dim grid As UserGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		grid.Size = New Size(400, 200)
+		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+
+		grid.ClickHeader(band.Columns("Qty"))
+		grid.ClickHeader(band.Columns("Name"))
+
+		Assert.Equal(New Object() {"Apple", "Fig", "Pear", "Plum"}, GridFixture.ColumnValues(grid, "Name"))
+		Assert.Equal(SortIndicator.None, band.Columns("Qty").SortIndicator)
+	End Sub
+
 End Class
