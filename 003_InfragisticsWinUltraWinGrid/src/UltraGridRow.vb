@@ -706,7 +706,8 @@ Public Class UltraGridRow
 
 	''' <summary>
 	''' Deletes the row's object from the list the row's collection shows (what the list
-	''' refuses is thrown to the caller).
+	''' refuses is thrown to the caller); the collection makes its rows again, as a list
+	''' without change notice tells it nothing.
 	''' </summary>
 	Friend Sub DeleteHelper()
 		Dim list As IList = Me.Band.GetList(Me.ParentRow)
@@ -714,6 +715,7 @@ Public Class UltraGridRow
 			Throw New InvalidOperationException()
 		End If
 		list.RemoveAt(Me.ListIndex)
+		Me.ParentCollection.DirtyRows()
 	End Sub
 
 	Friend ReadOnly Property Fixed() As Boolean

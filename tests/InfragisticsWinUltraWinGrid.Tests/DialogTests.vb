@@ -82,4 +82,33 @@ Public Class DialogTests
 		Assert.Equal(New Object() {"Plum"}, GridFixture.FilteredInValues(grid, "Name"))
 	End Sub
 
+	<Fact>
+	Public Sub TheCustomFilterDialogShowsTheConditionsLeftAfterADelete()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim qty As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Qty")
+		Dim filter As ColumnFilter = grid.DisplayLayout.Bands(0).ColumnFilters(qty)
+		filter.FilterConditions.Add(FilterComparisionOperator.LessThan, 2)
+		filter.FilterConditions.Add(FilterComparisionOperator.GreaterThan, 3)
+		Dim shownAfterDelete As Integer = -1
+
+		Using dialog As New CustomRowFiltersDialog(grid)
+			Assert.True(dialog.InitializeDialog(qty, filter, grid.Rows))
+			' The person deletes the first condition, then the one left, then presses OK.
+			AddHandler dialog.Shown, Sub(sender As Object, e As EventArgs)
+										 Dim delete As Button = CType(FindControl(dialog, "deleteButton"), Button)
+										 dialog.Grid.Rows(0).Selected = True
+										 delete.PerformClick()
+										 shownAfterDelete = dialog.Grid.Rows.Count
+										 dialog.Grid.Rows(0).Selected = True
+										 delete.PerformClick()
+										 CType(FindControl(dialog, "okButton"), Button).PerformClick()
+									 End Sub
+			Assert.Equal(DialogResult.OK, dialog.InternalShowDialog())
+		End Using
+
+		Assert.Equal(1, shownAfterDelete)
+		Assert.Equal(0, filter.FilterConditions.Count)
+		Assert.Equal(New Object() {"Pear", "Apple", "Plum", "Fig"}, GridFixture.FilteredInValues(grid, "Name"))
+	End Sub
+
 End Class
