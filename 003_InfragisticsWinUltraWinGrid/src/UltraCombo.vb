@@ -297,7 +297,7 @@ Public Class UltraCombo
 
 	''' <summary>
 	''' The list closed up: the value chosen in it becomes the combo's Value (and its text
-	''' the combo's Text), and the editing ends.
+	''' the combo's Text), and the editing ends with the focus back on the combo.
 	''' </summary>
 	Private Sub OnEditorAfterCloseUp(ByVal sender As Object, ByVal e As EventArgs)
 		Dim editor As EmbeddableEditorBase = Me.InternalEditor
@@ -305,6 +305,7 @@ Public Class UltraCombo
 			Return
 		End If
 		Dim chosen As Object = editor.Value
+		Me.Focus()
 		editor.ExitEditMode(True, False)
 		Me.Value = chosen
 		Me.Invalidate()

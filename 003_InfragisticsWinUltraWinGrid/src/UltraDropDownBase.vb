@@ -1782,6 +1782,10 @@ Public MustInherit Class UltraDropDownBase
                 Me.toolTip.Dispose()
                 Me.toolTip = Nothing
             End If
+            ' The list control it drops down goes with it, so that it paints no more.
+            If Me.listControl IsNot Nothing Then
+                Me.listControl.Dispose()
+            End If
         End If
 
         MyBase.Dispose(disposing)

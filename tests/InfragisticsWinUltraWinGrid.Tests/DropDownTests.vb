@@ -110,6 +110,43 @@ Public Class DropDownTests
 		Assert.Equal("Three", grid.Rows(1).Cells("Qty").Text)
 	End Sub
 
+	''' <summary>
+	''' After a choice in a combo on a form the combo keeps the focus, and a click on a cell of
+	''' the grid beside it gives the grid the focus, so Down moves on.
+	''' </summary>
+	<Fact>
+	Public Sub AfterAChoiceInTheComboTheFocusStaysOnTheFormsControls()
+		Dim combo As New UserCombo()
+		combo.Dock = DockStyle.Top
+		combo.DataSource = NewCodes()
+		combo.ValueMember = "Id"
+		combo.DisplayMember = "Text"
+		Dim grid As UserGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		grid.Dock = DockStyle.Fill
+		Dim comboFocused As Boolean = False
+		Dim gridFocused As Boolean = False
+		Dim active As UltraGridRow = Nothing
+		Using form As New Form()
+			form.Controls.Add(grid)
+			form.Controls.Add(combo)
+			AddHandler form.Shown, Sub(sender As Object, e As EventArgs)
+									   combo.ClickAt(New Point(combo.Width - 5, combo.Height \ 2))
+									   DropDownTests.ChooseRow(combo, 1)
+									   comboFocused = combo.Focused
+									   grid.ClickAt(Point.Add(grid.GetCellRectangle(grid.Rows(0), grid.Rows(0).Band.Columns("Name")).Location, New Size(3, 3)))
+									   gridFocused = grid.Focused
+									   grid.Press(Keys.Down)
+									   active = grid.ActiveRow
+									   form.Close()
+								   End Sub
+			form.ShowDialog()
+		End Using
+
+		Assert.True(comboFocused)
+		Assert.True(gridFocused)
+		Assert.Equal("Apple", active.Cells("Name").Value)
+	End Sub
+
 End Class
 
 ''' <summary>
