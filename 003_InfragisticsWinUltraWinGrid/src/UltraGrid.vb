@@ -579,13 +579,17 @@ Public Class UltraGrid
 	End Function
 
 	''' <summary>
-	''' A click on a column header sorts by its column as the band's HeaderClickAction says; a
-	''' click on a row selector selects the row; a click on a cell activates it.
+	''' A click takes the focus (Mono gives none back after a dialog); a click on a column header
+	''' sorts by its column as the band's HeaderClickAction says; a click on a row selector
+	''' selects the row; a click on a cell activates it.
 	''' </summary>
 	Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
 		MyBase.OnMouseDown(e)
 		If e.Button <> MouseButtons.Left Then
 			Return
+		End If
+		If Not Me.ContainsFocus Then
+			Me.Focus()
 		End If
 		Dim row As UltraGridRow = Nothing
 		Dim column As UltraGridColumn = Nothing

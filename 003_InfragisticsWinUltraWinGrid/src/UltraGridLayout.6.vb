@@ -1186,9 +1186,9 @@ TestForEndOfBand:
                     Dim relation2 As NavigateType
 
                     If [next] Then
-                        relation2 = NavigateType.Next
+                        relation2 = NavigateType.First
                     Else
-                        relation2 = NavigateType.Prev
+                        relation2 = NavigateType.Last
                     End If
 
                     ' try to fix the column again

@@ -149,4 +149,53 @@ Public Class EditingTests
 		Assert.Same(row0.Cells("Name"), grid.ActiveCell)
 	End Sub
 
+	<Fact>
+	Public Sub TabOrRightAtARowsLastCellGoesToTheNextRowsFirstCell()
+		Dim grid As UserGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		grid.Size = New Size(400, 200)
+		Dim row0 As UltraGridRow = grid.Rows(0)
+
+		grid.ClickAt(Point.Add(grid.GetCellRectangle(row0, row0.Band.Columns("Price")).Location, New Size(3, 3)))
+		grid.Press(Keys.Tab)
+		Assert.Same(grid.Rows(1).Cells("Name"), grid.ActiveCell)
+		grid.Press(Keys.End)
+		grid.Press(Keys.Right)
+		Assert.Same(grid.Rows(2).Cells("Name"), grid.ActiveCell)
+	End Sub
+
+	''' <summary>
+	''' After the Delete question (a message box, answered Yes) a click on the grid gives it the
+	''' focus, so its keys reach it again.
+	''' </summary>
+	<Fact>
+	Public Sub AfterTheDeleteQuestionAClickGivesTheGridTheFocus()
+		Dim table As DataTable = GridFixture.NewItemsTable()
+		Dim grid As UserGrid = GridFixture.BindGrid(table)
+		grid.Dock = DockStyle.Fill
+		Dim focused As Boolean = False
+		Using form As New Form(), answer As New Timer()
+			form.Controls.Add(grid)
+			answer.Interval = 50
+			AddHandler answer.Tick, Sub(sender As Object, e As EventArgs)
+										For Each box As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+											If Not box Is form Then
+												box.DialogResult = DialogResult.Yes
+											End If
+										Next
+									End Sub
+			AddHandler form.Shown, Sub(sender As Object, e As EventArgs)
+									   answer.Start()
+									   grid.ClickRowSelector(grid.Rows(0))
+									   grid.Press(Keys.Delete)
+									   grid.ClickRowSelector(grid.Rows(0))
+									   focused = grid.Focused
+									   form.Close()
+								   End Sub
+			form.ShowDialog()
+		End Using
+
+		Assert.Equal(3, table.Rows.Count)
+		Assert.True(focused)
+	End Sub
+
 End Class
