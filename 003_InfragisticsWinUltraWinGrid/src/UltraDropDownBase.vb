@@ -1692,6 +1692,8 @@ Public MustInherit Class UltraDropDownBase
         ' If we have a selected row scroll it into view
         If Me._selectedRow IsNot Nothing AndAlso DirectCast(Me, IValueList).IsDroppedDown Then
             Me.ActiveRowScrollRegion.ScrollRowIntoView(Me._selectedRow)
+            ' The open list shows the new row highlighted.
+            Me.ControlForGridDisplay.Invalidate()
         End If
 
         ' Notify the owner the selected item has changed. This is used to notify
@@ -1781,6 +1783,10 @@ Public MustInherit Class UltraDropDownBase
             If Me.toolTip IsNot Nothing Then
                 Me.toolTip.Dispose()
                 Me.toolTip = Nothing
+            End If
+            ' The list control it drops down goes with it, so that it paints no more.
+            If Me.listControl IsNot Nothing Then
+                Me.listControl.Dispose()
             End If
         End If
 
