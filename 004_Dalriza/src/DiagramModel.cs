@@ -149,13 +149,14 @@ public partial class DiagramModel : ModelNode, IClassifierRepository
 	}
 
 	/// <summary>
-	/// A new classifier of the name in the node (the model when null).
+	/// A new classifier of the name in the node (the model when null); the trees show it.
 	/// </summary>
 	public IClassifier CreateNewClassifier(string name, bool temporary, ModelNode parent)
 	{
 		ClassDefinition classifier = new ClassDefinition(name);
 		classifier.Temporary = temporary;
 		(parent == null ? (ModelNode)this : parent).AddChildNode(classifier);
+		FireUpdateEvent(null, ModelUpdateEventType.StructuralChange, 0);
 		return classifier;
 	}
 

@@ -575,17 +575,13 @@ public partial class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 	}
 
 	/// <summary>
-	/// Adds a lifeline of a new classifier at the right of the header.
+	/// Links a classifier made as temporary to the diagram: it is offered to the lifelines (the page then picks it for
+	/// the lifeline it edits).
 	/// </summary>
 	public void LinkNewclassifier(IClassifier classifier)
 	{
-		EditContext diagram = SequenceDiagram;
-		if (diagram == null || classifier == null)
-			return;
-		ObjectElement lifeline = new ObjectElement();
-		lifeline.Name = classifier.ClassifierName;
-		lifeline.Classifier = classifier;
-		diagram.AddHeaderElement(lifeline);
+		if (classifier != null)
+			classifier.Temporary = false;
 	}
 
 	#region IDiagramElementUI

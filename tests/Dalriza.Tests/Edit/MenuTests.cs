@@ -373,13 +373,15 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
-		public void TheLifelinePagesElementTypeButtonMakesANewClassifierWithItsLifeline()
+		public void TheLifelinePagesElementTypeButtonMakesTheClassifierOfTheLifelineItEditsAndTheTreeShowsIt()
 		{
 			bool ran = false;
 			bool asked = false;
 			bool answered = false;
 			ArrayList header = null;
 			ClassDefinition made = null;
+			string shown = null;
+			bool box = false;
 
 			ProgramDriver.Run(delegate
 			{
@@ -389,7 +391,7 @@ namespace Dalriza.Tests.Edit
 					if ((options != null) && options.Visible && !answered)
 					{
 						answered = true;
-						options.SetName("Shop");
+						options.SetName("Warehouse");
 						((Button)options.AcceptButton).PerformClick();
 						return;
 					}
@@ -400,9 +402,16 @@ namespace Dalriza.Tests.Edit
 						asked = true;
 						input.BeginInvoke(new MethodInvoker(delegate
 						{
+							input.Controls.Find("mElementName", true)[0].Text = "Warehouse";
 							((Button)input.Controls.Find("btnElementType", true)[0]).PerformClick();
-							input.Close();
+							((Button)input.AcceptButton).PerformClick();
 						}));
+						return;
+					}
+					if ((input != null) && input.Visible && answered && CloseErrorBox(input))
+					{
+						box = true;
+						input.BeginInvoke(new MethodInvoker(((Button)input.CancelButton).PerformClick));
 						return;
 					}
 
@@ -422,6 +431,8 @@ namespace Dalriza.Tests.Edit
 									made = (ClassDefinition)node;
 								}
 							}
+							TreeNode root = window.ReportTreeView.Nodes[0];
+							shown = (root.Nodes.Count > 0) ? root.Nodes[0].Text : null;
 							window.Close();
 						}));
 						return;
@@ -430,10 +441,12 @@ namespace Dalriza.Tests.Edit
 			});
 
 			Assert.True(answered);
-			Assert.Equal("Shop", made.Name);
+			Assert.False(box, "no error box");
+			Assert.Equal("Warehouse", made.Name);
 			Assert.Equal(1, header.Count);
-			Assert.Equal("Shop", ((ObjectElement)header[0]).Name);
+			Assert.Equal("Warehouse", ((ObjectElement)header[0]).Name);
 			Assert.Same(made, ((ObjectElement)header[0]).Classifier);
+			Assert.Equal("Warehouse", shown);
 		}
 
 		[Fact]
