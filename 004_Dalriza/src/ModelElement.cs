@@ -6,14 +6,12 @@ using System.Collections;
 /// </summary>
 public abstract class ModelElement : ModelNode
 {
-	private ArrayList m_replaceActions = new ArrayList();
-
 	/// <summary>
-	/// Records a replacement that search and replace made in the element.
+	/// Records a replacement that search and replace made in the element in the model's undo history.
 	/// </summary>
 	public void AddUndoReplaceAction(object replacement)
 	{
-		m_replaceActions.Add(replacement);
+		AddCommandAction(new ReplaceCommand((ReplaceMatch)replacement, "Replace"), true);
 		SetDirty(Dalriza.SDB.ModelUpdateEventType.ContentChange);
 	}
 

@@ -673,6 +673,7 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 	private void btClose_Click(object sender, System.EventArgs e)
 	{
 		// add any replacements that could be undone to the parent model
+		int undoCount = m_pDiagramModel.UndoManager.UndoStack.Count;
 		foreach (ReplaceMatch r in m_pReplaceActions)
 		{
 			if (r.MatchObject != null && r.MatchObject is ModelElement)
@@ -680,6 +681,8 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 				((ModelElement)r.MatchObject).AddUndoReplaceAction(r);
 			}
 		}
+		// one undo step for all of them
+		m_pDiagramModel.UndoManager.Group(m_pDiagramModel.UndoManager.UndoStack.Count - undoCount, "Replace");
 		this.Close();
 	}
 

@@ -89,5 +89,65 @@ namespace Dalriza.Tests.Find
 			Assert.Equal(1, matches);
 			Assert.True(selected);
 		}
+
+		[Fact]
+		public void AfterCloseUndoTakesBackTheDialogsReplacementsInOneStepAndLeavesTheOlderEdit()
+		{
+			bool ran = false;
+			string replaced = null;
+			string undone = null;
+			int actions = 0;
+			EventHandler step = delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window == null) || !window.Visible || ran)
+					{
+						continue;
+					}
+					ran = true;
+
+					// the older edit: an action added from the Diagram menu
+					ElementView2 view = (ElementView2)window.ActiveMdiChild;
+					ObjectElement client = new ObjectElement();
+					client.Name = "Client";
+					view.MainDiagram.Diagram.AddHeaderElement(client);
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+					ActionElement action = (ActionElement)view.MainDiagram.Diagram.Body.SubElements[0];
+					action.Name = "check order and order more";
+
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditReplace").PerformClick();
+					SearchReplaceForm search = null;
+					foreach (Form open in Application.OpenForms)
+					{
+						if (open is SearchReplaceForm)
+						{
+							search = (SearchReplaceForm)open;
+						}
+					}
+					Field<OptionComboEditor>(search, "m_pStringTextBox").Text = "order";
+					Field<Button>(search, "m_pFindButton").PerformClick();
+					Field<OptionComboEditor>(search, "m_pReplaceComboEditor").Text = "stock";
+					Field<Button>(search, "btReplaceAll").PerformClick();
+					replaced = action.Name;
+					Field<Button>(search, "btClose").PerformClick();
+					Application.DoEvents();
+
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+					undone = action.Name;
+					actions = view.MainDiagram.Diagram.Body.SubElements.Count;
+					window.Close();
+					return;
+				}
+			};
+
+			Dalriza.Tests.Shell.ProgramDriver.Run(step);
+
+			Assert.True(ran);
+			Assert.Equal("check stock and stock more", replaced);
+			Assert.Equal("check order and order more", undone);
+			Assert.Equal(1, actions);
+		}
 	}
 }
