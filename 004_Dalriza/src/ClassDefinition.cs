@@ -114,6 +114,15 @@ public class ClassDefinition : Classifier
 	/// </summary>
 	public event EventHandler Modified;
 
+	/// <summary>
+	/// A new name (typed in place in the classifier tree, say) changes the classifier.
+	/// </summary>
+	public override string Name
+	{
+		get {return base.Name;}
+		set {base.Name = value; SetModified();}
+	}
+
 	private void SetModified()
 	{
 		SetDirty(ModelUpdateEventType.ContentChange);

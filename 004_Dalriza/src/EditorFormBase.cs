@@ -219,7 +219,7 @@ public abstract class EditorFormBase : Form
 		}
 	}
 
-	/// <summary>Set when the edited element changed outside this window.</summary>
+	/// <summary>Set when the edited element changed outside this window: an unchanged window shows it again.</summary>
 	protected bool FormInformationChanged
 	{
 		get
@@ -229,6 +229,11 @@ public abstract class EditorFormBase : Form
 		set
 		{
 			m_formInformationChanged = value;
+			if (value && !m_isDirty && Visible)
+			{
+				LoadFormData();
+				UpdateCaption();
+			}
 		}
 	}
 

@@ -163,6 +163,42 @@ public class ModelTreeView : TreeView
 		}
 	}
 
+	/// <summary>Edits the name of the selected node (not the root) in place while the tree has the focus.</summary>
+	public bool RenameSelectedNode()
+	{
+		if (!ContainsFocus || (SelectedNode == null) || (SelectedNode.Parent == null))
+		{
+			return false;
+		}
+
+		LabelEdit = true;
+		SelectedNode.BeginEdit();
+		return true;
+	}
+
+	/// <summary>The name typed in place renames the node, and its window's caption follows.</summary>
+	protected override void OnAfterLabelEdit(NodeLabelEditEventArgs e)
+	{
+		base.OnAfterLabelEdit(e);
+		LabelEdit = false;
+
+		if ((e.Label != null) && (e.Label.Trim().Length > 0))
+		{
+			ModelNode node = (ModelNode)e.Node.Tag;
+			node.Rename(e.Label.Trim());
+			Form view = m_model.GetViewForNode(node);
+			if (view is ElementView2)
+			{
+				view.Text = node.Name;
+			}
+			m_model.FireUpdateEvent(node, Dalriza.SDB.ModelUpdateEventType.ContentChange, 0);
+		}
+		else
+		{
+			e.CancelEdit = true;
+		}
+	}
+
 	protected override void OnNodeMouseDoubleClick(TreeNodeMouseClickEventArgs e)
 	{
 		base.OnNodeMouseDoubleClick(e);

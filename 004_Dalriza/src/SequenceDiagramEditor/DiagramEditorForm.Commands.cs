@@ -12,7 +12,8 @@ namespace SequenceDiagramEditor
 		// --------------------------------------------------------------------------
 		/// <summary>
 		/// Runs the window's own commands (new items and models, opening the selected node or a recent file, the
-		/// classifier import, the keyboard dialog, find and replace, undo, redo); the active diagram view runs
+		/// classifier import, the keyboard dialog, find and replace, undo, redo, renaming the node selected in the tree
+		/// that has the focus); the active diagram view runs
 		/// those it knows (zoom, select all, delete, order), the base the rest.
 		/// </summary>
 		protected override void ExecuteCommand(long commandId)
@@ -70,6 +71,12 @@ namespace SequenceDiagramEditor
 					if (ModelObject.UndoManager.Redo() != null)
 					{
 						ModelObject.FireUpdateEvent(null, ModelUpdateEventType.ContentChange, 0);
+					}
+					break;
+				case Commands.EditRename:
+					if (!ModelTreeView.RenameSelectedNode() && !ReportTreeView.RenameSelectedNode())
+					{
+						goto default;
 					}
 					break;
 				default:

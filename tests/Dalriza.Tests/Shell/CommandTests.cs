@@ -370,5 +370,37 @@ namespace Dalriza.Tests.Shell
 			Assert.True(sent);
 			Assert.Contains(report, written.ToString());
 		}
+
+		[Fact]
+		public void RenameEditsTheDiagramSelectedInTheTreeInPlaceAndItsTabFollows()
+		{
+			bool editing = false;
+			string name = null;
+			string shown = null;
+			string caption = null;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				ModelNode diagram = window.ModelObject.ChildNodes[0];
+				window.ModelTreeView.SetActiveNode(diagram, true);
+				window.ModelTreeView.Focus();
+				TreeNode node = window.ModelTreeView.SelectedNode;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+				editing = node.IsEditing;
+				foreach (Control editor in window.ModelTreeView.Controls)
+				{
+					editor.Text = "Checkout";
+				}
+				node.EndEdit(false);
+				name = diagram.Name;
+				shown = window.ModelTreeView.SelectedNode.Text;
+				caption = window.ActiveMdiChild.Text;
+			}));
+
+			Assert.True(editing, "the tree edits the node's name in place");
+			Assert.Equal("Checkout", name);
+			Assert.Equal("Checkout", shown);
+			Assert.Equal("Checkout", caption);
+		}
 	}
 }
