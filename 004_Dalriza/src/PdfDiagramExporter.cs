@@ -140,7 +140,7 @@ public class PdfDiagramExporter : DiagramExporterBase
         // the current diagram details
         DiagramExport2 objInfo = new DiagramExport2(
             diagramId,title
-            , prtdoc.DefaultPageSettings.Bounds.Size
+            , DiagramExport2.GetPaperSize(prtdoc.DefaultPageSettings)
             , prtdoc.DefaultPageSettings.Margins
             , prtdoc.DefaultPageSettings.Landscape);
         // The three label texts are stored with the diagram. LabelInformationDescription1 is later
@@ -227,9 +227,9 @@ public class PdfDiagramExporter : DiagramExporterBase
         // Inner padding of 5 twips on every side of each text box.
         float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
         float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
-        // The heading column is a fixed 150 twips wide. The caption column takes the rest of
-        // intWidth.
-        int intTopWidth = 150;
+        // The heading column is a fixed 150 hundredths of an inch (1.5 in, as in the RTF export's
+        // header table), in twips as intWidth is. The caption column takes the rest of intWidth.
+        int intTopWidth = 150 * 1440 / 100;
         float fltWidthHeading = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intTopWidth);
         float fltWidthCaption = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intWidth - intTopWidth);
         // The text box width is the column width minus the padding on both sides.
@@ -446,11 +446,12 @@ public class PdfDiagramExporter : DiagramExporterBase
                 // The image is placed at the top-left margin corner.
                 fltXPosition = DrawingHelpers.LineDrawer.TwipsToPDFPoint(objCurPageSettings.ControlPageMargins.Left);
                 // Pixel width divided by dpi, times 1440, gives twips, truncated to an int. For
-                // example, 1700 px at 200 dpi gives 12240.
+                // example, 1700 px at 200 dpi gives 12240. The dpi is the one the page was drawn at
+                // (the PNG copy's is lost: Mono reads it back as 96).
                 fltWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint((int)(printImage.PhysicalDimension.Width * 1440 
-                    / printImage.HorizontalResolution));
+                    / info.Image.HorizontalResolution));
                 fltHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint((int)(printImage.PhysicalDimension.Height * 1440 
-                    / printImage.VerticalResolution));
+                    / info.Image.VerticalResolution));
                 // The image is drawn into the computed rectangle, using the aspect-ratio mode and
                 // the quality value passed here.
                 newPage.Canvas.DrawImage(printImage, fltXPosition, fltYPosition, fltWidth, fltHeight,
@@ -561,9 +562,9 @@ public class PdfDiagramExporter : DiagramExporterBase
 
         float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
         float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
-        // Here the heading column is 40 twips wide, narrower than the 150 used for header notes.
+        // The heading column is as wide as the header notes' (40 twips, 2 pt, held no name).
         // Otherwise the layout follows the header-note rules.
-        int intTopWidth = 40;
+        int intTopWidth = 150 * 1440 / 100;
         float fltWidthHeading = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intTopWidth);
         float fltWidthCaption = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intWidth - intTopWidth);
         float fltHeightHeading = fltWidthHeading - (2 * fltMarginWidth);
