@@ -1,4 +1,5 @@
 using System;
+using System.Windows.Forms;
 
 using Infragistics.Win.UltraWinToolbars;
 
@@ -94,6 +95,20 @@ namespace SequenceDiagramEditor
 					break;
 			}
 		} // ExecuteCommand
+
+		// --------------------------------------------------------------------------
+		/// <summary>
+		/// The Delete key in a text box (a node's name edited in place in a tree) is the text box's, not Edit > Delete's.
+		/// </summary>
+		protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
+		{
+			if ((keyData == Keys.Delete) && (FromHandle(msg.HWnd) is TextBoxBase))
+			{
+				return false;
+			}
+
+			return base.ProcessCmdKey(ref msg, keyData);
+		} // ProcessCmdKey
 
 		// --------------------------------------------------------------------------
 		/// <summary>

@@ -1228,7 +1228,7 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
-		public void TheDeleteKeyDeletesTheSelectedElementButNotWhileItsTextIsEditedInPlace()
+		public void TheDeleteKeyDeletesTheSelectedElementButNotWhileANameIsEditedInPlace()
 		{
 			ActionElement action = new ActionElement();
 			ArrayList whileEdited = null;
@@ -1247,12 +1247,22 @@ namespace Dalriza.Tests.Edit
 				editor.PreProcessMessage(ref key);
 				whileEdited = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
 				Send(editor, "OnKeyDown", new KeyEventArgs(Keys.Escape));
+				window.ModelTreeView.SetActiveNode(window.ModelObject.ChildNodes[0], true);
+				window.ModelTreeView.Focus();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+				foreach (Control nameEditor in window.ModelTreeView.Controls)
+				{
+					key = Message.Create(nameEditor.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
+					nameEditor.PreProcessMessage(ref key);
+				}
+				window.ModelTreeView.SelectedNode.EndEdit(true);
+				whileEdited.AddRange(view.MainDiagram.Diagram.Body.SubElements);
 				key = Message.Create(view.DiagramView.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
 				view.DiagramView.PreProcessMessage(ref key);
 				afterDelete = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
 			});
 
-			Assert.Equal(new object[] {action}, whileEdited.ToArray());
+			Assert.Equal(new object[] {action, action}, whileEdited.ToArray());
 			Assert.Empty(afterDelete);
 		}
 
