@@ -169,7 +169,7 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 		if (provider == null || !provider.NeedsDataTip(logical, null) || (ParentForm.IsMdiChild && ParentForm.MdiParent.ActiveMdiChild != ParentForm))
 			return;
 		m_dataTipText = provider.GetDataTipText(logical, null);
-		m_dataTip.Show(m_dataTipText, this, m_pointer.X, m_pointer.Y + Cursor.Size.Height);
+		m_dataTip.Show(m_dataTipText, this, m_pointer.X, m_pointer.Y + SystemInformation.CursorSize.Height);
 	}
 
 	public void MouseOverItem(IControllerItem item, Point p)
