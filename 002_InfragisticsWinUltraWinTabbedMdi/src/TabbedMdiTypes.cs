@@ -347,11 +347,12 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 	#region SR and localized attributes
 
 	/// <summary>
-	/// The assembly's resource strings. No resource file came with the code, so a name is handed back
-	/// unchanged.
+	/// The assembly's resource strings: the captions and messages kept in the SR resource (SR.resx).
 	/// </summary>
 	internal static class SR
 	{
+		private static readonly System.Resources.ResourceManager resources = new System.Resources.ResourceManager( typeof( SR ).Namespace + ".SR", typeof( SR ).Assembly );
+
 		public static string GetString( string name )
 		{
 			return GetString( null, name );
@@ -359,7 +360,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 
 		public static string GetString( CultureInfo culture, string name )
 		{
-			return name;
+			return resources.GetString( name, culture );
 		}
 	}
 

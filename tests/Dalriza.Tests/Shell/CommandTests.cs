@@ -370,5 +370,29 @@ namespace Dalriza.Tests.Shell
 			Assert.True(sent);
 			Assert.Contains(report, written.ToString());
 		}
+
+		[Fact]
+		public void TheDiagramTabsContextMenuShowsItsCaption()
+		{
+			string[] texts = null;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				// the mouse over the diagram's tab, and the tab strip's context menu pops up
+				Form diagram = window.ActiveMdiChild;
+				System.Drawing.Point point = diagram.Parent.PointToScreen(new System.Drawing.Point(diagram.Left + 5, diagram.Top - 5));
+				Cursor.Position = point;
+				foreach (Control strip in diagram.Parent.Parent.Controls)
+				{
+					if (!(strip is MdiClient) && strip.RectangleToScreen(strip.ClientRectangle).Contains(point) && (strip.ContextMenu != null))
+					{
+						typeof(ContextMenu).GetMethod("OnPopup", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(strip.ContextMenu, new object[] { EventArgs.Empty });
+						texts = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(System.Linq.Enumerable.Cast<MenuItem>(strip.ContextMenu.MenuItems), item => item.Text));
+					}
+				}
+			}));
+
+			Assert.Equal(new string[] { "Close" }, texts);
+		}
 	}
 }

@@ -72,8 +72,8 @@ namespace Dalriza.Tests.TabbedMdi
 
 		private static MenuItem Item(MenuItem[] items, MdiTabMenuItems kind)
 		{
-			// The manager's resource strings are their names, so an item's text names its kind.
-			return items.SingleOrDefault(item => item.Text == "MenuItem" + kind);
+			// An item's caption is its kind's name in words.
+			return items.SingleOrDefault(item => string.Equals(item.Text.Replace(" ", ""), kind.ToString(), StringComparison.OrdinalIgnoreCase));
 		}
 
 		[Fact]
