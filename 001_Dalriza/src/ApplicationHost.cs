@@ -63,9 +63,10 @@ public class ApplicationHost
 		return settingsAssembly != null ? settingsAssembly : typeof(ApplicationHost).Assembly;
 	}
 
-	/// <summary>Saves the keyboard shortcut schemes.</summary>
+	/// <summary>Saves the keyboard shortcut schemes (in the settings folder, made when it is missing).</summary>
 	public static void cow()
 	{
+		Directory.CreateDirectory(Path.GetDirectoryName(SettingsFile(a())));
 		File.WriteAllBytes(SettingsFile(a()), CommandRouter.GetInstance().Serialize());
 	}
 

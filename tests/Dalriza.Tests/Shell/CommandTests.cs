@@ -394,5 +394,80 @@ namespace Dalriza.Tests.Shell
 
 			Assert.Equal(new string[] { "Close" }, texts);
 		}
+
+		[Fact]
+		public void CustomizeKeyboardGivesTheChosenCommandThePressedKeyWhichRunsItAlsoAfterARestart()
+		{
+			// the schemes are saved in the settings folder: a folder of the test's own
+			string settings = Path.Combine(Path.GetTempPath(), "dalriza-keys-" + Guid.NewGuid().ToString("N"));
+			string xdg = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME");
+			Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", settings);
+			bool ran = false;
+			string listed = null;
+			float[] zooms = new float[3];
+
+			try
+			{
+				ProgramDriver.Run(delegate
+				{
+					foreach (Form form in Application.OpenForms)
+					{
+						KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
+						if ((dialog != null) && dialog.Visible && (listed == null))
+						{
+							// Zoom In chosen, F7 pressed in the key box, Assign
+							foreach (ListViewItem item in dialog.CommandList.Items)
+							{
+								item.Selected = item.Text == "Zoom In";
+							}
+							typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog.KeyBox, new object[] { new KeyEventArgs(Keys.F7) });
+							dialog.AssignButton.PerformClick();
+							foreach (ListViewItem item in dialog.CommandList.Items)
+							{
+								listed = (item.Text == "Zoom In") ? item.SubItems[1].Text : listed;
+							}
+							((Button)dialog.AcceptButton).PerformClick();
+							return;
+						}
+
+						DiagramEditorForm window = form as DiagramEditorForm;
+						if ((window != null) && window.Visible && !ran)
+						{
+							ran = true;
+							window.BeginInvoke(new MethodInvoker(delegate
+							{
+								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
+								ProgramDriver.MarkActive(window);
+								CommandRouter router = CommandRouter.GetInstance();
+								Message key = Message.Create(window.ActiveMdiChild.Handle, 0x100, new IntPtr((int)Keys.F7), IntPtr.Zero);
+								((IMessageFilter)router).PreFilterMessage(ref key);
+								zooms[0] = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
+								// as after a restart: the router on its base scheme alone, then the saved schemes loaded as at start
+								router.ActivateScheme(router.BaseScheme.GetName());
+								router.RemoveScheme("Custom");
+								((IMessageFilter)router).PreFilterMessage(ref key);
+								zooms[1] = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
+								router.Deserialize(File.ReadAllBytes(Path.Combine(settings, "Dalriza.Library.keys")));
+								((IMessageFilter)router).PreFilterMessage(ref key);
+								zooms[2] = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
+								window.Close();
+							}));
+							return;
+						}
+					}
+				});
+			}
+			finally
+			{
+				Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", xdg);
+				if (Directory.Exists(settings))
+				{
+					Directory.Delete(settings, true);
+				}
+			}
+
+			Assert.Contains("F7", listed);
+			Assert.Equal(new float[] { 1.25f, 1.25f, 1.25f * 1.25f }, zooms);
+		}
 	}
 }
