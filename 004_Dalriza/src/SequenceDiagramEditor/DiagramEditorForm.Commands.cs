@@ -1,4 +1,5 @@
 using System;
+using System.Windows.Forms;
 
 using Infragistics.Win.UltraWinToolbars;
 
@@ -12,7 +13,8 @@ namespace SequenceDiagramEditor
 		// --------------------------------------------------------------------------
 		/// <summary>
 		/// Runs the window's own commands (new items and models, opening the selected node or a recent file, the
-		/// classifier import, the keyboard dialog, find and replace, undo, redo); the active diagram view runs
+		/// classifier import, the keyboard dialog, find and replace, undo, redo, renaming the node selected in the tree
+		/// that has the focus); the active diagram view runs
 		/// those it knows (zoom, select all, delete, order), the base the rest.
 		/// </summary>
 		protected override void ExecuteCommand(long commandId)
@@ -72,6 +74,12 @@ namespace SequenceDiagramEditor
 						ModelObject.FireUpdateEvent(null, ModelUpdateEventType.ContentChange, 0);
 					}
 					break;
+				case Commands.EditRename:
+					if (!ModelTreeView.RenameSelectedNode() && !ReportTreeView.RenameSelectedNode())
+					{
+						goto default;
+					}
+					break;
 				default:
 					if (RunFileCommand((Commands)commandId))
 					{
@@ -87,6 +95,20 @@ namespace SequenceDiagramEditor
 					break;
 			}
 		} // ExecuteCommand
+
+		// --------------------------------------------------------------------------
+		/// <summary>
+		/// The Delete key in a text box (a node's name edited in place in a tree) is the text box's, not Edit > Delete's.
+		/// </summary>
+		protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
+		{
+			if ((keyData == Keys.Delete) && (FromHandle(msg.HWnd) is TextBoxBase))
+			{
+				return false;
+			}
+
+			return base.ProcessCmdKey(ref msg, keyData);
+		} // ProcessCmdKey
 
 		// --------------------------------------------------------------------------
 		/// <summary>
