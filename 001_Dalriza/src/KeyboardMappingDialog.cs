@@ -36,6 +36,7 @@ public class KeyboardMappingDialog : Form
 		Controls.Add(closeButton);
 		AcceptButton = closeButton;
 		CancelButton = closeButton;
+		Text = "Customize Keyboard";
 		Width = 400;
 		Height = 400;
 	}

@@ -63,11 +63,12 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 	}
 
 	/// <summary>
-	/// While an element's text is edited in place, the Delete key is the text box's, not Edit > Delete's.
+	/// While an element's text is edited in place, Delete, Ctrl+X, Ctrl+C and Ctrl+V are the text box's, not Edit's
+	/// commands'.
 	/// </summary>
 	protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
 	{
-		if (keyData == Keys.Delete && m_editController.IsEditorActive)
+		if (ModelEditorFormBase.IsTextBoxKey(msg.HWnd, keyData) && m_editController.IsEditorActive)
 			return false;
 		return base.ProcessCmdKey(ref msg, keyData);
 	}

@@ -173,14 +173,14 @@ public abstract class ModelEditorFormBase : Form, CommandHandler, CommandContext
 	}
 
 	/// <summary>
-	/// The selection changed: the commands that work on a node are enabled when a node other than
-	/// the model itself is selected, or an element in the active diagram view.
+	/// The selection changed: the commands that work on the selection are enabled when an element in the active
+	/// diagram view is selected; Rename, which also renames a node, when a node other than the model itself is.
 	/// </summary>
 	protected void EnableSelectionMenuItems(ModelNode selectedNode, ModelNode activeNode, ModelNode contextNode)
 	{
 		m_selectedNode = selectedNode;
 		ElementView2 view = ActiveMdiChild as ElementView2;
-		bool enable = ((selectedNode != null) && (selectedNode != m_modelObject)) || ((view != null) && (view.DiagramView.DiagramView.Count > 0));
+		bool enable = (view != null) && (view.DiagramView.DiagramView.Count > 0);
 
 		if (ToolbarsManager != null)
 		{
@@ -188,7 +188,7 @@ public abstract class ModelEditorFormBase : Form, CommandHandler, CommandContext
 			{
 				if (ToolbarsManager.Tools.Exists(key))
 				{
-					ToolbarsManager.Tools[key].SharedProps.Enabled = enable;
+					ToolbarsManager.Tools[key].SharedProps.Enabled = enable || ((key == "EditRename") && (selectedNode != null) && (selectedNode != m_modelObject));
 				}
 			}
 		}
@@ -349,10 +349,19 @@ public abstract class ModelEditorFormBase : Form, CommandHandler, CommandContext
 		return false;
 	}
 
-	/// <summary>The window's keys work while it is the active window (not in a dialog it owns).</summary>
+	/// <summary>The window's keys work while it is the active window (not in a dialog it owns), but a text box's own.</summary>
 	public long GetCommandContextId()
 	{
-		return (ActiveForm == this) ? DefaultCommandContext : 0;
+		MessageState key = CommandRouter.CurrentMessage;
+		return ((ActiveForm == this) && !IsTextBoxKey(key.HWND, (Keys)(int)key.WParam | ModifierKeys)) ? DefaultCommandContext : 0;
+	}
+
+	/// <summary>
+	/// Whether a key is a text box's own (Delete, Ctrl+X, Ctrl+C, Ctrl+V in a name edited in place), not a command's.
+	/// </summary>
+	public static bool IsTextBoxKey(IntPtr handle, Keys keyData)
+	{
+		return (FromHandle(handle) is TextBoxBase) && (Array.IndexOf(new Keys[] { Keys.Delete, Keys.Control | Keys.X, Keys.Control | Keys.C, Keys.Control | Keys.V }, keyData) >= 0);
 	}
 
 	private void ShowPane(Control control)

@@ -98,11 +98,12 @@ namespace SequenceDiagramEditor
 
 		// --------------------------------------------------------------------------
 		/// <summary>
-		/// The Delete key in a text box (a node's name edited in place in a tree) is the text box's, not Edit > Delete's.
+		/// Delete, Ctrl+X, Ctrl+C and Ctrl+V in a text box (a node's name edited in place in a tree) are the text box's,
+		/// not Edit's commands', and the Delete key in a tree is the tree's.
 		/// </summary>
 		protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
 		{
-			if ((keyData == Keys.Delete) && (FromHandle(msg.HWnd) is TextBoxBase))
+			if (IsTextBoxKey(msg.HWnd, keyData) || ((keyData == Keys.Delete) && (FromHandle(msg.HWnd) is TreeView)))
 			{
 				return false;
 			}

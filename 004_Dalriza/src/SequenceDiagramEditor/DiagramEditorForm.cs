@@ -512,7 +512,8 @@ namespace SequenceDiagramEditor
 
 		private void ModelTreeView_NodeSelected(object sender, TreeNodeEventArgs e)
 		{
-			EnableSelectionMenuItems(e.Node, e.Node, e.Node);
+			ModelNode node = (e.Node != null) ? e.Node : SelectedNode;
+			EnableSelectionMenuItems(node, node, node);
 		} // ModelTreeView_NodeSelected
 
 		private void ModelTreeView_NodeDoubleClick(object sender, ElementEventArgs e)

@@ -1301,5 +1301,115 @@ namespace Dalriza.Tests.Edit
 			Assert.Null(afterSwitch);
 			Assert.Null(movedOver);
 		}
+		[Fact]
+		public void CtrlXCAndVInANameEditedInPlaceAreTheNameBoxsNotEditCutCopyAndPaste()
+		{
+			ActionElement action = new ActionElement();
+			ArrayList handled = new ArrayList();
+			ArrayList afterKeys = null;
+			int cut = -1;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				ObjectElement client = new ObjectElement();
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				action.Source = client;
+				view.MainDiagram.Diagram.AddBodyElement(action);
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(action));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditCopy").PerformClick();
+				// each key as the program gets it: the router's key filter (the window active), then the box's parents
+				Action<Control> press = delegate(Control box)
+				{
+					foreach (Keys letter in new Keys[] {Keys.X, Keys.C, Keys.V})
+					{
+						Message key = Message.Create(box.Handle, 0x100, new IntPtr((int)letter), IntPtr.Zero);
+						handled.Add(((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key) || box.PreProcessMessage(ref key));
+					}
+				};
+				ProgramDriver.MarkActive(window);
+				MouseTests.HoldCtrl(true);
+				try
+				{
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+					press(view.DiagramView.Controls[0]);
+					Send(view.DiagramView.Controls[0], "OnKeyDown", new KeyEventArgs(Keys.Escape));
+					window.ModelTreeView.SetActiveNode(window.ModelObject.ChildNodes[0], true);
+					window.ModelTreeView.Focus();
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+					foreach (Control nameBox in window.ModelTreeView.Controls)
+					{
+						if (nameBox is TextBoxBase)
+						{
+							press(nameBox);
+						}
+					}
+					window.ModelTreeView.SelectedNode.EndEdit(true);
+				}
+				finally
+				{
+					MouseTests.HoldCtrl(false);
+				}
+				afterKeys = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+				cut = view.DiagramView.CutElements.Count;
+			});
+
+			Assert.Equal(new object[] {false, false, false, false, false, false}, handled.ToArray());
+			Assert.Equal(new object[] {action}, afterKeys.ToArray());
+			Assert.Equal(0, cut);
+		}
+
+		[Fact]
+		public void TheDeleteKeyInATreeIsTheTreesAndATreeNodeEnablesRenameButNotDeleteCutOrCopy()
+		{
+			ActionElement action = new ActionElement();
+			ArrayList afterDelete = null;
+			ArrayList enabled = new ArrayList();
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				ObjectElement client = new ObjectElement();
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				action.Source = client;
+				view.MainDiagram.Diagram.AddBodyElement(action);
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(action));
+				window.ModelTreeView.SetActiveNode(window.ModelObject.ChildNodes[0], true);
+				window.ModelTreeView.Focus();
+				Message key = Message.Create(window.ModelTreeView.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
+				window.ModelTreeView.PreProcessMessage(ref key);
+				afterDelete = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+				view.DiagramView.DiagramView.Clear();
+				foreach (string tool in new string[] {"EditRename", "EditDelete", "EditCut", "EditCopy"})
+				{
+					enabled.Add(ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).Enabled);
+				}
+			});
+
+			Assert.Equal(new object[] {action}, afterDelete.ToArray());
+			Assert.Equal(new object[] {true, false, false, false}, enabled.ToArray());
+		}
+
+		[Fact]
+		public void AfterUndoRenameStaysEnabledForTheDiagramStillSelectedInTheTree()
+		{
+			ArrayList afterUndo = null;
+			bool renameEnabled = false;
+			bool cutEnabled = true;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				view.MainDiagram.Diagram.AddHeaderElement(new ObjectElement());
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+				window.ModelTreeView.SetActiveNode(window.ModelObject.ChildNodes[0], true);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				afterUndo = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+				renameEnabled = ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").Enabled;
+				cutEnabled = ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditCut").Enabled;
+			});
+
+			Assert.Empty(afterUndo);
+			Assert.True(renameEnabled, "the diagram is still selected in the tree: Rename stays enabled");
+			Assert.False(cutEnabled, "no element is selected any more: Cut is not enabled");
+		}
 	}
 }

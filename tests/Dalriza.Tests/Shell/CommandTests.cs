@@ -501,5 +501,39 @@ namespace Dalriza.Tests.Shell
 			Assert.Contains("F7", listed);
 			Assert.Equal(new float[] { 1.25f, 1.25f, 1.25f * 1.25f }, zooms);
 		}
+		[Fact]
+		public void CustomizeKeyboardsDialogHasItsCaptionForTitle()
+		{
+			bool ran = false;
+			string title = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
+					if ((dialog != null) && dialog.Visible && (title == null))
+					{
+						title = dialog.Text;
+						((Button)dialog.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.Equal("Customize Keyboard", title);
+		}
 	}
 }
