@@ -446,17 +446,17 @@ public partial class DiagramView2 : DragContext, IDiagramView, IDiagramElementUI
 	}
 
 	/// <summary>
-	/// Moves freely placed elements (free notes) to the frames (in diagram units) they were dragged to, as one
-	/// undoable action.
+	/// Moves freely placed elements (free notes) to the frames (in diagram units) they were dragged to (with copy,
+	/// puts copies of them there), as one undoable action.
 	/// </summary>
 	public void MoveElements(ArrayList items, Rectangle[] frames, bool copy)
 	{
-		CompositeAction action = new CompositeAction("Move");
+		CompositeAction action = new CompositeAction(copy ? "Copy" : "Move");
 		for (int i = 0; i < items.Count && i < frames.Length; i++)
 		{
 			FreeNoteView item = items[i] as FreeNoteView;
 			if (item != null)
-				action.AddAction(item.MoveTo(frames[i].Location));
+				action.AddAction(item.MoveTo(frames[i].Location, copy));
 		}
 		if (SequenceDiagram != null)
 			SequenceDiagram.AddCommandAction(action, true);

@@ -336,17 +336,20 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 			return false;
 		DiagramElement oldAnchor = note.Anchor;
 		FreeNoteLayout oldLayout = note.LayoutMode;
-		SetAnchor(note, anchor, FreeNoteLayout.FixedRelative);
+		Point oldPlace = new Point(note.PlaceX, note.PlaceY);
+		SetAnchor(note, anchor, FreeNoteLayout.FixedRelative, Point.Empty);
 		m_node.Diagram.AddCommandAction(new Dalriza.Command.DelegateCommandAction(Commands.SequenceDiagramFreeNoteSetAnchor.ToString(),
-			delegate { SetAnchor(note, oldAnchor, oldLayout); return false; },
-			delegate { SetAnchor(note, anchor, FreeNoteLayout.FixedRelative); return false; }), true);
+			delegate { SetAnchor(note, oldAnchor, oldLayout, oldPlace); return false; },
+			delegate { SetAnchor(note, anchor, FreeNoteLayout.FixedRelative, Point.Empty); return false; }), true);
 		return true;
 	}
 
-	private void SetAnchor(FreeNote note, DiagramElement anchor, FreeNoteLayout layout)
+	private void SetAnchor(FreeNote note, DiagramElement anchor, FreeNoteLayout layout, Point place)
 	{
 		note.Anchor = anchor;
 		note.LayoutMode = layout;
+		note.PlaceX = place.X;
+		note.PlaceY = place.Y;
 		m_node.Diagram.GenerateUpdateEvent();
 	}
 

@@ -1,4 +1,5 @@
 using System;
+using System.Drawing;
 using Dalriza.SDB;
 
 /// <summary>
@@ -10,6 +11,7 @@ public partial class FreeNote
 	private Guid m_anchor_id = Guid.Empty;
 	private int m_place_x;
 	private int m_place_y;
+	private Point m_laid_out_at;
 
 	/// <summary>
 	/// The id of the anchor element (kept when the note is written and read back).
@@ -48,5 +50,15 @@ public partial class FreeNote
 				SetDirty(ModelUpdateEventType.ContentChange);
 			}
 		}
+	}
+
+	/// <summary>
+	/// Where the note's view last laid it out beside its anchor (its left and top in the diagram): where it
+	/// stays when it loses its anchor and becomes FixedAbsolute.
+	/// </summary>
+	public Point LaidOutAt
+	{
+		get {return m_laid_out_at;}
+		set {m_laid_out_at = value;}
 	}
 }

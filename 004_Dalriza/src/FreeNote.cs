@@ -33,6 +33,8 @@ public partial class FreeNote : ElementBase
 			if (m_anchor == null)
 			{
 				LayoutMode = FreeNoteLayout.FixedAbsolute;
+				PlaceX = n.LaidOutAt.X;
+				PlaceY = n.LaidOutAt.Y;
 			}
 		}
 	}
@@ -115,6 +117,8 @@ public partial class FreeNote : ElementBase
 			if (m_layout == FreeNoteLayout.FixedRelative)
 			{
 				LayoutMode = FreeNoteLayout.FixedAbsolute;
+				PlaceX = m_laid_out_at.X;
+				PlaceY = m_laid_out_at.Y;
 			}
 			return saved;
 		}

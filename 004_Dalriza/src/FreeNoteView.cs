@@ -69,20 +69,33 @@ public class FreeNoteView : TextElementView
 			content.Location = new Point(note.PlaceX, note.PlaceY);
 		else if (mode == FreeNoteLayout.FixedRelative)
 			content.Offset(note.PlaceX, note.PlaceY);
+		if (anchor != null)
+			note.LaidOutAt = content.Location;
 		DiagramRectangle = content;
 	}
 
 	/// <summary>
 	/// Puts the note where it was dropped: a FixedRelative note that far from its spot, any other fixed there
-	/// (FixedAbsolute); returns the action that undoes and redoes it.
+	/// (FixedAbsolute); with copy, a copy of it (inserted after the body's elements) goes there and the note
+	/// stays; returns the action that undoes and redoes it.
 	/// </summary>
-	public ActionBase MoveTo(Point location)
+	public ActionBase MoveTo(Point location, bool copy)
 	{
 		FreeNote note = (FreeNote)Element;
 		FreeNoteLayout oldMode = note.LayoutMode;
 		Point oldPlace = new Point(note.PlaceX, note.PlaceY);
 		FreeNoteLayout mode = oldMode == FreeNoteLayout.FixedRelative ? oldMode : FreeNoteLayout.FixedAbsolute;
 		Point place = mode == FreeNoteLayout.FixedRelative ? new Point(location.X - m_spot.X, location.Y - m_spot.Y) : location;
+		if (copy)
+		{
+			EditContext diagram = ((DiagramView2)DiagramUI).SequenceDiagram;
+			SequenceElementList copies = new SequenceElementList(diagram);
+			copies.AddElement(note.Copy(new ElementMapper(true)));
+			Place((FreeNote)copies.Elements[0], mode, place);
+			ActionBase insert = new InsertCommand(diagram, diagram.GetOwner(), copies, new DropTarget(diagram.Body.GetInsertionPositions(), InsertionPositionArea.Body), 10, "Copy");
+			insert.Redo();
+			return insert;
+		}
 		Place(note, mode, place);
 		return new Dalriza.Command.DelegateCommandAction("Move", delegate { Place(note, oldMode, oldPlace); return false; },
 			delegate { Place(note, mode, place); return false; });
@@ -96,13 +109,14 @@ public class FreeNoteView : TextElementView
 	}
 
 	/// <summary>
-	/// At the note's right or bottom edge the pointer resizes its box (BoxResizer); elsewhere it moves the note.
+	/// At the note's right or bottom edge (at most a third of a small note) the pointer resizes its box
+	/// (BoxResizer); elsewhere it moves the note.
 	/// </summary>
 	public override IDragDropHandler GetDragEffect(DragContext info, Point p, bool copy)
 	{
 		Rectangle box = DiagramRectangle;
-		bool east = p.X >= box.Right - DefaultMargin;
-		bool south = p.Y >= box.Bottom - DefaultMargin;
+		bool east = p.X >= box.Right - Math.Min(DefaultMargin, box.Width / 3);
+		bool south = p.Y >= box.Bottom - Math.Min(DefaultMargin, box.Height / 3);
 		FreeNote note = Element as FreeNote;
 		if ((!east && !south) || note == null)
 			return base.GetDragEffect(info, p, copy);

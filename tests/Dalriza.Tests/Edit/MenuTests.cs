@@ -1301,5 +1301,110 @@ namespace Dalriza.Tests.Edit
 			Assert.Null(afterSwitch);
 			Assert.Null(movedOver);
 		}
+
+		[Fact]
+		public void AnEmptyFreeNoteFromTheMenuMovesWhenDraggedByItsMiddle()
+		{
+			Rectangle box = Rectangle.Empty;
+			Rectangle dropped = Rectangle.Empty;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				DiagramView2 diagram = view.DiagramView;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+				FreeNote note = (FreeNote)diagram.DiagramView.GetElements()[0];
+				box = diagram.GetMatchingElementUI(note).DiagramRectangle;
+				Point from = diagram.ConvertLogicalToClient(new Point(box.Left + box.Width / 2, box.Top + box.Height / 2));
+				Mouse(diagram, "OnMouseDown", from);
+				Mouse(diagram, "OnMouseMove", new Point(from.X - 10, from.Y + 10));
+				Mouse(diagram, "OnMouseMove", new Point(from.X - 100, from.Y + 80));
+				Mouse(diagram, "OnMouseUp", new Point(from.X - 100, from.Y + 80));
+				dropped = diagram.GetMatchingElementUI(note).DiagramRectangle;
+			});
+
+			box.Offset(-100, 80);
+			Assert.Equal(box, dropped);
+		}
+
+		[Fact]
+		public void ADraggedFreeNoteAnchoredStandsBesideItsAnchorAndStaysThereWhenTheAnchorIsDeleted()
+		{
+			Rectangle box = Rectangle.Empty;
+			Rectangle anchored = Rectangle.Empty;
+			Rectangle left = Rectangle.Empty;
+			FreeNoteLayout layout = FreeNoteLayout.Automatic;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				DiagramView2 diagram = view.DiagramView;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+				FreeNote note = (FreeNote)diagram.DiagramView.GetElements()[0];
+				box = diagram.GetMatchingElementUI(note).DiagramRectangle;
+				Point from = diagram.ConvertLogicalToClient(new Point(box.Left + 2, box.Top + 2));
+				Mouse(diagram, "OnMouseDown", from);
+				Mouse(diagram, "OnMouseMove", new Point(from.X - 10, from.Y + 10));
+				Mouse(diagram, "OnMouseMove", new Point(from.X - 150, from.Y + 120));
+				Mouse(diagram, "OnMouseUp", new Point(from.X - 150, from.Y + 120));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+				DiagramElement action = (DiagramElement)diagram.DiagramView.GetElements()[0];
+				diagram.DiagramView.Add(diagram.GetMatchingElementUI(note));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteSetAnchor").PerformClick();
+				anchored = diagram.GetMatchingElementUI(note).DiagramRectangle;
+				diagram.DiagramView.Select(diagram.GetMatchingElementUI(action));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditDelete").PerformClick();
+				left = diagram.GetMatchingElementUI(note).DiagramRectangle;
+				layout = note.LayoutMode;
+			});
+
+			Assert.Equal(box.Left, anchored.Left);
+			Assert.Equal(FreeNoteLayout.FixedAbsolute, layout);
+			Assert.Equal(anchored, left);
+		}
+
+		[Fact]
+		public void ACtrlDragOfAFreeNotePutsACopyWhereItIsDroppedAndLeavesTheNoteUndoably()
+		{
+			FreeNote note = null;
+			Rectangle box = Rectangle.Empty;
+			Rectangle stays = Rectangle.Empty;
+			Rectangle copied = Rectangle.Empty;
+			ArrayList after = null;
+			ArrayList undone = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				DiagramView2 diagram = view.DiagramView;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+				note = (FreeNote)diagram.DiagramView.GetElements()[0];
+				note.Text = "note to copy";
+				box = diagram.GetMatchingElementUI(note).DiagramRectangle;
+				Point from = diagram.ConvertLogicalToClient(new Point(box.Left + 5, box.Top + 5));
+				MouseTests.HoldCtrl(true);
+				try
+				{
+					Mouse(diagram, "OnMouseDown", from);
+					Mouse(diagram, "OnMouseMove", new Point(from.X - 10, from.Y + 10));
+					Mouse(diagram, "OnMouseMove", new Point(from.X - 150, from.Y + 120));
+					Mouse(diagram, "OnMouseUp", new Point(from.X - 150, from.Y + 120));
+				}
+				finally
+				{
+					MouseTests.HoldCtrl(false);
+				}
+				after = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+				stays = diagram.GetMatchingElementUI(note).DiagramRectangle;
+				copied = diagram.GetMatchingElementUI((DiagramElement)after[after.Count - 1]).DiagramRectangle;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				undone = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+			});
+
+			Assert.Equal(2, after.Count);
+			Assert.Equal("note to copy", ((FreeNote)after[1]).Text);
+			Assert.Equal(box, stays);
+			box.Offset(-150, 120);
+			Assert.Equal(box, copied);
+			Assert.Equal(new object[] {note}, undone.ToArray());
+		}
 	}
 }

@@ -74,7 +74,7 @@ namespace Dalriza.Tests.Edit
 		/// <summary>
 		/// Holds Ctrl down (or lets it go) where Mono's X11 driver keeps the keys pressed, which Control.ModifierKeys reads.
 		/// </summary>
-		private static void HoldCtrl(bool down)
+		internal static void HoldCtrl(bool down)
 		{
 			Assembly forms = typeof(Control).Assembly;
 			object keyboard = forms.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", BindingFlags.Static | BindingFlags.NonPublic).GetValue(null);
