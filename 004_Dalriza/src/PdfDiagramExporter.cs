@@ -224,9 +224,9 @@ public class PdfDiagramExporter : DiagramExporterBase
                 - DrawingHelpers.LineDrawer.TwipsToPDFPoint(this.m_objCurControlPage.ControlPageMargins.Bottom);
         }
 
-        // Inner padding of 5 twips on every side of each text box.
-        float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
-        float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
+        // Inner padding of 5 hundredths of an inch (3.6 pt) on every side of each text box.
+        float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5 * 1440 / 100);
+        float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5 * 1440 / 100);
         // The heading column is a fixed 150 hundredths of an inch (1.5 in, as in the RTF export's
         // header table), in twips as intWidth is. The caption column takes the rest of intWidth.
         int intTopWidth = 150 * 1440 / 100;
@@ -530,8 +530,9 @@ public class PdfDiagramExporter : DiagramExporterBase
         }
         else
         {
-            // Continuing on the same page leaves a 10-twip gap below the previous content.
-            this.m_fltVerticalPosition += DrawingHelpers.LineDrawer.TwipsToPDFPoint(10);
+            // Continuing on the same page leaves a gap of 10 hundredths of an inch (the print
+            // settings' unit, as the columns' 150) below the previous content.
+            this.m_fltVerticalPosition += DrawingHelpers.LineDrawer.TwipsToPDFPoint(10 * 1440 / 100);
         }
     }
 
@@ -560,8 +561,8 @@ public class PdfDiagramExporter : DiagramExporterBase
                 - DrawingHelpers.LineDrawer.TwipsToPDFPoint(this.m_objCurControlPage.ControlPageMargins.Bottom);
         }
 
-        float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
-        float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5);
+        float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5 * 1440 / 100);
+        float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5 * 1440 / 100);
         // The heading column is as wide as the header notes' (40 twips, 2 pt, held no name).
         // Otherwise the layout follows the header-note rules.
         int intTopWidth = 150 * 1440 / 100;

@@ -92,8 +92,10 @@ public class TextControlDiagramExporter : DiagramExporterBase
 		int startPosition = table.Cells.GetItem(table.Rows.Count, 1).Start;
 		m_TextControl.Selection.Start = startPosition;
 
-		int pageWidthInMillimeters = DrawingHelpers.LineDrawer.ConvertPixelToMillimeters(pageWidth);
-		int subjectWidth = DrawingHelpers.LineDrawer.ConvertPixelToMillimeters(150);
+		// The cells' widths are twips (as the text control takes them), as the caller gives the page's
+		// width; the subject column is 150 hundredths of an inch.
+		int pageWidthInMillimeters = pageWidth;
+		int subjectWidth = 150 * 1440 / 100;
 		pageWidthInMillimeters -= subjectWidth;
 		
 		table.Rows.Add(TableAddPosition.After, 1);
@@ -259,7 +261,7 @@ public class TextControlDiagramExporter : DiagramExporterBase
 		int startPosition = table.Cells.GetItem(table.Rows.Count, 1).Start;
 		m_TextControl.Selection.Start = startPosition;
 
-		int pageWidthInMillimeters = DrawingHelpers.LineDrawer.ConvertPixelToMillimeters(pageWidth);
+		int pageWidthInMillimeters = pageWidth;
 		pageWidthInMillimeters -= table.Cells.GetItem(table.Rows.Count, 1).Width;
 		
 		table.Rows.Add(TableAddPosition.After, 1);

@@ -58,6 +58,14 @@ public abstract class TimerElement : EndpointElement2
 		get {return Source != null;}
 	}
 
+	/// <summary>
+	/// A timer's name is its Name (what its page edits and its view shows), not its text.
+	/// </summary>
+	public override string GetElementName()
+	{
+		return Name;
+	}
+
 	protected override AppearanceSettings CreateAppearance()
 	{
 		return new TimerAppearance();

@@ -117,6 +117,15 @@ namespace Dalriza.Tests.Files
 			// The diagram's marker becomes its section and picture: neither it nor the id is text.
 			Assert.DoesNotContain(m_node.Id.ToString(), rtf);
 			Assert.DoesNotContain("@@", rtf);
+			// The tables span the printable width in twips (A4's 9028 or Letter's 9360 inside margins of an
+			// inch: Mono's default paper varies), their name column an inch or more of it.
+			MatchCollection rows = Regex.Matches(rtf, @"\\trowd.*?\\cellx(\d+).*?\\cellx(\d+)\n");
+			Assert.Equal(2, rows.Count);
+			foreach (Match row in rows)
+			{
+				Assert.True(int.Parse(row.Groups[1].Value) >= 1440, row.Value);
+				Assert.True(int.Parse(row.Groups[2].Value) == 9028 || int.Parse(row.Groups[2].Value) == 9360, row.Value);
+			}
 		}
 
 		[Fact]
@@ -178,6 +187,11 @@ namespace Dalriza.Tests.Files
 			action.Source = m_node.Diagram.FindElementData("Server");
 			action.Documentation = "the server confirms the order";
 			m_node.Diagram.AddBodyElement(action);
+			TimerSet timer = new TimerSet();
+			timer.Name = "paymentTimer";
+			timer.Source = m_node.Diagram.FindElementData("Server");
+			timer.Documentation = "the server waits for the payment";
+			m_node.Diagram.AddBodyElement(timer);
 			string path = Path.Combine(m_folder, "documentation.pdf");
 			using (PdfDiagramExporter pdf = new PdfDiagramExporter())
 			{
@@ -188,13 +202,22 @@ namespace Dalriza.Tests.Files
 
 			// Each row: the element's name, and on its line its documentation an inch and a half to the right.
 			string text = File.ReadAllText(path);
-			foreach (string[] row in new string[][] {new string[] {"placeOrder", "the order goes to the server"}, new string[] {"confirmOrder", "the server confirms the order"}})
+			foreach (string[] row in new string[][] {new string[] {"placeOrder", "the order goes to the server"}, new string[] {"confirmOrder", "the server confirms the order"}, new string[] {"paymentTimer", "the server waits for the payment"}})
 			{
 				Match name = Regex.Match(text, @"([\d.]+) ([\d.]+) Td \(" + row[0] + @"\) Tj");
 				Match documentation = Regex.Match(text, @"([\d.]+) ([\d.]+) Td \(" + row[1] + @"\) Tj");
 				Assert.Equal(documentation.Groups[2].Value, name.Groups[2].Value);
 				Assert.True(float.Parse(documentation.Groups[1].Value, CultureInfo.InvariantCulture) - float.Parse(name.Groups[1].Value, CultureInfo.InvariantCulture) >= 100, row[0]);
 			}
+			// The texts stand inside their boxes (a padding of 5 hundredths of an inch, 3.6 pt), and the
+			// body's table 10 hundredths (7.2 pt) below the header's.
+			Match client = Regex.Match(text, @"([\d.]+) [\d.]+ Td \(Client\) Tj ET\s*q [^\n]* w ([\d.]+) ([\d.]+) [\d.]+ ([\d.]+) re S");
+			Match order = Regex.Match(text, @"([\d.]+) [\d.]+ Td \(placeOrder\) Tj ET\s*q [^\n]* w ([\d.]+) ([\d.]+) [\d.]+ ([\d.]+) re S");
+			foreach (Match box in new Match[] {client, order})
+			{
+				Assert.Equal(3.6f, float.Parse(box.Groups[1].Value, CultureInfo.InvariantCulture) - float.Parse(box.Groups[2].Value, CultureInfo.InvariantCulture), 2);
+			}
+			Assert.Equal(7.2f, float.Parse(client.Groups[3].Value, CultureInfo.InvariantCulture) - float.Parse(order.Groups[3].Value, CultureInfo.InvariantCulture) - float.Parse(order.Groups[4].Value, CultureInfo.InvariantCulture), 2);
 		}
 	}
 }
