@@ -376,8 +376,9 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 		GraphicsState saveState = g.Save();
 		try
 		{
+			// The printed area in the page's units, at the margins' corner where PrepareGraphics put the diagram.
 			Rectangle tempBounds =
-				new Rectangle(this.Rectangle.X, this.Rectangle.Y, printBounds.Width, printBounds.Height);
+				new Rectangle(this.Rectangle.X + PrintOffset.X, this.Rectangle.Y + PrintOffset.Y, printBounds.Width, printBounds.Height);
 
 			int totalPages = pageSize.Width * pageSize.Height;
 			string location = Diagram.GetPageNumberDisplay(page, totalPages);

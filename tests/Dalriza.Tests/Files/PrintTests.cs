@@ -54,12 +54,22 @@ namespace Dalriza.Tests.Files
 				Assert.Single(pages);
 				using (Bitmap page = new Bitmap(pages[0].Image))
 				{
-					int dark = 0;
+					int dark = 0, bottom = 0, left = page.Width;
 					for (int x = 0; x < page.Width; x += 2)
 						for (int y = 0; y < page.Height; y += 2)
 							if (page.GetPixel(x, y).GetBrightness() < 0.5f)
+							{
 								dark++;
+								bottom = Math.Max(bottom, y);
+							}
 					Assert.True(dark > 50, "the page shows the diagram (" + dark + " dark pixels)");
+					// The footer (the lowest text) stands below the printed area and inside the left margin.
+					for (int x = 0; x < page.Width; x++)
+						for (int y = bottom - 8; y <= bottom; y++)
+							if (page.GetPixel(x, y).GetBrightness() < 0.5f)
+								left = Math.Min(left, x);
+					Margins margins = document.DefaultPageSettings.Margins;
+					Assert.True(bottom > page.Height - margins.Bottom && left >= margins.Left, bottom + ", " + left);
 				}
 			}
 		}
