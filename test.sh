@@ -10,6 +10,8 @@ runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 run=mono
 [ -n "${DISPLAY:-}" ] || run="xvfb-run -a mono"
 results=$(mktemp -d)
+# The tests keep their saved settings (the router's key schemes) apart from the user's.
+export XDG_CONFIG_HOME=$(mktemp -d)
 status=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
 	name=$(basename "$dll" .dll)
