@@ -501,6 +501,7 @@ namespace Dalriza.Tests.Shell
 			Assert.Contains("F7", listed);
 			Assert.Equal(new float[] { 1.25f, 1.25f, 1.25f * 1.25f }, zooms);
 		}
+
 		[Fact]
 		public void CustomizeKeyboardsDialogHasItsCaptionForTitle()
 		{
