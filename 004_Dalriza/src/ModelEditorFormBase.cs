@@ -357,11 +357,11 @@ public abstract class ModelEditorFormBase : Form, CommandHandler, CommandContext
 	}
 
 	/// <summary>
-	/// Whether a key is a text box's own (Delete, Ctrl+X, Ctrl+C, Ctrl+V in a name edited in place), not a command's.
+	/// Whether a key is a text box's own (Delete, Ctrl+X, Ctrl+C, Ctrl+V, Ctrl+Z, Ctrl+Y in a name edited in place), not a command's.
 	/// </summary>
 	public static bool IsTextBoxKey(IntPtr handle, Keys keyData)
 	{
-		return (FromHandle(handle) is TextBoxBase) && (Array.IndexOf(new Keys[] { Keys.Delete, Keys.Control | Keys.X, Keys.Control | Keys.C, Keys.Control | Keys.V }, keyData) >= 0);
+		return (FromHandle(handle) is TextBoxBase) && (Array.IndexOf(new Keys[] { Keys.Delete, Keys.Control | Keys.X, Keys.Control | Keys.C, Keys.Control | Keys.V, Keys.Control | Keys.Z, Keys.Control | Keys.Y }, keyData) >= 0);
 	}
 
 	private void ShowPane(Control control)

@@ -12,6 +12,7 @@ public class ModelTreeView : TreeView
 	private ModelNode m_root;
 	private DiagramModel m_model;
 	private Hashtable m_treeNodes = new Hashtable();
+	private bool m_restoring;
 
 	public event EventHandler<TreeNodeEventArgs> NodeSelected;
 	public event ElementLinkEventHandler NodeDoubleClick;
@@ -65,7 +66,8 @@ public class ModelTreeView : TreeView
 		}
 	}
 
-	/// <summary>The model changed: the tree shows it again, as expanded and selected as it was.</summary>
+	/// <summary>The model changed: the tree shows it again, as expanded and selected as it was (a selection put back,
+	/// not a node the user selected: the window keeps its selected node).</summary>
 	private void OnModelUpdate(object sender, ElementEventArgs e)
 	{
 		object expansion = SaveNodeExpansionState();
@@ -73,7 +75,9 @@ public class ModelTreeView : TreeView
 
 		FillTree();
 		RestoreNodeExpansionState(expansion);
+		m_restoring = true;
 		SetActiveNode(selected, false);
+		m_restoring = false;
 	}
 
 	protected override void Dispose(bool disposing)
@@ -157,7 +161,7 @@ public class ModelTreeView : TreeView
 	{
 		base.OnAfterSelect(e);
 
-		if ((NodeSelected != null) && (e.Node != null))
+		if ((NodeSelected != null) && (e.Node != null) && !m_restoring)
 		{
 			NodeSelected(this, new TreeNodeEventArgs((ModelNode)e.Node.Tag));
 		}

@@ -1408,7 +1408,7 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
-		public void CtrlXCAndVInANameEditedInPlaceAreTheNameBoxsNotEditCutCopyAndPaste()
+		public void CtrlXCVZAndYInANameEditedInPlaceAreTheNameBoxsNotEditCutCopyPasteUndoAndRedo()
 		{
 			ActionElement action = new ActionElement();
 			ArrayList handled = new ArrayList();
@@ -1426,7 +1426,7 @@ namespace Dalriza.Tests.Edit
 				// each key as the program gets it: the router's key filter (the window active), then the box's parents
 				Action<Control> press = delegate(Control box)
 				{
-					foreach (Keys letter in new Keys[] {Keys.X, Keys.C, Keys.V})
+					foreach (Keys letter in new Keys[] {Keys.X, Keys.C, Keys.V, Keys.Z, Keys.Y})
 					{
 						Message key = Message.Create(box.Handle, 0x100, new IntPtr((int)letter), IntPtr.Zero);
 						handled.Add(((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key) || box.PreProcessMessage(ref key));
@@ -1459,7 +1459,7 @@ namespace Dalriza.Tests.Edit
 				cut = view.DiagramView.CutElements.Count;
 			});
 
-			Assert.Equal(new object[] {false, false, false, false, false, false}, handled.ToArray());
+			Assert.Equal(new object[] {false, false, false, false, false, false, false, false, false, false}, handled.ToArray());
 			Assert.Equal(new object[] {action}, afterKeys.ToArray());
 			Assert.Equal(0, cut);
 		}
@@ -1506,6 +1506,8 @@ namespace Dalriza.Tests.Edit
 				view.MainDiagram.Diagram.AddHeaderElement(new ObjectElement());
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+				// the Classifiers tree's root selected before the diagram in the Diagrams tree: the diagram is the selected node
+				window.ReportTreeView.SelectedNode = window.ReportTreeView.Nodes[0];
 				window.ModelTreeView.SetActiveNode(window.ModelObject.ChildNodes[0], true);
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
 				afterUndo = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
@@ -1514,7 +1516,7 @@ namespace Dalriza.Tests.Edit
 			});
 
 			Assert.Empty(afterUndo);
-			Assert.True(renameEnabled, "the diagram is still selected in the tree: Rename stays enabled");
+			Assert.True(renameEnabled, "the diagram is still selected in the Diagrams tree: Rename stays enabled");
 			Assert.False(cutEnabled, "no element is selected any more: Cut is not enabled");
 		}
 	}
