@@ -229,8 +229,8 @@ public partial class BodyElementUI : DiagramElementUI
 	}
 
 	/// <summary>
-	/// Lays the flow elements out from the area's top, each below the one before; returns the
-	/// height they take (margins included).
+	/// Lays the flow elements out from the area's top, each below the one before, then the freely placed ones
+	/// (beside the flow elements as laid out); returns the height they take (margins included).
 	/// </summary>
 	protected int FlowElements(Rectangle area)
 	{
@@ -244,18 +244,21 @@ public partial class BodyElementUI : DiagramElementUI
 		foreach (DiagramElementUI child in subElementUIList)
 		{
 			FlowElementUI flow = child as FlowElementUI;
-			if (flow == null || !flow.IsDisplayable)
+			if (flow == null || !flow.IsDisplayable || flow.IsFreeLayout)
 				continue;
-			if (flow.IsFreeLayout)
-			{
-				flow.PerformFixedLayout(area, area.Location);
-				flow.PositionElements();
-				continue;
-			}
 			flow.ComputeFlowRectangle(previous, flowArea, 2 * spacing, spacing);
 			flow.PositionElements();
 			bottom = Math.Max(bottom, flow.GetBottomForFlowSpacing());
 			previous = flow;
+		}
+		foreach (DiagramElementUI child in subElementUIList)
+		{
+			FlowElementUI flow = child as FlowElementUI;
+			if (flow != null && flow.IsDisplayable && flow.IsFreeLayout)
+			{
+				flow.PerformFixedLayout(area, area.Location);
+				flow.PositionElements();
+			}
 		}
 		return bottom + margin - area.Top;
 	}

@@ -126,6 +126,16 @@ public partial class FreeNote : ElementBase
 		return null;
 	}
 
+	/// <summary>
+	/// A note follows its anchor into the element of another kind that replaces it (and back, on undo).
+	/// </summary>
+	public override void ElementReplaced(DiagramElement oldElement, DiagramElement newElement)
+	{
+		base.ElementReplaced(oldElement, newElement);
+		if (m_anchor == oldElement)
+			Anchor = newElement;
+	}
+
 	public override void RestoreDeleteDependencies(DiagramElement de, object state)
 	{
 		Element2 saved = state as Element2;

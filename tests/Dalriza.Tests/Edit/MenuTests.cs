@@ -1519,5 +1519,109 @@ namespace Dalriza.Tests.Edit
 			Assert.True(renameEnabled, "the diagram is still selected in the Diagrams tree: Rename stays enabled");
 			Assert.False(cutEnabled, "no element is selected any more: Cut is not enabled");
 		}
+
+		[Fact]
+		public void AFreeNoteBeforeItsAnchorStandsBesideItAsLaidOutAndAfterUndoOfItsDeletion()
+		{
+			ArrayList order = null;
+			int[] tops = new int[4];
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				DiagramView2 diagram = view.DiagramView;
+				view.MainDiagram.Diagram.AddHeaderElement(new ObjectElement());
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+				FreeNote note = (FreeNote)diagram.DiagramView.GetElements()[0];
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+				DiagramElement action = (DiagramElement)diagram.DiagramView.GetElements()[0];
+				diagram.DiagramView.Add(diagram.GetMatchingElementUI(note));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteSetAnchor").PerformClick();
+				order = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+				tops[0] = diagram.GetMatchingElementUI(note).DiagramRectangle.Top;
+				tops[1] = diagram.GetMatchingElementUI(action).DiagramRectangle.Top;
+				diagram.DiagramView.Select(diagram.GetMatchingElementUI(action));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditDelete").PerformClick();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				tops[2] = diagram.GetMatchingElementUI(note).DiagramRectangle.Top;
+				tops[3] = diagram.GetMatchingElementUI(action).DiagramRectangle.Top;
+			});
+
+			Assert.IsType<FreeNote>(order[0]);
+			Assert.Equal(tops[1], tops[0]);
+			Assert.Equal(tops[3], tops[2]);
+		}
+
+		[Fact]
+		public void ChangeElementTypeOfAFreeNotesAnchorAnchorsTheNoteToTheNewElementAndUndoToTheOldOne()
+		{
+			bool ran = false;
+			bool chosen = false;
+			bool applied = false;
+			CallMessage call = new CallMessage();
+			FreeNote note = null;
+			object changed = null;
+			object anchored = null;
+			object undone = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if (form.Visible && !chosen && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
+					{
+						chosen = true;
+						((ListBox)form.Controls[0]).SelectedItem = "Return Message";
+						((Button)form.AcceptButton).PerformClick();
+						return;
+					}
+
+					ElementEditForm input = form as ElementEditForm;
+					if ((input != null) && input.Visible && !applied)
+					{
+						applied = true;
+						((Button)input.AcceptButton).PerformClick();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ElementView2 view = (ElementView2)window.ActiveMdiChild;
+							EditContext diagram = view.MainDiagram.Diagram;
+							foreach (string name in new string[] {"Client", "Server"})
+							{
+								ObjectElement lifeline = new ObjectElement();
+								lifeline.Name = name;
+								diagram.AddHeaderElement(lifeline);
+							}
+							call.Source = (ElementData)diagram.Header.SubElements[0];
+							call.Destination = (ElementData)diagram.Header.SubElements[1];
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+							note = (FreeNote)view.DiagramView.DiagramView.GetElements()[0];
+							diagram.AddBodyElement(call);
+							view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(note));
+							view.DiagramView.DiagramView.Add(view.DiagramView.GetMatchingElementUI(call));
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteSetAnchor").PerformClick();
+							view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(call));
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramChangeElementType").PerformClick();
+							changed = diagram.Body.SubElements[1];
+							anchored = note.Anchor;
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+							undone = note.Anchor;
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.True(applied);
+			Assert.IsType<ReturnMessage>(changed);
+			Assert.Same(changed, anchored);
+			Assert.Same(call, undone);
+		}
 	}
 }
