@@ -763,15 +763,15 @@ namespace Dalriza.Tests.Edit
 			Assert.Same(((EditContext)made[1]).Header.SubElements[0], copy.Source);
 		}
 
-		[Fact]
-		public void ChangeElementTypeMakesTheSelectedCallAReturnOnTheSameLifelinesAndUndoTakesTheCallBack()
+		/// <summary>
+		/// Runs the program; in its main window adds the lifelines Client and Server and runs the steps, answering
+		/// Change Element Type's chooser with "Return Message" and the page it opens with OK. True when the page was answered.
+		/// </summary>
+		private static bool WithTwoLifelinesAndChangeElementTypeAnswered(Action<DiagramEditorForm, ElementView2, EditContext> steps)
 		{
 			bool ran = false;
 			bool chosen = false;
 			bool applied = false;
-			CallMessage call = new CallMessage();
-			object changed = null;
-			object undone = null;
 
 			ProgramDriver.Run(delegate
 			{
@@ -807,19 +807,33 @@ namespace Dalriza.Tests.Edit
 								lifeline.Name = name;
 								diagram.AddHeaderElement(lifeline);
 							}
-							call.Source = (ElementData)diagram.Header.SubElements[0];
-							call.Destination = (ElementData)diagram.Header.SubElements[1];
-							diagram.AddBodyElement(call);
-							view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(call));
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramChangeElementType").PerformClick();
-							changed = diagram.Body.SubElements[0];
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
-							undone = diagram.Body.SubElements[0];
+							steps(window, view, diagram);
 							window.Close();
 						}));
 						return;
 					}
 				}
+			});
+			return applied;
+		}
+
+		[Fact]
+		public void ChangeElementTypeMakesTheSelectedCallAReturnOnTheSameLifelinesAndUndoTakesTheCallBack()
+		{
+			CallMessage call = new CallMessage();
+			object changed = null;
+			object undone = null;
+
+			bool applied = WithTwoLifelinesAndChangeElementTypeAnswered(delegate(DiagramEditorForm window, ElementView2 view, EditContext diagram)
+			{
+				call.Source = (ElementData)diagram.Header.SubElements[0];
+				call.Destination = (ElementData)diagram.Header.SubElements[1];
+				diagram.AddBodyElement(call);
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(call));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramChangeElementType").PerformClick();
+				changed = diagram.Body.SubElements[0];
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				undone = diagram.Body.SubElements[0];
 			});
 
 			Assert.True(applied);
@@ -1554,68 +1568,28 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void ChangeElementTypeOfAFreeNotesAnchorAnchorsTheNoteToTheNewElementAndUndoToTheOldOne()
 		{
-			bool ran = false;
-			bool chosen = false;
-			bool applied = false;
 			CallMessage call = new CallMessage();
 			FreeNote note = null;
 			object changed = null;
 			object anchored = null;
 			object undone = null;
 
-			ProgramDriver.Run(delegate
+			bool applied = WithTwoLifelinesAndChangeElementTypeAnswered(delegate(DiagramEditorForm window, ElementView2 view, EditContext diagram)
 			{
-				foreach (Form form in Application.OpenForms)
-				{
-					if (form.Visible && !chosen && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
-					{
-						chosen = true;
-						((ListBox)form.Controls[0]).SelectedItem = "Return Message";
-						((Button)form.AcceptButton).PerformClick();
-						return;
-					}
-
-					ElementEditForm input = form as ElementEditForm;
-					if ((input != null) && input.Visible && !applied)
-					{
-						applied = true;
-						((Button)input.AcceptButton).PerformClick();
-						return;
-					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							EditContext diagram = view.MainDiagram.Diagram;
-							foreach (string name in new string[] {"Client", "Server"})
-							{
-								ObjectElement lifeline = new ObjectElement();
-								lifeline.Name = name;
-								diagram.AddHeaderElement(lifeline);
-							}
-							call.Source = (ElementData)diagram.Header.SubElements[0];
-							call.Destination = (ElementData)diagram.Header.SubElements[1];
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
-							note = (FreeNote)view.DiagramView.DiagramView.GetElements()[0];
-							diagram.AddBodyElement(call);
-							view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(note));
-							view.DiagramView.DiagramView.Add(view.DiagramView.GetMatchingElementUI(call));
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteSetAnchor").PerformClick();
-							view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(call));
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramChangeElementType").PerformClick();
-							changed = diagram.Body.SubElements[1];
-							anchored = note.Anchor;
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
-							undone = note.Anchor;
-							window.Close();
-						}));
-						return;
-					}
-				}
+				call.Source = (ElementData)diagram.Header.SubElements[0];
+				call.Destination = (ElementData)diagram.Header.SubElements[1];
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+				note = (FreeNote)view.DiagramView.DiagramView.GetElements()[0];
+				diagram.AddBodyElement(call);
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(note));
+				view.DiagramView.DiagramView.Add(view.DiagramView.GetMatchingElementUI(call));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteSetAnchor").PerformClick();
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(call));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramChangeElementType").PerformClick();
+				changed = diagram.Body.SubElements[1];
+				anchored = note.Anchor;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				undone = note.Anchor;
 			});
 
 			Assert.True(applied);
