@@ -229,6 +229,7 @@ namespace Dalriza.Tests.Shell
 			System.Collections.Generic.List<string> listed = new System.Collections.Generic.List<string>();
 			float clickZoom = 0;
 			float zoom = 0;
+			string title = null;
 
 			ProgramDriver.Run(delegate
 			{
@@ -237,6 +238,7 @@ namespace Dalriza.Tests.Shell
 					KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
 					if ((dialog != null) && dialog.Visible && (listed.Count == 0))
 					{
+						title = dialog.Text;
 						foreach (ListViewItem item in dialog.CommandList.Items)
 						{
 							listed.Add(item.Text + " " + item.SubItems[1].Text);
@@ -272,6 +274,7 @@ namespace Dalriza.Tests.Shell
 				}
 			});
 
+			Assert.Equal("Customize Keyboard", title);
 			Assert.Contains("Open... Ctrl+O", listed);
 			Assert.Contains("Customize Keyboard... ", listed);
 			Assert.Equal(1.25f, clickZoom);
@@ -500,41 +503,6 @@ namespace Dalriza.Tests.Shell
 
 			Assert.Contains("F7", listed);
 			Assert.Equal(new float[] { 1.25f, 1.25f, 1.25f * 1.25f }, zooms);
-		}
-
-		[Fact]
-		public void CustomizeKeyboardsDialogHasItsCaptionForTitle()
-		{
-			bool ran = false;
-			string title = null;
-
-			ProgramDriver.Run(delegate
-			{
-				foreach (Form form in Application.OpenForms)
-				{
-					KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
-					if ((dialog != null) && dialog.Visible && (title == null))
-					{
-						title = dialog.Text;
-						((Button)dialog.AcceptButton).PerformClick();
-						return;
-					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
-							window.Close();
-						}));
-						return;
-					}
-				}
-			});
-
-			Assert.Equal("Customize Keyboard", title);
 		}
 	}
 }
