@@ -75,9 +75,13 @@ namespace SequenceDiagramEditor
 					}
 					break;
 				case Commands.EditRename:
-					if (!ModelTreeView.RenameSelectedNode() && !ReportTreeView.RenameSelectedNode())
+					ElementView2 renamed = ActiveMdiChild as ElementView2;
+					if (!ModelTreeView.RenameSelectedNode() && !ReportTreeView.RenameSelectedNode() && (renamed != null) && !renamed.HandleCommand(Commands.EditRename)
+						&& (renamed.DiagramView.DiagramView.Count == 0))
 					{
-						goto default;
+						// nothing selected in the diagram: its node, which the Diagrams tree shows selected, is renamed there
+						ModelTreeView.Focus();
+						ModelTreeView.RenameSelectedNode();
 					}
 					break;
 				default:
@@ -99,11 +103,11 @@ namespace SequenceDiagramEditor
 		// --------------------------------------------------------------------------
 		/// <summary>
 		/// Delete, Ctrl+X, Ctrl+C and Ctrl+V in a text box (a node's name edited in place in a tree) are the text box's,
-		/// not Edit's commands', and the Delete key in a tree is the tree's.
+		/// not Edit's commands', and Delete and Ctrl+X in a tree are the tree's.
 		/// </summary>
 		protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
 		{
-			if (IsTextBoxKey(msg.HWnd, keyData) || ((keyData == Keys.Delete) && (FromHandle(msg.HWnd) is TreeView)))
+			if (IsTextBoxKey(msg.HWnd, keyData))
 			{
 				return false;
 			}

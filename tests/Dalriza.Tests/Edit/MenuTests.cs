@@ -1479,11 +1479,13 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
-		public void TheDeleteKeyInATreeIsTheTreesAndATreeNodeEnablesRenameButNotDeleteCutOrCopy()
+		public void DeleteAndCtrlXInATreeAreTheTreesAndATreeNodeEnablesRenameButNotDeleteCutOrCopy()
 		{
 			ActionElement action = new ActionElement();
 			ArrayList afterDelete = null;
 			ArrayList enabled = new ArrayList();
+			bool cutHandled = true;
+			int cut = -1;
 
 			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
@@ -1496,7 +1498,20 @@ namespace Dalriza.Tests.Edit
 				window.ModelTreeView.Focus();
 				Message key = Message.Create(window.ModelTreeView.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
 				window.ModelTreeView.PreProcessMessage(ref key);
+				// Ctrl+X as the program gets it: the router's key filter (the window active), then the tree's parents
+				ProgramDriver.MarkActive(window);
+				MouseTests.HoldCtrl(true);
+				try
+				{
+					key = Message.Create(window.ModelTreeView.Handle, 0x100, new IntPtr((int)Keys.X), IntPtr.Zero);
+					cutHandled = ((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key) || window.ModelTreeView.PreProcessMessage(ref key);
+				}
+				finally
+				{
+					MouseTests.HoldCtrl(false);
+				}
 				afterDelete = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+				cut = view.DiagramView.CutElements.Count;
 				view.DiagramView.DiagramView.Clear();
 				foreach (string tool in new string[] {"EditRename", "EditDelete", "EditCut", "EditCopy"})
 				{
@@ -1505,6 +1520,8 @@ namespace Dalriza.Tests.Edit
 			});
 
 			Assert.Equal(new object[] {action}, afterDelete.ToArray());
+			Assert.False(cutHandled, "Ctrl+X in the tree is not Edit > Cut");
+			Assert.Equal(0, cut);
 			Assert.Equal(new object[] {true, false, false, false}, enabled.ToArray());
 		}
 

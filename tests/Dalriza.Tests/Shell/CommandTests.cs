@@ -504,5 +504,31 @@ namespace Dalriza.Tests.Shell
 			Assert.Contains("F7", listed);
 			Assert.Equal(new float[] { 1.25f, 1.25f, 1.25f * 1.25f }, zooms);
 		}
+
+		[Fact]
+		public void RenameWithNothingSelectedInTheDiagramEditsItsNodeInTheDiagramsTree()
+		{
+			bool editing = false;
+			string name = null;
+
+			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				// the diagram's node selected in the tree as its tab's activation selects it, the focus in the diagram
+				window.ModelTreeView.SetActiveNode(window.ModelObject.ChildNodes[0], true);
+				((ElementView2)window.ActiveMdiChild).DiagramView.Focus();
+				TreeNode node = window.ModelTreeView.SelectedNode;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+				editing = node.IsEditing;
+				foreach (Control editor in window.ModelTreeView.Controls)
+				{
+					editor.Text = "Checkout";
+				}
+				node.EndEdit(false);
+				name = window.ModelObject.ChildNodes[0].Name;
+			}));
+
+			Assert.True(editing, "the Diagrams tree edits the active diagram's name in place");
+			Assert.Equal("Checkout", name);
+		}
 	}
 }
