@@ -10,13 +10,18 @@ Public Class DropDownTests
 		Return table
 	End Function
 
+	' A drop-down (or combo) that lists the codes by their text, for their Id.
+	Private Shared Function WithCodes(Of T As UltraDropDownBase)(ByVal list As T) As T
+		list.BindingContext = New BindingContext()
+		list.DataSource = NewCodes()
+		list.ValueMember = "Id"
+		list.DisplayMember = "Text"
+		Return list
+	End Function
+
 	<Fact>
 	Public Sub TheDropDownLooksUpTheDisplayTextOfAValue()
-		Dim dropDown As New UltraDropDown()
-		dropDown.BindingContext = New BindingContext()
-		dropDown.DataSource = NewCodes()
-		dropDown.ValueMember = "Id"
-		dropDown.DisplayMember = "Text"
+		Dim dropDown As UltraDropDown = WithCodes(New UltraDropDown())
 		Dim list As IValueList = dropDown
 		Dim index As Integer = -1
 
@@ -28,11 +33,7 @@ Public Class DropDownTests
 
 	<Fact>
 	Public Sub TheComboShowsTheTextOfItsValue()
-		Dim combo As New UltraCombo()
-		combo.BindingContext = New BindingContext()
-		combo.DataSource = NewCodes()
-		combo.ValueMember = "Id"
-		combo.DisplayMember = "Text"
+		Dim combo As UltraCombo = WithCodes(New UltraCombo())
 
 		combo.Value = 3
 
@@ -43,11 +44,7 @@ Public Class DropDownTests
 
 	<Fact>
 	Public Sub AColumnShowsTheDropDownsTextForItsValues()
-		Dim dropDown As New UltraDropDown()
-		dropDown.BindingContext = New BindingContext()
-		dropDown.DataSource = NewCodes()
-		dropDown.ValueMember = "Id"
-		dropDown.DisplayMember = "Text"
+		Dim dropDown As UltraDropDown = WithCodes(New UltraDropDown())
 		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
 		Dim qty As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Qty")
 
@@ -60,12 +57,8 @@ Public Class DropDownTests
 
 	<Fact>
 	Public Sub TheCombosButtonDropsItsRowsDownAndAChoiceSetsItsValueAndText()
-		Dim combo As New UserCombo()
-		combo.BindingContext = New BindingContext()
+		Dim combo As UserCombo = WithCodes(New UserCombo())
 		combo.Size = New Size(200, 24)
-		combo.DataSource = NewCodes()
-		combo.ValueMember = "Id"
-		combo.DisplayMember = "Text"
 		Dim changes As Integer = 0
 		AddHandler combo.ValueChanged, Sub(sender As Object, e As EventArgs) changes += 1
 
@@ -88,19 +81,21 @@ Public Class DropDownTests
 		onMouseDown.Invoke(list, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 5, index * (list.Font.Height + 4) + 3, 0)})
 	End Sub
 
-	<Fact>
-	Public Sub AColumnsDropDownShowsWhileItsCellIsEditedAndTheChoiceIsCommitted()
-		Dim dropDown As New UltraDropDown()
-		dropDown.BindingContext = New BindingContext()
-		dropDown.DataSource = NewCodes()
-		dropDown.ValueMember = "Id"
-		dropDown.DisplayMember = "Text"
-		Dim table As DataTable = GridFixture.NewItemsTable()
+	' A grid of the items whose Qty column lists the drop-down, with the second row's Qty double-clicked (edited).
+	Private Shared Function EditQtyWith(ByVal table As DataTable, ByVal dropDown As UltraDropDown) As UserGrid
 		Dim grid As UserGrid = GridFixture.BindGrid(table)
 		grid.Size = New Size(400, 200)
 		grid.DisplayLayout.Bands(0).Columns("Qty").ValueList = dropDown
-
 		grid.DoubleClickCell(grid.Rows(1).Cells("Qty"))
+		Return grid
+	End Function
+
+	<Fact>
+	Public Sub AColumnsDropDownShowsWhileItsCellIsEditedAndTheChoiceIsCommitted()
+		Dim dropDown As UltraDropDown = WithCodes(New UltraDropDown())
+		Dim table As DataTable = GridFixture.NewItemsTable()
+		Dim grid As UserGrid = EditQtyWith(table, dropDown)
+
 		Assert.True(dropDown.IsDroppedDown)
 		DropDownTests.ChooseRow(dropDown, 2)
 		Assert.False(dropDown.IsDroppedDown)
@@ -112,17 +107,10 @@ Public Class DropDownTests
 
 	<Fact>
 	Public Sub UpAndDownInAColumnsOpenDropDownMoveItsHighlightAndEnterTakesIt()
-		Dim dropDown As New UltraDropDown()
-		dropDown.BindingContext = New BindingContext()
-		dropDown.DataSource = NewCodes()
-		dropDown.ValueMember = "Id"
-		dropDown.DisplayMember = "Text"
+		Dim dropDown As UltraDropDown = WithCodes(New UltraDropDown())
 		Dim table As DataTable = GridFixture.NewItemsTable()
-		Dim grid As UserGrid = GridFixture.BindGrid(table)
-		grid.Size = New Size(400, 200)
-		grid.DisplayLayout.Bands(0).Columns("Qty").ValueList = dropDown
+		Dim grid As UserGrid = EditQtyWith(table, dropDown)
 
-		grid.DoubleClickCell(grid.Rows(1).Cells("Qty"))
 		Assert.True(dropDown.IsDroppedDown)
 		' The keys go where a person's go: to the text box the cell is edited in.
 		Dim box As TextBox = grid.Controls.OfType(Of TextBox)().Single(Function(b) b.Visible)
