@@ -1122,51 +1122,39 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void FreeNotesFromTheMenuStandApartAClickPicksEachAndADragMovesOneThereUndoably()
 		{
-			bool ran = false;
 			ArrayList notes = new ArrayList();
 			ArrayList boxes = new ArrayList();
 			ArrayList picked = new ArrayList();
 			Rectangle dropped = Rectangle.Empty;
 			Rectangle undone = Rectangle.Empty;
 
-			ProgramDriver.Run(delegate
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 diagram)
 			{
-				foreach (Form form in Application.OpenForms)
+				DiagramView2 view = diagram.DiagramView;
+				for (int i = 0; i < 3; i++)
 				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						DiagramView2 view = ((ElementView2)window.ActiveMdiChild).DiagramView;
-						for (int i = 0; i < 3; i++)
-						{
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
-							notes.Add(view.DiagramView.GetElements()[0]);
-							((FreeNote)notes[i]).Text = "note to read " + i;
-						}
-						foreach (FreeNote note in notes)
-						{
-							Rectangle box = view.GetMatchingElementUI(note).DiagramRectangle;
-							boxes.Add(box);
-							Mouse(view, "OnMouseDown", view.ConvertLogicalToClient(new Point(box.Left + box.Width / 2, box.Top + box.Height / 2)));
-							Mouse(view, "OnMouseUp", view.ConvertLogicalToClient(new Point(box.Left + box.Width / 2, box.Top + box.Height / 2)));
-							picked.Add(view.DiagramView.GetElements()[0]);
-						}
-						Point from = view.ConvertLogicalToClient(new Point(((Rectangle)boxes[0]).Left + 5, ((Rectangle)boxes[0]).Top + 5));
-						Mouse(view, "OnMouseDown", from);
-						Mouse(view, "OnMouseMove", new Point(from.X - 10, from.Y + 10));
-						Mouse(view, "OnMouseMove", new Point(from.X - 150, from.Y + 120));
-						Mouse(view, "OnMouseUp", new Point(from.X - 150, from.Y + 120));
-						dropped = view.GetMatchingElementUI((FreeNote)notes[0]).DiagramRectangle;
-						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
-						undone = view.GetMatchingElementUI((FreeNote)notes[0]).DiagramRectangle;
-						window.Close();
-						return;
-					}
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+					notes.Add(view.DiagramView.GetElements()[0]);
+					((FreeNote)notes[i]).Text = "note to read " + i;
 				}
+				foreach (FreeNote note in notes)
+				{
+					Rectangle box = view.GetMatchingElementUI(note).DiagramRectangle;
+					boxes.Add(box);
+					Mouse(view, "OnMouseDown", view.ConvertLogicalToClient(new Point(box.Left + box.Width / 2, box.Top + box.Height / 2)));
+					Mouse(view, "OnMouseUp", view.ConvertLogicalToClient(new Point(box.Left + box.Width / 2, box.Top + box.Height / 2)));
+					picked.Add(view.DiagramView.GetElements()[0]);
+				}
+				Point from = view.ConvertLogicalToClient(new Point(((Rectangle)boxes[0]).Left + 5, ((Rectangle)boxes[0]).Top + 5));
+				Mouse(view, "OnMouseDown", from);
+				Mouse(view, "OnMouseMove", new Point(from.X - 10, from.Y + 10));
+				Mouse(view, "OnMouseMove", new Point(from.X - 150, from.Y + 120));
+				Mouse(view, "OnMouseUp", new Point(from.X - 150, from.Y + 120));
+				dropped = view.GetMatchingElementUI((FreeNote)notes[0]).DiagramRectangle;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				undone = view.GetMatchingElementUI((FreeNote)notes[0]).DiagramRectangle;
 			});
 
-			Assert.True(ran);
 			Assert.False(((Rectangle)boxes[0]).IntersectsWith((Rectangle)boxes[1]) || ((Rectangle)boxes[1]).IntersectsWith((Rectangle)boxes[2])
 				|| ((Rectangle)boxes[0]).IntersectsWith((Rectangle)boxes[2]), "the notes stand apart: " + boxes[0] + boxes[1] + boxes[2]);
 			Assert.Equal(notes.ToArray(), picked.ToArray());
@@ -1179,35 +1167,22 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void AnInnerBlocksBraceStandsBesideItsOuterOneOnTheirLifeline()
 		{
-			bool ran = false;
 			Rectangle outer = Rectangle.Empty;
 			Rectangle inner = Rectangle.Empty;
 
-			ProgramDriver.Run(delegate
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
-				foreach (Form form in Application.OpenForms)
-				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						ElementView2 view = (ElementView2)window.ActiveMdiChild;
-						ObjectElement client = new ObjectElement();
-						client.Name = "Client";
-						view.MainDiagram.Diagram.AddHeaderElement(client);
-						foreach (string tool in new string[] {"SequenceDiagramAddBlock", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddBlockEnd"})
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
-						ArrayList body = view.MainDiagram.Diagram.Body.SubElements;
-						Lifeline2 lifeline = view.DiagramView.BodyUI.FindLifeline(client);
-						outer = lifeline.GetReservedSegment(true, view.DiagramView.GetMatchingElementUI((DiagramElement)body[0]));
-						inner = lifeline.GetReservedSegment(true, view.DiagramView.GetMatchingElementUI((DiagramElement)body[1]));
-						window.Close();
-						return;
-					}
-				}
+				ObjectElement client = new ObjectElement();
+				client.Name = "Client";
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				foreach (string tool in new string[] {"SequenceDiagramAddBlock", "SequenceDiagramAddBlock", "SequenceDiagramAddBlockEnd", "SequenceDiagramAddBlockEnd"})
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
+				ArrayList body = view.MainDiagram.Diagram.Body.SubElements;
+				Lifeline2 lifeline = view.DiagramView.BodyUI.FindLifeline(client);
+				outer = lifeline.GetReservedSegment(true, view.DiagramView.GetMatchingElementUI((DiagramElement)body[0]));
+				inner = lifeline.GetReservedSegment(true, view.DiagramView.GetMatchingElementUI((DiagramElement)body[1]));
 			});
 
-			Assert.True(ran);
 			Assert.NotEqual(Rectangle.Empty, outer);
 			Assert.True(inner.Left >= outer.Right, "the inner brace stands beside the outer one: " + inner + " beside " + outer);
 		}
