@@ -95,6 +95,16 @@ namespace Dalriza.Tests.Edit
 			Assert.True(ran);
 		}
 
+		/// <summary>Puts the action on a new lifeline of the diagram and selects it.</summary>
+		private static void AddSelected(ElementView2 view, ActionElement action)
+		{
+			ObjectElement client = new ObjectElement();
+			view.MainDiagram.Diagram.AddHeaderElement(client);
+			action.Source = client;
+			view.MainDiagram.Diagram.AddBodyElement(action);
+			view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(action));
+		}
+
 		[Fact]
 		public void RenameEditsTheSelectedLifelinesNameInPlaceAndUndoPutsItBack()
 		{
@@ -1225,11 +1235,7 @@ namespace Dalriza.Tests.Edit
 
 			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
-				ObjectElement client = new ObjectElement();
-				view.MainDiagram.Diagram.AddHeaderElement(client);
-				action.Source = client;
-				view.MainDiagram.Diagram.AddBodyElement(action);
-				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(action));
+				AddSelected(view, action);
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
 				TextBox editor = (TextBox)view.DiagramView.Controls[0];
 				Message key = Message.Create(editor.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
@@ -1406,11 +1412,7 @@ namespace Dalriza.Tests.Edit
 
 			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
-				ObjectElement client = new ObjectElement();
-				view.MainDiagram.Diagram.AddHeaderElement(client);
-				action.Source = client;
-				view.MainDiagram.Diagram.AddBodyElement(action);
-				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(action));
+				AddSelected(view, action);
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditCopy").PerformClick();
 				// each key as the program gets it: the router's key filter (the window active), then the box's parents
 				Action<Control> press = delegate(Control box)
@@ -1464,11 +1466,7 @@ namespace Dalriza.Tests.Edit
 
 			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
-				ObjectElement client = new ObjectElement();
-				view.MainDiagram.Diagram.AddHeaderElement(client);
-				action.Source = client;
-				view.MainDiagram.Diagram.AddBodyElement(action);
-				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(action));
+				AddSelected(view, action);
 				window.ModelTreeView.SetActiveNode(window.ModelObject.ChildNodes[0], true);
 				window.ModelTreeView.Focus();
 				Message key = Message.Create(window.ModelTreeView.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
