@@ -119,20 +119,26 @@ namespace Dalriza.Tests.Library
 			}
 		}
 
+		// Shows the combo, with three fruits for items, beside a text box on the form, and gives it the focus.
+		private static void ShowBesideATextBox(Form form, AutoCompleteComboEditor combo)
+		{
+			form.Controls.Add(new TextBox());
+			form.Controls.Add(combo);
+			combo.Items.Add(1, "Banana");
+			combo.Items.Add(2, "Ananas");
+			combo.Items.Add(3, "Cherry");
+			form.Show();
+			combo.Focus();
+			Application.DoEvents();
+		}
+
 		[Fact]
 		public void TheAutoCompleteComboBesideATextBoxSuggestsTheItemsHoldingTheTypedText()
 		{
 			using (Form form = new Form())
 			using (AutoCompleteComboEditor combo = new AutoCompleteComboEditor())
 			{
-				form.Controls.Add(new TextBox());
-				form.Controls.Add(combo);
-				combo.Items.Add(1, "Banana");
-				combo.Items.Add(2, "Ananas");
-				combo.Items.Add(3, "Cherry");
-				form.Show();
-				combo.Focus();
-				Application.DoEvents();
+				ShowBesideATextBox(form, combo);
 				Assert.True(combo.ContainsFocus);
 
 				combo.Text = "nan";
@@ -149,14 +155,7 @@ namespace Dalriza.Tests.Library
 			using (Form form = new Form())
 			using (AutoCompleteComboEditor combo = new AutoCompleteComboEditor())
 			{
-				form.Controls.Add(new TextBox());
-				form.Controls.Add(combo);
-				combo.Items.Add(1, "Banana");
-				combo.Items.Add(2, "Ananas");
-				combo.Items.Add(3, "Cherry");
-				form.Show();
-				combo.Focus();
-				Application.DoEvents();
+				ShowBesideATextBox(form, combo);
 				combo.Text = "nan";
 
 				MethodInfo onKeyDown = typeof(Control).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic);
