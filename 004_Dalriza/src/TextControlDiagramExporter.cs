@@ -216,6 +216,8 @@ public class TextControlDiagramExporter : DiagramExporterBase
 				if (index < pageInfos.Length - 1)
 				{
 					this.m_TextControl.Selection.Text = GuidUtilities.PageBreak2 + GuidUtilities.EndParagraph;
+					// The next page's picture goes at its own marker, in the diagram's section.
+					this.m_TextControl.Selection.Text = GuidUtilities.SafeSubstitute + diagramGUID.ToString();
 				}
 				else
 				{

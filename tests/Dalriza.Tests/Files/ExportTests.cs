@@ -219,5 +219,52 @@ namespace Dalriza.Tests.Files
 			}
 			Assert.Equal(7.2f, float.Parse(client.Groups[3].Value, CultureInfo.InvariantCulture) - float.Parse(order.Groups[3].Value, CultureInfo.InvariantCulture) - float.Parse(order.Groups[4].Value, CultureInfo.InvariantCulture), 2);
 		}
+
+		[Fact]
+		public void EachPageOfATallDiagramHasItsPictureInItsSectionAndTheNextDiagramItsOwn()
+		{
+			if (PrinterSettings.InstalledPrinters.Count == 0)
+			{
+				return; // the export needs a printer (.ci/run makes one)
+			}
+			for (int i = 0; i < 30; i++)
+			{
+				CallMessage call = new CallMessage();
+				call.Text = "step" + i;
+				call.Source = m_node.Diagram.FindElementData("Client");
+				call.Destination = m_node.Diagram.FindElementData("Server");
+				m_node.Diagram.AddBodyElement(call);
+			}
+			ActionItem shipping = new ActionItem("Shipping");
+			m_model.AddChildNode(shipping);
+			DiagramExporter exporter = new DiagramExporter(m_model);
+			exporter.AddDiagram(m_node.Id);
+			exporter.AddDiagram(shipping.Id);
+			using (PngPageExporter png = new PngPageExporter(m_folder))
+			{
+				exporter.SetExportDocument(png);
+				Assert.True(exporter.Export());
+			}
+			string rtf;
+			using (TextControlDiagramExporter textExporter = new TextControlDiagramExporter())
+			{
+				exporter.SetExportDocument(textExporter);
+				Assert.True(exporter.Export());
+				rtf = textExporter.Output;
+			}
+
+			// One picture for each page that the PNG export wrote, each right after its diagram's section
+			// tag: the first diagram's pages in its sections, then the second diagram's page in its own.
+			int orderingPages = Directory.GetFiles(m_folder, "Ordering Page *.png").Length;
+			Assert.True(orderingPages >= 2, orderingPages + " pages");
+			MatchCollection pictures = Regex.Matches(rtf, @"((?:\\[a-z]+\d*)+),CX=\d+,CY=\d+\{\\pict");
+			Assert.Equal(orderingPages + 1, Regex.Matches(rtf, @"\{\\pict").Count);
+			Assert.Equal(orderingPages + 1, pictures.Count);
+			for (int i = 1; i < orderingPages; i++)
+			{
+				Assert.Equal(pictures[0].Groups[1].Value, pictures[i].Groups[1].Value);
+			}
+			Assert.NotEqual(pictures[0].Groups[1].Value, pictures[orderingPages].Groups[1].Value);
+		}
 	}
 }
