@@ -350,6 +350,8 @@ namespace TXTextControl
 					escaped.Append('\\').Append(c);
 				else if (c == '\t')
 					escaped.Append("\\tab ");
+				else if (c == '\f')
+					escaped.Append("\\page ");
 				else if (c == '\r')
 					continue;
 				else if (c > 127)

@@ -265,6 +265,7 @@ namespace Dalriza.Tests.Files
 				Assert.Equal(pictures[0].Groups[1].Value, pictures[i].Groups[1].Value);
 			}
 			Assert.NotEqual(pictures[0].Groups[1].Value, pictures[orderingPages].Groups[1].Value);
+			Assert.DoesNotContain("\f", rtf);
 		}
 	}
 }
