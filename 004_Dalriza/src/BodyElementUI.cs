@@ -203,8 +203,12 @@ public partial class BodyElementUI : DiagramElementUI
 
 	public override Size MinimumRequiredSize()
 	{
+		// Flows across the header and under its lifelines: the printer asks before it places the body.
 		Rectangle saved = Bounds;
-		int height = FlowElements(new Rectangle(saved.Left, 0, Math.Max(saved.Width, 1), 0));
+		Bounds = new Rectangle(HeaderUI.Bounds.Left, saved.Top, HeaderUI.Bounds.Width, saved.Height);
+		Layout();
+		int height = FlowElements(new Rectangle(Bounds.Left, 0, Math.Max(Bounds.Width, 1), 0));
+		Bounds = saved;
 		int minimum = Diagram == null ? 0 : Diagram.PerformDUScaling(DefaultMinimumHeight, true);
 		return new Size(saved.Width, Math.Max(height, minimum));
 	}

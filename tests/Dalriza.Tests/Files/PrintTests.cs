@@ -180,5 +180,66 @@ namespace Dalriza.Tests.Files
 
 			Assert.Equal(157f, top);
 		}
+
+		[Fact]
+		public void EachPrintedPageOfATallDiagramShowsItsMessages()
+		{
+			if (PrinterSettings.InstalledPrinters.Count == 0)
+			{
+				return; // printing needs a printer (.ci/run makes one)
+			}
+			DiagramModel model = new DiagramModel();
+			ActionItem node = (ActionItem)model.ChildNodes[0];
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			ObjectElement server = new ObjectElement();
+			server.Name = "Server";
+			node.Diagram.AddHeaderElement(client);
+			node.Diagram.AddHeaderElement(server);
+			for (int i = 0; i < 40; i++)
+			{
+				CallMessage call = new CallMessage();
+				call.Text = "step" + i;
+				call.Source = client;
+				call.Destination = server;
+				node.Diagram.AddBodyElement(call);
+				ActionElement action = new ActionElement();
+				action.Name = "act" + i;
+				action.Source = server;
+				node.Diagram.AddBodyElement(action);
+			}
+
+			using (PrintDocument document = new PrintDocument())
+			using (SequenceDiagramPrinter printer = new SequenceDiagramPrinter())
+			{
+				PreviewPrintController preview = new PreviewPrintController();
+				document.PrintController = preview;
+				printer.SetModel(node.Diagram);
+				printer.IsPreview = true;
+				printer.AttachDocument(document);
+				document.Print();
+
+				// As many pages as the messages fill: each shows a message's arrow, none only the lifelines.
+				PreviewPageInfo[] pages = preview.GetPreviewPageInfo();
+				Assert.True(pages.Length > 1, pages.Length + " pages");
+				for (int i = 0; i < pages.Length; i++)
+				{
+					using (Bitmap page = new Bitmap(pages[i].Image))
+					{
+						int longest = 0;
+						for (int y = 0; y < page.Height; y++)
+						{
+							int run = 0;
+							for (int x = 0; x < page.Width; x++)
+							{
+								run = (page.GetPixel(x, y).GetBrightness() < 0.5f) ? run + 1 : 0;
+								longest = Math.Max(longest, run);
+							}
+						}
+						Assert.True(longest > 150, "page " + (i + 1) + " of " + pages.Length + " shows no message");
+					}
+				}
+			}
+		}
 	}
 }
