@@ -433,7 +433,10 @@ public partial class BodyElementUI : DiagramElementUI
 		try
 		{
 			int offset = ComputeOffsetForPage(page, printSize, slots, top);
-			graphics.TranslateTransform(0, -offset);
+			Dalriza.SDE.SlotRecord slot = slots.ItemAt((page - 1) % printSize.Height);
+			int left = (page - 1) / printSize.Height * pageSize.Width;
+			graphics.TranslateTransform(-left, -offset);
+			graphics.SetClip(new Rectangle(left, slot.Y, pageSize.Width, slot.Height), CombineMode.Intersect);
 			Draw(graphics, Rectangle.Empty, layer);
 		}
 		finally
@@ -443,14 +446,13 @@ public partial class BodyElementUI : DiagramElementUI
 	}
 
 	/// <summary>
-	/// How far down the body a page starts (pages follow each other down the body, a row of
-	/// them for a diagram wider than a page).
+	/// How far the body moves up on a page so that the page's slot of it (pages follow each other
+	/// down the body, a row of them for a diagram wider than a page) stands under the heads, which
+	/// the page draws moved up by top.
 	/// </summary>
 	public int ComputeOffsetForPage(int page, Size printSize, Dalriza.SDE.SlotList slots, int top)
 	{
-		int rows = Math.Max(1, printSize.Height);
-		int row = Math.Max(0, (page - 1) % rows);
-		return row == 0 ? 0 : top + row * Math.Max(1, Bounds.Height / rows);
+		return slots.ItemAt((page - 1) % printSize.Height).Y - Bounds.Top + top;
 	}
 
 	public bool DisplayElementDocumentationDataTips

@@ -200,13 +200,20 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 	}
 
 	/// <summary>
-	/// The diagram is cut into pages: as many columns and rows of pages as its bounds need.
+	/// The diagram is cut into pages: as many columns of pages as its width needs, and a row of pages
+	/// for each slot of the body, the part of it that fits on a page under the heads.
 	/// </summary>
 	protected override int ComputeTotalPageCount(PrintDocument document)
 	{
 		Size pageSize = GetPageSize(document.DefaultPageSettings);
 		int columns = Math.Max(1, (this.Rectangle.Width + pageSize.Width - 1) / Math.Max(1, pageSize.Width));
-		int rows = Math.Max(1, (this.Rectangle.Height + pageSize.Height - 1) / Math.Max(1, pageSize.Height));
+		int slot = Math.Max(1, pageSize.Height - m_diagramBodyPrinter.Bounds.Top);
+		int rows = Math.Max(1, (this.Rectangle.Bottom - m_diagramBodyPrinter.Bounds.Top + slot - 1) / slot);
+		this.BodyPrintInfo = new SlotList();
+		for (int row = 0; row < rows; row++)
+		{
+			this.BodyPrintInfo.Add(0, m_diagramBodyPrinter.Bounds.Top + row * slot, this.Rectangle.Width, slot, row, true, false);
+		}
 		this.PrintSize = new Size(columns, rows);
 		return columns * rows;
 	}

@@ -217,28 +217,50 @@ namespace Dalriza.Tests.Files
 				printer.SetModel(node.Diagram);
 				printer.IsPreview = true;
 				printer.AttachDocument(document);
+				float offset = 0, scale = 0;
+				int printedHeight = 0;
+				document.PrintPage += delegate(object sender, PrintPageEventArgs e)
+				{
+					// Where the printer puts the diagram's units on the page.
+					offset = e.Graphics.Transform.OffsetY;
+					scale = e.Graphics.Transform.Elements[3];
+					printedHeight = e.MarginBounds.Height;
+				};
 				document.Print();
 
-				// As many pages as the messages fill: each shows a message's arrow, none only the lifelines.
+				// As many pages as the messages fill: each shows a message's arrow, none only the lifelines;
+				// nothing stands above the heads repeated on each page, and each arrow is on one page only,
+				// under the heads and above the bottom margin.
 				PreviewPageInfo[] pages = preview.GetPreviewPageInfo();
 				Assert.True(pages.Length > 1, pages.Length + " pages");
+				float headsBottom = offset + printer.HeaderUI.Bounds.Bottom * scale;
+				int arrows = 0;
 				for (int i = 0; i < pages.Length; i++)
 				{
 					using (Bitmap page = new Bitmap(pages[i].Image))
 					{
-						int longest = 0;
+						int longest = 0, last = 0;
 						for (int y = 0; y < page.Height; y++)
 						{
-							int run = 0;
+							int run = 0, row = 0;
 							for (int x = 0; x < page.Width; x++)
 							{
 								run = (page.GetPixel(x, y).GetBrightness() < 0.5f) ? run + 1 : 0;
-								longest = Math.Max(longest, run);
+								row = Math.Max(row, run);
 							}
+							Assert.True(row == 0 || y > offset + printer.HeaderUI.Bounds.Top * scale - 1, "page " + (i + 1) + ": drawn above the heads at " + y);
+							if ((row > 150) && (last <= 150))
+							{
+								arrows++;
+								Assert.True(y > headsBottom && y < offset + printedHeight * scale, "page " + (i + 1) + ": an arrow at " + y);
+							}
+							last = row;
+							longest = Math.Max(longest, row);
 						}
 						Assert.True(longest > 150, "page " + (i + 1) + " of " + pages.Length + " shows no message");
 					}
 				}
+				Assert.Equal(40, arrows);
 			}
 		}
 	}
