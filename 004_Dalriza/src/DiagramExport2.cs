@@ -136,7 +136,7 @@ public class DiagramExport2
 	/// <summary>
 	/// Hundredths of an inch to twips (1/1440 inch).
 	/// </summary>
-	private static int ToTwips(int hundredths)
+	public static int ToTwips(int hundredths)
 	{
 		return hundredths * 1440 / 100;
 	}

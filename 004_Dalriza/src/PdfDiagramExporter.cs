@@ -225,11 +225,11 @@ public class PdfDiagramExporter : DiagramExporterBase
         }
 
         // Inner padding of 5 hundredths of an inch (3.6 pt) on every side of each text box.
-        float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5 * 1440 / 100);
-        float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5 * 1440 / 100);
+        float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(DiagramExport2.ToTwips(5));
+        float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(DiagramExport2.ToTwips(5));
         // The heading column is a fixed 150 hundredths of an inch (1.5 in, as in the RTF export's
         // header table), in twips as intWidth is. The caption column takes the rest of intWidth.
-        int intTopWidth = 150 * 1440 / 100;
+        int intTopWidth = DiagramExport2.ToTwips(150);
         float fltWidthHeading = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intTopWidth);
         float fltWidthCaption = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intWidth - intTopWidth);
         // The text box width is the column width minus the padding on both sides.
@@ -532,7 +532,7 @@ public class PdfDiagramExporter : DiagramExporterBase
         {
             // Continuing on the same page leaves a gap of 10 hundredths of an inch (the print
             // settings' unit, as the columns' 150) below the previous content.
-            this.m_fltVerticalPosition += DrawingHelpers.LineDrawer.TwipsToPDFPoint(10 * 1440 / 100);
+            this.m_fltVerticalPosition += DrawingHelpers.LineDrawer.TwipsToPDFPoint(DiagramExport2.ToTwips(10));
         }
     }
 
@@ -561,11 +561,11 @@ public class PdfDiagramExporter : DiagramExporterBase
                 - DrawingHelpers.LineDrawer.TwipsToPDFPoint(this.m_objCurControlPage.ControlPageMargins.Bottom);
         }
 
-        float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5 * 1440 / 100);
-        float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(5 * 1440 / 100);
+        float fltMarginHeight = DrawingHelpers.LineDrawer.TwipsToPDFPoint(DiagramExport2.ToTwips(5));
+        float fltMarginWidth = DrawingHelpers.LineDrawer.TwipsToPDFPoint(DiagramExport2.ToTwips(5));
         // The heading column is as wide as the header notes' (40 twips, 2 pt, held no name).
         // Otherwise the layout follows the header-note rules.
-        int intTopWidth = 150 * 1440 / 100;
+        int intTopWidth = DiagramExport2.ToTwips(150);
         float fltWidthHeading = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intTopWidth);
         float fltWidthCaption = DrawingHelpers.LineDrawer.TwipsToPDFPoint(intWidth - intTopWidth);
         float fltHeightHeading = fltWidthHeading - (2 * fltMarginWidth);

@@ -95,7 +95,7 @@ public class TextControlDiagramExporter : DiagramExporterBase
 		// The cells' widths are twips (as the text control takes them), as the caller gives the page's
 		// width; the subject column is 150 hundredths of an inch.
 		int pageWidthInMillimeters = pageWidth;
-		int subjectWidth = 150 * 1440 / 100;
+		int subjectWidth = DiagramExport2.ToTwips(150);
 		pageWidthInMillimeters -= subjectWidth;
 		
 		table.Rows.Add(TableAddPosition.After, 1);
