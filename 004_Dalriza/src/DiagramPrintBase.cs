@@ -447,8 +447,9 @@ public class DiagramPrintBase : IDiagramView, IDisposable
 	/// </summary>
 	protected virtual Size GetPageSize(PageSettings pageSettings)
 	{
-		int width = DiagramExport2.GetPaperSize(pageSettings).Width;
-		int height = DiagramExport2.GetPaperSize(pageSettings).Height;
+		Size paper = DiagramExport2.GetPaperSize(pageSettings);
+		int width = paper.Width;
+		int height = paper.Height;
 
 		width -= pageSettings.Margins.Left;
 		width -= pageSettings.Margins.Right;
