@@ -347,9 +347,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 	private void SetAnchor(FreeNote note, DiagramElement anchor, FreeNoteLayout layout, Point place)
 	{
 		note.Anchor = anchor;
-		note.LayoutMode = layout;
-		note.PlaceX = place.X;
-		note.PlaceY = place.Y;
+		note.Place(layout, place);
 		m_node.Diagram.GenerateUpdateEvent();
 	}
 

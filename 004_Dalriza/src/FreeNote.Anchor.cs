@@ -1,6 +1,7 @@
 using System;
 using System.Drawing;
 using Dalriza.SDB;
+using Dalriza.SDB.Sequence;
 
 /// <summary>
 /// The stored id of the element a note is anchored to, looked up again after loading, and where a note
@@ -50,6 +51,16 @@ public partial class FreeNote
 				SetDirty(ModelUpdateEventType.ContentChange);
 			}
 		}
+	}
+
+	/// <summary>
+	/// Lays the note out as the mode says, at the place (see PlaceX and PlaceY).
+	/// </summary>
+	public void Place(FreeNoteLayout mode, Point place)
+	{
+		LayoutMode = mode;
+		PlaceX = place.X;
+		PlaceY = place.Y;
 	}
 
 	/// <summary>

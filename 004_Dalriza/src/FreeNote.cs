@@ -32,9 +32,7 @@ public partial class FreeNote : ElementBase
 			m_anchor = mgr.GetMatchingElement(n.Anchor);
 			if (m_anchor == null)
 			{
-				LayoutMode = FreeNoteLayout.FixedAbsolute;
-				PlaceX = n.LaidOutAt.X;
-				PlaceY = n.LaidOutAt.Y;
+				Place(FreeNoteLayout.FixedAbsolute, n.LaidOutAt);
 			}
 		}
 	}
@@ -116,9 +114,7 @@ public partial class FreeNote : ElementBase
 			Anchor = null;
 			if (m_layout == FreeNoteLayout.FixedRelative)
 			{
-				LayoutMode = FreeNoteLayout.FixedAbsolute;
-				PlaceX = m_laid_out_at.X;
-				PlaceY = m_laid_out_at.Y;
+				Place(FreeNoteLayout.FixedAbsolute, m_laid_out_at);
 			}
 			return saved;
 		}

@@ -91,21 +91,14 @@ public class FreeNoteView : TextElementView
 			EditContext diagram = ((DiagramView2)DiagramUI).SequenceDiagram;
 			SequenceElementList copies = new SequenceElementList(diagram);
 			copies.AddElement(note.Copy(new ElementMapper(true)));
-			Place((FreeNote)copies.Elements[0], mode, place);
+			((FreeNote)copies.Elements[0]).Place(mode, place);
 			ActionBase insert = new InsertCommand(diagram, diagram.GetOwner(), copies, new DropTarget(diagram.Body.GetInsertionPositions(), InsertionPositionArea.Body), 10, "Copy");
 			insert.Redo();
 			return insert;
 		}
-		Place(note, mode, place);
-		return new Dalriza.Command.DelegateCommandAction("Move", delegate { Place(note, oldMode, oldPlace); return false; },
-			delegate { Place(note, mode, place); return false; });
-	}
-
-	private static void Place(FreeNote note, FreeNoteLayout mode, Point place)
-	{
-		note.LayoutMode = mode;
-		note.PlaceX = place.X;
-		note.PlaceY = place.Y;
+		note.Place(mode, place);
+		return new Dalriza.Command.DelegateCommandAction("Move", delegate { note.Place(oldMode, oldPlace); return false; },
+			delegate { note.Place(mode, place); return false; });
 	}
 
 	/// <summary>
