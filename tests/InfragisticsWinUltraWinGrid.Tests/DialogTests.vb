@@ -13,13 +13,21 @@ Public Class DialogTests
 		Return Nothing
 	End Function
 
-	<Fact>
-	Public Sub TheCustomFilterDialogAppliesWhatItShows()
+	' The grid of the items, its Qty column (qty) filtered (filter) by two conditions: under 2, over 3.
+	Private Shared Function NewGridWithTwoQtyConditions(ByRef qty As UltraGridColumn, ByRef filter As ColumnFilter) As UltraGrid
 		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
-		Dim qty As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Qty")
-		Dim filter As ColumnFilter = grid.DisplayLayout.Bands(0).ColumnFilters(qty)
+		qty = grid.DisplayLayout.Bands(0).Columns("Qty")
+		filter = grid.DisplayLayout.Bands(0).ColumnFilters(qty)
 		filter.FilterConditions.Add(FilterComparisionOperator.LessThan, 2)
 		filter.FilterConditions.Add(FilterComparisionOperator.GreaterThan, 3)
+		Return grid
+	End Function
+
+	<Fact>
+	Public Sub TheCustomFilterDialogAppliesWhatItShows()
+		Dim qty As UltraGridColumn = Nothing
+		Dim filter As ColumnFilter = Nothing
+		Dim grid As UltraGrid = NewGridWithTwoQtyConditions(qty, filter)
 
 		Using dialog As New CustomRowFiltersDialog(grid)
 			Assert.True(dialog.InitializeDialog(qty, filter, grid.Rows))
@@ -58,11 +66,9 @@ Public Class DialogTests
 
 	<Fact>
 	Public Sub TheCustomFilterDialogsDeleteButtonDeletesTheSelectedCondition()
-		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
-		Dim qty As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Qty")
-		Dim filter As ColumnFilter = grid.DisplayLayout.Bands(0).ColumnFilters(qty)
-		filter.FilterConditions.Add(FilterComparisionOperator.LessThan, 2)
-		filter.FilterConditions.Add(FilterComparisionOperator.GreaterThan, 3)
+		Dim qty As UltraGridColumn = Nothing
+		Dim filter As ColumnFilter = Nothing
+		Dim grid As UltraGrid = NewGridWithTwoQtyConditions(qty, filter)
 
 		Using dialog As New CustomRowFiltersDialog(grid)
 			Assert.True(dialog.InitializeDialog(qty, filter, grid.Rows))
@@ -84,11 +90,9 @@ Public Class DialogTests
 
 	<Fact>
 	Public Sub TheCustomFilterDialogShowsTheConditionsLeftAfterADelete()
-		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
-		Dim qty As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Qty")
-		Dim filter As ColumnFilter = grid.DisplayLayout.Bands(0).ColumnFilters(qty)
-		filter.FilterConditions.Add(FilterComparisionOperator.LessThan, 2)
-		filter.FilterConditions.Add(FilterComparisionOperator.GreaterThan, 3)
+		Dim qty As UltraGridColumn = Nothing
+		Dim filter As ColumnFilter = Nothing
+		Dim grid As UltraGrid = NewGridWithTwoQtyConditions(qty, filter)
 		Dim shownAfterDelete As Integer = -1
 
 		Using dialog As New CustomRowFiltersDialog(grid)
