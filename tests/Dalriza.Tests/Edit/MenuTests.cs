@@ -31,32 +31,19 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void TheDiagramMenusActionToolInsertsAnActionAndCutFollowsTheViewsSelection()
 		{
-			bool ran = false;
 			ArrayList before = null;
 			ArrayList after = null;
 			bool cutEnabled = false;
 
-			ProgramDriver.Run(delegate
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
-				foreach (Form form in Application.OpenForms)
-				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						ElementView2 view = (ElementView2)window.ActiveMdiChild;
-						before = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
-						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
-						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
-						after = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
-						cutEnabled = ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditCut").Enabled;
-						window.Close();
-						return;
-					}
-				}
+				before = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+				after = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+				cutEnabled = ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditCut").Enabled;
 			});
 
-			Assert.True(ran);
 			Assert.Equal(before.Count + 1, after.Count);
 			foreach (object element in before)
 			{
@@ -70,6 +57,17 @@ namespace Dalriza.Tests.Edit
 		{
 			MethodInfo method = typeof(Control).GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic);
 			method.Invoke(control, new object[] {e});
+		}
+
+		/// <summary>Adds lifelines of the names to the diagram's header.</summary>
+		private static void AddLifelines(EditContext diagram, params string[] names)
+		{
+			foreach (string name in names)
+			{
+				ObjectElement lifeline = new ObjectElement();
+				lifeline.Name = name;
+				diagram.AddHeaderElement(lifeline);
+			}
 		}
 
 		/// <summary>
@@ -252,46 +250,32 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void NextAndPreviousFreeNoteSelectTheFreeNotesInTurn()
 		{
-			bool ran = false;
 			ArrayList notes = new ArrayList();
 			ArrayList selected = new ArrayList();
 
-			ProgramDriver.Run(delegate
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
-				foreach (Form form in Application.OpenForms)
+				foreach (string key in new string[] { "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddAction", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddAction" })
 				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, key).PerformClick();
+					if (key == "SequenceDiagramFreeNoteInsert")
 					{
-						ran = true;
-						ElementView2 view = (ElementView2)window.ActiveMdiChild;
-						foreach (string key in new string[] { "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddAction", "SequenceDiagramFreeNoteInsert", "SequenceDiagramAddAction" })
-						{
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, key).PerformClick();
-							if (key == "SequenceDiagramFreeNoteInsert")
-							{
-								notes.Add(view.DiagramView.DiagramView.GetElements()[0]);
-							}
-						}
-						foreach (string key in new string[] { "SequenceDiagramPreviousFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramNextFreeNote" })
-						{
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, key).PerformClick();
-							selected.Add(view.DiagramView.DiagramView.GetElements()[0]);
-						}
-						window.Close();
-						return;
+						notes.Add(view.DiagramView.DiagramView.GetElements()[0]);
 					}
+				}
+				foreach (string key in new string[] { "SequenceDiagramPreviousFreeNote", "SequenceDiagramPreviousFreeNote", "SequenceDiagramNextFreeNote" })
+				{
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, key).PerformClick();
+					selected.Add(view.DiagramView.DiagramView.GetElements()[0]);
 				}
 			});
 
-			Assert.True(ran);
 			Assert.Equal(new object[] { notes[1], notes[0], notes[1] }, selected.ToArray());
 		}
 
 		[Fact]
 		public void AnchorFreeNoteAnchorsTheSelectedNoteToTheOtherSelectedElementBesideItAndUndoTakesItBack()
 		{
-			bool ran = false;
 			FreeNote note = null;
 			DiagramElement action = null;
 			DiagramElement anchored = null;
@@ -299,31 +283,21 @@ namespace Dalriza.Tests.Edit
 			int noteTop = -1;
 			int actionTop = -2;
 
-			ProgramDriver.Run(delegate
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 diagram)
 			{
-				foreach (Form form in Application.OpenForms)
-				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						DiagramView2 view = ((ElementView2)window.ActiveMdiChild).DiagramView;
-						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
-						note = (FreeNote)view.DiagramView.GetElements()[0];
-						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
-						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
-						action = (DiagramElement)view.DiagramView.GetElements()[0];
-						view.DiagramView.Add(view.GetMatchingElementUI(note));
-						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteSetAnchor").PerformClick();
-						anchored = note.Anchor;
-						layout = note.LayoutMode;
-						noteTop = view.GetMatchingElementUI(note).DiagramRectangle.Top;
-						actionTop = view.GetMatchingElementUI(action).DiagramRectangle.Top;
-						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
-						window.Close();
-						return;
-					}
-				}
+				DiagramView2 view = diagram.DiagramView;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+				note = (FreeNote)view.DiagramView.GetElements()[0];
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+				action = (DiagramElement)view.DiagramView.GetElements()[0];
+				view.DiagramView.Add(view.GetMatchingElementUI(note));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteSetAnchor").PerformClick();
+				anchored = note.Anchor;
+				layout = note.LayoutMode;
+				noteTop = view.GetMatchingElementUI(note).DiagramRectangle.Top;
+				actionTop = view.GetMatchingElementUI(action).DiagramRectangle.Top;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
 			});
 
 			Assert.Same(action, anchored);
@@ -514,59 +488,41 @@ namespace Dalriza.Tests.Edit
 		{
 			string[] tools = new string[] {"SequenceDiagramAddCallMessage", "SequenceDiagramAddAsynchronousMessage",
 				"SequenceDiagramAddReturnMessage", "SequenceDiagramAddCreateMessage", "SequenceDiagramAddDestroyMessage"};
-			bool ran = false;
 			int[] line = new int[tools.Length];
 			int[] head = new int[tools.Length];
 			int[] cross = new int[tools.Length];
 			int length = 0;
 
-			ProgramDriver.Run(delegate
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
-				foreach (Form form in Application.OpenForms)
+				AddLifelines(view.MainDiagram.Diagram, "Client", "Server");
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
+				foreach (string tool in tools)
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
+				view.DiagramView.DiagramView.Clear();
+				Rectangle extent = view.DiagramView.DiagramExtent;
+				using (Bitmap bitmap = new Bitmap(extent.Width, extent.Height))
 				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
+					using (Graphics graphics = Graphics.FromImage(bitmap))
+						view.DiagramView.RenderDiagram(graphics);
+					for (int i = 0; i < tools.Length; i++)
 					{
-						ran = true;
-						ElementView2 view = (ElementView2)window.ActiveMdiChild;
-						foreach (string name in new string[] {"Client", "Server"})
+						// the row of the line: its black pixels, those inside the arrow head, those right of the lifeline (a cross)
+						Rectangle area = view.DiagramView.GetMatchingElementUI((DiagramElement)view.MainDiagram.Diagram.Body.SubElements[i]).DiagramRectangle;
+						length = area.Width - 20;
+						int y = area.Top;
+						for (int row = area.Top; row <= area.Bottom; row++)
 						{
-							ObjectElement lifeline = new ObjectElement();
-							lifeline.Name = name;
-							view.MainDiagram.Diagram.AddHeaderElement(lifeline);
+							if (Dark(bitmap, area.Left + 10, row, area.Right - 10, row) > Dark(bitmap, area.Left + 10, y, area.Right - 10, y))
+								y = row;
 						}
-						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "DiagramMenu").ShowDropDown();
-						foreach (string tool in tools)
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
-						view.DiagramView.DiagramView.Clear();
-						Rectangle extent = view.DiagramView.DiagramExtent;
-						using (Bitmap bitmap = new Bitmap(extent.Width, extent.Height))
-						{
-							using (Graphics graphics = Graphics.FromImage(bitmap))
-								view.DiagramView.RenderDiagram(graphics);
-							for (int i = 0; i < tools.Length; i++)
-							{
-								// the row of the line: its black pixels, those inside the arrow head, those right of the lifeline (a cross)
-								Rectangle area = view.DiagramView.GetMatchingElementUI((DiagramElement)view.MainDiagram.Diagram.Body.SubElements[i]).DiagramRectangle;
-								length = area.Width - 20;
-								int y = area.Top;
-								for (int row = area.Top; row <= area.Bottom; row++)
-								{
-									if (Dark(bitmap, area.Left + 10, row, area.Right - 10, row) > Dark(bitmap, area.Left + 10, y, area.Right - 10, y))
-										y = row;
-								}
-								line[i] = Dark(bitmap, area.Left + 10, y, area.Right - 10, y);
-								head[i] = Dark(bitmap, area.Right - 5, y - 1, area.Right - 3, y - 1) + Dark(bitmap, area.Right - 5, y + 1, area.Right - 3, y + 1);
-								cross[i] = Dark(bitmap, area.Right + 2, y - 4, area.Right + 4, y + 4);
-							}
-						}
-						window.Close();
-						return;
+						line[i] = Dark(bitmap, area.Left + 10, y, area.Right - 10, y);
+						head[i] = Dark(bitmap, area.Right - 5, y - 1, area.Right - 3, y - 1) + Dark(bitmap, area.Right - 5, y + 1, area.Right - 3, y + 1);
+						cross[i] = Dark(bitmap, area.Right + 2, y - 4, area.Right + 4, y + 4);
 					}
 				}
 			});
 
-			Assert.True(ran);
 			bool[] dashed = new bool[] {false, false, true, true, false};
 			bool[] filledHead = new bool[] {true, false, false, false, false};
 			bool[] crossed = new bool[] {false, false, false, false, true};
@@ -625,12 +581,7 @@ namespace Dalriza.Tests.Edit
 						window.BeginInvoke(new MethodInvoker(delegate
 						{
 							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							foreach (string name in new string[] {"Client", "Server"})
-							{
-								ObjectElement lifeline = new ObjectElement();
-								lifeline.Name = name;
-								view.MainDiagram.Diagram.AddHeaderElement(lifeline);
-							}
+							AddLifelines(view.MainDiagram.Diagram, "Client", "Server");
 							string[] tools = new string[] {"SequenceDiagramAddMessage", "SequenceDiagramAddScenarioStart"};
 							for (int i = 0; i < tools.Length; i++)
 							{
@@ -811,12 +762,7 @@ namespace Dalriza.Tests.Edit
 						{
 							ElementView2 view = (ElementView2)window.ActiveMdiChild;
 							EditContext diagram = view.MainDiagram.Diagram;
-							foreach (string name in new string[] {"Client", "Server"})
-							{
-								ObjectElement lifeline = new ObjectElement();
-								lifeline.Name = name;
-								diagram.AddHeaderElement(lifeline);
-							}
+							AddLifelines(diagram, "Client", "Server");
 							steps(window, view, diagram);
 							window.Close();
 						}));
@@ -856,35 +802,23 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void APanesCloseButtonClosesItAndTheViewMenuBringsItBack()
 		{
-			bool ran = false;
 			bool closed = false;
 			bool shown = false;
 
-			ProgramDriver.Run(delegate
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 active)
 			{
-				foreach (Form form in Application.OpenForms)
+				foreach (Control caption in window.ModelTreeView.Parent.Controls)
 				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
+					foreach (Control button in caption.Controls)
 					{
-						ran = true;
-						foreach (Control caption in window.ModelTreeView.Parent.Controls)
-						{
-							foreach (Control button in caption.Controls)
-							{
-								((Button)button).PerformClick();
-							}
-						}
-						closed = !window.ModelTreeView.Visible;
-						ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewDiagramExplorer").PerformClick();
-						shown = window.ModelTreeView.Visible;
-						window.Close();
-						return;
+						((Button)button).PerformClick();
 					}
 				}
+				closed = !window.ModelTreeView.Visible;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewDiagramExplorer").PerformClick();
+				shown = window.ModelTreeView.Visible;
 			});
 
-			Assert.True(ran);
 			Assert.True(closed);
 			Assert.True(shown);
 		}
@@ -892,40 +826,23 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void TheSubDiagramFromTheMenuSpansTheBodyAndAClickOnItSelectsIt()
 		{
-			bool ran = false;
 			Rectangle area = Rectangle.Empty;
 			Rectangle body = Rectangle.Empty;
 			ArrayList selected = null;
 			object marker = null;
 
-			ProgramDriver.Run(delegate
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
-				foreach (Form form in Application.OpenForms)
-				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						ElementView2 view = (ElementView2)window.ActiveMdiChild;
-						foreach (string name in new string[] {"Client", "Server"})
-						{
-							ObjectElement lifeline = new ObjectElement();
-							lifeline.Name = name;
-							view.MainDiagram.Diagram.AddHeaderElement(lifeline);
-						}
-						foreach (string tool in new string[] {"SequenceDiagramAddCallMessage", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddCallMessage"})
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
-						marker = view.MainDiagram.Diagram.Body.SubElements[1];
-						area = view.DiagramView.GetMatchingElementUI((DiagramElement)marker).DiagramRectangle;
-						body = view.DiagramView.BodyUI.DiagramRectangle;
-						Point point = view.DiagramView.ConvertLogicalToClient(new Point(area.Left + 5, area.Top + area.Height / 2));
-						typeof(Control).GetMethod("OnMouseDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(view.DiagramView,
-							new object[] {new MouseEventArgs(MouseButtons.Left, 1, point.X, point.Y, 0)});
-						selected = view.DiagramView.DiagramView.GetElements();
-						window.Close();
-						return;
-					}
-				}
+				AddLifelines(view.MainDiagram.Diagram, "Client", "Server");
+				foreach (string tool in new string[] {"SequenceDiagramAddCallMessage", "SequenceDiagramAddSubDiagram", "SequenceDiagramAddCallMessage"})
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
+				marker = view.MainDiagram.Diagram.Body.SubElements[1];
+				area = view.DiagramView.GetMatchingElementUI((DiagramElement)marker).DiagramRectangle;
+				body = view.DiagramView.BodyUI.DiagramRectangle;
+				Point point = view.DiagramView.ConvertLogicalToClient(new Point(area.Left + 5, area.Top + area.Height / 2));
+				typeof(Control).GetMethod("OnMouseDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(view.DiagramView,
+					new object[] {new MouseEventArgs(MouseButtons.Left, 1, point.X, point.Y, 0)});
+				selected = view.DiagramView.DiagramView.GetElements();
 			});
 
 			Assert.True(area.Height > 0 && area.Left <= body.Left + 20 && area.Right >= body.Right - 20, "the marker spans the body: " + area + " in " + body);
