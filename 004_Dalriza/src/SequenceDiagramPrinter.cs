@@ -201,13 +201,15 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 
 	/// <summary>
 	/// The diagram is cut into pages: as many columns of pages as its width needs, and a row of pages
-	/// for each slot of the body, the part of it that fits on a page under the heads.
+	/// for each slot of the body, the part of it that fits on a page between the heads and the footer.
 	/// </summary>
 	protected override int ComputeTotalPageCount(PrintDocument document)
 	{
 		Size pageSize = GetPageSize(document.DefaultPageSettings);
 		int columns = Math.Max(1, (this.Rectangle.Width + pageSize.Width - 1) / Math.Max(1, pageSize.Width));
-		int slot = Math.Max(1, pageSize.Height - m_diagramBodyPrinter.Bounds.Top);
+		// The footer's room under the slot: its height and gap as DrawFooter measures them, unzoomed.
+		int footer = (int)(((int)(CurrentGraphics.MeasureString(Diagram.GetPageNumberDisplay(1, 1), DefaultDiagramFont).Height + 1) + 5) / ScaleFactor.Height);
+		int slot = Math.Max(1, pageSize.Height - m_diagramBodyPrinter.Bounds.Top - footer);
 		int rows = Math.Max(1, (this.Rectangle.Bottom - m_diagramBodyPrinter.Bounds.Top + slot - 1) / slot);
 		this.BodyPrintInfo = new SlotList();
 		for (int row = 0; row < rows; row++)

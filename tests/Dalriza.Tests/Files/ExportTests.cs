@@ -267,5 +267,55 @@ namespace Dalriza.Tests.Files
 			Assert.NotEqual(pictures[0].Groups[1].Value, pictures[orderingPages].Groups[1].Value);
 			Assert.DoesNotContain("\f", rtf);
 		}
+
+		[Fact]
+		public void OnEachPageOfATallDiagramTheFooterStandsBelowTheBodyAndNoMessageIsLost()
+		{
+			for (int i = 0; i < 40; i++)
+			{
+				CallMessage call = new CallMessage();
+				call.Text = "step" + i;
+				call.Source = m_node.Diagram.FindElementData("Client");
+				call.Destination = m_node.Diagram.FindElementData("Server");
+				m_node.Diagram.AddBodyElement(call);
+			}
+			using (PngPageExporter png = new PngPageExporter(m_folder))
+			{
+				if (!Export(png))
+					return;
+			}
+
+			// On each page the footer (the lowest rows with ink) has white above it, not the body's
+			// lifelines running into it; and each of the 41 arrows is on one page.
+			string[] pages = Directory.GetFiles(m_folder, "Ordering Page *.png");
+			Assert.True(pages.Length > 1, pages.Length + " pages");
+			int arrows = 0;
+			foreach (string path in pages)
+			{
+				using (Bitmap page = new Bitmap(path))
+				{
+					int[] longest = new int[page.Height];
+					for (int y = 0; y < page.Height; y++)
+					{
+						int run = 0;
+						for (int x = 0; x < page.Width; x++)
+						{
+							run = (page.GetPixel(x, y).GetBrightness() < 0.5f) ? run + 1 : 0;
+							longest[y] = Math.Max(longest[y], run);
+						}
+						if ((y > 0) && (longest[y] > 150) && (longest[y - 1] <= 150))
+							arrows++;
+					}
+					int bottom = page.Height - 1;
+					while (longest[bottom] == 0)
+						bottom--;
+					int top = bottom;
+					while ((top > 0) && (longest[top - 1] > 0))
+						top--;
+					Assert.True(bottom - top < 30, Path.GetFileName(path) + ": the footer runs into the body (rows " + top + " to " + bottom + ")");
+				}
+			}
+			Assert.Equal(41, arrows);
+		}
 	}
 }
