@@ -17,13 +17,13 @@ public partial class ActionEditorPanel
 			return;
 		sourceEdit = new OptionComboEditor();
 		sourceEdit.Name = "sourceEdit";
-		sourceEdit.Location = new System.Drawing.Point(8, 8);
+		sourceEdit.Location = new System.Drawing.Point(108, 8);
 		sourceEdit.Width = 200;
 		Controls.Add(sourceEdit);
 		sourceEdit.SelectionChanged += new System.EventHandler(SourceEdit_ValueChanged);
 		destinationEdit = new OptionComboEditor();
 		destinationEdit.Name = "destinationEdit";
-		destinationEdit.Location = new System.Drawing.Point(8, 36);
+		destinationEdit.Location = new System.Drawing.Point(108, 36);
 		destinationEdit.Width = 200;
 		Controls.Add(destinationEdit);
 	}

@@ -13,13 +13,13 @@ public partial class ActionEditorPanel
         CreateComboEditors();
         this.sourceLabel = new System.Windows.Forms.Label();
         this.sourceLabel.Name = "sourceLabel";
-        this.sourceLabel.Location = new System.Drawing.Point(8, 64);
+        this.sourceLabel.Location = new System.Drawing.Point(8, 10);
         this.sourceLabel.AutoSize = true;
         this.sourceLabel.Text = "Source:";
         this.Controls.Add(this.sourceLabel);
         this.actionLabel = new System.Windows.Forms.Label();
         this.actionLabel.Name = "actionLabel";
-        this.actionLabel.Location = new System.Drawing.Point(8, 84);
+        this.actionLabel.Location = new System.Drawing.Point(8, 38);
         this.actionLabel.AutoSize = true;
         this.actionLabel.Text = "Action:";
         this.Controls.Add(this.actionLabel);
@@ -31,14 +31,14 @@ public partial class ActionEditorPanel
         this.Controls.Add(this.alignCheckBox);
         this.triggerComments = new System.Windows.Forms.TextBox();
         this.triggerComments.Name = "triggerComments";
-        this.triggerComments.Location = new System.Drawing.Point(8, 132);
+        this.triggerComments.Location = new System.Drawing.Point(108, 132);
         this.triggerComments.Width = 240;
         this.triggerComments.Multiline = true;
         this.triggerComments.Height = 48;
         this.Controls.Add(this.triggerComments);
         this.documentationLabel = new System.Windows.Forms.Label();
         this.documentationLabel.Name = "documentationLabel";
-        this.documentationLabel.Location = new System.Drawing.Point(8, 186);
+        this.documentationLabel.Location = new System.Drawing.Point(8, 134);
         this.documentationLabel.AutoSize = true;
         this.documentationLabel.Text = "Documentation:";
         this.Controls.Add(this.documentationLabel);
@@ -48,6 +48,6 @@ public partial class ActionEditorPanel
         this.secondaryOptionCheckBox.Width = 240;
         this.secondaryOptionCheckBox.Text = "Secondary Option";
         this.Controls.Add(this.secondaryOptionCheckBox);
-        this.Size = new System.Drawing.Size(260, 242);
+        this.Size = new System.Drawing.Size(360, 242);
     }
 }

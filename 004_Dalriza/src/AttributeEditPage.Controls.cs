@@ -16,7 +16,7 @@ public partial class AttributeEditPage
 			return;
 		sourceEditorBox = new OptionComboEditor();
 		sourceEditorBox.Name = "sourceEditorBox";
-		sourceEditorBox.Location = new System.Drawing.Point(8, 8);
+		sourceEditorBox.Location = new System.Drawing.Point(64, 8);
 		sourceEditorBox.Width = 200;
 		Controls.Add(sourceEditorBox);
 	}

@@ -13,18 +13,18 @@ public partial class AttributeEditPage
         CreateComboEditors();
         this.sourceLabel = new System.Windows.Forms.Label();
         this.sourceLabel.Name = "sourceLabel";
-        this.sourceLabel.Location = new System.Drawing.Point(8, 64);
+        this.sourceLabel.Location = new System.Drawing.Point(8, 10);
         this.sourceLabel.AutoSize = true;
         this.sourceLabel.Text = "Source:";
         this.Controls.Add(this.sourceLabel);
         this.nameEditor = new Infragistics.Win.UltraWinEditors.UltraTextEditor();
         this.nameEditor.Name = "nameEditor";
-        this.nameEditor.Location = new System.Drawing.Point(8, 84);
+        this.nameEditor.Location = new System.Drawing.Point(64, 84);
         this.nameEditor.Width = 240;
         this.Controls.Add(this.nameEditor);
         this.nameLabel = new System.Windows.Forms.Label();
         this.nameLabel.Name = "nameLabel";
-        this.nameLabel.Location = new System.Drawing.Point(8, 112);
+        this.nameLabel.Location = new System.Drawing.Point(8, 86);
         this.nameLabel.AutoSize = true;
         this.nameLabel.Text = "Name:";
         this.Controls.Add(this.nameLabel);
@@ -41,6 +41,6 @@ public partial class AttributeEditPage
         this.textBox.Multiline = true;
         this.textBox.Height = 48;
         this.Controls.Add(this.textBox);
-        this.Size = new System.Drawing.Size(260, 214);
+        this.Size = new System.Drawing.Size(316, 214);
     }
 }

@@ -17,12 +17,12 @@ public partial class LifelineEditPage
 			return;
 		NameEditor = new OptionComboEditor();
 		NameEditor.Name = "NameEditor";
-		NameEditor.Location = new System.Drawing.Point(8, 8);
+		NameEditor.Location = new System.Drawing.Point(108, 8);
 		NameEditor.Width = 200;
 		Controls.Add(NameEditor);
 		SourceEditor = new OptionComboEditor();
 		SourceEditor.Name = "SourceEditor";
-		SourceEditor.Location = new System.Drawing.Point(8, 36);
+		SourceEditor.Location = new System.Drawing.Point(108, 36);
 		SourceEditor.Width = 200;
 		Controls.Add(SourceEditor);
 	}

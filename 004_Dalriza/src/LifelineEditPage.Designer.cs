@@ -13,7 +13,7 @@ public partial class LifelineEditPage
 		CreateComboEditors();
 		this.MemberNameLabel = new System.Windows.Forms.Label();
 		this.MemberNameLabel.Name = "MemberNameLabel";
-		this.MemberNameLabel.Location = new System.Drawing.Point(8, 64);
+		this.MemberNameLabel.Location = new System.Drawing.Point(8, 10);
 		this.MemberNameLabel.AutoSize = true;
 		this.MemberNameLabel.Text = "Member Name:";
 		this.Controls.Add(this.MemberNameLabel);
@@ -31,7 +31,7 @@ public partial class LifelineEditPage
 		this.Controls.Add(this.IsAbstractCheckbox);
 		this.SourceLabel = new System.Windows.Forms.Label();
 		this.SourceLabel.Name = "SourceLabel";
-		this.SourceLabel.Location = new System.Drawing.Point(8, 132);
+		this.SourceLabel.Location = new System.Drawing.Point(8, 38);
 		this.SourceLabel.AutoSize = true;
 		this.SourceLabel.Text = "Source:";
 		this.Controls.Add(this.SourceLabel);
@@ -48,6 +48,6 @@ public partial class LifelineEditPage
 		this.CaptionVisibleCheckbox.Width = 240;
 		this.CaptionVisibleCheckbox.Text = "Caption Visible";
 		this.Controls.Add(this.CaptionVisibleCheckbox);
-		this.Size = new System.Drawing.Size(260, 242);
+		this.Size = new System.Drawing.Size(320, 242);
 	}
 }

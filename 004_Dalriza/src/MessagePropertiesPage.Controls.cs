@@ -19,12 +19,12 @@ public partial class MessagePropertiesPage
 			return;
 		sourceBox = new OptionComboEditor();
 		sourceBox.Name = "sourceBox";
-		sourceBox.Location = new System.Drawing.Point(8, 8);
+		sourceBox.Location = new System.Drawing.Point(88, 8);
 		sourceBox.Width = 200;
 		Controls.Add(sourceBox);
 		destinationBox = new OptionComboEditor();
 		destinationBox.Name = "destinationBox";
-		destinationBox.Location = new System.Drawing.Point(8, 36);
+		destinationBox.Location = new System.Drawing.Point(88, 36);
 		destinationBox.Width = 200;
 		Controls.Add(destinationBox);
 		sourceBox.SelectedIndexChanged += new System.EventHandler(sourceBox_SelectedIndexChanged);
@@ -33,12 +33,12 @@ public partial class MessagePropertiesPage
 		destinationBox.TextChanged += new System.EventHandler(destinationBox_TextChanged);
 		nameBox = new OptionComboEditor();
 		nameBox.Name = "nameBox";
-		nameBox.Location = new System.Drawing.Point(8, 64);
+		nameBox.Location = new System.Drawing.Point(88, 64);
 		nameBox.Width = 200;
 		Controls.Add(nameBox);
 		attributesBox = new OptionComboEditor();
 		attributesBox.Name = "attributesBox";
-		attributesBox.Location = new System.Drawing.Point(8, 92);
+		attributesBox.Location = new System.Drawing.Point(88, 92);
 		attributesBox.Width = 200;
 		Controls.Add(attributesBox);
 	}

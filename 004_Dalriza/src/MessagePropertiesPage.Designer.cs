@@ -13,25 +13,25 @@ public partial class MessagePropertiesPage
 		CreateComboEditors();
 		this.sourceLabel = new System.Windows.Forms.Label();
 		this.sourceLabel.Name = "sourceLabel";
-		this.sourceLabel.Location = new System.Drawing.Point(8, 64);
+		this.sourceLabel.Location = new System.Drawing.Point(8, 10);
 		this.sourceLabel.AutoSize = true;
 		this.sourceLabel.Text = "Source:";
 		this.Controls.Add(this.sourceLabel);
 		this.destinationLabel = new System.Windows.Forms.Label();
 		this.destinationLabel.Name = "destinationLabel";
-		this.destinationLabel.Location = new System.Drawing.Point(8, 84);
+		this.destinationLabel.Location = new System.Drawing.Point(8, 38);
 		this.destinationLabel.AutoSize = true;
 		this.destinationLabel.Text = "Destination:";
 		this.Controls.Add(this.destinationLabel);
 		this.nameLabel = new System.Windows.Forms.Label();
 		this.nameLabel.Name = "nameLabel";
-		this.nameLabel.Location = new System.Drawing.Point(8, 104);
+		this.nameLabel.Location = new System.Drawing.Point(8, 66);
 		this.nameLabel.AutoSize = true;
 		this.nameLabel.Text = "Name:";
 		this.Controls.Add(this.nameLabel);
 		this.attributesLabel = new System.Windows.Forms.Label();
 		this.attributesLabel.Name = "attributesLabel";
-		this.attributesLabel.Location = new System.Drawing.Point(8, 124);
+		this.attributesLabel.Location = new System.Drawing.Point(8, 94);
 		this.attributesLabel.AutoSize = true;
 		this.attributesLabel.Text = "Attributes:";
 		this.Controls.Add(this.attributesLabel);
@@ -83,6 +83,6 @@ public partial class MessagePropertiesPage
 		this.returnTextBox.Location = new System.Drawing.Point(8, 350);
 		this.returnTextBox.Width = 240;
 		this.Controls.Add(this.returnTextBox);
-		this.Size = new System.Drawing.Size(260, 386);
+		this.Size = new System.Drawing.Size(300, 386);
 	}
 }

@@ -17,12 +17,12 @@ public partial class OperationEditPage
 			return;
 		sourceEditorBox = new OptionComboEditor();
 		sourceEditorBox.Name = "sourceEditorBox";
-		sourceEditorBox.Location = new System.Drawing.Point(8, 8);
+		sourceEditorBox.Location = new System.Drawing.Point(108, 8);
 		sourceEditorBox.Width = 200;
 		Controls.Add(sourceEditorBox);
 		blockTextEditorBox = new OptionComboEditor();
 		blockTextEditorBox.Name = "blockTextEditorBox";
-		blockTextEditorBox.Location = new System.Drawing.Point(8, 36);
+		blockTextEditorBox.Location = new System.Drawing.Point(108, 36);
 		blockTextEditorBox.Width = 200;
 		Controls.Add(blockTextEditorBox);
 	}

@@ -13,7 +13,7 @@ public partial class OperationEditPage
         CreateComboEditors();
         this.blockTextLabel = new System.Windows.Forms.Label();
         this.blockTextLabel.Name = "blockTextLabel";
-        this.blockTextLabel.Location = new System.Drawing.Point(8, 64);
+        this.blockTextLabel.Location = new System.Drawing.Point(8, 38);
         this.blockTextLabel.AutoSize = true;
         this.blockTextLabel.Text = "Block Text:";
         this.Controls.Add(this.blockTextLabel);
@@ -37,13 +37,13 @@ public partial class OperationEditPage
         this.Controls.Add(this.primaryCheckBox);
         this.lengthLabel = new System.Windows.Forms.Label();
         this.lengthLabel.Name = "lengthLabel";
-        this.lengthLabel.Location = new System.Drawing.Point(8, 168);
+        this.lengthLabel.Location = new System.Drawing.Point(8, 278);
         this.lengthLabel.AutoSize = true;
         this.lengthLabel.Text = "Length:";
         this.Controls.Add(this.lengthLabel);
         this.offsetLabel = new System.Windows.Forms.Label();
         this.offsetLabel.Name = "offsetLabel";
-        this.offsetLabel.Location = new System.Drawing.Point(8, 188);
+        this.offsetLabel.Location = new System.Drawing.Point(8, 306);
         this.offsetLabel.AutoSize = true;
         this.offsetLabel.Text = "Offset:";
         this.Controls.Add(this.offsetLabel);
@@ -55,29 +55,29 @@ public partial class OperationEditPage
         this.Controls.Add(this.secondaryCheckBox);
         this.documentationLabel = new System.Windows.Forms.Label();
         this.documentationLabel.Name = "documentationLabel";
-        this.documentationLabel.Location = new System.Drawing.Point(8, 236);
+        this.documentationLabel.Location = new System.Drawing.Point(8, 334);
         this.documentationLabel.AutoSize = true;
         this.documentationLabel.Text = "Documentation:";
         this.Controls.Add(this.documentationLabel);
         this.sourceLabel = new System.Windows.Forms.Label();
         this.sourceLabel.Name = "sourceLabel";
-        this.sourceLabel.Location = new System.Drawing.Point(8, 256);
+        this.sourceLabel.Location = new System.Drawing.Point(8, 10);
         this.sourceLabel.AutoSize = true;
         this.sourceLabel.Text = "Source:";
         this.Controls.Add(this.sourceLabel);
         this.lengthEditor = new Infragistics.Win.UltraWinEditors.UltraTextEditor();
         this.lengthEditor.Name = "lengthEditor";
-        this.lengthEditor.Location = new System.Drawing.Point(8, 276);
+        this.lengthEditor.Location = new System.Drawing.Point(108, 276);
         this.lengthEditor.Width = 240;
         this.Controls.Add(this.lengthEditor);
         this.offsetEditor = new Infragistics.Win.UltraWinEditors.UltraTextEditor();
         this.offsetEditor.Name = "offsetEditor";
-        this.offsetEditor.Location = new System.Drawing.Point(8, 304);
+        this.offsetEditor.Location = new System.Drawing.Point(108, 304);
         this.offsetEditor.Width = 240;
         this.Controls.Add(this.offsetEditor);
         this.documentationEditor = new Infragistics.Win.UltraWinEditors.UltraTextEditor();
         this.documentationEditor.Name = "documentationEditor";
-        this.documentationEditor.Location = new System.Drawing.Point(8, 332);
+        this.documentationEditor.Location = new System.Drawing.Point(108, 332);
         this.documentationEditor.Width = 240;
         this.Controls.Add(this.documentationEditor);
         this.optionalCheckBox = new System.Windows.Forms.CheckBox();
@@ -86,6 +86,6 @@ public partial class OperationEditPage
         this.optionalCheckBox.Width = 240;
         this.optionalCheckBox.Text = "Optional";
         this.Controls.Add(this.optionalCheckBox);
-        this.Size = new System.Drawing.Size(260, 396);
+        this.Size = new System.Drawing.Size(360, 396);
     }
 }

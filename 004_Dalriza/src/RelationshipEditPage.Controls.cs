@@ -17,12 +17,12 @@ public partial class RelationshipEditPage
 			return;
 		FromEntityEditor = new OptionComboEditor();
 		FromEntityEditor.Name = "FromEntityEditor";
-		FromEntityEditor.Location = new System.Drawing.Point(8, 8);
+		FromEntityEditor.Location = new System.Drawing.Point(140, 8);
 		FromEntityEditor.Width = 200;
 		Controls.Add(FromEntityEditor);
 		Role1Combo = new OptionComboEditor();
 		Role1Combo.Name = "Role1Combo";
-		Role1Combo.Location = new System.Drawing.Point(8, 36);
+		Role1Combo.Location = new System.Drawing.Point(140, 36);
 		Role1Combo.Width = 200;
 		Controls.Add(Role1Combo);
 	}

@@ -17,12 +17,12 @@ public partial class TimerEditPanel
 			return;
 		sourceComboEditor = new OptionComboEditor();
 		sourceComboEditor.Name = "sourceComboEditor";
-		sourceComboEditor.Location = new System.Drawing.Point(8, 8);
+		sourceComboEditor.Location = new System.Drawing.Point(64, 8);
 		sourceComboEditor.Width = 200;
 		Controls.Add(sourceComboEditor);
 		nameComboEditor = new OptionComboEditor();
 		nameComboEditor.Name = "nameComboEditor";
-		nameComboEditor.Location = new System.Drawing.Point(8, 36);
+		nameComboEditor.Location = new System.Drawing.Point(64, 36);
 		nameComboEditor.Width = 200;
 		Controls.Add(nameComboEditor);
 	}

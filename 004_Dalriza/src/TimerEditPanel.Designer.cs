@@ -13,7 +13,7 @@ public partial class TimerEditPanel
 		CreateComboEditors();
 		this.nameLabel = new System.Windows.Forms.Label();
 		this.nameLabel.Name = "nameLabel";
-		this.nameLabel.Location = new System.Drawing.Point(8, 64);
+		this.nameLabel.Location = new System.Drawing.Point(8, 38);
 		this.nameLabel.AutoSize = true;
 		this.nameLabel.Text = "Name:";
 		this.Controls.Add(this.nameLabel);
@@ -49,10 +49,10 @@ public partial class TimerEditPanel
 		this.Controls.Add(this.optionCheckBox);
 		this.sourceLabel = new System.Windows.Forms.Label();
 		this.sourceLabel.Name = "sourceLabel";
-		this.sourceLabel.Location = new System.Drawing.Point(8, 234);
+		this.sourceLabel.Location = new System.Drawing.Point(8, 10);
 		this.sourceLabel.AutoSize = true;
 		this.sourceLabel.Text = "Source:";
 		this.Controls.Add(this.sourceLabel);
-		this.Size = new System.Drawing.Size(260, 262);
+		this.Size = new System.Drawing.Size(276, 242);
 	}
 }

@@ -96,5 +96,60 @@ namespace Dalriza.Tests.Edit
 				Assert.Equal("check stock", action.Name);
 			}
 		}
+
+		[Fact]
+		public void EachLabelOfAnEditPageStandsBesideTheBoxItNamesAndNothingOnThePageOverlaps()
+		{
+			DiagramModel model = new DiagramModel();
+			ActionItem node = new ActionItem("Order");
+			model.AddChildNode(node);
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			node.Diagram.AddHeaderElement(client);
+			ElementBase[] elements = new ElementBase[] {new CallMessage(), new BlockStart(), new ActionElement(), new TimerSet(),
+				new Attribute2(), new LifelineDefinition(), new MessageDefinition(), new RelationshipDefinition()};
+			// each page's labels, each followed by the box it names
+			string[][] pairs = new string[][] {
+				new string[] {"sourceLabel", "sourceBox", "destinationLabel", "destinationBox", "nameLabel", "nameBox", "attributesLabel", "attributesBox",
+					"documentationLabel", "documentationBox", "returnTextLabel", "returnTextBox"},
+				new string[] {"sourceLabel", "sourceEditorBox", "blockTextLabel", "blockTextEditorBox", "lengthLabel", "lengthEditor", "offsetLabel", "offsetEditor",
+					"documentationLabel", "documentationEditor"},
+				new string[] {"sourceLabel", "sourceEdit", "actionLabel", "destinationEdit", "documentationLabel", "triggerComments"},
+				new string[] {"sourceLabel", "sourceComboEditor", "nameLabel", "nameComboEditor", "valueLabel", "valueTextBox", "documentationLabel", "documentationTextBox"},
+				new string[] {"sourceLabel", "sourceEditorBox", "nameLabel", "nameEditor", "textLabel", "textBox"},
+				new string[] {"MemberNameLabel", "NameEditor", "SourceLabel", "SourceEditor"},
+				new string[] {"FromRole_Label", "FromEntityEditor", "ToRole_Label", "Role1Combo", "MemberNameLabel", "TransitionNameEditor", "DocumentationLabel", "TransitionDocEditor"},
+				new string[] {"FromRole_Label", "FromEntityEditor", "ToRole_Label", "Role1Combo", "MemberNameLabel", "TransitionNameEditor", "DocumentationLabel", "TransitionDocEditor",
+					"CorrectiveReferenceLabel", "m_editCorrectiveReference"}};
+			foreach (ElementBase element in elements)
+			{
+				element.Source = client;
+				node.Diagram.AddBodyElement(element);
+			}
+
+			using (ElementView2 window = new ElementView2(node))
+			{
+				window.DiagramView.Size = new Size(600, 400);
+				for (int i = 0; i < elements.Length; i++)
+				{
+					DiagramElementUI view = window.DiagramView.GetMatchingElementUI(elements[i]);
+					using (ElementEditForm form = new ElementEditForm(ElementEditForm.CreatePage(window.DiagramView, view), node.Diagram, view))
+					{
+						form.Show();
+						for (int j = 0; j < pairs[i].Length; j += 2)
+						{
+							Rectangle label = Find(form.Page, pairs[i][j]).Bounds;
+							Rectangle box = Find(form.Page, pairs[i][j + 1]).Bounds;
+							int middle = (label.Top + label.Bottom) / 2;
+							Assert.True((label.Right <= box.Left && middle >= box.Top && middle < box.Bottom) ||
+								(label.Left == box.Left && label.Bottom <= box.Top && box.Top - label.Bottom <= 4), pairs[i][j] + " " + label + " beside " + pairs[i][j + 1] + " " + box);
+						}
+						foreach (Control one in form.Page.Controls)
+							foreach (Control other in form.Page.Controls)
+								Assert.True(one == other || !one.Bounds.IntersectsWith(other.Bounds), one.Name + " clear of " + other.Name);
+					}
+				}
+			}
+		}
 	}
 }
