@@ -89,6 +89,18 @@ public class KeyboardMappingDialog : Form
 		if (shortcuts == router.BaseScheme.GetShortcuts(command.CommandId))
 			foreach (ShortcutKey shortcut in shortcuts)
 				router.ActiveScheme.AddShortcut(command.CommandId, shortcut.Clone());
+		// the key leaves any other command holding it in that context, which keeps its other keys in the person's scheme
+		ShortcutKey assigned = new ShortcutKey(key, Keys.None, (ActionNode)command.Contexts[0]);
+		foreach (CommandDefinition other in router.GetCommands())
+			foreach (ShortcutKey held in other.KeyShortcuts)
+				if (other != command && held.IsSameAs(assigned))
+				{
+					router.ActiveScheme.EnsureCommand(other.CommandId);
+					router.ActiveScheme.GetShortcuts(other.CommandId).Clear();
+					foreach (ShortcutKey kept in other.KeyShortcuts)
+						if (!kept.IsSameAs(assigned))
+							router.ActiveScheme.AddShortcut(other.CommandId, kept.Clone());
+				}
 		router.BindKeyContext(command.CommandId, key, ((ActionNode)command.Contexts[0]).Level);
 		router.ReloadSchemes(true);
 		LoadCommands();

@@ -530,5 +530,70 @@ namespace Dalriza.Tests.Shell
 			Assert.True(editing, "the Diagrams tree edits the active diagram's name in place");
 			Assert.Equal("Checkout", name);
 		}
+
+		[Fact]
+		public void CustomizeKeyboardTakesAnAssignedKeyOffTheCommandThatHeldItSoItRunsOnlyTheLastOne()
+		{
+			bool ran = false;
+			ArrayList listed = null;
+			string opened = null;
+
+			ProgramDriver.Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
+					if ((dialog != null) && dialog.Visible && (listed == null))
+					{
+						// F7 pressed in the key box and assigned to About, then to Contents
+						foreach (string command in new string[] { "About", "Contents" })
+						{
+							foreach (ListViewItem item in dialog.CommandList.Items)
+							{
+								item.Selected = item.Text == command;
+							}
+							typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog.KeyBox, new object[] { new KeyEventArgs(Keys.F7) });
+							dialog.AssignButton.PerformClick();
+						}
+						listed = new ArrayList();
+						foreach (ListViewItem item in dialog.CommandList.Items)
+						{
+							if (item.SubItems[1].Text.Contains("F7"))
+							{
+								listed.Add(item.Text);
+							}
+						}
+						((Button)dialog.AcceptButton).PerformClick();
+						return;
+					}
+
+					// what F7 opened: About's box, or Contents' report that there is no help to open
+					if (((form is AboutForm) || (form is ExceptionDialog)) && form.Visible && (opened == null))
+					{
+						opened = form.GetType().Name;
+						form.Close();
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
+							ProgramDriver.MarkActive(window);
+							Message key = Message.Create(window.ActiveMdiChild.Handle, 0x100, new IntPtr((int)Keys.F7), IntPtr.Zero);
+							((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key);
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+
+			Assert.Equal(new object[] { "Contents" }, listed.ToArray());
+			Assert.Equal("ExceptionDialog", opened);
+		}
 	}
 }
