@@ -57,7 +57,8 @@ public class DeleteCommand : ActionBase
 		if (body == null)
 			return false;
 		bool deleted = false;
-		m_dependencies = body.DeleteElement(m_element, ref deleted, true);
+		// A move's delete (recorded with no dependencies) breaks none: a note anchored to the element keeps it.
+		m_dependencies = body.DeleteElement(m_element, ref deleted, m_dependencies != null);
 		return false;
 	}
 }

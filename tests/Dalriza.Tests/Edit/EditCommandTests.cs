@@ -242,5 +242,27 @@ namespace Dalriza.Tests.Edit
 				Assert.Equal(added, Body.ToArray());
 			}
 		}
+
+		[Fact]
+		public void RedoOfAMoveKeepsAFreeNoteAnchoredBesideTheMovedElement()
+		{
+			using (ElementView2 window = OpenDiagram())
+			{
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramFreeNoteInsert));
+				FreeNote free = (FreeNote)window.DiagramView.DiagramView.GetElements()[0];
+				window.DiagramView.DiagramView.Add(window.DiagramView.GetMatchingElementUI(m_call));
+				Assert.True(window.HandleCommand(Commands.SequenceDiagramFreeNoteSetAnchor));
+				window.DiagramView.MoveFlowElements(m_diagram.Body.GetElementLocation(m_note) + m_note.TotalInsertionPositions, new ArrayList(new object[] {m_call}));
+				Undo();
+				Redo();
+
+				Assert.True(Body.IndexOf(m_call) > Body.IndexOf(m_note));
+				Assert.Same(m_call, free.Anchor);
+				Assert.Equal(window.DiagramView.GetMatchingElementUI(m_call).DiagramRectangle.Top, window.DiagramView.GetMatchingElementUI(free).DiagramRectangle.Top);
+				Undo();
+				Assert.Same(m_call, Body[0]);
+				Assert.Equal(window.DiagramView.GetMatchingElementUI(m_call).DiagramRectangle.Top, window.DiagramView.GetMatchingElementUI(free).DiagramRectangle.Top);
+			}
+		}
 	}
 }
