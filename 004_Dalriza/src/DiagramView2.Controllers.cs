@@ -473,7 +473,7 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 			return;
 		Element2 element = view.Element;
 		Element2 before = element.SaveContents();
-		if (view is TextElementView || view is NoteView)
+		if (view is TextElementView || view is NoteView || view is OperationShape)
 			element.Text = text;
 		else if (element is ElementData)
 			((ElementData)element).Name = text;
@@ -498,12 +498,12 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 	}
 
 	/// <summary>
-	/// The text an element's view shows: a note's text, else the element's name.
+	/// The text an element's view shows: a note's or a block's text, else the element's name.
 	/// </summary>
 	private static string GetEditText(DiagramElementUI view)
 	{
 		Element2 element = view.Element;
-		if (view is TextElementView || view is NoteView)
+		if (view is TextElementView || view is NoteView || view is OperationShape)
 			return element.Text;
 		if (element is ElementData)
 			return ((ElementData)element).Name;

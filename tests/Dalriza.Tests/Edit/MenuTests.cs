@@ -1504,5 +1504,34 @@ namespace Dalriza.Tests.Edit
 			Assert.Same(changed, anchored);
 			Assert.Same(call, undone);
 		}
+
+		[Fact]
+		public void RenameOfABlockEditsTheTextItShowsAndUndoPutsItBack()
+		{
+			BlockStart block = null;
+			string shown = null;
+			string renamed = null;
+			string afterUndo = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				AddLifelines(view.MainDiagram.Diagram, "Client");
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddBlock").PerformClick();
+				block = (BlockStart)view.DiagramView.DiagramView.GetElements()[0];
+				block.Text = "loop";
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+				TextBox editor = (TextBox)view.DiagramView.Controls[0];
+				shown = editor.Text;
+				editor.Text = "retry";
+				Send(editor, "OnKeyDown", new KeyEventArgs(Keys.Return));
+				renamed = block.Text;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				afterUndo = block.Text;
+			});
+
+			Assert.Equal("loop", shown);
+			Assert.Equal("retry", renamed);
+			Assert.Equal("loop", afterUndo);
+		}
 	}
 }
