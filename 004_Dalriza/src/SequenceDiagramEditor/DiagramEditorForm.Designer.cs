@@ -91,6 +91,7 @@ namespace SequenceDiagramEditor
 			viewZoomOut.SharedProps.Caption = "Zoom &Out";
 			ButtonTool editSelectAll = new ButtonTool("EditSelectAll");
 			editSelectAll.SharedProps.Caption = "Select &All";
+			editSelectAll.SharedProps.Shortcut = Shortcut.CtrlA;
 			ButtonTool editDelete = new ButtonTool("EditDelete");
 			editDelete.SharedProps.Caption = "&Delete";
 			editDelete.SharedProps.Shortcut = Shortcut.Del;

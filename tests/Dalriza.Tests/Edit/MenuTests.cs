@@ -1533,5 +1533,49 @@ namespace Dalriza.Tests.Edit
 			Assert.Equal("retry", renamed);
 			Assert.Equal("loop", afterUndo);
 		}
+
+		[Fact]
+		public void CtrlASelectsAllTheDiagramsElementsButInANameEditedInPlaceIsTheNameBoxs()
+		{
+			ActionElement first = new ActionElement();
+			ActionElement second = new ActionElement();
+			ArrayList all = null;
+			ArrayList whileEdited = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				AddSelected(view, first);
+				second.Source = first.Source;
+				view.MainDiagram.Diagram.AddBodyElement(second);
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(first));
+				// Ctrl+A as the program gets it: the router's key filter (the window active), then the control's parents
+				Action<Control> press = delegate(Control control)
+				{
+					Message key = Message.Create(control.Handle, 0x100, new IntPtr((int)Keys.A), IntPtr.Zero);
+					if (!((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key))
+					{
+						control.PreProcessMessage(ref key);
+					}
+				};
+				ProgramDriver.MarkActive(window);
+				MouseTests.HoldCtrl(true);
+				try
+				{
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+					press(view.DiagramView.Controls[0]);
+					whileEdited = view.DiagramView.DiagramView.GetElements();
+					Send(view.DiagramView.Controls[0], "OnKeyDown", new KeyEventArgs(Keys.Escape));
+					press(view.DiagramView);
+					all = view.DiagramView.DiagramView.GetElements();
+				}
+				finally
+				{
+					MouseTests.HoldCtrl(false);
+				}
+			});
+
+			Assert.Equal(new object[] {first}, whileEdited.ToArray());
+			Assert.Equal(new object[] {first, second}, all.ToArray());
+		}
 	}
 }
