@@ -89,11 +89,11 @@ public class KeyboardMappingDialog : Form
 		if (shortcuts == router.BaseScheme.GetShortcuts(command.CommandId))
 			foreach (ShortcutKey shortcut in shortcuts)
 				router.ActiveScheme.AddShortcut(command.CommandId, shortcut.Clone());
-		// the key leaves any other command holding it in that context, which keeps its other keys in the person's scheme
+		// the key leaves every command holding it in that context (the chosen one gets it once), which keeps its other keys in the person's scheme
 		ShortcutKey assigned = new ShortcutKey(key, Keys.None, (ActionNode)command.Contexts[0]);
 		foreach (CommandDefinition other in router.GetCommands())
 			foreach (ShortcutKey held in other.KeyShortcuts)
-				if (other != command && held.IsSameAs(assigned))
+				if (held.IsSameAs(assigned))
 				{
 					router.ActiveScheme.EnsureCommand(other.CommandId);
 					router.ActiveScheme.GetShortcuts(other.CommandId).Clear();

@@ -545,8 +545,8 @@ namespace Dalriza.Tests.Shell
 					KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
 					if ((dialog != null) && dialog.Visible && (listed == null))
 					{
-						// F7 pressed in the key box and assigned to About, then to Contents
-						foreach (string command in new string[] { "About", "Contents" })
+						// F7 pressed in the key box and assigned to About, then to Contents, twice
+						foreach (string command in new string[] { "About", "Contents", "Contents" })
 						{
 							foreach (ListViewItem item in dialog.CommandList.Items)
 							{
@@ -558,9 +558,12 @@ namespace Dalriza.Tests.Shell
 						listed = new ArrayList();
 						foreach (ListViewItem item in dialog.CommandList.Items)
 						{
-							if (item.SubItems[1].Text.Contains("F7"))
+							foreach (string keys in item.SubItems[1].Text.Split(','))
 							{
-								listed.Add(item.Text);
+								if (keys.Trim() == "F7")
+								{
+									listed.Add(item.Text);
+								}
 							}
 						}
 						((Button)dialog.AcceptButton).PerformClick();
