@@ -230,6 +230,9 @@ namespace Infragistics.Win.UltraWinEditors
 			if (e.Handled)
 				return;
 			base.OnKeyPress(e);
+			// Enter types nothing; the combo box's text box would drop the selected item on it.
+			if (e.KeyChar == '\r')
+				e.Handled = true;
 		}
 
 		protected override void OnSelectedIndexChanged(EventArgs e)

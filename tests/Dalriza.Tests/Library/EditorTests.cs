@@ -166,5 +166,26 @@ namespace Dalriza.Tests.Library
 				form.Close();
 			}
 		}
+
+		[Fact]
+		public void EnterInTheAutoCompleteComboKeepsTheHighlightedSuggestionSelectedWithItsValue()
+		{
+			using (Form form = new Form())
+			using (AutoCompleteComboEditor combo = new AutoCompleteComboEditor())
+			{
+				ShowBesideATextBox(form, combo);
+				combo.Text = "nan";
+
+				// Through the combo's window procedure, as from the keyboard: Down, Down, Enter, then Enter's character.
+				MethodInfo wndProc = typeof(Control).GetMethod("WndProc", BindingFlags.Instance | BindingFlags.NonPublic);
+				foreach (Keys key in new Keys[] { Keys.Down, Keys.Down, Keys.Enter })
+					wndProc.Invoke(combo, new object[] { Message.Create(combo.Handle, 0x100, new IntPtr((int)key), IntPtr.Zero) });
+				wndProc.Invoke(combo, new object[] { Message.Create(combo.Handle, 0x102, new IntPtr('\r'), IntPtr.Zero) });
+				Assert.Equal("Ananas", combo.Text);
+				Assert.Equal(1, combo.SelectedIndex);
+				Assert.Equal(2, combo.Value);
+				form.Close();
+			}
+		}
 	}
 }
