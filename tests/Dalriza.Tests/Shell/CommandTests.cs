@@ -431,14 +431,14 @@ namespace Dalriza.Tests.Shell
 		}
 
 		[Fact]
-		public void CustomizeKeyboardGivesTheChosenCommandThePressedKeyWhichRunsItAlsoAfterARestart()
+		public void CustomizeKeyboardGivesTheChosenCommandThePressedKeyWhichRunsOnlyItAlsoAfterARestart()
 		{
 			// the schemes are saved in the settings folder: a folder of the test's own
 			string settings = Path.Combine(Path.GetTempPath(), "dalriza-keys-" + Guid.NewGuid().ToString("N"));
 			string xdg = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME");
 			Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", settings);
 			bool ran = false;
-			string listed = null;
+			ArrayList listed = null;
 			float[] zooms = new float[3];
 
 			try
@@ -450,16 +450,26 @@ namespace Dalriza.Tests.Shell
 						KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
 						if ((dialog != null) && dialog.Visible && (listed == null))
 						{
-							// Zoom In chosen, F7 pressed in the key box, Assign
-							foreach (ListViewItem item in dialog.CommandList.Items)
+							// F7 pressed in the key box and assigned to Zoom Out, then to Zoom In, twice
+							foreach (string command in new string[] { "Zoom Out", "Zoom In", "Zoom In" })
 							{
-								item.Selected = item.Text == "Zoom In";
+								foreach (ListViewItem item in dialog.CommandList.Items)
+								{
+									item.Selected = item.Text == command;
+								}
+								typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog.KeyBox, new object[] { new KeyEventArgs(Keys.F7) });
+								dialog.AssignButton.PerformClick();
 							}
-							typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog.KeyBox, new object[] { new KeyEventArgs(Keys.F7) });
-							dialog.AssignButton.PerformClick();
+							listed = new ArrayList();
 							foreach (ListViewItem item in dialog.CommandList.Items)
 							{
-								listed = (item.Text == "Zoom In") ? item.SubItems[1].Text : listed;
+								foreach (string keys in item.SubItems[1].Text.Split(','))
+								{
+									if (keys.Trim() == "F7")
+									{
+										listed.Add(item.Text);
+									}
+								}
 							}
 							((Button)dialog.AcceptButton).PerformClick();
 							return;
@@ -501,7 +511,7 @@ namespace Dalriza.Tests.Shell
 				}
 			}
 
-			Assert.Contains("F7", listed);
+			Assert.Equal(new object[] { "Zoom In" }, listed.ToArray());
 			Assert.Equal(new float[] { 1.25f, 1.25f, 1.25f * 1.25f }, zooms);
 		}
 
@@ -529,74 +539,6 @@ namespace Dalriza.Tests.Shell
 
 			Assert.True(editing, "the Diagrams tree edits the active diagram's name in place");
 			Assert.Equal("Checkout", name);
-		}
-
-		[Fact]
-		public void CustomizeKeyboardTakesAnAssignedKeyOffTheCommandThatHeldItSoItRunsOnlyTheLastOne()
-		{
-			bool ran = false;
-			ArrayList listed = null;
-			string opened = null;
-
-			ProgramDriver.Run(delegate
-			{
-				foreach (Form form in Application.OpenForms)
-				{
-					KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
-					if ((dialog != null) && dialog.Visible && (listed == null))
-					{
-						// F7 pressed in the key box and assigned to About, then to Contents, twice
-						foreach (string command in new string[] { "About", "Contents", "Contents" })
-						{
-							foreach (ListViewItem item in dialog.CommandList.Items)
-							{
-								item.Selected = item.Text == command;
-							}
-							typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog.KeyBox, new object[] { new KeyEventArgs(Keys.F7) });
-							dialog.AssignButton.PerformClick();
-						}
-						listed = new ArrayList();
-						foreach (ListViewItem item in dialog.CommandList.Items)
-						{
-							foreach (string keys in item.SubItems[1].Text.Split(','))
-							{
-								if (keys.Trim() == "F7")
-								{
-									listed.Add(item.Text);
-								}
-							}
-						}
-						((Button)dialog.AcceptButton).PerformClick();
-						return;
-					}
-
-					// what F7 opened: About's box, or Contents' report that there is no help to open
-					if (((form is AboutForm) || (form is ExceptionDialog)) && form.Visible && (opened == null))
-					{
-						opened = form.GetType().Name;
-						form.Close();
-						return;
-					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
-							ProgramDriver.MarkActive(window);
-							Message key = Message.Create(window.ActiveMdiChild.Handle, 0x100, new IntPtr((int)Keys.F7), IntPtr.Zero);
-							((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key);
-							window.Close();
-						}));
-						return;
-					}
-				}
-			});
-
-			Assert.Equal(new object[] { "Contents" }, listed.ToArray());
-			Assert.Equal("ExceptionDialog", opened);
 		}
 	}
 }
