@@ -103,32 +103,37 @@ namespace Dalriza.Tests.Edit
 			view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(action));
 		}
 
+		/// <summary>
+		/// Edit > Rename on the selected element, the text typed and Enter, then Edit > Undo: what the box showed,
+		/// and what read gives after Enter and after the undo.
+		/// </summary>
+		private static string[] RenameThenUndo(DiagramEditorForm window, ElementView2 view, string typed, Func<string> read)
+		{
+			ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
+			TextBox editor = (TextBox)view.DiagramView.Controls[0];
+			string shown = editor.Text;
+			editor.Text = typed;
+			Send(editor, "OnKeyDown", new KeyEventArgs(Keys.Return));
+			string renamed = read();
+			ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+			return new string[] {shown, renamed, read()};
+		}
+
 		[Fact]
 		public void RenameEditsTheSelectedLifelinesNameInPlaceAndUndoPutsItBack()
 		{
 			ObjectElement client = new ObjectElement();
 			client.Name = "Client";
-			string shown = null;
-			string renamed = null;
-			string afterUndo = null;
+			string[] texts = null;
 
 			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
 				view.MainDiagram.Diagram.AddHeaderElement(client);
 				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(client));
-				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
-				TextBox editor = (TextBox)view.DiagramView.Controls[0];
-				shown = editor.Text;
-				editor.Text = "Customer";
-				Send(editor, "OnKeyDown", new KeyEventArgs(Keys.Return));
-				renamed = client.Name;
-				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
-				afterUndo = client.Name;
+				texts = RenameThenUndo(window, view, "Customer", delegate { return client.Name; });
 			});
 
-			Assert.Equal("Client", shown);
-			Assert.Equal("Customer", renamed);
-			Assert.Equal("Client", afterUndo);
+			Assert.Equal(new string[] {"Client", "Customer", "Client"}, texts);
 		}
 
 		[Fact]
@@ -1320,7 +1325,7 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
-		public void CtrlXCVZAndYInANameEditedInPlaceAreTheNameBoxsNotEditCutCopyPasteUndoAndRedo()
+		public void CtrlXCVZYAndAInANameEditedInPlaceAreTheNameBoxsNotEditCutCopyPasteUndoRedoAndSelectAll()
 		{
 			ActionElement action = new ActionElement();
 			ArrayList handled = new ArrayList();
@@ -1334,7 +1339,7 @@ namespace Dalriza.Tests.Edit
 				// each key as the program gets it: the router's key filter (the window active), then the box's parents
 				Action<Control> press = delegate(Control box)
 				{
-					foreach (Keys letter in new Keys[] {Keys.X, Keys.C, Keys.V, Keys.Z, Keys.Y})
+					foreach (Keys letter in new Keys[] {Keys.X, Keys.C, Keys.V, Keys.Z, Keys.Y, Keys.A})
 					{
 						Message key = Message.Create(box.Handle, 0x100, new IntPtr((int)letter), IntPtr.Zero);
 						handled.Add(((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key) || box.PreProcessMessage(ref key));
@@ -1367,7 +1372,7 @@ namespace Dalriza.Tests.Edit
 				cut = view.DiagramView.CutElements.Count;
 			});
 
-			Assert.Equal(new object[] {false, false, false, false, false, false, false, false, false, false}, handled.ToArray());
+			Assert.Equal(new object[] {false, false, false, false, false, false, false, false, false, false, false, false}, handled.ToArray());
 			Assert.Equal(new object[] {action}, afterKeys.ToArray());
 			Assert.Equal(0, cut);
 		}
@@ -1508,39 +1513,26 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void RenameOfABlockEditsTheTextItShowsAndUndoPutsItBack()
 		{
-			BlockStart block = null;
-			string shown = null;
-			string renamed = null;
-			string afterUndo = null;
+			string[] texts = null;
 
 			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
 				AddLifelines(view.MainDiagram.Diagram, "Client");
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddBlock").PerformClick();
-				block = (BlockStart)view.DiagramView.DiagramView.GetElements()[0];
+				BlockStart block = (BlockStart)view.DiagramView.DiagramView.GetElements()[0];
 				block.Text = "loop";
-				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
-				TextBox editor = (TextBox)view.DiagramView.Controls[0];
-				shown = editor.Text;
-				editor.Text = "retry";
-				Send(editor, "OnKeyDown", new KeyEventArgs(Keys.Return));
-				renamed = block.Text;
-				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
-				afterUndo = block.Text;
+				texts = RenameThenUndo(window, view, "retry", delegate { return block.Text; });
 			});
 
-			Assert.Equal("loop", shown);
-			Assert.Equal("retry", renamed);
-			Assert.Equal("loop", afterUndo);
+			Assert.Equal(new string[] {"loop", "retry", "loop"}, texts);
 		}
 
 		[Fact]
-		public void CtrlASelectsAllTheDiagramsElementsButInANameEditedInPlaceIsTheNameBoxs()
+		public void CtrlASelectsAllTheDiagramsElements()
 		{
 			ActionElement first = new ActionElement();
 			ActionElement second = new ActionElement();
 			ArrayList all = null;
-			ArrayList whileEdited = null;
 
 			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
@@ -1548,24 +1540,13 @@ namespace Dalriza.Tests.Edit
 				second.Source = first.Source;
 				view.MainDiagram.Diagram.AddBodyElement(second);
 				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(first));
-				// Ctrl+A as the program gets it: the router's key filter (the window active), then the control's parents
-				Action<Control> press = delegate(Control control)
-				{
-					Message key = Message.Create(control.Handle, 0x100, new IntPtr((int)Keys.A), IntPtr.Zero);
-					if (!((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key))
-					{
-						control.PreProcessMessage(ref key);
-					}
-				};
+				// Ctrl+A as the program gets it: the router's key filter, the window active
 				ProgramDriver.MarkActive(window);
 				MouseTests.HoldCtrl(true);
 				try
 				{
-					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
-					press(view.DiagramView.Controls[0]);
-					whileEdited = view.DiagramView.DiagramView.GetElements();
-					Send(view.DiagramView.Controls[0], "OnKeyDown", new KeyEventArgs(Keys.Escape));
-					press(view.DiagramView);
+					Message key = Message.Create(view.DiagramView.Handle, 0x100, new IntPtr((int)Keys.A), IntPtr.Zero);
+					((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key);
 					all = view.DiagramView.DiagramView.GetElements();
 				}
 				finally
@@ -1574,7 +1555,6 @@ namespace Dalriza.Tests.Edit
 				}
 			});
 
-			Assert.Equal(new object[] {first}, whileEdited.ToArray());
 			Assert.Equal(new object[] {first, second}, all.ToArray());
 		}
 	}
