@@ -208,41 +208,28 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void TheInputFormWithNothingSelectedAddsALifelineNamedAsTypedAndUndoTakesItOut()
 		{
-			bool ran = false;
 			bool typed = false;
 			ArrayList added = null;
 			int afterUndo = -1;
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				ElementView2 view = (ElementView2)window.ActiveMdiChild;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+				added = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				afterUndo = view.MainDiagram.Diagram.Header.SubElements.Count;
+			}, delegate(Form form)
+			{
+				ElementEditForm input = form as ElementEditForm;
+				if ((input != null) && input.Visible && !typed)
 				{
-					ElementEditForm input = form as ElementEditForm;
-					if ((input != null) && input.Visible && !typed)
-					{
-						typed = true;
-						input.Controls.Find("mElementName", true)[0].Text = "Customer";
-						((Button)input.AcceptButton).PerformClick();
-						return;
-					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						// the input form is modal: click later, so that the next steps fill it in
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
-							added = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
-							afterUndo = view.MainDiagram.Diagram.Header.SubElements.Count;
-							window.Close();
-						}));
-						return;
-					}
+					typed = true;
+					input.Controls.Find("mElementName", true)[0].Text = "Customer";
+					((Button)input.AcceptButton).PerformClick();
+					return true;
 				}
+				return false;
 			});
 
 			Assert.True(typed);
@@ -315,44 +302,31 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void TheInputFormsApplyAddsALifelineAndStaysOpenForTheNext()
 		{
-			bool ran = false;
 			bool typed = false;
 			bool openAfterApply = false;
 			ArrayList added = null;
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				ElementView2 view = (ElementView2)window.ActiveMdiChild;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+				added = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
+			}, delegate(Form form)
+			{
+				ElementEditForm input = form as ElementEditForm;
+				if ((input != null) && input.Visible && !typed)
 				{
-					ElementEditForm input = form as ElementEditForm;
-					if ((input != null) && input.Visible && !typed)
+					typed = true;
+					foreach (string name in new string[] { "Customer", "Shop" })
 					{
-						typed = true;
-						foreach (string name in new string[] { "Customer", "Shop" })
-						{
-							input.Controls.Find("mElementName", true)[0].Text = name;
-							((Button)input.Controls.Find("IFCommit", true)[0]).PerformClick();
-						}
-						openAfterApply = input.Visible;
-						((Button)input.CancelButton).PerformClick();
-						return;
+						input.Controls.Find("mElementName", true)[0].Text = name;
+						((Button)input.Controls.Find("IFCommit", true)[0]).PerformClick();
 					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						// the input form is modal: click later, so that the next steps fill it in
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
-							added = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
-							window.Close();
-						}));
-						return;
-					}
+					openAfterApply = input.Visible;
+					((Button)input.CancelButton).PerformClick();
+					return true;
 				}
+				return false;
 			});
 
 			Assert.True(openAfterApply);
@@ -364,7 +338,6 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void TheLifelinePagesElementTypeButtonMakesTheClassifierOfTheLifelineItEditsAndTheTreeShowsIt()
 		{
-			bool ran = false;
 			bool asked = false;
 			bool answered = false;
 			ArrayList header = null;
@@ -372,61 +345,50 @@ namespace Dalriza.Tests.Edit
 			string shown = null;
 			bool box = false;
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				ElementView2 view = (ElementView2)window.ActiveMdiChild;
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+				header = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
+				foreach (ModelNode node in window.ModelObject.ChildNodes)
 				{
-					MessageOptionsDialog options = form as MessageOptionsDialog;
-					if ((options != null) && options.Visible && !answered)
+					if (node is ClassDefinition)
 					{
-						answered = true;
-						options.SetName("Warehouse");
-						((Button)options.AcceptButton).PerformClick();
-						return;
-					}
-
-					ElementEditForm input = form as ElementEditForm;
-					if ((input != null) && input.Visible && !asked)
-					{
-						asked = true;
-						input.BeginInvoke(new MethodInvoker(delegate
-						{
-							input.Controls.Find("mElementName", true)[0].Text = "Warehouse";
-							((Button)input.Controls.Find("btnElementType", true)[0]).PerformClick();
-							((Button)input.AcceptButton).PerformClick();
-						}));
-						return;
-					}
-					if ((input != null) && input.Visible && answered && CloseErrorBox(input))
-					{
-						box = true;
-						input.BeginInvoke(new MethodInvoker(((Button)input.CancelButton).PerformClick));
-						return;
-					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
-							header = new ArrayList(view.MainDiagram.Diagram.Header.SubElements);
-							foreach (ModelNode node in window.ModelObject.ChildNodes)
-							{
-								if (node is ClassDefinition)
-								{
-									made = (ClassDefinition)node;
-								}
-							}
-							TreeNode root = window.ReportTreeView.Nodes[0];
-							shown = (root.Nodes.Count > 0) ? root.Nodes[0].Text : null;
-							window.Close();
-						}));
-						return;
+						made = (ClassDefinition)node;
 					}
 				}
+				TreeNode root = window.ReportTreeView.Nodes[0];
+				shown = (root.Nodes.Count > 0) ? root.Nodes[0].Text : null;
+			}, delegate(Form form)
+			{
+				MessageOptionsDialog options = form as MessageOptionsDialog;
+				if ((options != null) && options.Visible && !answered)
+				{
+					answered = true;
+					options.SetName("Warehouse");
+					((Button)options.AcceptButton).PerformClick();
+					return true;
+				}
+
+				ElementEditForm input = form as ElementEditForm;
+				if ((input != null) && input.Visible && !asked)
+				{
+					asked = true;
+					input.BeginInvoke(new MethodInvoker(delegate
+					{
+						input.Controls.Find("mElementName", true)[0].Text = "Warehouse";
+						((Button)input.Controls.Find("btnElementType", true)[0]).PerformClick();
+						((Button)input.AcceptButton).PerformClick();
+					}));
+					return true;
+				}
+				if ((input != null) && input.Visible && answered && CloseErrorBox(input))
+				{
+					box = true;
+					input.BeginInvoke(new MethodInvoker(((Button)input.CancelButton).PerformClick));
+					return true;
+				}
+				return false;
 			});
 
 			Assert.True(answered);
@@ -441,34 +403,22 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void TheInputFormShowsTheBlankPageForAnElementNoPageEdits()
 		{
-			bool ran = false;
 			object shown = null;
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddSubDiagram").PerformClick();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+			}, delegate(Form form)
+			{
+				ElementEditForm input = form as ElementEditForm;
+				if ((input != null) && input.Visible && (shown == null))
 				{
-					ElementEditForm input = form as ElementEditForm;
-					if ((input != null) && input.Visible && (shown == null))
-					{
-						shown = input.Page;
-						((Button)input.AcceptButton).PerformClick();
-						return;
-					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddSubDiagram").PerformClick();
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
-							window.Close();
-						}));
-						return;
-					}
+					shown = input.Page;
+					((Button)input.AcceptButton).PerformClick();
+					return true;
 				}
+				return false;
 			});
 
 			Assert.IsType<BlankEditorPanel>(shown);
@@ -557,52 +507,40 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void AMessagesAndAScenariosNameTypedInTheirPagesIsDrawnAndPrinted()
 		{
-			bool ran = false;
 			Form typedIn = null;
 			int[] before = new int[2];
 			int[] after = new int[2];
 			ArrayList notes = null;
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				ElementView2 view = (ElementView2)window.ActiveMdiChild;
+				AddLifelines(view.MainDiagram.Diagram, "Client", "Server");
+				string[] tools = new string[] {"SequenceDiagramAddMessage", "SequenceDiagramAddScenarioStart"};
+				for (int i = 0; i < tools.Length; i++)
 				{
-					ElementEditForm input = form as ElementEditForm;
-					if ((input != null) && input.Visible && (input != typedIn))
-					{
-						typedIn = input;
-						if (input.Page is MessageEditPage)
-							input.Controls.Find("TransitionNameEditor", true)[0].Text = "placeOrder";
-						else
-							((Control)typeof(DocumentedElementEditor).GetField("TitleEdit", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(input.Page)).Text = "Ordering";
-						((Button)input.AcceptButton).PerformClick();
-						return;
-					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							AddLifelines(view.MainDiagram.Diagram, "Client", "Server");
-							string[] tools = new string[] {"SequenceDiagramAddMessage", "SequenceDiagramAddScenarioStart"};
-							for (int i = 0; i < tools.Length; i++)
-							{
-								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tools[i]).PerformClick();
-								DiagramElement added = (DiagramElement)view.MainDiagram.Diagram.Body.SubElements[i];
-								before[i] = DarkIn(view, added);
-								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
-								view.DiagramView.DiagramView.Clear();
-								after[i] = DarkIn(view, added);
-							}
-							notes = view.DiagramView.BodyUI.GetBodies();
-							window.Close();
-						}));
-						return;
-					}
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tools[i]).PerformClick();
+					DiagramElement added = (DiagramElement)view.MainDiagram.Diagram.Body.SubElements[i];
+					before[i] = DarkIn(view, added);
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+					view.DiagramView.DiagramView.Clear();
+					after[i] = DarkIn(view, added);
 				}
+				notes = view.DiagramView.BodyUI.GetBodies();
+			}, delegate(Form form)
+			{
+				ElementEditForm input = form as ElementEditForm;
+				if ((input != null) && input.Visible && (input != typedIn))
+				{
+					typedIn = input;
+					if (input.Page is MessageEditPage)
+						input.Controls.Find("TransitionNameEditor", true)[0].Text = "placeOrder";
+					else
+						((Control)typeof(DocumentedElementEditor).GetField("TitleEdit", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(input.Page)).Text = "Ordering";
+					((Button)input.AcceptButton).PerformClick();
+					return true;
+				}
+				return false;
 			});
 
 			Assert.True(after[0] > before[0] + 20, "the message's name is drawn (" + before[0] + ", then " + after[0] + " black pixels)");
@@ -613,43 +551,31 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void TheInputFormOfAFreeNoteIsTheNotePageAndTheTextTypedThereIsTheNotes()
 		{
-			bool ran = false;
 			object shown = null;
 			FreeNote note = null;
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+				note = (FreeNote)((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram.Body.SubElements[0];
+			}, delegate(Form form)
+			{
+				ElementEditForm input = form as ElementEditForm;
+				if ((input != null) && input.Visible && (shown == null))
 				{
-					ElementEditForm input = form as ElementEditForm;
-					if ((input != null) && input.Visible && (shown == null))
+					shown = input.Page;
+					foreach (Control control in input.Page.Controls)
 					{
-						shown = input.Page;
-						foreach (Control control in input.Page.Controls)
+						if (control is TextBox)
 						{
-							if (control is TextBox)
-							{
-								control.Text = "cached";
-							}
+							control.Text = "cached";
 						}
-						((Button)input.AcceptButton).PerformClick();
-						return;
 					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramFreeNoteInsert").PerformClick();
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
-							note = (FreeNote)((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram.Body.SubElements[0];
-							window.Close();
-						}));
-						return;
-					}
+					((Button)input.AcceptButton).PerformClick();
+					return true;
 				}
+				return false;
 			});
 
 			Assert.IsType<NoteInputForm>(shown);
@@ -659,60 +585,48 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void ANewDiagramFromATemplateStartsWithCopiesOfItsLifelinesAndWithoutHeaderOnlyOfItsBody()
 		{
-			bool ran = false;
 			int dialogs = 0;
 			EditContext template = null;
 			ArrayList made = new ArrayList();
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				template = ((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram;
+				ObjectElement client = new ObjectElement();
+				client.Name = "Client";
+				template.AddHeaderElement(client);
+				ActionElement action = new ActionElement();
+				action.Source = client;
+				template.AddBodyElement(action);
+				for (int i = 0; i < 2; i++)
 				{
-					if (form.Visible && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
-					{
-						// the template chooser: the first diagram
-						((ListBox)form.Controls[0]).SelectedIndex = 0;
-						((Button)form.AcceptButton).PerformClick();
-						return;
-					}
-
-					NewItemDialog dialog = form as NewItemDialog;
-					if ((dialog != null) && dialog.Visible && (dialog.Tag == null))
-					{
-						dialog.Tag = ++dialogs;
-						dialog.BeginInvoke(new MethodInvoker(delegate
-						{
-							BindingFlags field = BindingFlags.NonPublic | BindingFlags.Instance;
-							((Button)typeof(NewItemDialog).GetField("selectTemplateButton", field).GetValue(dialog)).PerformClick();
-							((RadioButton)typeof(NewItemDialog).GetField("secondChoiceRadioButton", field).GetValue(dialog)).Checked = dialogs == 2;
-							((Button)dialog.AcceptButton).PerformClick();
-						}));
-						return;
-					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							template = ((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram;
-							ObjectElement client = new ObjectElement();
-							client.Name = "Client";
-							template.AddHeaderElement(client);
-							ActionElement action = new ActionElement();
-							action.Source = client;
-							template.AddBodyElement(action);
-							for (int i = 0; i < 2; i++)
-							{
-								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileNewSequenceDiagram").PerformClick();
-								made.Add(((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram);
-							}
-							window.Close();
-						}));
-						return;
-					}
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileNewSequenceDiagram").PerformClick();
+					made.Add(((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram);
 				}
+			}, delegate(Form form)
+			{
+				if (form.Visible && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
+				{
+					// the template chooser: the first diagram
+					((ListBox)form.Controls[0]).SelectedIndex = 0;
+					((Button)form.AcceptButton).PerformClick();
+					return true;
+				}
+
+				NewItemDialog dialog = form as NewItemDialog;
+				if ((dialog != null) && dialog.Visible && (dialog.Tag == null))
+				{
+					dialog.Tag = ++dialogs;
+					dialog.BeginInvoke(new MethodInvoker(delegate
+					{
+						BindingFlags field = BindingFlags.NonPublic | BindingFlags.Instance;
+						((Button)typeof(NewItemDialog).GetField("selectTemplateButton", field).GetValue(dialog)).PerformClick();
+						((RadioButton)typeof(NewItemDialog).GetField("secondChoiceRadioButton", field).GetValue(dialog)).Checked = dialogs == 2;
+						((Button)dialog.AcceptButton).PerformClick();
+					}));
+					return true;
+				}
+				return false;
 			});
 
 			Assert.Equal(2, dialogs);
@@ -735,45 +649,33 @@ namespace Dalriza.Tests.Edit
 		/// </summary>
 		private static bool WithTwoLifelinesAndChangeElementTypeAnswered(Action<DiagramEditorForm, ElementView2, EditContext> steps)
 		{
-			bool ran = false;
 			bool chosen = false;
 			bool applied = false;
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				ElementView2 view = (ElementView2)window.ActiveMdiChild;
+				EditContext diagram = view.MainDiagram.Diagram;
+				AddLifelines(diagram, "Client", "Server");
+				steps(window, view, diagram);
+			}, delegate(Form form)
+			{
+				if (form.Visible && !chosen && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
 				{
-					if (form.Visible && !chosen && (form.Controls.Count > 0) && (form.Controls[0] is ListBox))
-					{
-						chosen = true;
-						((ListBox)form.Controls[0]).SelectedItem = "Return Message";
-						((Button)form.AcceptButton).PerformClick();
-						return;
-					}
-
-					ElementEditForm input = form as ElementEditForm;
-					if ((input != null) && input.Visible && !applied)
-					{
-						applied = true;
-						((Button)input.AcceptButton).PerformClick();
-						return;
-					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							EditContext diagram = view.MainDiagram.Diagram;
-							AddLifelines(diagram, "Client", "Server");
-							steps(window, view, diagram);
-							window.Close();
-						}));
-						return;
-					}
+					chosen = true;
+					((ListBox)form.Controls[0]).SelectedItem = "Return Message";
+					((Button)form.AcceptButton).PerformClick();
+					return true;
 				}
+
+				ElementEditForm input = form as ElementEditForm;
+				if ((input != null) && input.Visible && !applied)
+				{
+					applied = true;
+					((Button)input.AcceptButton).PerformClick();
+					return true;
+				}
+				return false;
 			});
 			return applied;
 		}
@@ -873,51 +775,39 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void OKOnATimersPageKeepsTheNameTypedWithNoErrorBox()
 		{
-			bool ran = false;
 			Form typedIn = null;
 			bool box = false;
 			TimerSet timer = null;
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				ElementView2 view = (ElementView2)window.ActiveMdiChild;
+				ObjectElement lifeline = new ObjectElement();
+				lifeline.Name = "Client";
+				view.MainDiagram.Diagram.AddHeaderElement(lifeline);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddTimerStart").PerformClick();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+				timer = (TimerSet)view.MainDiagram.Diagram.Body.SubElements[0];
+			}, delegate(Form form)
+			{
+				ElementEditForm input = form as ElementEditForm;
+				if ((input != null) && input.Visible)
 				{
-					ElementEditForm input = form as ElementEditForm;
-					if ((input != null) && input.Visible)
+					if (typedIn == null)
 					{
-						if (typedIn == null)
-						{
-							// clicked later: an error box waits inside the click
-							typedIn = input;
-							input.Controls.Find("nameComboEditor", true)[0].Text = "timeout";
-							input.BeginInvoke(new MethodInvoker(((Button)input.AcceptButton).PerformClick));
-						}
-						else if (CloseErrorBox(input))
-						{
-							box = true;
-							input.BeginInvoke(new MethodInvoker(((Button)input.CancelButton).PerformClick));
-						}
-						return;
+						// clicked later: an error box waits inside the click
+						typedIn = input;
+						input.Controls.Find("nameComboEditor", true)[0].Text = "timeout";
+						input.BeginInvoke(new MethodInvoker(((Button)input.AcceptButton).PerformClick));
 					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
+					else if (CloseErrorBox(input))
 					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							ObjectElement lifeline = new ObjectElement();
-							lifeline.Name = "Client";
-							view.MainDiagram.Diagram.AddHeaderElement(lifeline);
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddTimerStart").PerformClick();
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
-							timer = (TimerSet)view.MainDiagram.Diagram.Body.SubElements[0];
-							window.Close();
-						}));
-						return;
+						box = true;
+						input.BeginInvoke(new MethodInvoker(((Button)input.CancelButton).PerformClick));
 					}
+					return true;
 				}
+				return false;
 			});
 
 			Assert.False(box, "no error box");
@@ -927,63 +817,51 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void ARefusedLifelineOrTimerEditIsUndoneInTheDiagramOnCancel()
 		{
-			bool ran = false;
 			ArrayList typedIn = new ArrayList();
 			int boxes = 0;
 			int[] before = new int[2];
 			int[] after = new int[2];
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				ElementView2 view = (ElementView2)window.ActiveMdiChild;
+				ObjectElement client = new ObjectElement();
+				client.Name = "Client";
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddTimerStart").PerformClick();
+				DiagramElement[] edited = new DiagramElement[] {client, (DiagramElement)view.MainDiagram.Diagram.Body.SubElements[0]};
+				for (int i = 0; i < edited.Length; i++)
 				{
-					ElementEditForm input = form as ElementEditForm;
-					if ((input != null) && input.Visible)
-					{
-						if (!typedIn.Contains(input))
-						{
-							// an empty lifeline name, a timer on no lifeline: both refused with an error box
-							typedIn.Add(input);
-							input.Controls.Find(input.Page is TimerEditPanel ? "sourceComboEditor" : "mElementName", true)[0].Text = input.Page is TimerEditPanel ? "Nobody" : "";
-							input.BeginInvoke(new MethodInvoker(((Button)input.AcceptButton).PerformClick));
-						}
-						else if (CloseErrorBox(input))
-						{
-							boxes++;
-						}
-						else if (boxes == typedIn.Count)
-						{
-							((Button)input.CancelButton).PerformClick();
-						}
-						return;
-					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							ObjectElement client = new ObjectElement();
-							client.Name = "Client";
-							view.MainDiagram.Diagram.AddHeaderElement(client);
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddTimerStart").PerformClick();
-							DiagramElement[] edited = new DiagramElement[] {client, (DiagramElement)view.MainDiagram.Diagram.Body.SubElements[0]};
-							for (int i = 0; i < edited.Length; i++)
-							{
-								view.DiagramView.DiagramView.Clear();
-								before[i] = DarkIn(view, edited[i]);
-								view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(edited[i]));
-								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
-								view.DiagramView.DiagramView.Clear();
-								after[i] = DarkIn(view, edited[i]);
-							}
-							window.Close();
-						}));
-						return;
-					}
+					view.DiagramView.DiagramView.Clear();
+					before[i] = DarkIn(view, edited[i]);
+					view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(edited[i]));
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+					view.DiagramView.DiagramView.Clear();
+					after[i] = DarkIn(view, edited[i]);
 				}
+			}, delegate(Form form)
+			{
+				ElementEditForm input = form as ElementEditForm;
+				if ((input != null) && input.Visible)
+				{
+					if (!typedIn.Contains(input))
+					{
+						// an empty lifeline name, a timer on no lifeline: both refused with an error box
+						typedIn.Add(input);
+						input.Controls.Find(input.Page is TimerEditPanel ? "sourceComboEditor" : "mElementName", true)[0].Text = input.Page is TimerEditPanel ? "Nobody" : "";
+						input.BeginInvoke(new MethodInvoker(((Button)input.AcceptButton).PerformClick));
+					}
+					else if (CloseErrorBox(input))
+					{
+						boxes++;
+					}
+					else if (boxes == typedIn.Count)
+					{
+						((Button)input.CancelButton).PerformClick();
+					}
+					return true;
+				}
+				return false;
 			});
 
 			Assert.Equal(2, boxes);
@@ -994,50 +872,38 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void ALifelinesPageOffersTheClassifiersWithItsOwnChosenAndItsHeadShowsTheClassifier()
 		{
-			bool ran = false;
 			int offered = 0;
 			string chosen = null;
 			int shown = 0;
 			int hidden = 0;
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				ElementView2 view = (ElementView2)window.ActiveMdiChild;
+				ClassDefinition shop = new ClassDefinition("Shop");
+				window.ModelObject.AddChildNode(shop);
+				ObjectElement client = new ObjectElement();
+				client.Name = "Client";
+				client.Classifier = shop;
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(client));
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
+				view.DiagramView.DiagramView.Clear();
+				shown = DarkIn(view, client);
+				client.DisplayClassifierName = false;
+				hidden = DarkIn(view, client);
+			}, delegate(Form form)
+			{
+				ElementEditForm input = form as ElementEditForm;
+				if ((input != null) && input.Visible && (chosen == null))
 				{
-					ElementEditForm input = form as ElementEditForm;
-					if ((input != null) && input.Visible && (chosen == null))
-					{
-						ComboBox types = (ComboBox)input.Controls.Find("mElementType", true)[0];
-						offered = types.Items.Count;
-						chosen = types.Text;
-						((Button)input.CancelButton).PerformClick();
-						return;
-					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ElementView2 view = (ElementView2)window.ActiveMdiChild;
-							ClassDefinition shop = new ClassDefinition("Shop");
-							window.ModelObject.AddChildNode(shop);
-							ObjectElement client = new ObjectElement();
-							client.Name = "Client";
-							client.Classifier = shop;
-							view.MainDiagram.Diagram.AddHeaderElement(client);
-							view.DiagramView.DiagramView.Select(view.DiagramView.GetMatchingElementUI(client));
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewInputForm").PerformClick();
-							view.DiagramView.DiagramView.Clear();
-							shown = DarkIn(view, client);
-							client.DisplayClassifierName = false;
-							hidden = DarkIn(view, client);
-							window.Close();
-						}));
-						return;
-					}
+					ComboBox types = (ComboBox)input.Controls.Find("mElementType", true)[0];
+					offered = types.Items.Count;
+					chosen = types.Text;
+					((Button)input.CancelButton).PerformClick();
+					return true;
 				}
+				return false;
 			});
 
 			Assert.Equal(2, offered); // none, Shop

@@ -97,18 +97,23 @@ namespace Dalriza.Tests.Files
 			string keyPath = @"Software\Dalriza\Tests\" + Guid.NewGuid().ToString("N");
 			ProgramDriver.StartWithANewModel(keyPath);
 
-			bool ran = false;
 			bool? previewLandscape = null;
 			object exportOrientation = null;
-			EventHandler step = delegate
+			try
 			{
-				foreach (Form form in Application.OpenForms)
+				ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
+				{
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FilePageSetup").PerformClick();
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FilePrintPreview").PerformClick();
+					DiagramExporter exporter = (DiagramExporter)typeof(DiagramEditorForm).GetMethod("CreateExporter", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(window, null);
+					exportOrientation = exporter.GetOrientationOption();
+				}, delegate(Form form)
 				{
 					if ((form.Text == "Page Setup") && form.Visible)
 					{
 						((RadioButton)FindControl(form, "L&andscape")).Checked = true;
 						((Button)FindControl(form, "OK")).PerformClick();
-						return;
+						return true;
 					}
 
 					PrintPreviewDialog preview = form as PrintPreviewDialog;
@@ -116,29 +121,10 @@ namespace Dalriza.Tests.Files
 					{
 						previewLandscape = preview.Document.DefaultPageSettings.Landscape;
 						preview.Close();
-						return;
+						return true;
 					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						// The dialogs are modal: click later, so that the next steps answer them.
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FilePageSetup").PerformClick();
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FilePrintPreview").PerformClick();
-							DiagramExporter exporter = (DiagramExporter)typeof(DiagramEditorForm).GetMethod("CreateExporter", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(window, null);
-							exportOrientation = exporter.GetOrientationOption();
-							window.Close();
-						}));
-						return;
-					}
-				}
-			};
-			try
-			{
-				ProgramDriver.Run(step);
+					return false;
+				});
 			}
 			finally
 			{

@@ -225,53 +225,40 @@ namespace Dalriza.Tests.Shell
 		[Fact]
 		public void CustomizeKeyboardListsTheMenuCommandsAndTheRouterRunsAClickAndABoundKeyOnceEach()
 		{
-			bool ran = false;
 			System.Collections.Generic.List<string> listed = new System.Collections.Generic.List<string>();
 			float clickZoom = 0;
 			float zoom = 0;
 			string title = null;
 
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
+
+				// Zoom In clicked, then F6 bound to it in its context pressed in the active window's diagram
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewZoomIn").PerformClick();
+				clickZoom = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
+				CommandRouter router = CommandRouter.GetInstance();
+				CommandDefinition zoomIn = router.GetCommand((long)Dalriza.SDB.Commands.ViewZoomIn);
+				router.BindKeyContext(zoomIn.CommandId, Keys.F6, ((ActionNode)zoomIn.Contexts[0]).Level);
+				router.ReloadSchemes(false);
+				ProgramDriver.MarkActive(window);
+				Message key = Message.Create(window.ActiveMdiChild.Handle, 0x100, new IntPtr((int)Keys.F6), IntPtr.Zero);
+				((IMessageFilter)router).PreFilterMessage(ref key);
+				zoom = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
+			}, delegate(Form form)
+			{
+				KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
+				if ((dialog != null) && dialog.Visible && (listed.Count == 0))
 				{
-					KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
-					if ((dialog != null) && dialog.Visible && (listed.Count == 0))
+					title = dialog.Text;
+					foreach (ListViewItem item in dialog.CommandList.Items)
 					{
-						title = dialog.Text;
-						foreach (ListViewItem item in dialog.CommandList.Items)
-						{
-							listed.Add(item.Text + " " + item.SubItems[1].Text);
-						}
-						((Button)dialog.AcceptButton).PerformClick();
-						return;
+						listed.Add(item.Text + " " + item.SubItems[1].Text);
 					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						// the dialog is modal: click later, so that the next steps answer it
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
-
-							// Zoom In clicked, then F6 bound to it in its context pressed in the active window's diagram
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewZoomIn").PerformClick();
-							clickZoom = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
-							CommandRouter router = CommandRouter.GetInstance();
-							CommandDefinition zoomIn = router.GetCommand((long)Dalriza.SDB.Commands.ViewZoomIn);
-							router.BindKeyContext(zoomIn.CommandId, Keys.F6, ((ActionNode)zoomIn.Contexts[0]).Level);
-							router.ReloadSchemes(false);
-							ProgramDriver.MarkActive(window);
-							Message key = Message.Create(window.ActiveMdiChild.Handle, 0x100, new IntPtr((int)Keys.F6), IntPtr.Zero);
-							((IMessageFilter)router).PreFilterMessage(ref key);
-							zoom = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
-							window.Close();
-						}));
-						return;
-					}
+					((Button)dialog.AcceptButton).PerformClick();
+					return true;
 				}
+				return false;
 			});
 
 			Assert.Equal("Customize Keyboard", title);
@@ -320,16 +307,18 @@ namespace Dalriza.Tests.Shell
 		[Fact]
 		public void SendFeedbackOfTheHelpMenuOpensTheFeedbackFormWhichSendsItsReport()
 		{
-			bool ran = false;
 			bool sent = false;
 			string report = null;
 			StringWriter written = new StringWriter();
 			TextWriterTraceListener listener = new TextWriterTraceListener(written);
 			Trace.Listeners.Add(listener);
 
-			EventHandler step = delegate
+			try
 			{
-				foreach (Form form in Application.OpenForms)
+				ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
+				{
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "HelpSendFeedback").PerformClick();
+				}, delegate(Form form)
 				{
 					FeedbackForm feedback = form as FeedbackForm;
 					if ((feedback != null) && feedback.Visible && !sent)
@@ -343,27 +332,10 @@ namespace Dalriza.Tests.Shell
 								((Button)control).PerformClick();
 							}
 						}
-						return;
+						return true;
 					}
-
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						// the form is modal: click later, so that the next steps answer it
-						ran = true;
-						window.BeginInvoke(new MethodInvoker(delegate
-						{
-							ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "HelpSendFeedback").PerformClick();
-							window.Close();
-						}));
-						return;
-					}
-				}
-			};
-
-			try
-			{
-				ProgramDriver.Run(step);
+					return false;
+				});
 			}
 			finally
 			{
@@ -437,69 +409,57 @@ namespace Dalriza.Tests.Shell
 			string settings = Path.Combine(Path.GetTempPath(), "dalriza-keys-" + Guid.NewGuid().ToString("N"));
 			string xdg = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME");
 			Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", settings);
-			bool ran = false;
 			ArrayList listed = null;
 			float[] zooms = new float[3];
 
 			try
 			{
-				ProgramDriver.Run(delegate
+				ProgramDriver.RunCommand(delegate(DiagramEditorForm window)
 				{
-					foreach (Form form in Application.OpenForms)
+					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
+					ProgramDriver.MarkActive(window);
+					CommandRouter router = CommandRouter.GetInstance();
+					Message key = Message.Create(window.ActiveMdiChild.Handle, 0x100, new IntPtr((int)Keys.F7), IntPtr.Zero);
+					((IMessageFilter)router).PreFilterMessage(ref key);
+					zooms[0] = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
+					// as after a restart: the router on its base scheme alone, then the saved schemes loaded as at start
+					router.ActivateScheme(router.BaseScheme.GetName());
+					router.RemoveScheme("Custom");
+					((IMessageFilter)router).PreFilterMessage(ref key);
+					zooms[1] = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
+					router.Deserialize(File.ReadAllBytes(Path.Combine(settings, "Dalriza.Library.keys")));
+					((IMessageFilter)router).PreFilterMessage(ref key);
+					zooms[2] = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
+				}, delegate(Form form)
+				{
+					KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
+					if ((dialog != null) && dialog.Visible && (listed == null))
 					{
-						KeyboardMappingDialog dialog = form as KeyboardMappingDialog;
-						if ((dialog != null) && dialog.Visible && (listed == null))
+						// F7 pressed in the key box and assigned to Zoom Out, then to Zoom In, twice
+						foreach (string command in new string[] { "Zoom Out", "Zoom In", "Zoom In" })
 						{
-							// F7 pressed in the key box and assigned to Zoom Out, then to Zoom In, twice
-							foreach (string command in new string[] { "Zoom Out", "Zoom In", "Zoom In" })
-							{
-								foreach (ListViewItem item in dialog.CommandList.Items)
-								{
-									item.Selected = item.Text == command;
-								}
-								typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog.KeyBox, new object[] { new KeyEventArgs(Keys.F7) });
-								dialog.AssignButton.PerformClick();
-							}
-							listed = new ArrayList();
 							foreach (ListViewItem item in dialog.CommandList.Items)
 							{
-								foreach (string keys in item.SubItems[1].Text.Split(','))
+								item.Selected = item.Text == command;
+							}
+							typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(dialog.KeyBox, new object[] { new KeyEventArgs(Keys.F7) });
+							dialog.AssignButton.PerformClick();
+						}
+						listed = new ArrayList();
+						foreach (ListViewItem item in dialog.CommandList.Items)
+						{
+							foreach (string keys in item.SubItems[1].Text.Split(','))
+							{
+								if (keys.Trim() == "F7")
 								{
-									if (keys.Trim() == "F7")
-									{
-										listed.Add(item.Text);
-									}
+									listed.Add(item.Text);
 								}
 							}
-							((Button)dialog.AcceptButton).PerformClick();
-							return;
 						}
-
-						DiagramEditorForm window = form as DiagramEditorForm;
-						if ((window != null) && window.Visible && !ran)
-						{
-							ran = true;
-							window.BeginInvoke(new MethodInvoker(delegate
-							{
-								ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ToolsCustomizeKeyboard").PerformClick();
-								ProgramDriver.MarkActive(window);
-								CommandRouter router = CommandRouter.GetInstance();
-								Message key = Message.Create(window.ActiveMdiChild.Handle, 0x100, new IntPtr((int)Keys.F7), IntPtr.Zero);
-								((IMessageFilter)router).PreFilterMessage(ref key);
-								zooms[0] = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
-								// as after a restart: the router on its base scheme alone, then the saved schemes loaded as at start
-								router.ActivateScheme(router.BaseScheme.GetName());
-								router.RemoveScheme("Custom");
-								((IMessageFilter)router).PreFilterMessage(ref key);
-								zooms[1] = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
-								router.Deserialize(File.ReadAllBytes(Path.Combine(settings, "Dalriza.Library.keys")));
-								((IMessageFilter)router).PreFilterMessage(ref key);
-								zooms[2] = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
-								window.Close();
-							}));
-							return;
-						}
+						((Button)dialog.AcceptButton).PerformClick();
+						return true;
 					}
+					return false;
 				});
 			}
 			finally

@@ -106,5 +106,42 @@ namespace Dalriza.Tests.Shell
 				timer.Dispose();
 			}
 		}
+
+		/// <summary>
+		/// Runs the program; once its window shows, runs the command on it later, so that the modal dialogs the command
+		/// opens can be answered, then closes the window. Until then each step hands every other shown form to answer,
+		/// which tells whether it answered it (the step then ends).
+		/// </summary>
+		public static void RunCommand(Action<DiagramEditorForm> command, Func<Form, bool> answer)
+		{
+			bool ran = false;
+			Run(delegate
+			{
+				foreach (Form form in new ArrayList(Application.OpenForms))
+				{
+					if (!form.Visible)
+					{
+						continue;
+					}
+					if (answer(form))
+					{
+						return;
+					}
+
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && !ran)
+					{
+						ran = true;
+						window.BeginInvoke(new MethodInvoker(delegate
+						{
+							command(window);
+							window.Close();
+						}));
+						return;
+					}
+				}
+			});
+			Xunit.Assert.True(ran);
+		}
 	}
 }
