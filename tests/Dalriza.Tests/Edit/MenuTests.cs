@@ -75,23 +75,12 @@ namespace Dalriza.Tests.Edit
 		/// </summary>
 		private static void WithTheDiagramWindow(Action<DiagramEditorForm, ElementView2> step)
 		{
-			bool ran = false;
-			ProgramDriver.Run(delegate
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
-				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						step(window, (ElementView2)window.ActiveMdiChild);
-						window.Close();
-						return;
-					}
-				}
+				step(window, (ElementView2)window.ActiveMdiChild);
 			});
-			Assert.True(ran);
 		}
+
 
 		/// <summary>Puts the action on a new lifeline of the diagram and selects it.</summary>
 		private static void AddSelected(ElementView2 view, ActionElement action)

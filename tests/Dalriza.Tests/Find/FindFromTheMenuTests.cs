@@ -30,62 +30,53 @@ namespace Dalriza.Tests.Find
 			return (T)owner.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(owner);
 		}
 
+		/// <summary>Clicks the menu tool and returns the search window it opens.</summary>
+		private static SearchReplaceForm OpenSearch(DiagramEditorForm window, string tool)
+		{
+			ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, tool).PerformClick();
+			SearchReplaceForm search = null;
+			foreach (Form open in Application.OpenForms)
+			{
+				if (open is SearchReplaceForm)
+				{
+					search = (SearchReplaceForm)open;
+				}
+			}
+			return search;
+		}
+
 		[Fact]
 		public void GoingToAMatchOpensItsDiagramAndSelectsTheElement()
 		{
-			bool ran = false;
 			bool selected = false;
 			int matches = 0;
-			EventHandler step = delegate
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
-				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window == null) || !window.Visible || ran)
-					{
-						continue;
-					}
-					ran = true;
+				ActionItem node = (ActionItem)window.ModelObject.ChildNodes[0];
+				ObjectElement client = new ObjectElement();
+				client.Name = "Client";
+				node.Diagram.AddHeaderElement(client);
+				ActionElement action = new ActionElement();
+				action.Name = "check order";
+				action.Source = client;
+				node.Diagram.AddBodyElement(action);
+				window.ModelObject.FireUpdateEvent(null, Dalriza.SDB.ModelUpdateEventType.StructuralChange, 0);
+				Application.DoEvents();
 
-					ActionItem node = (ActionItem)window.ModelObject.ChildNodes[0];
-					ObjectElement client = new ObjectElement();
-					client.Name = "Client";
-					node.Diagram.AddHeaderElement(client);
-					ActionElement action = new ActionElement();
-					action.Name = "check order";
-					action.Source = client;
-					node.Diagram.AddBodyElement(action);
-					window.ModelObject.FireUpdateEvent(null, Dalriza.SDB.ModelUpdateEventType.StructuralChange, 0);
-					Application.DoEvents();
+				SearchReplaceForm search = OpenSearch(window, "EditFind");
+				Field<OptionComboEditor>(search, "m_pStringTextBox").Text = "order";
+				Field<Button>(search, "m_pFindButton").PerformClick();
+				matches = Field<ListView>(search, "lvAttributes").Items.Count;
+				Field<Button>(search, "btFind").PerformClick();
+				Application.DoEvents();
 
-					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditFind").PerformClick();
-					SearchReplaceForm search = null;
-					foreach (Form open in Application.OpenForms)
-					{
-						if (open is SearchReplaceForm)
-						{
-							search = (SearchReplaceForm)open;
-						}
-					}
-					Field<OptionComboEditor>(search, "m_pStringTextBox").Text = "order";
-					Field<Button>(search, "m_pFindButton").PerformClick();
-					matches = Field<ListView>(search, "lvAttributes").Items.Count;
-					Field<Button>(search, "btFind").PerformClick();
-					Application.DoEvents();
+				ElementView2 view = (ElementView2)window.ActiveMdiChild;
+				DiagramElementUI actionView = view.DiagramView.GetMatchingElementUI(action);
+				selected = (actionView != null) && view.DiagramView.DiagramView.Contains(actionView);
 
-					ElementView2 view = (ElementView2)window.ActiveMdiChild;
-					DiagramElementUI actionView = view.DiagramView.GetMatchingElementUI(action);
-					selected = (actionView != null) && view.DiagramView.DiagramView.Contains(actionView);
+				search.Close();
+			});
 
-					search.Close();
-					window.Close();
-					return;
-				}
-			};
-
-			Dalriza.Tests.Shell.ProgramDriver.Run(step);
-
-			Assert.True(ran);
 			Assert.Equal(1, matches);
 			Assert.True(selected);
 		}
@@ -93,58 +84,34 @@ namespace Dalriza.Tests.Find
 		[Fact]
 		public void AfterCloseUndoTakesBackTheDialogsReplacementsInOneStepAndLeavesTheOlderEdit()
 		{
-			bool ran = false;
 			string replaced = null;
 			string undone = null;
 			int actions = 0;
-			EventHandler step = delegate
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
-				foreach (Form form in Application.OpenForms)
-				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window == null) || !window.Visible || ran)
-					{
-						continue;
-					}
-					ran = true;
+				// the older edit: an action added from the Diagram menu
+				ElementView2 view = (ElementView2)window.ActiveMdiChild;
+				ObjectElement client = new ObjectElement();
+				client.Name = "Client";
+				view.MainDiagram.Diagram.AddHeaderElement(client);
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+				ActionElement action = (ActionElement)view.MainDiagram.Diagram.Body.SubElements[0];
+				action.Name = "check order and order more";
 
-					// the older edit: an action added from the Diagram menu
-					ElementView2 view = (ElementView2)window.ActiveMdiChild;
-					ObjectElement client = new ObjectElement();
-					client.Name = "Client";
-					view.MainDiagram.Diagram.AddHeaderElement(client);
-					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
-					ActionElement action = (ActionElement)view.MainDiagram.Diagram.Body.SubElements[0];
-					action.Name = "check order and order more";
+				SearchReplaceForm search = OpenSearch(window, "EditReplace");
+				Field<OptionComboEditor>(search, "m_pStringTextBox").Text = "order";
+				Field<Button>(search, "m_pFindButton").PerformClick();
+				Field<OptionComboEditor>(search, "m_pReplaceComboEditor").Text = "stock";
+				Field<Button>(search, "btReplaceAll").PerformClick();
+				replaced = action.Name;
+				Field<Button>(search, "btClose").PerformClick();
+				Application.DoEvents();
 
-					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditReplace").PerformClick();
-					SearchReplaceForm search = null;
-					foreach (Form open in Application.OpenForms)
-					{
-						if (open is SearchReplaceForm)
-						{
-							search = (SearchReplaceForm)open;
-						}
-					}
-					Field<OptionComboEditor>(search, "m_pStringTextBox").Text = "order";
-					Field<Button>(search, "m_pFindButton").PerformClick();
-					Field<OptionComboEditor>(search, "m_pReplaceComboEditor").Text = "stock";
-					Field<Button>(search, "btReplaceAll").PerformClick();
-					replaced = action.Name;
-					Field<Button>(search, "btClose").PerformClick();
-					Application.DoEvents();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
+				undone = action.Name;
+				actions = view.MainDiagram.Diagram.Body.SubElements.Count;
+			});
 
-					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditUndo").PerformClick();
-					undone = action.Name;
-					actions = view.MainDiagram.Diagram.Body.SubElements.Count;
-					window.Close();
-					return;
-				}
-			};
-
-			Dalriza.Tests.Shell.ProgramDriver.Run(step);
-
-			Assert.True(ran);
 			Assert.Equal("check stock and stock more", replaced);
 			Assert.Equal("check order and order more", undone);
 			Assert.Equal(1, actions);

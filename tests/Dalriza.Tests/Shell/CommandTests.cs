@@ -23,40 +23,16 @@ namespace Dalriza.Tests.Shell
 			Registry.CurrentUser.DeleteSubKeyTree(m_keyPath, false);
 		}
 
-		/// <summary>Runs the program up to its main window, hands the window to act, closes it.</summary>
-		private static bool RunWithTheMainWindow(Action<DiagramEditorForm> act)
-		{
-			bool ran = false;
-			EventHandler step = delegate
-			{
-				foreach (Form form in Application.OpenForms)
-				{
-					DiagramEditorForm window = form as DiagramEditorForm;
-					if ((window != null) && window.Visible && !ran)
-					{
-						ran = true;
-						act(window);
-						window.Close();
-						return;
-					}
-				}
-			};
-
-			ProgramDriver.Run(step);
-
-			return ran;
-		}
-
 		[Fact]
 		public void AZoomCommandOfTheMenuReachesTheActiveDiagramView()
 		{
 			float zoom = 0;
 
-			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "ViewZoom200").PerformClick();
 				zoom = ((ElementView2)window.ActiveMdiChild).DiagramView.Zoom;
-			}));
+			});
 
 			Assert.Equal(2f, zoom);
 		}
@@ -68,7 +44,7 @@ namespace Dalriza.Tests.Shell
 			DiagramModel newModel = null;
 			DiagramModel model = null;
 
-			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
 				model = window.ModelObject;
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileNewBlankSystem").PerformClick();
@@ -76,7 +52,7 @@ namespace Dalriza.Tests.Shell
 				DiagramEditorForm opened = (DiagramEditorForm)ErrorReporter.Instance.ModelForms[1];
 				newModel = opened.ModelObject;
 				opened.Close();
-			}));
+			});
 
 			Assert.Equal(2, windows);
 			Assert.NotSame(model, newModel);
@@ -88,14 +64,14 @@ namespace Dalriza.Tests.Shell
 			ModelNode diagram = null;
 			ActionItem opened = null;
 
-			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
 				diagram = window.ModelObject.ChildNodes[0];
 				window.ActiveMdiChild.Close();
 				window.ModelTreeView.SetActiveNode(diagram, true);
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "FileOpenItem").PerformClick();
 				opened = ((ElementView2)window.ActiveMdiChild).MainDiagram;
-			}));
+			});
 
 			Assert.Same(diagram, opened);
 		}
@@ -108,7 +84,7 @@ namespace Dalriza.Tests.Shell
 
 			try
 			{
-				Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+				ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 				{
 					DiagramModel saved = new DiagramModel();
 					saved.ChildNodes[0].Name = "Ordering";
@@ -120,7 +96,7 @@ namespace Dalriza.Tests.Shell
 					DiagramEditorForm opened = (DiagramEditorForm)ErrorReporter.Instance.ModelForms[1];
 					openedName = opened.ModelObject.ChildNodes[0].Name;
 					opened.Close();
-				}));
+				});
 			}
 			finally
 			{
@@ -207,7 +183,7 @@ namespace Dalriza.Tests.Shell
 		{
 			Form owner = null;
 
-			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "HelpGettingStarted").PerformClick();
 				foreach (Form form in Application.OpenForms)
@@ -217,7 +193,7 @@ namespace Dalriza.Tests.Shell
 						owner = form.Owner;
 					}
 				}
-			}));
+			});
 
 			Assert.IsType<DiagramEditorForm>(owner);
 		}
@@ -279,7 +255,7 @@ namespace Dalriza.Tests.Shell
 			ArrayList tree = new ArrayList();
 			int classifiers = 0;
 
-			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
 				EditContext diagram = ((ElementView2)window.ActiveMdiChild).MainDiagram.Diagram;
 				diagram.AddHeaderElement(customer);
@@ -295,7 +271,7 @@ namespace Dalriza.Tests.Shell
 					tree.Add(node.Text);
 				}
 				classifiers = window.ModelObject.GetClassifierList().Count;
-			}));
+			});
 
 			Assert.Equal("Customer", customer.Classifier.ClassifierName);
 			Assert.Equal(new string[] { "Pay" }, customer.Classifier.GetActionNames());
@@ -354,7 +330,7 @@ namespace Dalriza.Tests.Shell
 			string shown = null;
 			string caption = null;
 
-			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
 				ModelNode diagram = window.ModelObject.ChildNodes[0];
 				window.ModelTreeView.SetActiveNode(diagram, true);
@@ -370,7 +346,7 @@ namespace Dalriza.Tests.Shell
 				name = diagram.Name;
 				shown = window.ModelTreeView.SelectedNode.Text;
 				caption = window.ActiveMdiChild.Text;
-			}));
+			});
 
 			Assert.True(editing, "the tree edits the node's name in place");
 			Assert.Equal("Checkout", name);
@@ -383,7 +359,7 @@ namespace Dalriza.Tests.Shell
 		{
 			string[] texts = null;
 
-			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
 				// the mouse over the diagram's tab, and the tab strip's context menu pops up
 				Form diagram = window.ActiveMdiChild;
@@ -397,7 +373,7 @@ namespace Dalriza.Tests.Shell
 						texts = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(System.Linq.Enumerable.Cast<MenuItem>(strip.ContextMenu.MenuItems), item => item.Text));
 					}
 				}
-			}));
+			});
 
 			Assert.Equal(new string[] { "Close" }, texts);
 		}
@@ -481,7 +457,7 @@ namespace Dalriza.Tests.Shell
 			bool editing = false;
 			string name = null;
 
-			Assert.True(RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
 			{
 				// the diagram's node selected in the tree as its tab's activation selects it, the focus in the diagram
 				window.ModelTreeView.SetActiveNode(window.ModelObject.ChildNodes[0], true);
@@ -495,7 +471,7 @@ namespace Dalriza.Tests.Shell
 				}
 				node.EndEdit(false);
 				name = window.ModelObject.ChildNodes[0].Name;
-			}));
+			});
 
 			Assert.True(editing, "the Diagrams tree edits the active diagram's name in place");
 			Assert.Equal("Checkout", name);

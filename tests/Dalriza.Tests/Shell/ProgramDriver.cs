@@ -107,6 +107,27 @@ namespace Dalriza.Tests.Shell
 			}
 		}
 
+		/// <summary>Runs the program up to its main window, hands the window to act, closes it.</summary>
+		public static void RunWithTheMainWindow(Action<DiagramEditorForm> act)
+		{
+			bool ran = false;
+			Run(delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					DiagramEditorForm window = form as DiagramEditorForm;
+					if ((window != null) && window.Visible && !ran)
+					{
+						ran = true;
+						act(window);
+						window.Close();
+						return;
+					}
+				}
+			});
+			Xunit.Assert.True(ran);
+		}
+
 		/// <summary>
 		/// Runs the program; once its window shows, runs the command on it later, so that the modal dialogs the command
 		/// opens can be answered, then closes the window. Until then each step hands every other shown form to answer,
