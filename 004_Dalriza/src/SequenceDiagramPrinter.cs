@@ -201,7 +201,8 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 
 	/// <summary>
 	/// The diagram is cut into pages: as many columns of pages as its width needs, and a row of pages
-	/// for each slot of the body, the part of it that fits on a page between the heads and the footer.
+	/// for each slot of the body, the part of it that fits on a page between the heads and the footer,
+	/// ending between two of its flow elements.
 	/// </summary>
 	protected override int ComputeTotalPageCount(PrintDocument document)
 	{
@@ -210,11 +211,20 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
 		// The footer's room under the slot: its height and gap as DrawFooter measures them, unzoomed.
 		int footer = (int)(((int)(CurrentGraphics.MeasureString(Diagram.GetPageNumberDisplay(1, 1), DefaultDiagramFont).Height + 1) + 5) / ScaleFactor.Height);
 		int slot = Math.Max(1, pageSize.Height - m_diagramBodyPrinter.Bounds.Top - footer);
-		int rows = Math.Max(1, (this.Rectangle.Bottom - m_diagramBodyPrinter.Bounds.Top + slot - 1) / slot);
+		int rows = 0;
 		this.BodyPrintInfo = new SlotList();
-		for (int row = 0; row < rows; row++)
+		for (int y = m_diagramBodyPrinter.Bounds.Top; rows == 0 || y < this.Rectangle.Bottom; rows++)
 		{
-			this.BodyPrintInfo.Add(0, m_diagramBodyPrinter.Bounds.Top + row * slot, this.Rectangle.Width, slot, row, true, false);
+			// The slot ends above the first flow element (a message with its label) that would cross its bottom.
+			int height = slot;
+			foreach (DiagramElementUI child in m_diagramBodyPrinter.SubElementUIs)
+			{
+				FlowElementUI flow = child as FlowElementUI;
+				if (flow != null && flow.IsDisplayable && !flow.IsFreeLayout && flow.Bounds.Top > y && flow.Bounds.Bottom > y + slot)
+					height = Math.Min(height, flow.Bounds.Top - y);
+			}
+			this.BodyPrintInfo.Add(0, y, this.Rectangle.Width, height, rows, true, false);
+			y += height;
 		}
 		this.PrintSize = new Size(columns, rows);
 		return columns * rows;

@@ -286,7 +286,7 @@ namespace Dalriza.Tests.Files
 			}
 
 			// On each page the footer (the lowest rows with ink) has white above it, not the body's
-			// lifelines running into it; and each of the 41 arrows is on one page.
+			// lifelines running into it; and each of the 41 arrows is on one page, on the page of its label.
 			string[] pages = Directory.GetFiles(m_folder, "Ordering Page *.png");
 			Assert.True(pages.Length > 1, pages.Length + " pages");
 			int arrows = 0;
@@ -313,6 +313,19 @@ namespace Dalriza.Tests.Files
 					while ((top > 0) && (longest[top - 1] > 0))
 						top--;
 					Assert.True(bottom - top < 30, Path.GetFileName(path) + ": the footer runs into the body (rows " + top + " to " + bottom + ")");
+					// Below the page's last arrow the middle of the arrow's span stays white down to the
+					// footer: no label is left there for an arrow on the next page.
+					int arrow = top;
+					while (longest[arrow] <= 150)
+						arrow--;
+					int right = page.Width - 1;
+					while (page.GetPixel(right, arrow).GetBrightness() >= 0.5f)
+						right--;
+					for (int y = arrow + 1; y < top; y++)
+					{
+						for (int x = right - longest[arrow] * 3 / 4; x < right - longest[arrow] / 4; x++)
+							Assert.True(page.GetPixel(x, y).GetBrightness() >= 0.5f, Path.GetFileName(path) + ": a label below the last arrow, at row " + y);
+					}
 				}
 			}
 			Assert.Equal(41, arrows);
