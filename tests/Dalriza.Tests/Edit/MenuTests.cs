@@ -1218,6 +1218,11 @@ namespace Dalriza.Tests.Edit
 						}
 					}
 					window.ModelTreeView.SelectedNode.EndEdit(true);
+					// the Name box of a classifier's editor, a tab of its own
+					ClassDefinition classifier = new ClassDefinition("Server");
+					window.ModelObject.AddChildNode(classifier);
+					window.SelectFindObject(classifier, null);
+					press((Control)typeof(ModelElementForm).GetField("m_txtName", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(window.ActiveMdiChild));
 				}
 				finally
 				{
@@ -1227,7 +1232,7 @@ namespace Dalriza.Tests.Edit
 				cut = view.DiagramView.CutElements.Count;
 			});
 
-			Assert.Equal(new object[] {false, false, false, false, false, false, false, false, false, false, false, false}, handled.ToArray());
+			Assert.Equal(new object[] {false, false, false, false, false, false, false, false, false, false, false, false, false, false, false, false, false, false}, handled.ToArray());
 			Assert.Equal(new object[] {action}, afterKeys.ToArray());
 			Assert.Equal(0, cut);
 		}
