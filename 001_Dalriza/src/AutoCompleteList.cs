@@ -106,7 +106,8 @@ public class AutoCompleteList : ListBox
 
 	protected override void OnMouseMove(MouseEventArgs e)
 	{
-		hasMouseActivity = true;
+		// A move that reaches the list once it closed (Mono sends one after the click that picks) is no use of it.
+		hasMouseActivity = Parent != null;
 		int index = IndexFromPoint(e.Location);
 		if (index >= 0 && index != SelectedIndex)
 			SelectedIndex = index;

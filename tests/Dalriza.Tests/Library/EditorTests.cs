@@ -187,5 +187,33 @@ namespace Dalriza.Tests.Library
 				form.Close();
 			}
 		}
+
+		[Fact]
+		public void AfterAMousePickTheAutoCompleteComboSuggestsAgain()
+		{
+			using (Form form = new Form())
+			using (AutoCompleteComboEditor combo = new AutoCompleteComboEditor())
+			{
+				ShowBesideATextBox(form, combo);
+				combo.Text = "nan";
+
+				// The mouse over the second suggestion, a click on it, then the move Mono sends the closed list.
+				ListBox list = (ListBox)typeof(AutoCompleteComboEditor).GetField("autoList", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(combo);
+				MethodInfo onMouseMove = typeof(Control).GetMethod("OnMouseMove", BindingFlags.Instance | BindingFlags.NonPublic);
+				MouseEventArgs over = new MouseEventArgs(MouseButtons.None, 0, 2, list.GetItemRectangle(1).Y + 2, 0);
+				onMouseMove.Invoke(list, new object[] { over });
+				typeof(Control).GetMethod("OnClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(list, new object[] { EventArgs.Empty });
+				Assert.Equal("Ananas", combo.Text);
+				onMouseMove.Invoke(list, new object[] { over });
+
+				// "an" typed over the picked text, through the combo's window procedure, as from the keyboard
+				combo.SelectAll();
+				MethodInfo wndProc = typeof(Control).GetMethod("WndProc", BindingFlags.Instance | BindingFlags.NonPublic);
+				foreach (char typed in "an")
+					wndProc.Invoke(combo, new object[] { Message.Create(combo.Handle, 0x102, new IntPtr(typed), IntPtr.Zero) });
+				Assert.True(DropDownManager.IsDroppedDown(combo));
+				form.Close();
+			}
+		}
 	}
 }
