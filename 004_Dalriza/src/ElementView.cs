@@ -9,6 +9,7 @@ using Dalriza.SDB;
 public class ElementView : LayoutElement
 {
 	private string m_text = string.Empty;
+	private string m_lines = string.Empty;
 	private HAlign m_alignment = HAlign.Default;
 	private bool m_wrap = true;
 
@@ -45,6 +46,7 @@ public class ElementView : LayoutElement
 					? graphics.MeasureString(text, f, preferredWidth, CreateFormat())
 					: graphics.MeasureString(text, f, new PointF(0, 0), CreateFormat());
 				size = new Size((int)Math.Ceiling(measured.Width), (int)Math.Ceiling(measured.Height));
+				m_lines = wrap && preferredWidth > 0 ? BreakLines(graphics, f, preferredWidth) : m_text;
 			}
 		}
 		finally
@@ -68,9 +70,36 @@ public class ElementView : LayoutElement
 			return;
 		using (Font f = CreateFont(font))
 		using (SolidBrush brush = new SolidBrush(font == null || font.Color.IsEmpty ? Color.Black : font.Color))
+		using (StringFormat format = CreateFormat())
 		{
-			graphics.DrawString(m_text, f, brush, new RectangleF(diagramRectangle.X, diagramRectangle.Y, diagramRectangle.Width + 1, diagramRectangle.Height + 1), CreateFormat());
+			format.FormatFlags |= StringFormatFlags.NoWrap;
+			graphics.DrawString(m_lines, f, brush, new RectangleF(diagramRectangle.X, diagramRectangle.Y, diagramRectangle.Width + 1, diagramRectangle.Height + 1), format);
 		}
+	}
+
+	/// <summary>
+	/// The text with a line break wherever the measure wrapped it at the width: a scaled font, whose
+	/// glyphs may draw wider, then keeps the measured lines instead of wrapping them again.
+	/// </summary>
+	private string BreakLines(Graphics graphics, Font font, int width)
+	{
+		string lines = string.Empty;
+		string rest = m_text;
+		SizeF oneLine = new SizeF(width, graphics.MeasureString(" ", font, new PointF(0, 0), CreateFormat()).Height);
+		while (rest.Length > 0)
+		{
+			int fitted, filled;
+			graphics.MeasureString(rest, font, oneLine, CreateFormat(), out fitted, out filled);
+			string line = rest.Substring(0, Math.Max(1, fitted));
+			rest = rest.Substring(line.Length);
+			if (!line.EndsWith("\n") && rest.Length > 0)
+			{
+				line = line.TrimEnd(' ') + "\n";
+				rest = rest.TrimStart(' ');
+			}
+			lines += line;
+		}
+		return lines;
 	}
 
 	/// <summary>

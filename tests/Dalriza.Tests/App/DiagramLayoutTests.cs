@@ -129,6 +129,51 @@ namespace Dalriza.Tests.App
 			}
 		}
 
+		/// <summary>
+		/// The width of the ink of the message's label (above its line) as the view paints it at its zoom.
+		/// </summary>
+		private int LabelInkWidth(DiagramView2 view)
+		{
+			Rectangle area = view.GetMatchingElementUI(m_call).DiagramRectangle;
+			using (Bitmap bitmap = new Bitmap(view.Width, view.Height))
+			{
+				view.DrawToBitmap(bitmap, new Rectangle(Point.Empty, bitmap.Size));
+				int left = int.MaxValue, right = -1;
+				for (int y = (int)(area.Top * view.Zoom); y < area.Bottom * view.Zoom; y++)
+				{
+					int first = int.MaxValue, last = -1;
+					for (int x = (int)((area.Left + 3) * view.Zoom); x < (area.Right - 15) * view.Zoom; x++)
+					{
+						if (bitmap.GetPixel(x, y).GetBrightness() < 0.5f)
+						{
+							first = Math.Min(first, x);
+							last = x;
+						}
+					}
+					if (last - first > area.Width * view.Zoom / 2)
+						break;
+					left = Math.Min(left, first);
+					right = Math.Max(right, last);
+				}
+				return right - left;
+			}
+		}
+
+		[Fact]
+		public void AMessagesLabelIsPaintedWholeAtAZoomAboveAHundredPercent()
+		{
+			EditContext diagram = BuildDiagram();
+			using (DiagramView2 view = new DiagramView2())
+			{
+				view.Size = new Size(1000, 600);
+				view.Diagram = diagram;
+				int whole = LabelInkWidth(view);
+				view.MouseWheelZoom(2, 2);
+				int zoomed = LabelInkWidth(view);
+				Assert.True(zoomed >= whole * view.Zoom - 2, "\"placeOrder\" is " + whole + " pixels wide at 100 %, " + zoomed + " at " + view.Zoom * 100 + " %");
+			}
+		}
+
 		[Fact]
 		public void DeletingALifelineFromTheWindowRemovesTheElementsThatRunToIt()
 		{
