@@ -20,7 +20,7 @@ public class ElementView : LayoutElement
 	public string Text
 	{
 		get {return m_text;}
-		set {m_text = value == null ? string.Empty : value;}
+		set {m_text = value == null ? string.Empty : value; m_lines = m_text;}
 	}
 
 	/// <summary>
