@@ -47,6 +47,19 @@ namespace Dalriza.Tests.Files
 			Directory.Delete(m_folder, true);
 		}
 
+		/// <summary>Adds call messages step0, step1... from Client to Server to the diagram's body.</summary>
+		private void AddCalls(int count)
+		{
+			for (int i = 0; i < count; i++)
+			{
+				CallMessage call = new CallMessage();
+				call.Text = "step" + i;
+				call.Source = m_node.Diagram.FindElementData("Client");
+				call.Destination = m_node.Diagram.FindElementData("Server");
+				m_node.Diagram.AddBodyElement(call);
+			}
+		}
+
 		/// <summary>
 		/// Exports the diagram; false where no printer is installed: the diagram is laid out on a
 		/// printer's pages, and with none (no print queue under Mono) the export ends in the printer
@@ -227,14 +240,7 @@ namespace Dalriza.Tests.Files
 			{
 				return; // the export needs a printer (.ci/run makes one)
 			}
-			for (int i = 0; i < 30; i++)
-			{
-				CallMessage call = new CallMessage();
-				call.Text = "step" + i;
-				call.Source = m_node.Diagram.FindElementData("Client");
-				call.Destination = m_node.Diagram.FindElementData("Server");
-				m_node.Diagram.AddBodyElement(call);
-			}
+			AddCalls(30);
 			ActionItem shipping = new ActionItem("Shipping");
 			m_model.AddChildNode(shipping);
 			DiagramExporter exporter = new DiagramExporter(m_model);
@@ -271,14 +277,7 @@ namespace Dalriza.Tests.Files
 		[Fact]
 		public void OnEachPageOfATallDiagramTheFooterStandsBelowTheBodyAndNoMessageIsLost()
 		{
-			for (int i = 0; i < 40; i++)
-			{
-				CallMessage call = new CallMessage();
-				call.Text = "step" + i;
-				call.Source = m_node.Diagram.FindElementData("Client");
-				call.Destination = m_node.Diagram.FindElementData("Server");
-				m_node.Diagram.AddBodyElement(call);
-			}
+			AddCalls(40);
 			using (PngPageExporter png = new PngPageExporter(m_folder))
 			{
 				if (!Export(png))
