@@ -85,11 +85,12 @@ public class ElementView : LayoutElement
 	{
 		string lines = string.Empty;
 		string rest = m_text;
-		SizeF oneLine = new SizeF(width, graphics.MeasureString(" ", font, new PointF(0, 0), CreateFormat()).Height);
+		StringFormat format = CreateFormat();
+		SizeF oneLine = new SizeF(width, graphics.MeasureString(" ", font, new PointF(0, 0), format).Height);
 		while (rest.Length > 0)
 		{
 			int fitted, filled;
-			graphics.MeasureString(rest, font, oneLine, CreateFormat(), out fitted, out filled);
+			graphics.MeasureString(rest, font, oneLine, format, out fitted, out filled);
 			string line = rest.Substring(0, Math.Max(1, fitted));
 			rest = rest.Substring(line.Length);
 			if (!line.EndsWith("\n") && rest.Length > 0)
