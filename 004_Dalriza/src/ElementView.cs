@@ -20,7 +20,12 @@ public class ElementView : LayoutElement
 	public string Text
 	{
 		get {return m_text;}
-		set {m_text = value == null ? string.Empty : value; m_lines = m_text;}
+		set
+		{
+			string text = value == null ? string.Empty : value;
+			if (text != m_text)
+				m_text = m_lines = text;
+		}
 	}
 
 	/// <summary>

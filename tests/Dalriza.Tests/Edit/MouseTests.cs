@@ -148,5 +148,46 @@ namespace Dalriza.Tests.Edit
 				Assert.True(after.Height > before.Height + 20, before + " -> " + after);
 			}
 		}
+	
+
+		[Fact]
+		public void ANoteMadeNarrowByDraggingItsEdgeIsPaintedOnMoreThanOneLine()
+		{
+			DiagramModel model = new DiagramModel();
+			ActionItem node = new ActionItem("Order");
+			model.AddChildNode(node);
+			FreeNote note = new FreeNote();
+			note.Text = "The order is kept for thirty minutes while the payment gateway confirms the card; after that the reserved items return to stock.";
+			node.Diagram.AddBodyElement(note);
+
+			using (ElementView2 window = new ElementView2(node))
+			using (Bitmap bitmap = new Bitmap(800, 400))
+			{
+				DiagramView2 view = window.DiagramView;
+				view.Size = bitmap.Size;
+				Rectangle box = view.GetMatchingElementUI(note).DiagramRectangle;
+				Point edge = view.ConvertLogicalToClient(new Point(box.Right - 2, box.Top + box.Height / 2));
+				Point to = new Point(edge.X - (box.Width - 130) / 2, edge.Y);
+				Mouse(view, "OnMouseDown", edge);
+				Mouse(view, "OnMouseMove", new Point(edge.X - 10, edge.Y));
+				Mouse(view, "OnMouseMove", to);
+				Mouse(view, "OnMouseUp", to);
+				box = view.GetMatchingElementUI(note).DiagramRectangle;
+				view.DrawToBitmap(bitmap, new Rectangle(Point.Empty, bitmap.Size));
+
+				int lines = 0;
+				bool inked = false;
+				for (int y = box.Top + 3; y < box.Bottom - 3; y++)
+				{
+					bool ink = false;
+					for (int x = box.Left + 3; x < box.Right - 3 && !ink; x++)
+						ink = bitmap.GetPixel(x, y).GetBrightness() < 0.5f;
+					if (ink && !inked)
+						lines++;
+					inked = ink;
+				}
+				Assert.True(lines > 1, "the note's " + box.Width + " pixels wide box shows " + lines + " line(s)");
+			}
+		}
 	}
 }
