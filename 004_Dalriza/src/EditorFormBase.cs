@@ -114,13 +114,11 @@ public abstract class EditorFormBase : Form
 		m_savingFormData = begin;
 	}
 
+	/// <summary>Each change shows in the caption (a name box's text), not only the first.</summary>
 	protected void SetDirty(bool dirty)
 	{
-		if (m_isDirty != dirty)
-		{
-			m_isDirty = dirty;
-			UpdateCaption();
-		}
+		m_isDirty = dirty;
+		UpdateCaption();
 	}
 
 	private void HookChanges(Control parent)

@@ -51,10 +51,11 @@ namespace Dalriza.Tests.Find
 				Assert.Equal("amount", attributes.Text);
 				Assert.Equal(7, Field<ActiproSoftware.UIStudio.TabStrip.TabStrip>(form, "m_editorTabStrip").TabPages.Count);
 
-				Field<TextBox>(form, "m_txtName").Text = "OrderServer";
 				Field<TextBox>(form, "m_txtDetailsMessage").Text = "placeOrder\ncancelOrder";
 				attributes.Text = "amount\ncurrency";
+				Field<TextBox>(form, "m_txtName").Text = "OrderServer";
 				Assert.True(form.IsDirty);
+				Assert.Equal("OrderServer - Message Editor", form.Text);
 				form.Close();
 			}
 
