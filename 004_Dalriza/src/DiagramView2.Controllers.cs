@@ -62,17 +62,6 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 		return m_insertionController.OnKeyDown(new KeyEventArgs(key));
 	}
 
-	/// <summary>
-	/// While an element's text is edited in place, Delete, Ctrl+X, Ctrl+C and Ctrl+V are the text box's, not Edit's
-	/// commands'.
-	/// </summary>
-	protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
-	{
-		if (ModelEditorFormBase.IsTextBoxKey(msg.HWnd, keyData) && m_editController.IsEditorActive)
-			return false;
-		return base.ProcessCmdKey(ref msg, keyData);
-	}
-
 	protected override bool IsInputKey(Keys keyData)
 	{
 		switch (keyData & Keys.KeyCode)

@@ -207,12 +207,6 @@ public abstract class EditorFormBase : Form
 		base.OnKeyDown(e);
 	}
 
-	/// <summary>A text box's own keys (Ctrl+A, Ctrl+C...) stay the box's, not the main window's menu shortcuts.</summary>
-	protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
-	{
-		return !ModelEditorFormBase.IsTextBoxKey(msg.HWnd, keyData) && base.ProcessCmdKey(ref msg, keyData);
-	}
-
 	#region EditorFormBase properties ***
 
 	public bool IsDirty

@@ -35,6 +35,8 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		host.Dock = DockStyle.Fill;
 		Controls.Add(host);
 		m_view.MouseDoubleClick += new MouseEventHandler(View_MouseDoubleClick);
+		// the Delete key deletes the selection: the command router takes no key without Ctrl or Alt
+		m_view.KeyDown += delegate(object sender, KeyEventArgs e) { e.Handled = (e.KeyData == Keys.Delete) && HandleCommand(Commands.EditDelete); };
 		SetNode(node);
 	}
 

@@ -374,7 +374,6 @@ namespace Infragistics.Win.UltraWinToolbars
 			{
 				ToolStripMenuItem menuItem = new ToolStripMenuItem();
 				menuItem.Click += delegate { Click(tool); };
-				menuItem.ShortcutKeys = (Keys)tool.SharedProps.Shortcut;
 				item = menuItem;
 			}
 			else
@@ -447,6 +446,13 @@ namespace Infragistics.Win.UltraWinToolbars
 			item.ToolTipText = tool.SharedProps.ToolTipText;
 			if (tool.SharedProps.AppearancesSmall.Appearance.Image is Image)
 				item.Image = (Image)tool.SharedProps.AppearancesSmall.Appearance.Image;
+			if (item is ToolStripMenuItem)
+			{
+				// the tool's shortcut is the item's; one a command router took over (cleared) stays shown, and only the router runs it
+				if (tool.SharedProps.Shortcut != Shortcut.None)
+					((ToolStripMenuItem)item).ShortcutKeyDisplayString = new KeysConverter().ConvertToString((Keys)tool.SharedProps.Shortcut);
+				((ToolStripMenuItem)item).ShortcutKeys = (Keys)tool.SharedProps.Shortcut;
+			}
 			if (item is ToolStripMenuItem && tool is StateButtonTool)
 				((ToolStripMenuItem)item).Checked = ((StateButtonTool)tool).Checked;
 			else if (item is ToolStripButton && tool is StateButtonTool)

@@ -102,21 +102,6 @@ namespace SequenceDiagramEditor
 
 		// --------------------------------------------------------------------------
 		/// <summary>
-		/// Delete, Ctrl+X, Ctrl+C and Ctrl+V in a text box (a node's name edited in place in a tree) are the text box's,
-		/// not Edit's commands', and Delete and Ctrl+X in a tree are the tree's.
-		/// </summary>
-		protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
-		{
-			if (IsTextBoxKey(msg.HWnd, keyData))
-			{
-				return false;
-			}
-
-			return base.ProcessCmdKey(ref msg, keyData);
-		} // ProcessCmdKey
-
-		// --------------------------------------------------------------------------
-		/// <summary>
 		/// The checked tools follow the diagram window that comes to the front (its documentation tips).
 		/// </summary>
 		protected override void OnMdiChildActivate(EventArgs e)

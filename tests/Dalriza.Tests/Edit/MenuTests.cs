@@ -1013,10 +1013,17 @@ namespace Dalriza.Tests.Edit
 			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
 			{
 				AddSelected(view, action);
+				// the key as the program gets it: the router's key filter (the window active), the control's parents, the control
+				ProgramDriver.MarkActive(window);
+				Action<Control> delete = delegate(Control control)
+				{
+					Message key = Message.Create(control.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
+					if (!((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key) && !control.PreProcessMessage(ref key))
+						typeof(Control).GetMethod("WndProc", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(control, new object[] {key});
+				};
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
 				TextBox editor = (TextBox)view.DiagramView.Controls[0];
-				Message key = Message.Create(editor.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
-				editor.PreProcessMessage(ref key);
+				delete(editor);
 				whileEdited = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
 				Send(editor, "OnKeyDown", new KeyEventArgs(Keys.Escape));
 				window.ModelTreeView.SetActiveNode(window.ModelObject.ChildNodes[0], true);
@@ -1024,13 +1031,11 @@ namespace Dalriza.Tests.Edit
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
 				foreach (Control nameEditor in window.ModelTreeView.Controls)
 				{
-					key = Message.Create(nameEditor.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
-					nameEditor.PreProcessMessage(ref key);
+					delete(nameEditor);
 				}
 				window.ModelTreeView.SelectedNode.EndEdit(true);
 				whileEdited.AddRange(view.MainDiagram.Diagram.Body.SubElements);
-				key = Message.Create(view.DiagramView.Handle, 0x100, new IntPtr((int)Keys.Delete), IntPtr.Zero);
-				view.DiagramView.PreProcessMessage(ref key);
+				delete(view.DiagramView);
 				afterDelete = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
 			});
 
@@ -1223,6 +1228,8 @@ namespace Dalriza.Tests.Edit
 					window.ModelObject.AddChildNode(classifier);
 					window.SelectFindObject(classifier, null);
 					press((Control)typeof(ModelElementForm).GetField("m_txtName", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(window.ActiveMdiChild));
+					Control timers = (Control)typeof(ModelElementForm).GetField("m_fmrOverviewTab", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(window.ActiveMdiChild);
+					press((Control)typeof(ClassifierTimersPage).GetField("m_txtTimers", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(timers));
 				}
 				finally
 				{
@@ -1232,7 +1239,7 @@ namespace Dalriza.Tests.Edit
 				cut = view.DiagramView.CutElements.Count;
 			});
 
-			Assert.Equal(new object[] {false, false, false, false, false, false, false, false, false, false, false, false, false, false, false, false, false, false}, handled.ToArray());
+			Assert.Equal(new bool[24], (bool[])handled.ToArray(typeof(bool)));
 			Assert.Equal(new object[] {action}, afterKeys.ToArray());
 			Assert.Equal(0, cut);
 		}
