@@ -118,60 +118,58 @@ namespace Dalriza.Tests.Edit
 			}
 		}
 
-		[Fact]
-		public void DraggingAFreeNotesCornerResizesItsBox()
+		/// <summary>A diagram window that shows the note alone; a drag from one point to another through a step towards it.</summary>
+		private static ElementView2 OpenWithNote(FreeNote note)
 		{
 			DiagramModel model = new DiagramModel();
 			ActionItem node = new ActionItem("Order");
 			model.AddChildNode(node);
-			ObjectElement client = new ObjectElement();
-			client.Name = "Client";
-			node.Diagram.AddHeaderElement(client);
+			node.Diagram.AddBodyElement(note);
+			return new ElementView2(node);
+		}
+
+		private static void Drag(Control view, Point from, Point to)
+		{
+			Mouse(view, "OnMouseDown", from);
+			Mouse(view, "OnMouseMove", new Point(from.X + Math.Sign(to.X - from.X) * 10, from.Y + Math.Sign(to.Y - from.Y) * 10));
+			Mouse(view, "OnMouseMove", to);
+			Mouse(view, "OnMouseUp", to);
+		}
+
+		[Fact]
+		public void DraggingAFreeNotesCornerResizesItsBox()
+		{
 			FreeNote note = new FreeNote();
 			note.Text = "to check";
-			node.Diagram.AddBodyElement(note);
 
-			using (ElementView2 window = new ElementView2(node))
+			using (ElementView2 window = OpenWithNote(note))
 			{
 				DiagramView2 view = window.DiagramView;
 				view.Size = new Size(600, 400);
 				Rectangle before = view.GetMatchingElementUI(note).DiagramRectangle;
 				Point corner = view.ConvertLogicalToClient(new Point(before.Right - 2, before.Bottom - 2));
-				Point to = new Point(corner.X + 30, corner.Y + 20);
-				Mouse(view, "OnMouseDown", corner);
-				Mouse(view, "OnMouseMove", new Point(corner.X + 10, corner.Y + 10));
-				Mouse(view, "OnMouseMove", to);
-				Mouse(view, "OnMouseUp", to);
+				Drag(view, corner, new Point(corner.X + 30, corner.Y + 20));
 
 				Rectangle after = view.GetMatchingElementUI(note).DiagramRectangle;
 				Assert.True(after.Width > before.Width + 30, before + " -> " + after);
 				Assert.True(after.Height > before.Height + 20, before + " -> " + after);
 			}
 		}
-	
 
 		[Fact]
 		public void ANoteMadeNarrowByDraggingItsEdgeIsPaintedOnMoreThanOneLine()
 		{
-			DiagramModel model = new DiagramModel();
-			ActionItem node = new ActionItem("Order");
-			model.AddChildNode(node);
 			FreeNote note = new FreeNote();
 			note.Text = "The order is kept for thirty minutes while the payment gateway confirms the card; after that the reserved items return to stock.";
-			node.Diagram.AddBodyElement(note);
 
-			using (ElementView2 window = new ElementView2(node))
+			using (ElementView2 window = OpenWithNote(note))
 			using (Bitmap bitmap = new Bitmap(800, 400))
 			{
 				DiagramView2 view = window.DiagramView;
 				view.Size = bitmap.Size;
 				Rectangle box = view.GetMatchingElementUI(note).DiagramRectangle;
 				Point edge = view.ConvertLogicalToClient(new Point(box.Right - 2, box.Top + box.Height / 2));
-				Point to = new Point(edge.X - (box.Width - 130) / 2, edge.Y);
-				Mouse(view, "OnMouseDown", edge);
-				Mouse(view, "OnMouseMove", new Point(edge.X - 10, edge.Y));
-				Mouse(view, "OnMouseMove", to);
-				Mouse(view, "OnMouseUp", to);
+				Drag(view, edge, new Point(edge.X - (box.Width - 130) / 2, edge.Y));
 				box = view.GetMatchingElementUI(note).DiagramRectangle;
 				view.DrawToBitmap(bitmap, new Rectangle(Point.Empty, bitmap.Size));
 
