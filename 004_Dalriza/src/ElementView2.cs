@@ -36,7 +36,7 @@ public class ElementView2 : Form, IViewContainerHost, IFindTarget
 		Controls.Add(host);
 		m_view.MouseDoubleClick += new MouseEventHandler(View_MouseDoubleClick);
 		// the Delete key deletes the selection: the command router takes no key without Ctrl or Alt
-		m_view.KeyDown += delegate(object sender, KeyEventArgs e) { e.Handled = (e.KeyData == Keys.Delete) && HandleCommand(Commands.EditDelete); };
+		m_view.KeyDown += delegate(object sender, KeyEventArgs e) { if (e.KeyData == Keys.Delete) e.Handled = HandleCommand(Commands.EditDelete); };
 		SetNode(node);
 	}
 
