@@ -160,7 +160,6 @@ public abstract class EditorFormBase : Form
 		}
 
 		LoadFormData();
-		UpdateCaption();
 	}
 
 	/// <summary>The element changed elsewhere: an unchanged window shows it again.</summary>
@@ -230,7 +229,6 @@ public abstract class EditorFormBase : Form
 			if (value && !m_isDirty && Visible)
 			{
 				LoadFormData();
-				UpdateCaption();
 			}
 		}
 	}
