@@ -360,7 +360,7 @@ public abstract class ModelEditorFormBase : Form, CommandHandler, CommandContext
 	/// Whether a key is a text box's own (Delete, Ctrl+X, Ctrl+C, Ctrl+V, Ctrl+Z, Ctrl+Y, Ctrl+A in a name edited in place), or
 	/// a tree's (Delete, Ctrl+X: no command removes a tree's node), not a command's on the diagram's elements.
 	/// </summary>
-	public static bool IsTextBoxKey(IntPtr handle, Keys keyData)
+	private static bool IsTextBoxKey(IntPtr handle, Keys keyData)
 	{
 		return ((FromHandle(handle) is TextBoxBase) && (Array.IndexOf(new Keys[] { Keys.Delete, Keys.Control | Keys.X, Keys.Control | Keys.C, Keys.Control | Keys.V, Keys.Control | Keys.Z, Keys.Control | Keys.Y, Keys.Control | Keys.A }, keyData) >= 0))
 			|| ((FromHandle(handle) is TreeView) && ((keyData == Keys.Delete) || (keyData == (Keys.Control | Keys.X))));
