@@ -349,11 +349,12 @@ public abstract class ModelEditorFormBase : Form, CommandHandler, CommandContext
 		return false;
 	}
 
-	/// <summary>The window's keys work while it is the active window (not in a dialog it owns), but a text box's own.</summary>
+	/// <summary>The window's keys work while it is the active window (not in a dialog it owns, active or not), but a text box's own.</summary>
 	public long GetCommandContextId()
 	{
 		MessageState key = CommandRouter.CurrentMessage;
-		return ((ActiveForm == this) && !IsTextBoxKey(key.HWND, (Keys)(int)key.WParam | ModifierKeys)) ? DefaultCommandContext : 0;
+		Control target = FromHandle(key.HWND);
+		return ((ActiveForm == this) && ((target == null) || (target.TopLevelControl == this)) && !IsTextBoxKey(key.HWND, (Keys)(int)key.WParam | ModifierKeys)) ? DefaultCommandContext : 0;
 	}
 
 	/// <summary>

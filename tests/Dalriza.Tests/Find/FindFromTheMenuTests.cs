@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Reflection;
 using System.Windows.Forms;
 using Microsoft.Win32;
@@ -79,6 +80,44 @@ namespace Dalriza.Tests.Find
 
 			Assert.Equal(1, matches);
 			Assert.True(selected);
+		}
+
+		[Fact]
+		public void TheTextKeysTypedInTheFindWhatBoxAreTheBoxsNotTheDiagramsCommands()
+		{
+			ArrayList handled = new ArrayList();
+			ArrayList before = null;
+			ArrayList after = null;
+			ProgramDriver.RunWithTheMainWindow(delegate(DiagramEditorForm window)
+			{
+				ElementView2 view = (ElementView2)window.ActiveMdiChild;
+				view.MainDiagram.Diagram.AddHeaderElement(new ObjectElement());
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddAction").PerformClick();
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditCopy").PerformClick();
+				before = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+				SearchReplaceForm search = OpenSearch(window, "EditFind");
+				Control box = Field<OptionComboEditor>(search, "m_pStringTextBox");
+				// each key as the program gets it: the router's key filter (Mono leaves the main window active), then the box's parents
+				ProgramDriver.MarkActive(window);
+				Dalriza.Tests.Edit.MouseTests.HoldCtrl(true);
+				try
+				{
+					foreach (Keys letter in new Keys[] {Keys.X, Keys.C, Keys.V, Keys.Z, Keys.Y, Keys.A})
+					{
+						Message key = Message.Create(box.Handle, 0x100, new IntPtr((int)letter), IntPtr.Zero);
+						handled.Add(((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key) || box.PreProcessMessage(ref key));
+					}
+				}
+				finally
+				{
+					Dalriza.Tests.Edit.MouseTests.HoldCtrl(false);
+				}
+				after = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
+				search.Close();
+			});
+
+			Assert.Equal(new bool[6], (bool[])handled.ToArray(typeof(bool)));
+			Assert.Equal(before.ToArray(), after.ToArray());
 		}
 
 		[Fact]
