@@ -462,7 +462,7 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 			return;
 		Element2 element = view.Element;
 		Element2 before = element.SaveContents();
-		if (view is TextElementView || view is NoteView || view is OperationShape)
+		if (view is TextElementView || view is NoteView || view is OperationShape || view is DoubleBarElementView)
 			element.Text = text;
 		else if (element is ElementData)
 			((ElementData)element).Name = text;
@@ -487,12 +487,12 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 	}
 
 	/// <summary>
-	/// The text an element's view shows: a note's or a block's text, else the element's name.
+	/// The text an element's view shows: a note's, a block's or a double bar's text, else the element's name.
 	/// </summary>
 	private static string GetEditText(DiagramElementUI view)
 	{
 		Element2 element = view.Element;
-		if (view is TextElementView || view is NoteView || view is OperationShape)
+		if (view is TextElementView || view is NoteView || view is OperationShape || view is DoubleBarElementView)
 			return element.Text;
 		if (element is ElementData)
 			return ((ElementData)element).Name;

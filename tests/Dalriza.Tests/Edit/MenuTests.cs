@@ -1395,6 +1395,27 @@ namespace Dalriza.Tests.Edit
 		}
 
 		[Fact]
+		public void RenameOfASteadyStateEditsTheTextItsDoubleBarShows()
+		{
+			string[] texts = null;
+			string shown = null;
+
+			WithTheDiagramWindow(delegate(DiagramEditorForm window, ElementView2 view)
+			{
+				AddLifelines(view.MainDiagram.Diagram, "Client");
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "SequenceDiagramAddSteadyState").PerformClick();
+				BarElement bar = (BarElement)view.DiagramView.DiagramView.GetElements()[0];
+				texts = RenameThenUndo(window, view, "idle wait", delegate { return bar.Text; });
+				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRedo").PerformClick();
+				object content = typeof(DoubleBarElementView).GetField("m_guideContent", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(view.DiagramView.GetMatchingElementUI(bar));
+				shown = ((ContentRenderer)content).Text;
+			});
+
+			Assert.Equal(new string[] {"", "idle wait", ""}, texts);
+			Assert.Equal("idle wait", shown);
+		}
+
+		[Fact]
 		public void CtrlASelectsAllTheDiagramsElements()
 		{
 			ActionElement first = new ActionElement();
