@@ -280,7 +280,7 @@ namespace Infragistics.Win.UltraWinToolbars
 			RemoveStrips();
 			foreach (UltraToolbar toolbar in toolbars)
 			{
-				ToolStrip strip = toolbar.IsMainMenuBar ? new MenuStrip() : new ToolStrip();
+				ToolStrip strip = toolbar.IsMainMenuBar ? new MenuBar() : new ToolStrip();
 				strip.Name = toolbar.Key;
 				strip.Text = toolbar.Text;
 				strip.Visible = toolbar.Visible;
@@ -468,6 +468,15 @@ namespace Infragistics.Win.UltraWinToolbars
 			if (disposing)
 				RemoveStrips();
 			base.Dispose(disposing);
+		}
+
+		/// <summary>The main menu bar: a letter opens a menu only with Alt (an open menu takes its own letters).</summary>
+		private class MenuBar : MenuStrip
+		{
+			protected override bool ProcessMnemonic(char charCode)
+			{
+				return ((ModifierKeys & Keys.Alt) == Keys.Alt) && base.ProcessMnemonic(charCode);
+			}
 		}
 	}
 }
