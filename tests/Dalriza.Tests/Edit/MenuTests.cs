@@ -1184,6 +1184,19 @@ namespace Dalriza.Tests.Edit
 			Assert.Equal(new object[] {note}, undone.ToArray());
 		}
 
+		/// <summary>
+		/// Ctrl held: X, C, V, Z, Y and A on the box, each as the program gets it: the router's key filter (the window
+		/// active), then the box's parents; adds whether each was taken.
+		/// </summary>
+		internal static void PressTextKeys(Control box, ArrayList handled)
+		{
+			foreach (Keys letter in new Keys[] {Keys.X, Keys.C, Keys.V, Keys.Z, Keys.Y, Keys.A})
+			{
+				Message key = Message.Create(box.Handle, 0x100, new IntPtr((int)letter), IntPtr.Zero);
+				handled.Add(((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key) || box.PreProcessMessage(ref key));
+			}
+		}
+
 		[Fact]
 		public void CtrlXCVZYAndAInANameEditedInPlaceAreTheNameBoxsNotEditCutCopyPasteUndoRedoAndSelectAll()
 		{
@@ -1196,21 +1209,12 @@ namespace Dalriza.Tests.Edit
 			{
 				AddSelected(view, action);
 				ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditCopy").PerformClick();
-				// each key as the program gets it: the router's key filter (the window active), then the box's parents
-				Action<Control> press = delegate(Control box)
-				{
-					foreach (Keys letter in new Keys[] {Keys.X, Keys.C, Keys.V, Keys.Z, Keys.Y, Keys.A})
-					{
-						Message key = Message.Create(box.Handle, 0x100, new IntPtr((int)letter), IntPtr.Zero);
-						handled.Add(((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key) || box.PreProcessMessage(ref key));
-					}
-				};
 				ProgramDriver.MarkActive(window);
 				MouseTests.HoldCtrl(true);
 				try
 				{
 					ProgramDriver.FindMenuItem(window.MainMenuStrip.Items, "EditRename").PerformClick();
-					press(view.DiagramView.Controls[0]);
+					PressTextKeys(view.DiagramView.Controls[0], handled);
 					Send(view.DiagramView.Controls[0], "OnKeyDown", new KeyEventArgs(Keys.Escape));
 					window.ModelTreeView.SetActiveNode(window.ModelObject.ChildNodes[0], true);
 					window.ModelTreeView.Focus();
@@ -1219,7 +1223,7 @@ namespace Dalriza.Tests.Edit
 					{
 						if (nameBox is TextBoxBase)
 						{
-							press(nameBox);
+							PressTextKeys(nameBox, handled);
 						}
 					}
 					window.ModelTreeView.SelectedNode.EndEdit(true);
@@ -1227,9 +1231,9 @@ namespace Dalriza.Tests.Edit
 					ClassDefinition classifier = new ClassDefinition("Server");
 					window.ModelObject.AddChildNode(classifier);
 					window.SelectFindObject(classifier, null);
-					press((Control)typeof(ModelElementForm).GetField("m_txtName", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(window.ActiveMdiChild));
+					PressTextKeys((Control)typeof(ModelElementForm).GetField("m_txtName", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(window.ActiveMdiChild), handled);
 					Control timers = (Control)typeof(ModelElementForm).GetField("m_fmrOverviewTab", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(window.ActiveMdiChild);
-					press((Control)typeof(ClassifierTimersPage).GetField("m_txtTimers", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(timers));
+					PressTextKeys((Control)typeof(ClassifierTimersPage).GetField("m_txtTimers", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(timers), handled);
 				}
 				finally
 				{

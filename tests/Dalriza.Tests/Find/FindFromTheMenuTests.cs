@@ -97,16 +97,12 @@ namespace Dalriza.Tests.Find
 				before = new ArrayList(view.MainDiagram.Diagram.Body.SubElements);
 				SearchReplaceForm search = OpenSearch(window, "EditFind");
 				Control box = Field<OptionComboEditor>(search, "m_pStringTextBox");
-				// each key as the program gets it: the router's key filter (Mono leaves the main window active), then the box's parents
+				// Mono leaves the main window active while the dialog shows
 				ProgramDriver.MarkActive(window);
 				Dalriza.Tests.Edit.MouseTests.HoldCtrl(true);
 				try
 				{
-					foreach (Keys letter in new Keys[] {Keys.X, Keys.C, Keys.V, Keys.Z, Keys.Y, Keys.A})
-					{
-						Message key = Message.Create(box.Handle, 0x100, new IntPtr((int)letter), IntPtr.Zero);
-						handled.Add(((IMessageFilter)CommandRouter.GetInstance()).PreFilterMessage(ref key) || box.PreProcessMessage(ref key));
-					}
+					Dalriza.Tests.Edit.MenuTests.PressTextKeys(box, handled);
 				}
 				finally
 				{
