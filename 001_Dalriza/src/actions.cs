@@ -180,7 +180,7 @@ public class PropertyValuesUndo : ActionBase
         // The validity test applies only when PerformOnChildren is set; otherwise non-null
         // references are enough to allow undo.
         return ((this.records != null || this.record != null) &&
-            (!performOnChild || (this.records.IsValid || this.record.IsValid)));
+            (!performOnChild || ((this.records != null && this.records.IsValid) || (this.record != null && this.record.IsValid))));
     }
     public override bool Undo()
     {
@@ -207,7 +207,7 @@ public class PropertyValuesUndo : ActionBase
     public override bool CanRedo()
     {
         return ((this.records != null || this.record != null) &&
-            (!performOnChild || (this.records.IsValid || this.record.IsValid)));
+            (!performOnChild || ((this.records != null && this.records.IsValid) || (this.record != null && this.record.IsValid))));
     }
     public override bool Redo()
     {
