@@ -79,6 +79,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
                 // didn't manually create the tabs) create the tabs for the forms
                 //
                 this.CreateTabsForForms( new Form[] { form } );
+                tab = this.GetTabFromForm( form );
             }
 
             return tab;
