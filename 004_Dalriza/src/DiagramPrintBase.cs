@@ -253,7 +253,8 @@ public class DiagramPrintBase : IDiagramView, IDisposable
 	}
 	
 	/// <summary>
-	/// Reverses zoom first, then translation, in the opposite order to PrepareGraphics.
+	/// Reverses zoom first, then the preview DPI scale, then translation, in the opposite order to
+	/// PrepareGraphics.
 	/// </summary>
 	protected virtual void UnprepareGraphics(System.Drawing.Graphics g, bool pTranslateToPageOffset, bool pScaleToCurrentZoom)
 	{
@@ -261,6 +262,13 @@ public class DiagramPrintBase : IDiagramView, IDisposable
 		{
 			g.ScaleTransform(
 				1.0f / ScaleFactor.Width, 1.0f / ScaleFactor.Height);
+		}
+		if (IsPreview && g.DpiX != 0 && g.DpiY != 0)
+		{
+			g.ScaleTransform(
+				g.DpiX / 100.0f,
+				g.DpiY / 100.0f
+			);
 		}
 		if (pTranslateToPageOffset)
 		{

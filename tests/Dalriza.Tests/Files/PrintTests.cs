@@ -54,7 +54,7 @@ namespace Dalriza.Tests.Files
 				Assert.Single(pages);
 				using (Bitmap page = new Bitmap(pages[0].Image))
 				{
-					int dark = 0, bottom = 0, left = page.Width;
+					int dark = 0, bottom = 0, left = page.Width, right = 0;
 					for (int x = 0; x < page.Width; x += 2)
 						for (int y = 0; y < page.Height; y += 2)
 							if (page.GetPixel(x, y).GetBrightness() < 0.5f)
@@ -63,13 +63,16 @@ namespace Dalriza.Tests.Files
 								bottom = Math.Max(bottom, y);
 							}
 					Assert.True(dark > 50, "the page shows the diagram (" + dark + " dark pixels)");
-					// The footer (the lowest text) stands below the printed area and inside the left margin.
+					// The footer (the lowest text) stands below the printed area and inside the left and right margins.
 					for (int x = 0; x < page.Width; x++)
 						for (int y = bottom - 8; y <= bottom; y++)
 							if (page.GetPixel(x, y).GetBrightness() < 0.5f)
+							{
 								left = Math.Min(left, x);
+								right = Math.Max(right, x);
+							}
 					Margins margins = document.DefaultPageSettings.Margins;
-					Assert.True(bottom > page.Height - margins.Bottom && left >= margins.Left, bottom + ", " + left);
+					Assert.True(bottom > page.Height - margins.Bottom && left >= margins.Left && right <= page.Width - margins.Right, bottom + ", " + left + ", " + right);
 				}
 			}
 		}
