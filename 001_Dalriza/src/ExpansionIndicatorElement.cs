@@ -61,10 +61,10 @@ internal class ExpansionIndicatorElement : ExpansionIndicatorUIElement
     /// <summary>
     /// Sets the current state of the <see cref="ExpansionIndicatorElement"/>.
     /// </summary>
-    public void SetOpenState( bool closed )
+    public void SetOpenState( bool open )
     {
         this.toggled =
-            closed;
+            open;
     }
     #endregion SetOpenState
 
