@@ -13,7 +13,7 @@ public class TreeRecordEditor : Infragistics.Win.EditorWithText, Infragistics.Wi
     /// Record held while a cell is being edited; set on entering edit mode or by assigning a record
     /// to Value, and cleared on leaving edit mode or when Value is set to null.
     /// </summary>
-    private DataRecord3.TreeRecord tasks = null;
+    private DataRecord3.TreeRecord heldRecord = null;
     /// <summary>
     /// Text box font saved on entering edit mode and put back just before leaving it, so anything
     /// changed during editing does not carry over.
@@ -283,8 +283,8 @@ public class TreeRecordEditor : Infragistics.Win.EditorWithText, Infragistics.Wi
     {
         // During editing the owner's stored value can differ from the record being edited, so the
         // held record takes precedence for the element being edited.
-        if (element == this.ElementBeingEdited && this.tasks != null)
-            return this.tasks;
+        if (element == this.ElementBeingEdited && this.heldRecord != null)
+            return this.heldRecord;
 
         return element.Owner.GetValue(element.OwnerContext);
     }
@@ -424,22 +424,22 @@ public class TreeRecordEditor : Infragistics.Win.EditorWithText, Infragistics.Wi
             object value = base.EditorValue;
 
             // Nothing typed and no record held: there is nothing to return.
-            if (value == null && this.tasks == null)
+            if (value == null && this.heldRecord == null)
                 return null;
 
             // OnTextChanged clears EditorValue on every keystroke, so the typed text is read from
             // the text box instead.
-            if (value == null && this.tasks != null)
+            if (value == null && this.heldRecord != null)
                 value = this.CurrentEditText;
 
             if (value is string)
             {
                 string name = (string)value;
-                if (tasks != null)
-                    tasks.Name= name;
+                if (heldRecord != null)
+                    heldRecord.Name= name;
             }
 
-            return this.tasks; 
+            return this.heldRecord; 
         }
         // Assigning a record holds it and shows its Name; assigning a string renames the held
         // record; assigning null also drops the held record.
@@ -447,17 +447,17 @@ public class TreeRecordEditor : Infragistics.Win.EditorWithText, Infragistics.Wi
         {
             if (value is DataRecord3.TreeRecord )
             {
-                this.tasks = (DataRecord3.TreeRecord)value;
-                base.Value = tasks.Name;
+                this.heldRecord = (DataRecord3.TreeRecord)value;
+                base.Value = heldRecord.Name;
             }
             else
             {
                 base.Value = value;
-                if (tasks != null && value != null)
-                    tasks.Name = (string)value;
+                if (heldRecord != null && value != null)
+                    heldRecord.Name = (string)value;
             }
             if (value == null)
-                this.tasks = null;
+                this.heldRecord = null;
         }
     }
 
@@ -475,7 +475,7 @@ public class TreeRecordEditor : Infragistics.Win.EditorWithText, Infragistics.Wi
         {
             // A held record is always valid; otherwise validity depends on whether the owner
             // accepts null for this cell.
-            if (this.tasks != null)
+            if (this.heldRecord != null)
                 return true;
 
             // Reached only when no record is held; requires an element to be in edit; with none,
@@ -509,8 +509,8 @@ public class TreeRecordEditor : Infragistics.Win.EditorWithText, Infragistics.Wi
             object value = this.ElementBeingEdited.Owner.GetValue(this.ElementBeingEdited.OwnerContext);
             if( value is DataRecord3.TreeRecord )
             {
-                tasks = (DataRecord3.TreeRecord)value;
-                base.EditorValue = tasks.Name;
+                heldRecord = (DataRecord3.TreeRecord)value;
+                base.EditorValue = heldRecord.Name;
             }
         }
     }
@@ -535,7 +535,7 @@ public class TreeRecordEditor : Infragistics.Win.EditorWithText, Infragistics.Wi
 
         // Cleared last, after the base exit, which may still read Value and so needs the held
         // record.
-        this.tasks = null;
+        this.heldRecord = null;
     }
 
     #endregion Base override - OnBeforeExitEditMode
