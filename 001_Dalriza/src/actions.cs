@@ -157,7 +157,7 @@ public class CellValueUndo : ActionBase
 /// </summary>
 public class PropertyValuesUndo : ActionBase
 {
-    DataRecord3 records;
+    DataRecord3 mainInstance;
     DataRecord3 record;
     System.Reflection.PropertyInfo[] propInfo;
     object[] oldValue;
@@ -167,7 +167,7 @@ public class PropertyValuesUndo : ActionBase
     public PropertyValuesUndo(string actionName, DataRecord3 record, System.Reflection.PropertyInfo[] propInfo)
         : base(actionName)
     {
-        this.records = record.MainInstance;
+        this.mainInstance = record.MainInstance;
         this.record = record;
         this.propInfo = propInfo;
         // Old values are read here, so the step must be created before the properties change. If
@@ -179,19 +179,19 @@ public class PropertyValuesUndo : ActionBase
     {
         // The validity test applies only when PerformOnChildren is set; otherwise non-null
         // references are enough to allow undo.
-        return ((this.records != null || this.record != null) &&
-            (!performOnChild || ((this.records != null && this.records.IsValid) || (this.record != null && this.record.IsValid))));
+        return ((this.mainInstance != null || this.record != null) &&
+            (!performOnChild || ((this.mainInstance != null && this.mainInstance.IsValid) || (this.record != null && this.record.IsValid))));
     }
     public override bool Undo()
     {
-        if (this.records != null && this.records.IsValid)
+        if (this.mainInstance != null && this.mainInstance.IsValid)
         {
-            this.records.BeginEdit();
+            this.mainInstance.BeginEdit();
             // Current values are captured right before the old ones are written back, so redo
             // returns to the state that undo replaced, not to any value known at creation.
             this.newValue = this.SaveValues();
             this.SetValues(this.oldValue);
-            this.records.EndEdit();
+            this.mainInstance.EndEdit();
         }
         else if (this.record != null && record.IsValid)
         {
@@ -206,16 +206,16 @@ public class PropertyValuesUndo : ActionBase
 
     public override bool CanRedo()
     {
-        return ((this.records != null || this.record != null) &&
-            (!performOnChild || ((this.records != null && this.records.IsValid) || (this.record != null && this.record.IsValid))));
+        return ((this.mainInstance != null || this.record != null) &&
+            (!performOnChild || ((this.mainInstance != null && this.mainInstance.IsValid) || (this.record != null && this.record.IsValid))));
     }
     public override bool Redo()
     {
-        if (this.records != null && this.records.IsValid)
+        if (this.mainInstance != null && this.mainInstance.IsValid)
         {
-            this.records.BeginEdit();
+            this.mainInstance.BeginEdit();
             this.SetValues(this.newValue);
-            this.records.EndEdit();
+            this.mainInstance.EndEdit();
         }
         else if (this.record != null && record.IsValid)
         {
@@ -231,8 +231,8 @@ public class PropertyValuesUndo : ActionBase
     {
         DataRecord3 rec = null;
 
-        if (this.records != null && this.records.IsValid)
-            rec = this.records;
+        if (this.mainInstance != null && this.mainInstance.IsValid)
+            rec = this.mainInstance;
         else if (this.record != null && this.record.IsValid)
             rec = this.record;
 
@@ -257,8 +257,8 @@ public class PropertyValuesUndo : ActionBase
             return;
 
         DataRecord3 rec = null;
-        if (this.records != null && this.records.IsValid)
-            rec = this.records;
+        if (this.mainInstance != null && this.mainInstance.IsValid)
+            rec = this.mainInstance;
         else if (this.record != null && this.record.IsValid)
             rec = this.record;
 
@@ -301,15 +301,15 @@ public class PriorityUndo : ActionBase
     /// read from the passed record instead, but undo then does nothing because it acts on the main
     /// instance alone.
     /// </summary>
-    public PriorityUndo(string actionName, DataRecord3 records)
+    public PriorityUndo(string actionName, DataRecord3 record)
         : base(actionName)
     {
-        this.record = records.MainInstance;
+        this.record = record.MainInstance;
 
         if (this.record != null && this.record.IsValid)
             this.oldVal = this.record.GetPriority();
-        else if (records != null)
-            this.oldVal = records.GetPriority();
+        else if (record != null)
+            this.oldVal = record.GetPriority();
     }
     public override bool CanUndo()
     {
@@ -371,15 +371,15 @@ public class OrdinalUndo : ActionBase
     /// <summary>
     /// Same pattern as PriorityUndo, applied to the ordinal.
     /// </summary>
-    public OrdinalUndo(string actionName, DataRecord3 records)
+    public OrdinalUndo(string actionName, DataRecord3 record)
         : base(actionName)
     {
-        this.record = records.MainInstance;
+        this.record = record.MainInstance;
 
         if (this.record != null && this.record.IsValid)
             this.oldVal = this.record.GetOrdinal();
-        else if (records != null)
-            this.oldVal = records.GetOrdinal();
+        else if (record != null)
+            this.oldVal = record.GetOrdinal();
     }
     public override bool CanUndo()
     {
