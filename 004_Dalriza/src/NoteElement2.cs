@@ -97,7 +97,7 @@ public class NoteElement2 : ElementBase
 		get
 		{
 			if (HasAppearance)
-				return ((AppearanceValues)AppearanceStyle).TextAppearance.HorizontalAlignment;
+				return AppearanceStyle.TextAppearance.HorizontalAlignment;
 			return HAlign.Default;
 		}
 		set
@@ -108,13 +108,13 @@ public class NoteElement2 : ElementBase
 			{
 				if (HasAppearance)
 				{
-					((AppearanceValues)AppearanceStyle).TextAppearance.ResetHorizontalAlignment();
+					AppearanceStyle.TextAppearance.ResetHorizontalAlignment();
 					return;
 				}
 			}
 			else
 			{
-				((AppearanceValues)AppearanceStyle).TextAppearance.HorizontalAlignment = value;
+				AppearanceStyle.TextAppearance.HorizontalAlignment = value;
 			}
 		}
 	}
