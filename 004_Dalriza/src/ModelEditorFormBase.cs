@@ -354,17 +354,17 @@ public abstract class ModelEditorFormBase : Form, CommandHandler, CommandContext
 	{
 		MessageState key = CommandRouter.CurrentMessage;
 		Control target = FromHandle(key.HWND);
-		return ((ActiveForm == this) && ((target == null) || (target.TopLevelControl == this)) && !IsTextBoxKey(key.HWND, (Keys)(int)key.WParam | ModifierKeys)) ? DefaultCommandContext : 0;
+		return ((ActiveForm == this) && ((target == null) || (target.TopLevelControl == this)) && !IsTextBoxKey(target, (Keys)(int)key.WParam | ModifierKeys)) ? DefaultCommandContext : 0;
 	}
 
 	/// <summary>
 	/// Whether a key is a text box's own (Delete, Ctrl+X, Ctrl+C, Ctrl+V, Ctrl+Z, Ctrl+Y, Ctrl+A in a name edited in place), or
 	/// a tree's (Delete, Ctrl+X: no command removes a tree's node), not a command's on the diagram's elements.
 	/// </summary>
-	private static bool IsTextBoxKey(IntPtr handle, Keys keyData)
+	private static bool IsTextBoxKey(Control target, Keys keyData)
 	{
-		return ((FromHandle(handle) is TextBoxBase) && (Array.IndexOf(new Keys[] { Keys.Delete, Keys.Control | Keys.X, Keys.Control | Keys.C, Keys.Control | Keys.V, Keys.Control | Keys.Z, Keys.Control | Keys.Y, Keys.Control | Keys.A }, keyData) >= 0))
-			|| ((FromHandle(handle) is TreeView) && ((keyData == Keys.Delete) || (keyData == (Keys.Control | Keys.X))));
+		return ((target is TextBoxBase) && (Array.IndexOf(new Keys[] { Keys.Delete, Keys.Control | Keys.X, Keys.Control | Keys.C, Keys.Control | Keys.V, Keys.Control | Keys.Z, Keys.Control | Keys.Y, Keys.Control | Keys.A }, keyData) >= 0))
+			|| ((target is TreeView) && ((keyData == Keys.Delete) || (keyData == (Keys.Control | Keys.X))));
 	}
 
 	private void ShowPane(Control control)
