@@ -90,20 +90,22 @@ public class ElementView : LayoutElement
 	{
 		string lines = string.Empty;
 		string rest = m_text;
-		StringFormat format = CreateFormat();
-		SizeF oneLine = new SizeF(width, graphics.MeasureString(" ", font, new PointF(0, 0), format).Height);
-		while (rest.Length > 0)
+		using (StringFormat format = CreateFormat())
 		{
-			int fitted, filled;
-			graphics.MeasureString(rest, font, oneLine, format, out fitted, out filled);
-			string line = rest.Substring(0, Math.Max(1, fitted));
-			rest = rest.Substring(line.Length);
-			if (!line.EndsWith("\n") && rest.Length > 0)
+			SizeF oneLine = new SizeF(width, graphics.MeasureString(" ", font, new PointF(0, 0), format).Height);
+			while (rest.Length > 0)
 			{
-				line = line.TrimEnd(' ') + "\n";
-				rest = rest.TrimStart(' ');
+				int fitted, filled;
+				graphics.MeasureString(rest, font, oneLine, format, out fitted, out filled);
+				string line = rest.Substring(0, Math.Max(1, fitted));
+				rest = rest.Substring(line.Length);
+				if (!line.EndsWith("\n") && rest.Length > 0)
+				{
+					line = line.TrimEnd(' ') + "\n";
+					rest = rest.TrimStart(' ');
+				}
+				lines += line;
 			}
-			lines += line;
 		}
 		return lines;
 	}
