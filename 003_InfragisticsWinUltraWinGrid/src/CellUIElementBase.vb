@@ -1020,7 +1020,7 @@ Public MustInherit Class CellUIElementBase
 
 		' The work area is looked up for a 1x1 rect on the inflated cell's right edge. It caps
 		' rightward growth in the non-zero deltaRight branch below.
-		Dim workAreaRect As Rectangle = UIElement.GetDeskTopWorkArea(New Rectangle(rowRect2.Right - 1, rowRect2.Top + rowRect2.Width \ 2, 1, 1))
+		Dim workAreaRect As Rectangle = UIElement.GetDeskTopWorkArea(New Rectangle(rowRect2.Right - 1, rowRect2.Top + rowRect2.Height \ 2, 1, 1))
 		Dim deltaLeft As Integer = 0
 		Dim deltaRight As Integer = 0
 
@@ -1149,9 +1149,9 @@ Public MustInherit Class CellUIElementBase
 
 		currentBand.GetLayoutItemResizeRange(Me.Column, Me.GetLayoutContainerSize(), deltaLeft2, deltaRight2, deltaTop2, deltaBottom2)
 
-		' In row layout, horizontal sizing is refused when both bounds are non-zero and
-		' differ. It is offered when either bound is zero or both are equal.
-		If 0 <> deltaLeft2 AndAlso 0 <> deltaRight2 AndAlso deltaLeft2 <> deltaRight2 Then
+		' In row layout, horizontal sizing is refused when the left and right bounds are
+		' equal and non-zero.
+		If 0 <> deltaRight2 AndAlso deltaLeft2 = deltaRight2 Then
 			Return False
 		End If
 
@@ -1448,10 +1448,10 @@ Public MustInherit Class CellUIElementBase
 		If Not Me.Grid Is Nothing AndAlso Me.SupportsSpanSizing Then
 			If Me.SupportsLeftRightSpanSizingFromPoint(mousePoint) OrElse Me.SupportsUpDownSpanSizingFromPoint(mousePoint) Then
 				' A span drag replaces the regular adjustment, and the base CanStartAdjustment
-				' is not consulted. Vertical is always passed as False here.
+				' is not consulted.
 				Dim allowHorizontal As Boolean = Me.SupportsLeftRightAdjustmentsFromPoint(mousePoint)
 
-				Dim allowVertical As Boolean = False
+				Dim allowVertical As Boolean = Me.SupportsUpDownAdjustmentsFromPoint(mousePoint)
 				Return Me.Grid.StartRowLayoutSpanResizeDrag(Me.Column, allowHorizontal, allowVertical)
 			End If
 		End If
@@ -1604,6 +1604,7 @@ Public MustInherit Class CellUIElementBase
 			' Measured with the layout's cached Graphics, which must be released after use.
 			Dim descriptionSize As Size = DrawUtility.MeasureString(cachedGraphics, textValue, textFont, textRect.Location, sFormat).ToSize()
 			currentColumn.Layout.ReleaseCachedGraphics(cachedGraphics)
+			sFormat.Dispose()
 
 			' Only a font created from the cell appearance is disposed. The grid's own font is
 			' not.
@@ -1875,12 +1876,6 @@ Public MustInherit Class CellUIElementBase
 								tip.ToolTipText = textValue
 								tip.Font = fontBase
 
-								If Not gridSpecifiedFont Is Nothing Then
-									gridSpecifiedFont.Dispose()
-								End If
-
-								gridSpecifiedFont = Nothing
-
 								Dim editor As EmbeddableEditorBase = Me.Column.GetEditor(Me.Row)
 								If Not editor Is Nothing Then
 									tip.Show(gridBase.ControlForGridDisplay.RectangleToScreen(Me.Rect), True, True, True, Rectangle.Empty, False, False, editor, editorOwnerInfo, Me)
@@ -1890,6 +1885,12 @@ Public MustInherit Class CellUIElementBase
 
 								Me.showingToolTip = True
 							End If
+
+							If Not gridSpecifiedFont Is Nothing Then
+								gridSpecifiedFont.Dispose()
+							End If
+
+							gridSpecifiedFont = Nothing
 						End If
 					End If
 				End If
