@@ -29,7 +29,9 @@ If Not provider Is Nothing Then
 			' Any exception from the dialog is caught here, so none reaches the
 			' property grid.
 			Try
-				edSvc.ShowDialog(New Infragistics.Win.UltraWinGrid.ColumnEditorDialog(TryCast(value, ColumnsCollection)))
+				Using dlg As New Infragistics.Win.UltraWinGrid.ColumnEditorDialog(TryCast(value, ColumnsCollection))
+					edSvc.ShowDialog(dlg)
+				End Using
 			Catch
 
 			End Try
