@@ -285,7 +285,6 @@ Public Class CustomRowFiltersDialog
                             hasColumns = True
                             hasCellValues = True
                         Case FilterComparisionOperator.GreaterThan
-                            hasBlanksItem = True
                             hasDBNullItem = True
                             hasEmptyTextItem = True
                             hasColumns = True
@@ -525,7 +524,7 @@ Public Class CustomRowFiltersDialog
                     Me.andRadioButton.Enabled = False
                     Me.orRadioButton.Enabled = False
 
-                    Dim oper As Object = DirectCast(Me.Grid.Rows(i).Cells("Operator").Value, FilterComparisionOperator)
+                    Dim oper As Object = Me.Grid.Rows(i).Cells("Operator").Value
 
                     If Not TypeOf (oper) Is FilterComparisionOperator Then
                         Exit For
@@ -947,7 +946,7 @@ Public Class CustomRowFiltersDialog
 
     ''' <summary>
     ''' The edit is committed first so the operand being typed is part of the list checked. Only
-    ''' Match and Like operands are checked here.
+    ''' Match, DoesNotMatch and Like operands are checked here.
     ''' </summary>
     Private Function ValidateInput() As Boolean
         Me.Grid.PerformAction(UltraGridAction.ExitEditMode, False, False)
@@ -959,7 +958,7 @@ Public Class CustomRowFiltersDialog
 
             If Not condition Is Nothing AndAlso condition.Operator IsNot Nothing AndAlso TypeOf condition.Operator Is FilterComparisionOperator Then
                 Dim oper As FilterComparisionOperator = CType(condition.Operator, FilterComparisionOperator)
-                If oper = FilterComparisionOperator.Match Then
+                If oper = FilterComparisionOperator.Match OrElse oper = FilterComparisionOperator.DoesNotMatch Then
                     ' validate if the regex string is correct.
                     '
                     Dim invalidRegex As String = If(condition.Operand IsNot Nothing, condition.Operand.ToString(), "")

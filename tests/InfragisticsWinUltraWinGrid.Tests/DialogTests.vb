@@ -115,4 +115,31 @@ Public Class DialogTests
 		Assert.Equal(New Object() {"Pear", "Apple", "Plum", "Fig"}, GridFixture.FilteredInValues(grid, "Name"))
 	End Sub
 
+	<Fact>
+	Public Sub TheCustomFilterDialogOffersBlanksOnlyForEqualsAndNotEquals()
+		Dim qty As UltraGridColumn = Nothing
+		Dim filter As ColumnFilter = Nothing
+		Dim grid As UltraGrid = NewGridWithTwoQtyConditions(qty, filter)
+		Dim offered As New List(Of Object)
+
+		Using dialog As New CustomRowFiltersDialog(grid)
+			Assert.True(dialog.InitializeDialog(qty, filter, grid.Rows))
+			' The person drops down the operand of the "over 3" condition, then presses Cancel.
+			AddHandler dialog.Shown, Sub(sender As Object, e As EventArgs)
+										 Dim operand As UltraGridCell = dialog.Grid.Rows(1).Cells("Operand")
+										 operand.Activate()
+										 operand.ShowDropDown()
+										 Dim list As ValueList = CType(operand.Column.ValueList, ValueList)
+										 For i As Integer = 0 To list.ValueListItems.Count - 1
+											 offered.Add(list.ValueListItems(i).DataValue)
+										 Next
+										 CType(FindControl(dialog, "cancelButton"), Button).PerformClick()
+									 End Sub
+			dialog.InternalShowDialog()
+		End Using
+
+		Assert.Contains(offered, Function(v) TypeOf v Is DBNullClass)
+		Assert.DoesNotContain(offered, Function(v) TypeOf v Is BlanksClass)
+	End Sub
+
 End Class
