@@ -65,6 +65,20 @@ Public Class DialogTests
 	End Sub
 
 	<Fact>
+	Public Sub TheColumnEditorClosedWithoutOkOrCancelTurnsGridNotificationsBackOn()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim columns As ColumnsCollection = grid.DisplayLayout.Bands(0).Columns
+
+		Using dialog As New ColumnEditorDialog(columns)
+			' The person closes the dialog without OK or Cancel (as Alt+F4 does).
+			AddHandler dialog.Shown, Sub(sender As Object, e As EventArgs) dialog.Close()
+			dialog.ShowDialog()
+		End Using
+
+		Assert.False(grid.DesignerChangeNotificationsDisabled)
+	End Sub
+
+	<Fact>
 	Public Sub TheCustomFilterDialogsDeleteButtonDeletesTheSelectedCondition()
 		Dim qty As UltraGridColumn = Nothing
 		Dim filter As ColumnFilter = Nothing

@@ -305,6 +305,12 @@ Partial Friend Class ColumnEditorDialog
        ''' </summary>
        Private Sub ColumnEditorDialog_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
 
+           ' Closing without OK or Cancel still ends the transaction and restores notifications.
+           ' OK is left to OkButton_Click, which may run after this handler.
+           If Me.DialogResult <> DialogResult.OK Then
+               Me.CancelTransaction()
+           End If
+
            Dim column As UltraGridColumn
            Dim enumerator As ColumnEnumerator
            enumerator = Me.columns.GetEnumerator
