@@ -575,9 +575,11 @@ Friend Class DragEffect
         If Not (m_dropGuideWnd Is Nothing) Then
             m_dropGuideWnd.Hide()
         End If
+        activeItemRect = System.Drawing.Rectangle.Empty
 
         '  Set the mouse cursor state to the normal arrow.
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        m_currentCursor = Infragistics.Win.UltraWinGrid.CurrentCursor.None
 
         m_dragStrategy = Nothing
         Return True
