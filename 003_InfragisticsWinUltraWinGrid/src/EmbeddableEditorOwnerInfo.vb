@@ -77,8 +77,10 @@ If column.HasActiveFormula Then
 Return column.GetCellText(row)
 End If
 
-' The context is expected to resolve to a row here, because the row is not checked for
-' Nothing.
+' A context that does not resolve to a row has no value.
+If row Is Nothing Then
+Return Nothing
+End If
 Return row.GetCellValue(column)
 
 End Function

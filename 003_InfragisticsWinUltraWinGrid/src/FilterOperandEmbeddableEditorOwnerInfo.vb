@@ -64,7 +64,10 @@ Friend Class FilterOperandEmbeddableEditorOwnerInfo
 	Public Overrides Function [GetValue](ByVal ownerContext As Object) As Object
 
 		Dim gridRow As UltraGridRow = UltraWinGrid.GridEmbeddableEditorOwnerInfoBase.GetRowFromOwnerContext(ownerContext)
-		' The context is expected to resolve to a row, because it is not checked for Nothing.
+		' A context that does not resolve to a row has no value.
+		If gridRow Is Nothing Then
+			Return Nothing
+		End If
 		Return gridRow.GetCellValue(column)
 
 	End Function
