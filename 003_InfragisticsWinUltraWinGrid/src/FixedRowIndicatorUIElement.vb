@@ -68,8 +68,8 @@ Public Class FixedRowIndicatorUIElement
 
 		If Not layout Is Nothing Then
 
-			' The image follows the row's Fixed value, not FixedResolved.
-			If Not ownerRow.Fixed Then
+			' The image follows the row's FixedResolved value.
+			If Not ownerRow.FixedResolved Then
 				retImage = layout.FixedRowOffImage
 				setTransparencyKey = Not layout.ShouldSerializeFixedRowOffImage()
 			Else
