@@ -329,6 +329,7 @@ Partial Public Class FixedSummaryLineUIElement
                                                ' Also make sure the we're not starting before the start
                                                ' of the summary footer.
                                                If summaryRect.Left < clientRect.Left Then
+                                                   summaryRect.Width -= clientRect.Left - summaryRect.Left
                                                    summaryRect.X = clientRect.Left
                                                End If
                                            End If
