@@ -97,8 +97,8 @@ Friend MustInherit Class FormulaRefBase
                 ' A summary without a formula gets a sum over its source column. For example,
                 ' source column Price gives "SUM( [Price] )", flagged as dummy so it is not
                 ' serialized. With no source column name, no formula is set.
+                summaryRef.dummyFormula = False
                 If (newFormulaString Is Nothing OrElse newFormulaString.Length = 0) Then
-                    summaryRef.dummyFormula = False
 
                     Dim sc As UltraGridColumn = summaryRef.Summary.SourceColumn
                     Dim sourceColumnReferenceName As String = If(sc IsNot Nothing, sc.FormulaHolder.ReferenceName, Nothing)
