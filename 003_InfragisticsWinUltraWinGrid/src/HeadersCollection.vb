@@ -44,7 +44,7 @@ Public Class HeadersCollection
             Return CType(Me.GetItem(index), HeaderBase)
         End Get
         Set(ByVal value As HeaderBase)
-            If Not Me.[readOnly] Then
+            If Me.[readOnly] Then
                 Throw New NotSupportedException(Infragistics.Shared.SR.GetString("LE_NotSupportedException_161"))
             End If
             Me.List(index) = value
@@ -397,9 +397,9 @@ Public Class HeadersCollection
                         thatRow = Me._row.GetPrevVisibleRelative(False, True, False)
 
                     Else
-                        ' Scans the bands after this one, starting from the last. There is no row
+                        ' Scans the bands before this one, starting from the nearest. There is no row
                         ' fallback here, so Up returns Nothing when no band qualifies.
-                        For i As Integer = Me._band.Layout.Bands.Count - 1 To Me._band.Index + 1 Step -1
+                        For i As Integer = Me._band.Index - 1 To 0 Step -1
                             If Me._band.Layout.Bands(i).ParentBand Is Me._band.ParentBand AndAlso _
                                 Not Me._band.Layout.Bands(i).ColHeadersAccessibilityObject Is Nothing Then
                                 Return Me._band.Layout.Bands(i).ColHeadersAccessibilityObject
@@ -434,7 +434,7 @@ Public Class HeadersCollection
                         thatRow = Me._row.GetPrevVisibleRelative(False, True, False)
 
                     Else
-                        For i As Integer = Me._band.Layout.Bands.Count - 1 To Me._band.Index + 1 Step -1
+                        For i As Integer = Me._band.Index - 1 To 0 Step -1
                             If Not Me._band.Layout.Bands(i).ColHeadersAccessibilityObject Is Nothing Then
                                 Return Me._band.Layout.Bands(i).ColHeadersAccessibilityObject
                             End If
