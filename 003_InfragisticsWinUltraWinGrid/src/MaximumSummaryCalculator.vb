@@ -31,14 +31,8 @@ Friend Class MaximumSummaryCalculator
 
         Dim rowCellValue As Object = row.GetCellValue(summarySettings.SourceColumn)
 
-        'Catch the first time when Max variable has not been initialized
-        If max Is Nothing OrElse TypeOf max Is System.DBNull Then
-            max = rowCellValue
-            Return
-        End If
-
         If rowCellValue Is Nothing OrElse TypeOf rowCellValue Is System.DBNull Then
-            Return
+            If max IsNot Nothing AndAlso Not TypeOf max Is System.DBNull Then Return
         Else
             ' Conversion to the column's DataType works as in Minimum; a failed conversion
             ' falls to the string comparison.
@@ -48,6 +42,12 @@ Friend Class MaximumSummaryCalculator
                 Catch
                 End Try
             End If
+        End If
+
+        'Catch the first time when Max variable has not been initialized
+        If max Is Nothing OrElse TypeOf max Is System.DBNull Then
+            max = rowCellValue
+            Return
         End If
 
 

@@ -38,6 +38,16 @@ Friend Class MinimumSummaryCalculator
             Return
         End If
 
+        ' Converting to the column's DataType lets the value match min's type for a direct
+        ' comparison. If conversion fails, the original value is kept and the string
+        ' comparison is used.
+        If rowCellValue IsNot Nothing AndAlso Not TypeOf rowCellValue Is DBNull AndAlso Not rowCellValue.GetType() Is summarySettings.SourceColumn.DataType Then
+            Try
+                rowCellValue = System.Convert.ChangeType(rowCellValue, summarySettings.SourceColumn.DataType, summarySettings.SourceColumn.FormatInfo)
+            Catch
+            End Try
+        End If
+
         'Catch the first time when Min variable has not been initialized
         If firstTime Then
             min = rowCellValue
@@ -53,16 +63,6 @@ Friend Class MinimumSummaryCalculator
         ElseIf rowCellValue Is Nothing OrElse TypeOf rowCellValue Is DBNull Then
             min = rowCellValue
             Return
-        End If
-
-        ' Converting to the column's DataType lets the value match min's type for a direct
-        ' comparison. If conversion fails, the original value is kept and the string
-        ' comparison is used.
-        If Not rowCellValue.GetType() Is summarySettings.SourceColumn.DataType Then
-            Try
-                rowCellValue = System.Convert.ChangeType(rowCellValue, summarySettings.SourceColumn.DataType, summarySettings.SourceColumn.FormatInfo)
-            Catch
-            End Try
         End If
 
 

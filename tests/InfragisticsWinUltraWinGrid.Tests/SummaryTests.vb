@@ -22,6 +22,25 @@ Public Class SummaryTests
 	End Sub
 
 	<Fact>
+	Public Sub MaximumAndMinimumCompareTheFirstValueInTheColumnsType()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+		' An unbound Decimal column whose cells hold Integers.
+		Dim score As UltraGridColumn = band.Columns.Add("Score")
+		score.DataType = GetType(Decimal)
+		Dim scores() As Integer = {9, 10, 12, 15}
+		For i As Integer = 0 To scores.Length - 1
+			grid.Rows(i).Cells("Score").Value = scores(i)
+		Next
+
+		band.Summaries.Add("max", SummaryType.Maximum, score)
+		band.Summaries.Add("min", SummaryType.Minimum, score)
+
+		Assert.Equal(15D, grid.Rows.SummaryValues("max").Value)
+		Assert.Equal(9D, grid.Rows.SummaryValues("min").Value)
+	End Sub
+
+	<Fact>
 	Public Sub NullCellsAddNothingToTheSummaries()
 		Dim table As DataTable = GridFixture.NewItemsTable()
 		table.Rows(0)("Qty") = DBNull.Value
