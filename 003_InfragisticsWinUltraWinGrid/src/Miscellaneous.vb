@@ -292,7 +292,7 @@ Friend Shared Function ExtractExistingElement( _
         ' 5/9/02
         ' Modify the RequestedProps to exclude the flags that were resolved.
         '
-        requestedPropFlags = requestedPropFlags And Not resolvePropFlags
+        requestedPropFlags = (requestedPropFlags And Not (requestedPropFlags And onlyResolveTheseProps)) Or resolvePropFlags
     End Sub
 
     ' Moved the thing making code into the internal class UIElementToolTipItem
@@ -325,9 +325,9 @@ Friend Shared Function ExtractExistingElement( _
         For i = 0 To bmp.Height - 1
             Dim j As Int32
             For j = 0 To bmp.Width - 1
-                ' Matches by Color equality on every pixel. The cost grows with width times
+                ' Matches by ARGB value on every pixel. The cost grows with width times
                 ' height because GetPixel and SetPixel are called per pixel.
-                If bmp.GetPixel(j, i) = source Then
+                If bmp.GetPixel(j, i).ToArgb() = source.ToArgb() Then
                     bmp.SetPixel(j, i, target)
                 End If
             Next
