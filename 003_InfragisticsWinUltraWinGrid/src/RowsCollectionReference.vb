@@ -259,10 +259,10 @@ Friend Class RowsCollectionReference
 
                     newReference = RefUtils.GetCellReference(DirectCast(cr, RowReferenceBase).Row, column)
 
-                ' The row is looked up by ScopeID. This case reads rowContext.Band, so Id
-                ' scope needs a row context.
+                ' The row is looked up by ScopeID within the column's band, so Id scope
+                ' works with or without a row context.
                 Case CalcReference.RefTuple.RefScope.Id
-                    Dim cr As CalcReference.IUltraCalcReference = RefUtils.FindRowReference(rows, rowContext.Band, referenceTuple.ScopeID, Nothing)
+                    Dim cr As CalcReference.IUltraCalcReference = RefUtils.FindRowReference(rows, column.Band, referenceTuple.ScopeID, Nothing)
                     If Not TypeOf cr Is RowReferenceBase Then
                         Return cr
                     End If
