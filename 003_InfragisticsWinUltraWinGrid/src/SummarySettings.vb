@@ -711,7 +711,7 @@ Public Class SummarySettings
 
     Private Property HiddenNoWarns() As Boolean
         Get
-            Return (SummaryDisplayAreas.None <> (SummaryDisplayAreas.Bottom And Me.SummaryDisplayAreaResolved))
+            Return (SummaryDisplayAreas.None = (SummaryDisplayAreas.Bottom And Me.SummaryDisplayAreaResolved))
         End Get
         Set(ByVal value As Boolean)
             If value = Me.HiddenNoWarns Then
@@ -1065,8 +1065,8 @@ Public Class SummarySettings
         ' then the grid element is dirtied so it repaints.
         Me.BumpSummaryCalculationsVersion()
 
-        If Not Me.Band.Layout Is Nothing Then
-            Me.Band.Layout.DirtyGridElement()
+        If Not Me.Layout Is Nothing Then
+            Me.Layout.DirtyGridElement()
         End If
     End Sub
 
@@ -1131,6 +1131,8 @@ Public Class SummarySettings
         ' if our appearance changed, just forward that up the chain.
         '
         If Me.HasAppearance AndAlso propChange.Source Is Me.Appearance Then
+            Me.NotifyPropChange(PropertyIds.SummarySettings, propChange)
+        ElseIf Me.HasGroupBySummaryValueAppearance AndAlso propChange.Source Is Me.GroupBySummaryValueAppearance Then
             Me.NotifyPropChange(PropertyIds.SummarySettings, propChange)
         End If
     End Sub

@@ -40,6 +40,24 @@ Public Class SummaryTests
 		Assert.Equal(9D, grid.Rows.SummaryValues("min").Value)
 	End Sub
 
+#Disable Warning BC40000 ' Hidden is obsolete, but still read from stored layouts.
+	<Fact>
+	Public Sub HidingASummaryTakesItOffTheBottomAndResettingPutsItBack()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+		Dim summary As SummarySettings = band.Summaries.Add("sum", SummaryType.Sum, band.Columns("Qty"))
+		Assert.False(summary.Hidden)
+
+		summary.Hidden = True
+		Assert.True(summary.Hidden)
+		Assert.Equal(SummaryDisplayAreas.None, summary.SummaryDisplayAreaResolved And SummaryDisplayAreas.Bottom)
+
+		summary.ResetHidden()
+		Assert.False(summary.Hidden)
+		Assert.Equal(SummaryDisplayAreas.Bottom, summary.SummaryDisplayAreaResolved And SummaryDisplayAreas.Bottom)
+	End Sub
+#Enable Warning BC40000
+
 	<Fact>
 	Public Sub NullCellsAddNothingToTheSummaries()
 		Dim table As DataTable = GridFixture.NewItemsTable()
