@@ -813,7 +813,10 @@ Public MustInherit Class UltraDropDownBase
 
     Private Sub ISelectionManager_TranslateItem(ByRef item As ISelectableItem) Implements ISelectionManager.TranslateItem
         ' Cells are mapped to their row, so selection always works on whole rows.
-        item = DirectCast(item, UltraGridCell).Row
+        Dim cell As UltraGridCell = TryCast(item, UltraGridCell)
+        If cell IsNot Nothing Then
+            item = cell.Row
+        End If
     End Sub
 
     Private Function ISelectionManager_UnselectItem(item As ISelectableItem, clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.UnselectItem
@@ -1493,6 +1496,10 @@ Public MustInherit Class UltraDropDownBase
     ''' name without dots is kept as is.
     ''' </summary>
     Private Function StripMember(text As String) As String
+        If text Is Nothing Then
+            Return String.Empty
+        End If
+
         Dim aryStrings As String() = text.Split(New Char() {"."c})
         Dim count As Integer = aryStrings.Length
 

@@ -43,6 +43,17 @@ Public Class DropDownTests
 	End Sub
 
 	<Fact>
+	Public Sub ClearingTheMembersWithNothingLeavesThemEmpty()
+		Dim combo As UltraCombo = WithCodes(New UltraCombo())
+
+		combo.DisplayMember = Nothing
+		combo.ValueMember = Nothing
+
+		Assert.Equal(String.Empty, combo.DisplayMember)
+		Assert.Equal(String.Empty, combo.ValueMember)
+	End Sub
+
+	<Fact>
 	Public Sub AColumnShowsTheDropDownsTextForItsValues()
 		Dim dropDown As UltraDropDown = WithCodes(New UltraDropDown())
 		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
