@@ -2850,17 +2850,16 @@ Public MustInherit Class UltraGridBase
 				index -= 1
 			End If
 
-			' Then the card scrollbar of the first band.
-			If Me.gridValue.DisplayLayout.Bands.Count > 0 Then
-				' Only the first band's card scrollbar is exposed here.
-				Dim cardScrollbar As AccessibleObject = Me.gridValue.DisplayLayout.Bands(0).CardScrollbarAccessibilityObject
+			' Then the card scrollbars of the bands.
+			For Each band In Me.gridValue.DisplayLayout.Bands
+				Dim cardScrollbar As AccessibleObject = band.CardScrollbarAccessibilityObject
 				If cardScrollbar IsNot Nothing Then
 					If index = 0 Then
 						Return cardScrollbar
 					End If
 					index -= 1
 				End If
-			End If
+			Next
 
 			Return MyBase.GetChild(index)
 		End Function
