@@ -132,6 +132,7 @@ Public Enum PropertyIds
 	FixedRowsLimit
 	Formula
 	FormulaErrorAppearance
+	FormulaErrorValue
 	Grid
 	[Group]
 	GroupByBox

@@ -401,7 +401,7 @@ Partial Public Class UltraGridColumn
             ' notifies.
             If Not Me._formulaErrorValue Is value Then
                 Me._formulaErrorValue = value
-                Me.NotifyPropChange(PropertyIds.Formula)
+                Me.NotifyPropChange(PropertyIds.FormulaErrorValue)
             End If
         End Set
     End Property
