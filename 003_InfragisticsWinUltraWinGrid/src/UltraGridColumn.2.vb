@@ -128,7 +128,7 @@ Partial Public Class UltraGridColumn
 		End If
 
 
-		If currentHeaderHeight AndAlso wrapText Then
+		If currentHeaderHeight AndAlso wrapText AndAlso Not Me.cachedCardLabelSize.IsEmpty Then
 			Return
 		End If
 
@@ -802,7 +802,7 @@ Partial Public Class UltraGridColumn
 	Public Sub ResetCellAppearance()
 		If Me.HasCellAppearance Then
 			Me.cellAppearanceHolder.Reset()
-			Me.NotifyPropChange(PropertyIds.Appearance)
+			Me.NotifyPropChange(PropertyIds.CellAppearance)
 		End If
 	End Sub
 
