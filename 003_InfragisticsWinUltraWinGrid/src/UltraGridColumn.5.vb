@@ -608,15 +608,15 @@ Partial Public Class UltraGridColumn
         End Get
         Set(ByVal Value As DefaultableBoolean)
             ' An invalid value is rejected only when it differs from the current one. The
-            ' change is notified before the field is assigned, unlike AllowRowSummaries.
+            ' field is assigned before the change is notified, as in AllowRowSummaries.
             If Me._allowRowFiltering <> Value Then
                 If Not [Enum].IsDefined(GetType(DefaultableBoolean), Value) Then
                     Throw New InvalidEnumArgumentException(SR.GetString("LE_ArgumentException_104"), CInt(Value), GetType(DefaultableBoolean))
                 End If
 
-                MyBase.NotifyPropChange(PropertyIds.AllowRowFiltering, Nothing)
-
                 Me._allowRowFiltering = Value
+
+                MyBase.NotifyPropChange(PropertyIds.AllowRowFiltering, Nothing)
             End If
         End Set
     End Property
@@ -1210,7 +1210,7 @@ Partial Public Class UltraGridColumn
             Throw New ArgumentOutOfRangeException("nRows", nRows, SR.GetString("LER_ArgumentException_3"))
         End If
 
-        Me.PerformAutoResizeHelper(Nothing, nRows)
+        Me.PerformAutoResizeHelper(rows, nRows)
     End Sub
 
     Public Sub PerformAutoResize(ByVal autoSizeType As PerformAutoSizeType)
@@ -1248,7 +1248,7 @@ Partial Public Class UltraGridColumn
             Throw New ArgumentOutOfRangeException("nRows", nRows, SR.GetString("LER_ArgumentException_3"))
         End If
 
-        Return Me.PerformAutoResizeHelper(Nothing, nRows, False, includeHeader, False)
+        Return Me.PerformAutoResizeHelper(Nothing, nRows, False, includeHeader, True)
     End Function
 
     ''' <summary>

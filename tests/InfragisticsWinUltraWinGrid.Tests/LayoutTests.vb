@@ -75,4 +75,12 @@ Public Class LayoutTests
 		Assert.Contains("HiddenWhenGroupBy", saved())
 	End Sub
 
+	<Fact>
+	Public Sub TheAutoResizeWidthOfSomeRowsMeasuresTheirCells()
+		Dim grid As UltraGrid = GridFixture.BindGrid(GridFixture.NewItemsTable())
+		Dim name As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Name")
+
+		Assert.Equal(name.CalculateAutoResizeWidth(PerformAutoSizeType.AllRowsInBand, False), name.CalculateAutoResizeWidth(4, False))
+	End Sub
+
 End Class
