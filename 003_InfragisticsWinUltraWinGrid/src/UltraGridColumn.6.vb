@@ -337,7 +337,7 @@ Partial Public Class UltraGridColumn
             Dim cellSpacingX2 As Integer = (2 * Me._band.CellSpacingResolved)
             Dim borderThickness As Integer = Me.Layout.GetBorderThickness(Me._band.BorderStyleCellResolved)
 
-            Dim adjustedMaxColWidth As Integer = (maxColWidth - cellSpacingX2) + (2 * borderThickness)
+            Dim adjustedMaxColWidth As Integer = (maxColWidth - cellSpacingX2) - (2 * borderThickness)
 
             ' A negative nRows measures only rows currently visible in any row scroll region;
             ' otherwise rows are walked by traversal.
