@@ -495,7 +495,7 @@ Friend MustInherit Class GridEmbeddableEditorOwnerInfoBase
            ' Only the element being edited draws as active. While some element is being edited,
            ' all others draw inactive. With none being edited, Default leaves the choice to the
            ' editor.
-           If element Is Me.Layout.EmbeddableElementBeingEdited Then
+           If Not element Is Nothing AndAlso element Is Me.Layout.EmbeddableElementBeingEdited Then
                Return DefaultableBoolean.True
            End If
 
