@@ -105,10 +105,9 @@ Public Class UltraGridFilterCell
 
        Friend Overrides ReadOnly Property ActivationResolved() As Activation
            Get
-               ' This reads the column's own FilterOperandStyle, while Hidden reads
-               ' FilterOperandStyleResolved. Disabled forces Activation.Disabled over whatever
-               ' the base resolves.
-               Select Case Me.Column.FilterOperandStyle
+               ' This reads FilterOperandStyleResolved, as Hidden does. Disabled forces
+               ' Activation.Disabled over whatever the base resolves.
+               Select Case Me.Column.FilterOperandStyleResolved
                    Case FilterOperandStyle.Disabled
                        Return Activation.Disabled
                    Case Else
