@@ -782,9 +782,9 @@ Public Class UltraGridFilterRow
 				column = CType(colenum.Current, UltraGridColumn)
 				filterTrigger = column.FilterEvaluationTriggerResolved
 				If FilterEvaluationTrigger.OnLeaveRow = filterTrigger OrElse FilterEvaluationTrigger.OnEnterKeyOrLeaveRow = filterTrigger Then
-					' ApplyFilters covers every column. After the first call, later calls find
-					' nothing pending unless a BeforeRowFilterChanged handler canceled.
-					Me.ApplyFilters()
+					' Apply only this column, so pending filters of columns with other
+					' triggers stay pending.
+					Me.ApplyFilters(column, True)
 				End If
 
 			Loop
