@@ -345,8 +345,8 @@ Partial Public Class UltraGridLayout
             Me.filterRowCache = Nothing
 
             For i As Integer = 0 To cache.Length - 1 Step 6
-                If TypeOf cache(i + 4) Is Image Then
-                    DirectCast(cache(i + 4), Image).Dispose()
+                If TypeOf cache(i + 5) Is Image Then
+                    DirectCast(cache(i + 5), Image).Dispose()
                 End If
             Next
         End If
