@@ -44,7 +44,9 @@ Public Class ColScrollRegion
 		Return Nothing
 	End Function
 
-	Friend Const HORIZONTAL_SCROLLBAR_SMALL_CHANGE As Integer = 0
+	' The layout's default column scrollbar step. Its setter refuses zero and less, so Reset can go
+	' through it.
+	Friend Const HORIZONTAL_SCROLLBAR_SMALL_CHANGE As Integer = 1
 
 	Friend ReadOnly Property Layout() As UltraGridLayout
 

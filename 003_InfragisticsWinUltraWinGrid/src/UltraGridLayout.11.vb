@@ -159,7 +159,7 @@ Partial Public Class UltraGridLayout
 	End Function
 
 	Public Sub ResetColumnScrollbarSmallChange()
-		Me._columnScrollbarSmallChange = ColScrollRegion.HORIZONTAL_SCROLLBAR_SMALL_CHANGE
+		Me.ColumnScrollbarSmallChange = ColScrollRegion.HORIZONTAL_SCROLLBAR_SMALL_CHANGE
 	End Sub
 
 	' Wrote utility function to try and exit edit modes on this control.
@@ -381,7 +381,7 @@ Partial Public Class UltraGridLayout
 		If Not wasSuspended Then
 			' Unregister while the old reference still exists, then drop it. The next
 			' CalcReference access creates a new one.
-			Me.Grid.UnRegisterFromCalcManager()
+			Me.SuspendCalcManagerNotifications()
 		End If
 
 		Me._calcReference = Nothing
