@@ -489,6 +489,10 @@ Partial Public Class UltraGridLayout
             If Value <> Me._maxRowScrollRegions Then
                 Me._maxRowScrollRegions = Value
 
+                If Not Me._rowScrollRegions Is Nothing Then
+                    Me.ApplyNewLimit(Value, Me._rowScrollRegions.Count)
+                End If
+
                 MyBase.NotifyPropChange(PropertyIds.MaxRowScrollRegions, Nothing)
             End If
         End Set
