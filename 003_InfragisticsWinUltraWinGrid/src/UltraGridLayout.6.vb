@@ -192,7 +192,7 @@ Partial Public Class UltraGridLayout
                 minRowHeightValue = bandsLocal(0).GetMinRowHeight()
 
                 For i As Integer = 1 To bandsLocal.Count - 1
-                    If bandsLocal(i).HiddenResolved Then
+                    If Not bandsLocal(i).HiddenResolved Then
                         minRowHeightValue = Math.Min(minRowHeightValue, bandsLocal(i).GetMinRowHeight())
                     End If
                 Next
@@ -650,6 +650,10 @@ Partial Public Class UltraGridLayout
             Case Else
                 ' everything else is assumed to be a navigation action, so handle things a little differently
                 '
+                If gridControl Is Nothing Then
+                    Return False
+                End If
+
                 Dim needsUpdateActionCode As Boolean = False
                 Dim gridNeedsUpdate As Boolean = False
 
