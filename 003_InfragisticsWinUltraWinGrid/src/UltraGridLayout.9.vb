@@ -43,6 +43,10 @@ Partial Public Class UltraGridLayout
 			RemoveHandler System.AppDomain.CurrentDomain.AssemblyResolve, AddressOf OnAppDomainAssemblyResolve
 		End Try
 
+		If newLayout Is Nothing Then
+			Throw New System.ArgumentException("The stream does not contain a grid layout.", "stream")
+		End If
+
 		newLayout.OnDeserializationComplete(False)
 
 		Me.Load(newLayout, propertyCategories)
