@@ -502,11 +502,11 @@ Partial Public Class UltraGridLayout
 
                         ' the font height is only calculated for the band since
                         ' we only support one font for the caption rows
-                        Me._cachedCaptionHeight = Me.CalculateFontSize(captionAppearanceData, captionTextDummy).Height
+                        Me._cachedCaptionHeight += Me.CalculateFontSize(captionAppearanceData, captionTextDummy).Height
 
-                        ' Leave the caption height at 0 if the text is empty.
+                        ' Add no spacing if the text is empty.
                         '
-                        If Me._cachedCaptionHeight <> 0 Then
+                        If Me._cachedCaptionHeight <> imageSize.Height Then
                             ' reserve some space for spacing between UIElements
                             Me._cachedCaptionHeight += 4
                         End If
@@ -824,11 +824,11 @@ Partial Public Class UltraGridLayout
 
         If needBackColor Then
             appData.BackColor = preferenceBack
-            context.UnresolvedProps = context.UnresolvedProps Xor AppearancePropFlags.BackColor
+            context.UnresolvedProps = context.UnresolvedProps And Not AppearancePropFlags.BackColor
         Else
             If needForeColor Then
                 appData.ForeColor = preferenceFore
-                context.UnresolvedProps = context.UnresolvedProps Xor AppearancePropFlags.ForeColor
+                context.UnresolvedProps = context.UnresolvedProps And Not AppearancePropFlags.ForeColor
             End If
         End If
     End Sub
@@ -1094,6 +1094,11 @@ Partial Public Class UltraGridLayout
         If Me._autoSizeCursor IsNot Nothing Then
             Me._autoSizeCursor.Dispose()
             Me._autoSizeCursor = Nothing
+        End If
+
+        If Me._rowAutoSizeCursor IsNot Nothing Then
+            Me._rowAutoSizeCursor.Dispose()
+            Me._rowAutoSizeCursor = Nothing
         End If
 
         If Me._lineUpCursor IsNot Nothing Then
