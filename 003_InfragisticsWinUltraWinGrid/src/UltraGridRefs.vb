@@ -119,7 +119,7 @@ Friend Class SummaryValueReference
 
 			' The old value is captured before the base is set so OnSummaryValueChanged
 			' receives both old and new values.
-			Dim prevValue As Object = MyBase.Value
+			Dim prevValue As Object = Me.SummaryValue.Value
 
 			MyBase.Value = value
 
@@ -359,7 +359,7 @@ Friend Class RefRowIterator
 					' that does not require traversal up the hierarchy
 					'
 					If Not refRowsCollection.Band Is refColumn.Band OrElse _
-						refRowsCollection.IsTopLevel = True Then
+						refRowsCollection.IsTopLevel = False Then
 
 						usedInRangeRecalc = True
 					End If
