@@ -1001,17 +1001,17 @@ Public MustInherit Class CellUIElementBase
 		' band then don't allow any adjustments
 		'
 		Dim currentBand As UltraGridBand = Me.Row.Band
-		Dim rowRect2 As Rectangle
+		Dim cellRect As Rectangle
 
 		If currentBand Is Nothing Then
 			Return
 		End If
 
-		rowRect2 = Me.Rect
+		cellRect = Me.Rect
 
 		' The cell rect grows by the cell spacing on each side, so the limits below are taken
 		' from the outer edge of the spacing.
-		rowRect2.Inflate(currentBand.CellSpacingResolved, currentBand.CellSpacingResolved)
+		cellRect.Inflate(currentBand.CellSpacingResolved, currentBand.CellSpacingResolved)
 
 		Dim rsr As UIElement = Me.GetAncestor(GetType(RowColRegionIntersectionUIElement))
 		' With no region intersection ancestor, the control's client area bounds vertical
@@ -1020,7 +1020,7 @@ Public MustInherit Class CellUIElementBase
 
 		' The work area is looked up for a 1x1 rect on the inflated cell's right edge. It caps
 		' rightward growth in the non-zero deltaRight branch below.
-		Dim workAreaRect As Rectangle = UIElement.GetDeskTopWorkArea(New Rectangle(rowRect2.Right - 1, rowRect2.Top + rowRect2.Height \ 2, 1, 1))
+		Dim workAreaRect As Rectangle = UIElement.GetDeskTopWorkArea(New Rectangle(cellRect.Right - 1, cellRect.Top + cellRect.Height \ 2, 1, 1))
 		Dim deltaLeft As Integer = 0
 		Dim deltaRight As Integer = 0
 
@@ -1059,15 +1059,15 @@ Public MustInherit Class CellUIElementBase
 		If Me.SupportsLeftRightAdjustmentsFromPoint(point) Then
 			' Left is the shrink limit, as a non-positive delta: Left + deltaLeft - Right
 			' equals deltaLeft - width. Example: width 100 and deltaLeft 30 give -70.
-			range.maxDeltaLeft = Math.Min(0, rowRect2.Left + deltaLeft - rowRect2.Right)
+			range.maxDeltaLeft = Math.Min(0, cellRect.Left + deltaLeft - cellRect.Right)
 
 			If deltaRight > 0 Then
 				' Growth is capped by both the range and the screen work area. Example: width
 				' 100, deltaRight 250 and 400 px of screen to the right give 150. A
 				' non-positive deltaRight leaves only the screen limit.
-				range.maxDeltaRight = Math.Max(0, Math.Min(workAreaRect.Right - rowRect2.Right, deltaRight - rowRect2.Width))
+				range.maxDeltaRight = Math.Max(0, Math.Min(workAreaRect.Right - cellRect.Right, deltaRight - cellRect.Width))
 			Else
-				range.maxDeltaRight = Math.Max(0, workAreaRect.Right - rowRect2.Right)
+				range.maxDeltaRight = Math.Max(0, workAreaRect.Right - cellRect.Right)
 			End If
 
 			' The sizing bar spans the band clip rect, not just the cell, so it crosses the
@@ -1080,11 +1080,11 @@ Public MustInherit Class CellUIElementBase
 			' This is the vertical counterpart of the left-right range. Growth is bounded by
 			' the bottom of the scroll region element, or of the control's client area, not by
 			' the screen.
-			range.maxDeltaUp = Math.Min(0, rowRect2.Top + deltaUp - rowRect2.Bottom)
+			range.maxDeltaUp = Math.Min(0, cellRect.Top + deltaUp - cellRect.Bottom)
 			If deltaDown > 0 Then
-				range.maxDeltaDown = Math.Max(0, Math.Min(deltaDown - rowRect2.Height, rowsRegionRect.Bottom - rowRect2.Bottom))
+				range.maxDeltaDown = Math.Max(0, Math.Min(deltaDown - cellRect.Height, rowsRegionRect.Bottom - cellRect.Bottom))
 			Else
-				range.maxDeltaDown = Math.Max(0, rowsRegionRect.Bottom - rowRect2.Bottom)
+				range.maxDeltaDown = Math.Max(0, rowsRegionRect.Bottom - cellRect.Bottom)
 			End If
 
 			range.upDownAdjustmentBar.X = bandsClipRect.Left
