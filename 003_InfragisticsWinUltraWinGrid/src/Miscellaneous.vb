@@ -292,7 +292,7 @@ Friend Shared Function ExtractExistingElement( _
         ' 5/9/02
         ' Modify the RequestedProps to exclude the flags that were resolved.
         '
-        requestedPropFlags = (requestedPropFlags And Not (requestedPropFlags And onlyResolveTheseProps)) Or resolvePropFlags
+        requestedPropFlags = (requestedPropFlags And Not onlyResolveTheseProps) Or resolvePropFlags
     End Sub
 
     ' Moved the thing making code into the internal class UIElementToolTipItem
