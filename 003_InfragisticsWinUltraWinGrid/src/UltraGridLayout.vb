@@ -502,11 +502,12 @@ Partial Public Class UltraGridLayout
 
                         ' the font height is only calculated for the band since
                         ' we only support one font for the caption rows
-                        Me._cachedCaptionHeight += Me.CalculateFontSize(captionAppearanceData, captionTextDummy).Height
+                        Dim textHeight As Integer = Me.CalculateFontSize(captionAppearanceData, captionTextDummy).Height
+                        Me._cachedCaptionHeight += textHeight
 
                         ' Add no spacing if the text is empty.
                         '
-                        If Me._cachedCaptionHeight <> imageSize.Height Then
+                        If textHeight <> 0 Then
                             ' reserve some space for spacing between UIElements
                             Me._cachedCaptionHeight += 4
                         End If
