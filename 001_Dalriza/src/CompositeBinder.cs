@@ -12,7 +12,7 @@ public abstract class CompositeBinder : IObjectBinder
 	{
 		object obj = null;
 
-		foreach(IObjectBinder binder in afterBinders)
+		foreach(IObjectBinder binder in beforeBinders)
 		{
 			obj = binder.CreateObject(storeStructureId);
 			if (obj != null)
@@ -23,7 +23,7 @@ public abstract class CompositeBinder : IObjectBinder
 		if (obj != null)
 			return obj;			
 
-		foreach(IObjectBinder binder in beforeBinders)
+		foreach(IObjectBinder binder in afterBinders)
 		{
 			obj = binder.CreateObject(storeStructureId);
 			if (obj != null)
