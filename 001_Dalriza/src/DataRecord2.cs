@@ -143,7 +143,7 @@ public abstract class DataRecord2 : DataRecord3 {
 		}
 	}
 	public virtual void ImportValues(DataRow ImportSrc, bool StripKeys) {
-		DataColumn[] PrimaryKey = DataTable.PrimaryKey;
+		DataColumn[] PrimaryKey = DataTable != null ? DataTable.PrimaryKey : null;
 
 		if (StripKeys) {
 			RecordId = DataRecord3.InvalidId;
@@ -162,7 +162,7 @@ public abstract class DataRecord2 : DataRecord3 {
 			foreach (DataColumn Col in importTable.Columns) {
 				DataTable ColPo = ImportSrc.Table;
 
-				if (StripKeys == true || Array.IndexOf(PrimaryKey, Col) < 0) {
+				if (StripKeys == false || Array.IndexOf(PrimaryKey, Col) < 0) {
 					DataColumn FoldededCopy = ColPo.Columns[Col.ColumnName];
 					// type check
 					if (FoldededCopy != null && FoldededCopy.DataType.Equals(Col.DataType)) {
