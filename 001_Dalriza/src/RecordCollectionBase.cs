@@ -114,10 +114,9 @@ public abstract class RecordCollectionBase : ICollection, IEnumerable {
 	public virtual int BinarySearch(object aObj, System.Collections.IComparer IComp) {
 		CheckCache();
 
-		// auto sort
-		if (Sorted == false) {
-			Sorted = true;
-		}
+		// sort by the comparer searched with; the next default search sorts by default order again
+		Records.Sort(IComp);
+		SortedFlag = false;
 
 		return Records.BinarySearch(aObj, IComp);
 	}
