@@ -13,9 +13,9 @@ public class TraceLogger
 	/// <summary>Pop the current entry and write it to the debugger window.</summary>
 	public static void PopAndWrite(bool bSilent)
 	{
-		if (bSilent)
+		LogEntry fInfo = EntryStack.Pop() as LogEntry;
+		if (!bSilent)
 		{
-			LogEntry fInfo = EntryStack.Pop() as LogEntry;
 			TraceMessage(fInfo);
 		}
 	}

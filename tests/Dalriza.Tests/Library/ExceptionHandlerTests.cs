@@ -50,11 +50,18 @@ namespace Dalriza.Tests.Library
 			Trace.Listeners.Add(listener);
 			try
 			{
+				int depth = TraceLogger.EntryStack.Count;
 				TraceLogger.Push(Dalriza.LogLevel.Med, 1, 2);
 				TraceLogger.Log("saved {0} items", 3);
+				TraceLogger.PopAndWrite(false);
+				TraceLogger.Push(Dalriza.LogLevel.Med, 1, 2);
+				TraceLogger.Log("quiet");
 				TraceLogger.PopAndWrite(true);
 				Trace.Flush();
 				Assert.Contains("saved 3 items", output.ToString());
+				// a silent entry is dropped unwritten
+				Assert.DoesNotContain("quiet", output.ToString());
+				Assert.Equal(depth, TraceLogger.EntryStack.Count);
 			}
 			finally
 			{
