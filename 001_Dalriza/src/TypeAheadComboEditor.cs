@@ -251,8 +251,8 @@ using Infragistics.Win.UltraWinGrid;
 		/// <param name="newIndex">The index to select or -1 if the selection should be removed.</param>
 		public void SelectItemAt( int newIndex )
 		{
-			// Set before any selection change so FireSelectionChanged below and any nested raise
-			// stay quiet until the flag is cleared.
+			// Set before any selection change so every raise it causes stays quiet until the flag
+			// is cleared.
 			this.m_inSelectedIndex = true;
 			
 			try
@@ -281,10 +281,6 @@ using Infragistics.Win.UltraWinGrid;
 			{
 				this.m_inSelectedIndex = false;
 			}
-
-			// Runs after the flag is cleared, yet FireSelectionChanged is the override that also
-			// checks the flag, so this call reaches the base event.
-			this.FireSelectionChanged( EventArgs.Empty );
 		}
 
 
@@ -410,7 +406,10 @@ using Infragistics.Win.UltraWinGrid;
 
 			// If the selected index changed as a result of the event, restore it
 			if ( oldSelection >= 0 && this.SelectedIndex != oldSelection )
+			{
 				this.SelectItemAt( oldSelection );
+				this.FireSelectionChanged( EventArgs.Empty );
+			}
 		}
 
 
@@ -544,6 +543,8 @@ using Infragistics.Win.UltraWinGrid;
 						if ( item.DisplayText.ToLower().StartsWith( nextSearch ) )
 						{
 							this.SelectItemAt( i );
+							// The user's key chose the item, so the selection is reported once.
+							this.FireSelectionChanged( EventArgs.Empty );
 							matchFound = true;
 							break;
 						}

@@ -52,6 +52,8 @@ namespace Dalriza.Tests.Library
 
 				Assert.True(combo.SelectMatchingItem(1, 0));
 				Assert.Equal("Apple", combo.SelectedItem.DisplayText);
+				// the code's own selection is not reported
+				Assert.Equal(afterSecond, changes);
 				combo.RemoveMatchingItems(1);
 				Assert.Equal(2, combo.Items.Count);
 			}
