@@ -110,5 +110,40 @@ namespace Dalriza.Tests.Library
 			Assert.Equal(102, task.GetPriority());
 			Assert.Equal(7, task.GetOrdinal());
 		}
+
+		[Fact]
+		public void ImportingValuesWithTheKeysStrippedKeepsTheRecordsOwnKey()
+		{
+			DataTable table = MakeTable();
+			DataTable other = MakeTable();
+			other.Rows.Add(7, "z", 9);
+			TaskRecord task = new TaskRecord(table.Rows.Find(1));
+
+			task.ImportValues(other.Rows.Find(7), true);
+			Assert.Equal(1, table.Rows[0]["Id"]);
+			Assert.Equal("z", table.Rows[0]["Name"]);
+			// a record without a row takes nothing
+			new TaskRecord(null).ImportValues(other.Rows.Find(7), true);
+		}
+
+		private class ByIdDescending : IComparer
+		{
+			public int Compare(object x, object y)
+			{
+				return ((int)((DataRecord3)y).RecordId).CompareTo((int)((DataRecord3)x).RecordId);
+			}
+		}
+
+		[Fact]
+		public void TheCollectionSearchesItsRecordsInTheOrderOfTheComparerGiven()
+		{
+			RecordTable records = new RecordTable(new Database(), MakeTable(), Guid.NewGuid(), null, "Id", typeof(TaskRecord));
+			RecordCollection collection = new RecordCollection(records, null);
+			DataRecord3 last = records.GetBaseRecordWithId(3);
+
+			Assert.Equal(0, collection.BinarySearch(last, new ByIdDescending()));
+			// the default search is in the records' own (ordinal) order again
+			Assert.Equal(2, collection.BinarySearch(last));
+		}
 	}
 }
