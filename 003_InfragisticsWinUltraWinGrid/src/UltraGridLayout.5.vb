@@ -594,7 +594,7 @@ Partial Public Class UltraGridLayout
             End If
 
             If Not value OrElse (Me._colScrollRegions IsNot Nothing AndAlso Not Me._colScrollRegions.InitializingMetrics) Then
-                Me._synchronizedColListsDirty = True
+                Me._synchronizedColListsDirty = value
             End If
         End Set
     End Property
