@@ -257,7 +257,7 @@ public partial class ContentRenderer: LayoutElement
 
 	public bool ContainsPoint(Point point)
 	{
-		return m_view.Rectangle.Contains(point);
+		return m_view != null && m_view.Rectangle.Contains(point);
 	}
 
 	/// <summary>
