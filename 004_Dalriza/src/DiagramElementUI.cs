@@ -209,10 +209,10 @@ public class DiagramElementUI : LayoutElement, IElementUIHost
 			{
 				if(nextFlowElement)
 				{
-					return prevElementUI;
+					return nextElementUI;
 				}
 
-				return nextElementUI;
+				return prevElementUI;
 			}
 		}
 

@@ -409,7 +409,7 @@ public partial class DiagramView2 : ControllerHost, IScrollHandler, IWheelHost, 
 		int last = Math.Max(((DropTarget)from).Location, ((DropTarget)to).Location);
 		for (int location = first; location < last && m_bodyUI != null; location++)
 		{
-			DiagramElementUI view = m_bodyUI.GetElementUIAtLocation(location, false, true);
+			DiagramElementUI view = m_bodyUI.GetElementUIAtLocation(location, true, true);
 			if (view != null && view.IsSelectable && !views.Contains(view))
 				views.Add(view);
 		}

@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Drawing;
+using Dalriza.SDB.Sequence;
 using Xunit;
 
 namespace Dalriza.Tests.App
@@ -171,6 +172,26 @@ namespace Dalriza.Tests.App
 				view.MouseWheelZoom(2, 2);
 				int zoomed = LabelInkWidth(view);
 				Assert.True(zoomed >= whole * view.Zoom - 2, "\"placeOrder\" is " + whole + " pixels wide at 100 %, " + zoomed + " at " + view.Zoom * 100 + " %");
+			}
+		}
+
+		[Fact]
+		public void ARangeOfPositionsSelectsTheElementsBetweenThem()
+		{
+			EditContext diagram = BuildDiagram();
+			using (DiagramView2 view = new DiagramView2())
+			{
+				view.Size = new Size(600, 400);
+				view.Diagram = diagram;
+				// the element after the first position, and the one before the second
+				Assert.Same(view.GetMatchingElementUI(m_call), view.BodyUI.GetElementUIAtLocation(0, true, true));
+				Assert.Same(view.GetMatchingElementUI(m_call), view.BodyUI.GetElementUIAtLocation(1, false, true));
+
+				view.SelectPositionRange(new DropTarget(1, InsertionPositionArea.Body), new DropTarget(3, InsertionPositionArea.Body), null, false, true);
+				Assert.False(view.GetMatchingElementUI(m_call).IsSelected);
+				Assert.True(view.GetMatchingElementUI(m_action).IsSelected);
+				Assert.True(view.GetMatchingElementUI(m_note).IsSelected);
+				Assert.False(view.GetMatchingElementUI(m_timer).IsSelected);
 			}
 		}
 
