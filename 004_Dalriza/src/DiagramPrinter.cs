@@ -150,7 +150,6 @@ public class DiagramPrinter : SequenceDiagramPrinter
                         // Added code so the remainder of the flow element would be
                         // added to next page.
                         YPosition += element.RowBounds.Height % pageSize.Height;
-                        NextBreak += pageSize.Height;
 
                         if (YPosition == 0) first = true;
                         else first = false;

@@ -15,6 +15,38 @@ namespace Dalriza.Tests.Files
 	/// </summary>
 	public class PrintTests
 	{
+		private class DocumentationPrinterPages : DiagramPrinter
+		{
+			/// <summary>The pages of rows of the heights given, in pages.</summary>
+			public int Count(PrintDocument document, params double[] heights)
+			{
+				ApplyMinimumMargins(document.DefaultPageSettings);
+				int page = GetPageSize(document.DefaultPageSettings).Height;
+				System.Collections.ArrayList rows = (System.Collections.ArrayList)typeof(DiagramPrinter).GetField("m_scenarios", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(this);
+				int top = 0;
+				foreach (double height in heights)
+				{
+					TextPairCell row = new TextPairCell("title", "text");
+					row.RowBounds = new Rectangle(0, top, 100, (int)(height * page));
+					top += row.RowBounds.Height;
+					rows.Add(row);
+				}
+				return ComputeTotalPageCount(document);
+			}
+		}
+
+		[Fact]
+		public void ARowTallerThanAPageTakesThePagesItNeedsAndTheNextRowStartsAPageWhenItDoesNotFit()
+		{
+			if (PrinterSettings.InstalledPrinters.Count == 0)
+			{
+				return; // page settings need a printer (.ci/run makes one)
+			}
+			using (PrintDocument document = new PrintDocument())
+			using (DocumentationPrinterPages printer = new DocumentationPrinterPages())
+				Assert.Equal(3, printer.Count(document, 1.5, 0.9));
+		}
+
 		[Fact]
 		public void APrintedDiagramShowsItsPagesInThePreview()
 		{
