@@ -240,9 +240,9 @@ public partial class ElementGroupUI : DiagramElementUI
 	public override DiagramElementUI GetMatchingElementUI(DiagramElement element)
 	{
 		DiagramElementUI node = base.GetMatchingElementUI (element);
-		if(node==null)
+		if(node==null && _endMarker != null)
 			node = _endMarker.GetMatchingElementUI (element);
-		if(node==null)
+		if(node==null && _startMarker != null)
 			node = _startMarker.GetMatchingElementUI (element);
 		return node;
 	}
