@@ -47,7 +47,7 @@ public class ElementStripLayout : DiagramElementUI
 			if (indent < distanceElement.Pending)
 				width += (distanceElement.Pending - indent);
 
-			indent += width;
+			indent = Math.Max(indent, distanceElement.Pending) + distanceElement.Level + 2;
 		}
 
 		if (mDistanceElements.Count > 0)
