@@ -55,7 +55,7 @@ public partial class LifelineEditPage : ElementEditorBase
 		SourceEditor.ResetSelection();
 		NameEditor.ResetSelection();
 		DocumentationEditor.Clear();
-		IsAbstractCheckbox.Checked = true;
+		IsAbstractCheckbox.Checked = false;
 	}
 
 	/// <summary>

@@ -108,6 +108,8 @@ public partial class RelationshipEditPage : ElementEditorBase
 		this.TransitionDocEditor.Clear();
 		this.m_editCorrectiveReference.Clear();
 		this.m_editCorrectiveReference.Text = StringDecoder.DecodeString("\u00145z\u0016341");
+		this.m_correctActivity = Guid.Empty;
+		this.MandatoryCheckbox.Checked = false;
 	}
 
 	public override void LoadElementUI(LayoutElement itemElement, long itemType)

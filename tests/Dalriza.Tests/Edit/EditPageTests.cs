@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Drawing;
 using System.Windows.Forms;
 using Xunit;
@@ -94,6 +95,59 @@ namespace Dalriza.Tests.Edit
 				Assert.NotNull(window.DiagramView.GetMatchingElementUI(action));
 				Assert.NotNull(model.UndoManager.Undo());
 				Assert.Equal("check stock", action.Name);
+			}
+		}
+
+		private static object Added(EditContext diagram, ArrayList before)
+		{
+			foreach (object element in diagram.Body.SubElements)
+				if (!before.Contains(element))
+					return element;
+			return null;
+		}
+
+		[Fact]
+		public void ANewElementMadeOnAPageAfterAnotherTakesNoneOfItsValues()
+		{
+			DiagramModel model = new DiagramModel();
+			ActionItem node = new ActionItem("Order");
+			model.AddChildNode(node);
+			EditContext diagram = node.Diagram;
+			ObjectElement client = new ObjectElement();
+			client.Name = "Client";
+			diagram.AddHeaderElement(client);
+			RelationshipDefinition relationship = new RelationshipDefinition();
+			relationship.Source = client;
+			relationship.Mandatory = true;
+			relationship.CorrectiveActivity = node.Id;
+			LifelineDefinition state = new LifelineDefinition();
+			state.Source = client;
+			diagram.AddBodyElement(relationship);
+			diagram.AddBodyElement(state);
+
+			using (ElementView2 window = new ElementView2(node))
+			{
+				window.DiagramView.Size = new Size(600, 400);
+				// two relationships made one after the other on the page of one with a corrective activity
+				ElementEditorBase relationshipPage = ElementEditForm.CreatePage(window.DiagramView, window.DiagramView.GetMatchingElementUI(relationship));
+				ArrayList before = new ArrayList();
+				using (ElementEditForm form = new ElementEditForm(relationshipPage, diagram, null, 16))
+				{
+					Assert.True(form.ApplyChanges());
+					before.AddRange(diagram.Body.SubElements);
+					Assert.True(form.ApplyChanges());
+				}
+				RelationshipDefinition second = (RelationshipDefinition)Added(diagram, before);
+				Assert.Equal(Guid.Empty, second.CorrectiveActivity);
+				Assert.False(second.Mandatory);
+
+				ElementEditorBase statePage = ElementEditForm.CreatePage(window.DiagramView, window.DiagramView.GetMatchingElementUI(state));
+				statePage.PreparePageFromPreviousElement(null);
+				Find(statePage, "SourceEditor").Text = "Client";
+				before = new ArrayList(diagram.Body.SubElements);
+				using (ElementEditForm form = new ElementEditForm(statePage, diagram, null, 5))
+					Assert.True(form.ApplyChanges());
+				Assert.False(((LifelineDefinition)Added(diagram, before)).IsAbstractState);
 			}
 		}
 
