@@ -79,8 +79,8 @@ public class MessageOptionsDialog : System.Windows.Forms.Form
 
 	public void SelectFirstOption(bool value)
 	{
-		firstOptionRadioButton.Checked = true;
-		secondOptionRadioButton.Checked = false;
+		firstOptionRadioButton.Checked = value;
+		secondOptionRadioButton.Checked = !value;
 	}
 
 	private void InitializeComponent()
