@@ -126,7 +126,7 @@ public class OperationShape : GuidelinedElementUI
                     g.FillRectangle(brush, handle);
                 }
             }
-            if (IsSelected)
+            if (IsSelected && labelView != null)
             {
                 LayoutElement.DrawSelectionFrame(g, labelView.Bounds, DiagramElementUI.DefaultMargin, DiagramElementUI.DropIndicatorColor);
             }
