@@ -109,9 +109,9 @@ public partial class PngExportDialog : Form
       if (SettingsRegistry.GetPreferences().Contains("Printing.OutputFolder"))
         this.FolderPath = SettingsRegistry.GetPreferences().GetString("Printing.OutputFolder");
       if (ErrorReporter.Instance.GetPreferences().GetBoolean("Preferences.HideToolTips"))
-        this.chkShowToolTips.Checked = true;
-      else
         this.chkShowToolTips.Checked = false;
+      else
+        this.chkShowToolTips.Checked = true;
       this.LoadSelectedItems();
     }
     catch (Exception ex)
@@ -147,7 +147,7 @@ public partial class PngExportDialog : Form
     preferences.Set("Printing.PrintLandscape", (object) this.FooterCheckState, true);
     SettingsRegistry.GetPreferences().Set("Printing.OutputFolder", (object) this.txtOutputFolder.Text, true);
     this.SaveLayout();
-    ErrorReporter.Instance.GetPreferences().Set("Preferences.HideToolTips", (object) this.chkShowToolTips.Checked, true);
+    ErrorReporter.Instance.GetPreferences().Set("Preferences.HideToolTips", (object) !this.chkShowToolTips.Checked, true);
     this.SaveSelectedItems();
   }
 

@@ -42,5 +42,29 @@ namespace Dalriza.Tests.Files
 				Assert.Equal(DefaultableBoolean.False, exporter.GetScaleOption());
 			}
 		}
+
+		[Fact]
+		public void TheToolTipsBoxShowsAndKeepsTheHideToolTipsPreferenceTheOtherWayRound()
+		{
+			new SequenceDiagramEditor.ApplicationController();
+			Preferences saved = SettingsRegistry.GetPreferences();
+			SettingsRegistry.SetPreferences(new Preferences());
+			try
+			{
+				SettingsRegistry.GetPreferences().Set("Preferences.HideToolTips", true, true);
+				using (PngExportDialog dialog = new PngExportDialog(new DiagramModel()))
+				{
+					CheckBox showToolTips = (CheckBox)typeof(PngExportDialog).GetField("chkShowToolTips", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dialog);
+					Assert.False(showToolTips.Checked);
+					showToolTips.Checked = true;
+					typeof(PngExportDialog).GetMethod("SavePreferences", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(dialog, null);
+					Assert.False(SettingsRegistry.GetPreferences().GetBoolean("Preferences.HideToolTips"));
+				}
+			}
+			finally
+			{
+				SettingsRegistry.SetPreferences(saved);
+			}
+		}
 	}
 }
