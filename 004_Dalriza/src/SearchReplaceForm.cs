@@ -551,7 +551,18 @@ public partial class SearchReplaceForm : System.Windows.Forms.Form
 			AddFindHistory (m_pStringTextBox.Text);
 			m_fNeedToUpdateResults = true;
 
-			SearchQuery oPatternMatchResult = this.BuildQuery();
+			SearchQuery oPatternMatchResult;
+			try
+			{
+				oPatternMatchResult = this.BuildQuery();
+			}
+			catch (ArgumentException ex)
+			{
+				// a malformed regular expression: nothing is searched until the text is mended
+				m_fNeedToUpdateResults = false;
+				DrawingHelpers.ShowError(ex.Message, this.Text);
+				return;
+			}
 
 			if (oPatternMatchResult.ActiveElementOnly)
 			{

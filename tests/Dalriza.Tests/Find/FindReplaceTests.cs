@@ -150,6 +150,39 @@ namespace Dalriza.Tests.Find
 		}
 
 		[Fact]
+		public void AMalformedPatternIsReportedEachTimeAndFindsNothing()
+		{
+			using (SearchReplaceForm form = ShowForm())
+			{
+				Field<CheckBox>(form, "cbRegularExpressions").Checked = true;
+				int reported = 0;
+				EventHandler idle = delegate
+				{
+					foreach (Form open in Application.OpenForms)
+					{
+						if (open.Modal && open.Visible)
+						{
+							reported++;
+							open.Close();
+							return;
+						}
+					}
+				};
+				Application.Idle += idle;
+				try
+				{
+					Assert.Equal(0, Search(form, "order(").Items.Count);
+					Click(form, "m_pFindButton");
+				}
+				finally
+				{
+					Application.Idle -= idle;
+				}
+				Assert.Equal(2, reported);
+			}
+		}
+
+		[Fact]
 		public void TheScopeAndTheFieldsChosenLimitTheSearch()
 		{
 			ClassDefinition classifier = new ClassDefinition("OrderService");
