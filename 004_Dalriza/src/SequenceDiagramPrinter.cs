@@ -332,8 +332,8 @@ public class SequenceDiagramPrinter : DiagramPrintBase, IDiagramElementUI
             }
         }
 
-        int left = m_diagramBodyPrinter.ComputeOffsetForPage(this.currentPage, this.PrintSize, this.BodyPrintInfo, top);
-        return (int)((left + m_diagramHeaderPrinter.Bounds.Height + top) * this.Rectangle.Height);
+        int left = m_diagramBodyPrinter.ComputeOffsetForPage(page, this.PrintSize, this.BodyPrintInfo, top);
+        return left + m_diagramHeaderPrinter.Bounds.Height + top;
     }
 
     #region Factory Support
