@@ -109,9 +109,7 @@ namespace Dalriza.Tests.Edit
 		[Fact]
 		public void ANewElementMadeOnAPageAfterAnotherTakesNoneOfItsValues()
 		{
-			DiagramModel model = new DiagramModel();
-			ActionItem node = new ActionItem("Order");
-			model.AddChildNode(node);
+			ActionItem node = (ActionItem)new DiagramModel().ChildNodes[0];
 			EditContext diagram = node.Diagram;
 			ObjectElement client = new ObjectElement();
 			client.Name = "Client";
