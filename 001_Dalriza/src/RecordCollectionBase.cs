@@ -148,7 +148,7 @@ public abstract class RecordCollectionBase : ICollection, IEnumerable {
 	{
 		get
 		{
-			return null;
+			return this;
 		}
 	}
 	public virtual bool CacheValid

@@ -142,8 +142,9 @@ namespace Dalriza.Tests.Library
 			DataRecord3 last = records.GetBaseRecordWithId(3);
 
 			Assert.Equal(0, collection.BinarySearch(last, new ByIdDescending()));
-			// the default search is in the records' own (ordinal) order again
-			Assert.Equal(2, collection.BinarySearch(last));
+			// the default search is in the records' own (ordinal) order again, under the collection's own lock
+			lock (collection.SyncRoot)
+				Assert.Equal(2, collection.BinarySearch(last));
 		}
 	}
 }
