@@ -41,6 +41,7 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 
 	public virtual void Load(Stream serializationStream, object graph)
 	{
+		StartLoading(serializationStream);
 		AttachedStream = serializationStream;
 		try
 		{
@@ -55,6 +56,7 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 	public virtual object Load(Stream serializationStream)
 	{
 		object ret = null;
+		StartLoading(serializationStream);
 		AttachedStream = serializationStream;
 		try
 		{
@@ -66,6 +68,17 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 		}
 
 		return ret;
+	}
+
+	// A stream numbers its objects and descriptors from the start, so loading another stream forgets
+	// what the one before registered; loads from one stream share their registrations.
+	private void StartLoading(Stream serializationStream)
+	{
+		if (serializationStream == loadedStream)
+			return;
+		loadedStream = serializationStream;
+		loadObjectIDManager = new ObjectManager(null, new StreamingContext(StreamingContextStates.Persistence));
+		readOnlyStoreStructureDescriptorIDMapper = new ObjectManager(null, new StreamingContext(StreamingContextStates.Persistence));
 	}
 
 	StoreRecordType IStoreObjectStream.ReadRecordType()
@@ -897,6 +910,7 @@ public abstract class StoreFormatter : IStreamSerializer, IStoreObjectStream, IS
 
 
 	private Stream stream;
+	private Stream loadedStream;
 	private IObjectBinder binder;
 
 	private ObjectIDGenerator objectIDGenerator = new ObjectIDGenerator();

@@ -24,12 +24,12 @@ namespace Dalriza.Tests.Library
 			[Field("Tags", 0)] [ItemType(typeof(ListFieldSerializer))] public ArrayList Tags;
 		}
 
-		private static object SaveAndLoad(object graph)
+		private static MemoryStream Saved(object graph)
 		{
 			MemoryStream stream = new MemoryStream();
 			new BinaryStoreFormatter().Save(stream, graph);
 			stream.Position = 0;
-			return new BinaryStoreFormatter().Load(stream);
+			return stream;
 		}
 
 		[Fact]
@@ -51,7 +51,8 @@ namespace Dalriza.Tests.Library
 			shape.Partner.Tags = new ArrayList();
 			shape.Tags = new ArrayList(new object[] { "a", 2 });
 
-			Shape loaded = (Shape)SaveAndLoad(shape);
+			BinaryStoreFormatter formatter = new BinaryStoreFormatter();
+			Shape loaded = (Shape)formatter.Load(Saved(shape));
 
 			Assert.Equal("lifeline", loaded.Name);
 			Assert.Equal(new Rectangle(1, 2, 3, 4), loaded.Bounds);
@@ -67,6 +68,8 @@ namespace Dalriza.Tests.Library
 			Assert.Equal("partner", loaded.Partner.Name);
 			Assert.Same(loaded, loaded.Partner.Partner);
 			Assert.Equal(new object[] { "a", 2 }, loaded.Tags.ToArray());
+			// the same formatter loads another stream, whose objects are numbered from the start again
+			Assert.True(((MRUListItem)formatter.Load(Saved(recent))).MatchesItem(recent, true));
 		}
 
 		[Fact]
