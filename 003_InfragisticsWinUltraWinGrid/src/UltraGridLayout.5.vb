@@ -410,6 +410,8 @@ Partial Public Class UltraGridLayout
             Me.NotifyPropChange(CType(1000, AppearancePropIds), propChange)
         ElseIf propChange.Source Is Me._scrollbarLook Then
             Me.NotifyPropChange(PropertyIds.ScrollBarLook, propChange)
+        ElseIf propChange.Source Is Me._filterOperatorValueListAll Then
+            Me.NotifyPropChange(PropertyIds.FilterOperatorsValueList, propChange)
         ElseIf Me._appearanceHolders IsNot Nothing Then
             ' Slots in appearanceHolders can be Nothing. A holder counts only if it already
             ' has an appearance whose root is the change source.
@@ -453,8 +455,6 @@ Partial Public Class UltraGridLayout
                     Return
                 End If
             Next
-        ElseIf propChange.Source Is Me._filterOperatorValueListAll Then
-            Me.NotifyPropChange(PropertyIds.FilterOperatorsValueList, propChange)
         End If
     End Sub
 

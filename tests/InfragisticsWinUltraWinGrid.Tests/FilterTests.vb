@@ -70,4 +70,16 @@ Public Class FilterTests
 		Assert.Equal(New Object() {"Plum"}, GridFixture.FilteredInValues(grid, "Name"))
 	End Sub
 
+	<Fact>
+	Public Sub AChangeToTheFilterOperatorListIsReportedByTheLayout()
+		Dim layout As UltraGridLayout = GridFixture.BindGrid(GridFixture.NewItemsTable()).DisplayLayout
+		layout.Appearance.BackColor = Color.White
+		Dim reported As New ArrayList()
+		AddHandler layout.SubObjectPropChanged, Sub(info As Infragistics.Shared.PropChangeInfo) reported.Add(info.PropId)
+
+		layout.FilterOperatorsValueList.DisplayStyle = ValueListDisplayStyle.DisplayText
+
+		Assert.Contains(PropertyIds.FilterOperatorsValueList, reported.ToArray())
+	End Sub
+
 End Class
