@@ -409,6 +409,7 @@ public partial class ElementGrid: LayoutElement
 		cellIndex = 0;
 		foreach(ArrayList row in m_rows)
 		{
+			cellIndex = 0;
 			foreach(Cell cell in row)
 			{
 				if (cell.Visible && cell.Element != null)

@@ -196,6 +196,40 @@ namespace Dalriza.Tests.App
 		}
 
 		[Fact]
+		public void ATableCellIsHitAtItsOwnRowAndColumn()
+		{
+			using (DiagramView2 view = new DiagramView2())
+			{
+				view.Size = new Size(600, 400);
+				view.Diagram = BuildDiagram();
+				ElementGrid table = (ElementGrid)view.CreateElementUI("CollectionElement", view.BodyUI);
+				for (int row = 0; row < 2; row++)
+				{
+					table.BeginGroup();
+					table.AddWeighted(1);
+					table.AddWeighted(1);
+				}
+				table.Update(Dalriza.SDB.ModelUpdateEventType.InitialUpdate);
+				for (int row = 0; row < 2; row++)
+					for (int column = 0; column < 2; column++)
+						table.SetText(row, column, "cell " + row + column);
+				table.Layout(new ContentLayout(), 200);
+				table.MoveTo(new Point(10, 10));
+
+				ArrayList hits = new ArrayList();
+				for (int x = 10; x < table.Rectangle.Right; x++)
+					for (int y = 10; y < table.Rectangle.Bottom; y++)
+					{
+						int row, column;
+						if (table.HitTest(new Point(x, y), out row, out column) && !hits.Contains(row * 10 + column))
+							hits.Add(row * 10 + column);
+					}
+				hits.Sort();
+				Assert.Equal(new object[] {0, 1, 10, 11}, hits.ToArray());
+			}
+		}
+
+		[Fact]
 		public void DeletingALifelineFromTheWindowRemovesTheElementsThatRunToIt()
 		{
 			EditContext diagram = BuildDiagram();
