@@ -274,8 +274,10 @@ public partial class ElementGroupUI : DiagramElementUI
 	{
 		base.UpdateElementUIs(type);
 
-		_endMarker.Update(type);
-		_startMarker.Update(type);
+		if (_endMarker != null)
+			_endMarker.Update(type);
+		if (_startMarker != null)
+			_startMarker.Update(type);
 	}
 
 	protected override Point[] GetInsertionPositionLines(DiagramElementUI previous, DiagramElementUI next)

@@ -230,6 +230,23 @@ namespace Dalriza.Tests.App
 		}
 
 		[Fact]
+		public void AHeaderViewUpdatedBeforeItIsBuiltReportsNoError()
+		{
+			new SequenceDiagramEditor.ApplicationController();
+			using (DiagramView2 view = new DiagramView2())
+			{
+				EditContext diagram = BuildDiagram();
+				view.Diagram = diagram;
+				ElementGroupUI group = (ElementGroupUI)view.CreateElementUI(diagram.Header, view.BodyUI);
+				string logged = ExceptionHandler.LastExceptionMessage;
+
+				group.Update(Dalriza.SDB.ModelUpdateEventType.ContentChange);
+
+				Assert.Equal(logged, ExceptionHandler.LastExceptionMessage);
+			}
+		}
+
+		[Fact]
 		public void DeletingALifelineFromTheWindowRemovesTheElementsThatRunToIt()
 		{
 			EditContext diagram = BuildDiagram();
