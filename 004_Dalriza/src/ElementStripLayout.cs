@@ -394,6 +394,7 @@ public class ElementStripLayout : DiagramElementUI
 
 		movedElement.State = newDistanceElement;
 		newDistanceElement.RaiseLevel(movedElement.Count);
+		newDistanceElement.IsActive = true;
 		distanceElement.IsActive = false;
 	}
 

@@ -247,6 +247,28 @@ namespace Dalriza.Tests.App
 		}
 
 		[Fact]
+		public void EachScenarioTakesALaneOfItsOwnInTheBodysStrip()
+		{
+			using (DiagramView2 view = new DiagramView2())
+			{
+				view.Size = new Size(600, 400);
+				view.Diagram = BuildDiagram();
+				ElementStripLayout strip = view.BodyUI.ScenariosLayer;
+				string[] scenarios = new string[] {"first", "second", "third"};
+				foreach (string scenario in scenarios)
+					view.BodyUI.AllocateBodyFlowSegment(scenario, 10);
+
+				strip.PositionElements();
+
+				ArrayList lanes = new ArrayList();
+				foreach (string scenario in scenarios)
+					if (!lanes.Contains(strip.GetElementBounds(scenario).Left))
+						lanes.Add(strip.GetElementBounds(scenario).Left);
+				Assert.Equal(3, lanes.Count);
+			}
+		}
+
+		[Fact]
 		public void DeletingALifelineFromTheWindowRemovesTheElementsThatRunToIt()
 		{
 			EditContext diagram = BuildDiagram();
