@@ -153,7 +153,7 @@ public class NoteView : FlowElementUI
 			}
 
 			// Compute the area	+ client area
-			m_summary.MoveTo(new Point(avl.Left + horizPos, textBounds.Height));
+			m_summary.MoveTo(new Point(avl.Left + horizPos, 0));
 			Rectangle result = new Rectangle(new Point(avl.Left + horizPos,0), textBounds.Size);
 			return result;
 		}
