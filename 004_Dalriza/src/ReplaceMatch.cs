@@ -113,7 +113,7 @@ public class ReplaceMatch {
     
         // construct the replaced text        
         int endIndex = StartIndex + Length;
-        string replacedText = string.Format("<@R:{0:d}@>{1}<@R@>{2}", Text.Substring(0, StartIndex), replacementText, Text.Substring(endIndex));
+        string replacedText = string.Format("{0}<@R:{1:d}@>{2}<@R@>{3}", Text.Substring(0, StartIndex), Length, replacementText, Text.Substring(endIndex));
     
         return replacedText;
     }
